@@ -1,0 +1,55 @@
+Partial Class frmLMS
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents cboLMS As System.Windows.Forms.ComboBox
+    Friend WithEvents cboInstitution As System.Windows.Forms.ComboBox
+    Friend WithEvents lblIntegration As Label
+    Friend WithEvents lblServAdd As Label
+    Friend WithEvents lblUName As Label
+    Friend WithEvents lblPwd As Label
+    Friend WithEvents lblInst As Label
+    Friend WithEvents chkRemInfo As CheckBox
+    Friend WithEvents pnlLogin As Panel
+    Friend WithEvents pnlselectcourse As Panel
+    Friend WithEvents GPImportPartList As System.Windows.Forms.GroupBox
+    Friend WithEvents btnCancel As TurningControls.StandardButton
+    Friend WithEvents btnConnect As TurningControls.StandardButton
+    Friend WithEvents chkCourseImport As CheckedListBox
+    Friend WithEvents PnlUpdateParticipantList As Panel
+    Friend WithEvents loadImage As PictureBox
+    Friend WithEvents btnImport As TurningControls.StandardButton
+    Friend WithEvents BtnImportCancel As TurningControls.StandardButton
+    Friend WithEvents btnImportback As TurningControls.StandardButton
+    Friend WithEvents chkSelectDeselctAll As CheckBox
+    Friend WithEvents BtnUpdateCancel As TurningControls.StandardButton
+    Friend WithEvents RDBUpdateList As RadioButton
+    Friend WithEvents chklstboxexportsession As CheckedListBox
+    Friend WithEvents btnUpdateParticipant As TurningControls.StandardButton
+    Friend WithEvents lblUserMessage As Label
+    Friend WithEvents chksessionselectall As CheckBox
+    Friend WithEvents BtnBack As TurningControls.StandardButton
+    Friend WithEvents RDBSession As RadioButton
+    Friend WithEvents btnBackExportSession As TurningControls.StandardButton
+    Friend WithEvents btnCancelExportSession As TurningControls.StandardButton
+    Private WithEvents btnExportSession As TurningControls.StandardButton
+    Friend WithEvents pnlExportSession As Panel
+    Friend WithEvents lblExportSessionMessage As Label
+    Friend WithEvents lblExportSessionOverridable As Label
+    Friend WithEvents GrpSessionList As GroupBox
+    Friend WithEvents pnlAltLogin As Panel
+    Friend WithEvents btnaltloginback As TurningControls.StandardButton
+    Friend WithEvents btnaltloginCancel As TurningControls.StandardButton
+    Friend WithEvents pnlAdditionalExportInfo As Panel
+    Friend WithEvents lblDescription As Label
+    Friend WithEvents dgvExportInfo As DataGridView
+    Friend WithEvents chkActiveOnly As CheckBox
+    Friend WithEvents ToolTip1 As ToolTip
+    Friend WithEvents btnSelectTest As TurningControls.StandardButton
+    Friend WithEvents SessionName As DataGridViewTextBoxColumn
+    Friend WithEvents ValidQuestions As DataGridViewTextBoxColumn
+    Friend WithEvents Responders As DataGridViewTextBoxColumn
+    Friend WithEvents Test As DataGridViewTextBoxColumn
+    Friend WithEvents pnlBrowserBottom As Panel
+    Friend WithEvents btnVerify As TurningControls.StandardButton
+    Friend WithEvents lblNote As Label
+End Class

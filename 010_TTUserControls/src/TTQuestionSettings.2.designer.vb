@@ -1,0 +1,51 @@
+Partial Class TTQuestionSettings
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents chkAnonymous As System.Windows.Forms.CheckBox
+    Friend WithEvents cboResponses As System.Windows.Forms.ComboBox
+    Friend WithEvents chkAllOrNothing As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAllowDuplicates As System.Windows.Forms.CheckBox
+    Friend WithEvents lblResponses As System.Windows.Forms.Label
+    Friend WithEvents pnlPollingOptions As CYVIRO.TTTaskPanePanel
+    Friend WithEvents chkCountdownTimer As System.Windows.Forms.CheckBox
+    Friend WithEvents cboResponseGrid As System.Windows.Forms.ComboBox
+    Friend WithEvents chkResponseGrid As System.Windows.Forms.CheckBox
+    Friend WithEvents chkCorrectAnswerIndicator As System.Windows.Forms.CheckBox
+    Friend WithEvents chkShowResults As System.Windows.Forms.CheckBox
+    Friend WithEvents tbCountdownTime As CYVIRO.TTNumericBox
+    Friend WithEvents pnlMain As System.Windows.Forms.Panel
+    Friend WithEvents lblNoQuestionSelected As System.Windows.Forms.Label
+    Friend WithEvents lblSeconds As System.Windows.Forms.Label
+    Friend WithEvents chkEnforceCapitalization As System.Windows.Forms.CheckBox
+    Friend WithEvents lblKeywordText As System.Windows.Forms.Label
+    Friend WithEvents tbKeywords As System.Windows.Forms.TextBox
+    Friend WithEvents lblCorrectKeywords As System.Windows.Forms.Label
+    Friend WithEvents tbMaximum As CYVIRO.TTNumericBox
+    Friend WithEvents tbMinimum As CYVIRO.TTNumericBox
+    Friend WithEvents lblMax As System.Windows.Forms.Label
+    Friend WithEvents lblMin As System.Windows.Forms.Label
+    Friend WithEvents lblAcceptableValue As System.Windows.Forms.Label
+    Friend WithEvents lblAcceptableRange As System.Windows.Forms.Label
+    Friend WithEvents tbAcceptableValue As CYVIRO.TTNumericBox
+    Friend WithEvents chkSaveToParticipantList As System.Windows.Forms.CheckBox
+    Friend WithEvents lblUseInCompetitionText As System.Windows.Forms.Label
+    Friend WithEvents chkUseInCompetition As System.Windows.Forms.CheckBox
+    Friend WithEvents tbGroupName As System.Windows.Forms.TextBox
+    Friend WithEvents lblGroupName As System.Windows.Forms.Label
+    Friend WithEvents pnlGroupingOptions As CYVIRO.TTTaskPanePanel
+    Friend WithEvents rdoFalse As System.Windows.Forms.RadioButton
+    Friend WithEvents rdoTrue As System.Windows.Forms.RadioButton
+    Friend WithEvents rdoNoCorrect As System.Windows.Forms.RadioButton
+    Friend WithEvents cboCorrectValue As System.Windows.Forms.ComboBox
+    Friend WithEvents lblAnswerValue As System.Windows.Forms.Label
+    Friend WithEvents pnlMatching As System.Windows.Forms.Panel
+    Friend WithEvents chkFirstResponseOnly As System.Windows.Forms.CheckBox
+    Friend WithEvents pnlScoringOptions As CYVIRO.TTTaskPanePanel
+    Friend WithEvents avAnswers As AnswerView
+    Friend WithEvents chkAutomaticallyOpenPolling As System.Windows.Forms.CheckBox
+    Friend WithEvents cboPollingCycle As System.Windows.Forms.ComboBox
+    Friend WithEvents lblPollingCycle As System.Windows.Forms.Label
+    Friend WithEvents lblM2MSeconds As System.Windows.Forms.Label
+    Friend WithEvents cboLiveCharting As System.Windows.Forms.ComboBox
+    Friend WithEvents lblSaveToPListMsg As System.Windows.Forms.Label
+End Class

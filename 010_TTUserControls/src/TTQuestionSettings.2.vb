@@ -1,0 +1,4 @@
+Partial Public Class TTQuestionSettings
+    Inherits System.Windows.Forms.UserControl
+
+End Class

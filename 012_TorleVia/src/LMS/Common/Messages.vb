@@ -1,0 +1,4 @@
+Namespace LMS.Common
+    Class Messages
+    End Class
+End Namespace

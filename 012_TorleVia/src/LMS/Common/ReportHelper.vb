@@ -1,0 +1,4 @@
+Namespace LMS.Common
+    Class ReportHelper
+    End Class
+End Namespace

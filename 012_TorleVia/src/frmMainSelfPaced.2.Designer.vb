@@ -1,0 +1,55 @@
+Partial Class frmMainSelfPaced
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents mnuMain As TPMenuStrip
+    Friend WithEvents mnuSession As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuTools As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pnlMain As TPPanel
+    Friend WithEvents mnuSetTimer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSettings As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pnlToolbarLeft As TPPanel
+    Friend WithEvents pnlToolbarRight As TPPanel
+    Friend WithEvents sepConnectionInfo As TPTitleSeparator
+    Friend WithEvents lblConnectionInfo As CYVIRO.TTLabel
+    Friend WithEvents pnlTime As TPPanel
+    Friend WithEvents btnPoll As CYVIRO.TTButton
+    Friend WithEvents btnSetTimer As CYVIRO.TTButton
+    Friend WithEvents pnlInfo As TPPanel
+    Friend WithEvents pnlPolling As TPPanel
+    Friend WithEvents pnlTimer As TPPanel
+    Friend WithEvents picTimer As System.Windows.Forms.PictureBox
+    Friend WithEvents pnlCompact As TPPanel
+    Friend WithEvents sepTools2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuChangeSize As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuHelp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuProgressMonitor As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuUserGuide As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSaveAnsKeySession As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuResetAnsKeySession As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuContinuePriorSession As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnLiveResults As CYVIRO.TTButton
+    Friend WithEvents btnMessages As CYVIRO.TTButton
+    Friend WithEvents gbPartList As CYVIRO.TTGroupBox
+    Friend WithEvents lblLogins As CYVIRO.TTLabel
+    Friend WithEvents lblTestsReceivedData As Windows.Forms.LinkLabel
+    Friend WithEvents dgvParticipants As Windows.Forms.DataGridView
+    Friend WithEvents gbLoadedTest As CYVIRO.TTGroupBox
+    Friend WithEvents tbTags As Windows.Forms.TextBox
+    Friend WithEvents lblTags As CYVIRO.TTLabel
+    Friend WithEvents lblQuestionList As CYVIRO.TTLabel
+    Friend WithEvents lblTestName As CYVIRO.TTLabel
+    Friend WithEvents txtDescription As Windows.Forms.TextBox
+    Friend WithEvents lblVersionsData As CYVIRO.TTLabel
+    Friend WithEvents lblQuestionsData As CYVIRO.TTLabel
+    Friend WithEvents lblVersions As CYVIRO.TTLabel
+    Friend WithEvents lblQuestions As CYVIRO.TTLabel
+    Friend WithEvents lblDescription As CYVIRO.TTLabel
+    Friend WithEvents TtGroupBox3 As CYVIRO.TTGroupBox
+    Friend WithEvents btnRemoveTime As CYVIRO.TTButton
+    Friend WithEvents btnAddTime As CYVIRO.TTButton
+    Friend WithEvents gbCompactTime As CYVIRO.TTGroupBox
+    Friend WithEvents btnRemoveTimeCompact As CYVIRO.TTButton
+    Friend WithEvents btnAddTimeCompact As CYVIRO.TTButton
+    Friend WithEvents picPoll As CYVIRO.TTButton
+End Class

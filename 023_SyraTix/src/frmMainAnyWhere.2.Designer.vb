@@ -1,0 +1,57 @@
+Partial Class frmMainAnyWhere
+    Inherits CYVIRO.PillBoxForm
+    Implements TTPollingController.ITTParticipantListViewer, TTPollingController.ITTSessionViewer, TTPollingController.ITTPollingViewer, TTPollingController.ITTMessagingViewer
+
+    Friend WithEvents mnuMain As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents HereToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuExit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnExpand As CYVIRO.TTButton
+    Friend WithEvents btnCharts As CYVIRO.TTButton
+    Friend WithEvents btnPoll As CYVIRO.TTButton
+    Friend WithEvents btnMenu As CYVIRO.TTButton
+    Friend WithEvents nicoTPAW As System.Windows.Forms.NotifyIcon
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents tmrSeatWarning As System.Windows.Forms.Timer
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuSession As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuQuestion As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuParticipant As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuView As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuShowbar As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuItemQuestionInfo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFeedback As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuResetSession As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuContinueSession As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSaveSession As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pnlQuestionInfo As CYVIRO.TTPanel
+    Friend WithEvents mnuQuestionList As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents Question1ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Question2ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents tmrMarquee As System.Windows.Forms.Timer
+    Friend WithEvents lblResponsesCaption As CYVIRO.TTLabel
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btnPresentation As CYVIRO.TTButton
+    Friend WithEvents btnClose As CYVIRO.TTButton
+    Friend WithEvents btnMinimize As CYVIRO.TTButton
+    Friend WithEvents mnuHelp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAnonymousQuestion As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuRegistrationTool As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator9 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuStartPollingContainer As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btnCloseQList As CYVIRO.TTButton
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btnResponseGrid As CYVIRO.TTButton
+    Friend WithEvents btnTimer As CYVIRO.TTButton
+    Friend WithEvents btnConnInfo As CYVIRO.TTButton
+    Friend WithEvents gbPoll As CYVIRO.TTGroupBox
+    Friend WithEvents btnInsertMenu As CYVIRO.TTButton
+    Friend WithEvents cmbQuestionList As CYVIRO.TTSeparatorComboBox
+    Friend WithEvents mnuPoll As System.Windows.Forms.ContextMenuStrip
+End Class
