@@ -17,6 +17,7 @@ Public Interface ITTQuestion
     Property IsPictureQuestion As Boolean
     ReadOnly Property ScoringInfo() As TTScoringInfo
     ReadOnly Property IsVersion As Boolean
+    ReadOnly Property Base As TTQuestion
     ReadOnly Property ResponseCount As Integer
 
     ''' <summary>

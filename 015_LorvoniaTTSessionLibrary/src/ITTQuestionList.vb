@@ -19,6 +19,7 @@ Public Interface ITTQuestionList
     Default ReadOnly Property Question(ByVal index As Integer) As ITTQuestion
     Default ReadOnly Property Question(ByVal key As String) As ITTQuestion
     ReadOnly Property Narratives(ByVal index As Integer) As TTNarrative
+    ReadOnly Property Participant(ByVal deviceID As String) As TTParticipant
     ReadOnly Property ParticipantCount As Integer
     ReadOnly Property ActiveParticipants() As IEnumerable(Of TTParticipant)
     ReadOnly Property ActiveParticipantsCount() As Integer

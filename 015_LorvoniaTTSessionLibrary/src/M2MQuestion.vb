@@ -48,7 +48,7 @@ Public Class M2MQuestion
     ''' Matching ignores case, and only the first matching tag is removed.
     ''' </summary>
     Public Sub RemoveTag(ByVal sName As String)
-        For Index = 0 To _tags.Count - 1
+        For Index As Integer = 0 To _tags.Count - 1
             If StrComp(_tags.Item(Index).Name, sName, CompareMethod.Text) = 0 Then
                 _tags.RemoveAt(Index)
                 Return
@@ -63,7 +63,7 @@ Public Class M2MQuestion
     End Property
 
     Public Function FindTag(ByVal sName As String) As M2MTag
-        For Index = 0 To _tags.Count - 1
+        For Index As Integer = 0 To _tags.Count - 1
             If StrComp(_tags.Item(Index).Name, sName, CompareMethod.Text) = 0 Then
                 Return _tags.Item(Index)
             End If
@@ -72,7 +72,7 @@ Public Class M2MQuestion
     End Function
 
     Public Function FindTag(ByVal iPeriod As Integer) As M2MTag
-        For Index = 0 To _tags.Count - 1
+        For Index As Integer = 0 To _tags.Count - 1
             If _tags.Item(Index).Period = iPeriod Then
                 Return _tags.Item(Index)
             End If

@@ -356,7 +356,7 @@ Public Class MatchingQuestion
                     If _matches(iItem).Answer Is _answers(iAnswer) Then
                         ' A row gains the response's voting weight only when that position
                         ' holds the correct answer. Wrong items add nothing.
-                        GetResults.Item(iItem).Count += oResponse.VotingWeight
+                        GetResults.Result(iItem).Count += oResponse.VotingWeight
                     End If
                 End If
                 iItem += 1

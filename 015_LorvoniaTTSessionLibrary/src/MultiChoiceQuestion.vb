@@ -837,6 +837,31 @@ Public Class MultiChoiceQuestion
         Return response._points
     End Function
 
+    ''' <summary>
+    ''' Scores a one-key response the way InternalScore scores each key of a longer one.
+    ''' </summary>
+    Private Function ScoreSingle(response As TTResponse) As Double
+        Dim qState As TTValueType = TTValueType.NoValue
+        Dim dPoints As Double = 0
+        If Not String.IsNullOrEmpty(response.Response) Then
+            Dim answerIndex As Integer = Asc(response.Response(0)) - 48
+            If BulletStyle <> TTBulletStyle.NUMERIC_ZERO Then
+                answerIndex -= 1
+                If answerIndex = -1 Then answerIndex = 9
+            End If
+            If answerIndex >= 0 AndAlso answerIndex < _answers.Count Then
+                qState = _answers(answerIndex).ValueType
+                dPoints = _answers(answerIndex).Points
+            End If
+        End If
+        If Me.AllOrNothingScoring Then
+            dPoints = If(qState = TTValueType.Correct, ScoringInfo.Correct, If(qState = TTValueType.Incorrect, ScoringInfo.Incorrect, 0))
+        End If
+        response._points = dPoints
+        response.State = qState
+        Return response._points
+    End Function
+
     Public ReadOnly Property HighestResponse As Integer
         Get
             ' -2 means not yet computed. Reading this property can run a full GetResults.

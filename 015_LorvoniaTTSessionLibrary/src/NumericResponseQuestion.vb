@@ -95,7 +95,7 @@ Public Class NumericResponseQuestion
 
     Public Overrides ReadOnly Property IsGraded As Boolean
         Get
-            Return (ScoringInfo.KeywordValueType <> TTValueType.None)
+            Return (ScoringInfo.KeywordValueType <> TTValueType.NoValue)
         End Get
     End Property
 
@@ -312,7 +312,7 @@ Public Class NumericResponseQuestion
         ' Double implicitly.
         If (IsNumeric(response.Response)) Then
             'Score according to internal values
-            If ScoringInfo.KeywordValueType = TTValueType.None Then
+            If ScoringInfo.KeywordValueType = TTValueType.NoValue Then
                 response.State = TTValueType.NoValue
                 response._points = 0
                 Return response.Points
@@ -353,7 +353,7 @@ Public Class NumericResponseQuestion
             End If
         Else
             ' Non-numeric text earns the Incorrect points whenever the question is graded.
-            If (ScoringInfo.KeywordValueType = TTValueType.None) Then
+            If (ScoringInfo.KeywordValueType = TTValueType.NoValue) Then
                 response.State = TTValueType.NoValue
                 response._points = 0
                 Return response.Points

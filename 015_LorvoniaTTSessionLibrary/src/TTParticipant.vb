@@ -1265,12 +1265,12 @@ Public Class TTParticipant
     'returns the header value for the specified header index
     Public Property Header(ByVal index As Integer) As String
         Get
-            Return Me.Header(Me.Parent(index).Name)
+            Return Me.Header(Me.Parent.Headers(index).Name)
         End Get
         Set(value As String)
             Dim oHeader As TTParticipantHeader
 
-            oHeader = Me.Parent(index)
+            oHeader = Me.Parent.Headers(index)
             ' An unknown index is ignored by the setter.
             If oHeader IsNot Nothing Then
                 Me.Header(oHeader.Name) = value

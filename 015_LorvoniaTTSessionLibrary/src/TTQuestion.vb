@@ -622,7 +622,7 @@ Public MustInherit Class TTQuestion
     End Property
     Friend _team As Boolean = False
 
-    Friend ReadOnly Property Base As TTQuestion
+    Friend ReadOnly Property Base As TTQuestion Implements ITTQuestion.Base
         Get
             Return Me
         End Get

@@ -294,7 +294,7 @@ Public Class TTResults
     End Function
 
     <JsonIgnore>
-    Public ReadOnly Property Result(index As Integer) As TTResult
+    Default Public ReadOnly Property Result(index As Integer) As TTResult
         Get
             Return Me._results.Item(index)
         End Get

@@ -899,7 +899,7 @@ Partial Public Class TTSession
         End Get
     End Property
 
-    Private ReadOnly Property ITTQuestionList_Participants(deviceID As String) As TTParticipant
+    Private ReadOnly Property ITTQuestionList_Participants(deviceID As String) As TTParticipant Implements ITTQuestionList.Participant
         Get
             Return ParticipantList.Participants(deviceID)
         End Get
@@ -3020,13 +3020,13 @@ Partial Public Class TTSession
         End Get
     End Property
 
-    Private ReadOnly Property ITTQuestionList_Item(index As Integer) As ITTQuestion Implements ITTQuestionList.Item
+    Private ReadOnly Property ITTQuestionList_Item(index As Integer) As ITTQuestion Implements ITTQuestionList.Question
         Get
             Return Question(index)
         End Get
     End Property
 
-    Private ReadOnly Property ITTQuestionList_Item(questionKey As String) As ITTQuestion Implements ITTQuestionList.Item
+    Private ReadOnly Property ITTQuestionList_Item(questionKey As String) As ITTQuestion Implements ITTQuestionList.Question
         Get
             Return Question(questionKey)
         End Get

@@ -164,7 +164,7 @@ Public Class TTVersion
     ''' <summary>
     ''' Returns Nothing for an index outside the responder list instead of throwing.
     ''' </summary>
-    Private ReadOnly Property getParticips(index As Integer) As TTParticipant Implements ITTQuestionList.Participant
+    Private ReadOnly Property getParticips(index As Integer) As TTParticipant
         Get
             If index >= 0 AndAlso index < _responders.Count Then
                 getParticips = _responders(index).Participant
@@ -179,7 +179,7 @@ Public Class TTVersion
     ''' </summary>
     Private ReadOnly Property getParticips(deviceID As String) As TTParticipant Implements ITTQuestionList.Participant
         Get
-            Dim participant As TTParticipant = _Session.Participants(deviceID)
+            Dim participant As TTParticipant = _Session.ParticipantList.Participants(deviceID)
             If Not IsNothing(participant) AndAlso Not IsNothing(participant._responder) AndAlso participant._responder.Version Is Me Then
                 Return participant
             Else
@@ -309,7 +309,7 @@ Public Class TTVersion
     ''' <summary>
     ''' Returns Nothing for an index out of range instead of throwing.
     ''' </summary>
-    Default Public ReadOnly Property Questions(index As Integer) As TTVersionedQuestion
+    Default Public ReadOnly Property Item(index As Integer) As TTVersionedQuestion
         Get
             If index >= 0 AndAlso index < _questions.Count Then
                 Return _questions(index)
@@ -489,12 +489,12 @@ Public Class TTVersion
     ''' Unlike the default indexer, this one has no range check, so an out-of-range index
     ''' throws.
     ''' </summary>
-    Private ReadOnly Property ITTQuestionList_Questions(index As Integer) As ITTQuestion Implements ITTQuestionList.Questions
+    Private ReadOnly Property ITTQuestionList_Questions(index As Integer) As ITTQuestion Implements ITTQuestionList.Question
         Get
             Return _questions(index)
         End Get
     End Property
-    Private ReadOnly Property ITTQuestionList_Questions(key As String) As ITTQuestion Implements ITTQuestionList.Questions
+    Private ReadOnly Property ITTQuestionList_Questions(key As String) As ITTQuestion Implements ITTQuestionList.Question
         Get
             Dim i As Integer
             For i = 0 To _questions.Count - 1

@@ -278,7 +278,7 @@ Public Class TTVersionedQuestion
         End Get
     End Property
 
-    Public ReadOnly Property Base As TTQuestion
+    Public ReadOnly Property Base As TTQuestion Implements ITTQuestion.Base
         Get
             Return _base
         End Get
