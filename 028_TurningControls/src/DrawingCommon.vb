@@ -27,4 +27,34 @@ Public Module DrawingCommon
         Return result
     End Function
 
+    ''' <summary>Fills r with b, rounding the given corners with the given radius.</summary>
+    Public Sub FillRoundedRectangle(ByVal g As Graphics, ByVal r As Rectangle, ByVal radius As Integer, ByVal b As Brush, ByVal which As Corners)
+        Using path = RoundedPath(r, radius, which)
+            g.FillPath(b, path)
+        End Using
+    End Sub
+
+    ''' <summary>Outlines r with p, rounding the given corners with the given radius.</summary>
+    Public Sub DrawRoundedRectangle(ByVal g As Graphics, ByVal r As Rectangle, ByVal radius As Integer, ByVal p As Pen, ByVal which As Corners)
+        Using path = RoundedPath(r, radius, which)
+            g.DrawPath(p, path)
+        End Using
+    End Sub
+
+    Private Function RoundedPath(ByVal r As Rectangle, ByVal radius As Integer, ByVal which As Corners) As GraphicsPath
+        Dim path As New GraphicsPath
+        ' The diameter is capped by the shorter side, so a large radius gives a pill.
+        Dim d = Math.Min(radius * 2, Math.Min(r.Width, r.Height))
+        If d <= 0 Then
+            path.AddRectangle(r)
+            Return path
+        End If
+        If (which And Corners.TopLeft) <> 0 Then path.AddArc(r.X, r.Y, d, d, 180, 90) Else path.AddLine(r.X, r.Y, r.X, r.Y)
+        If (which And Corners.TopRight) <> 0 Then path.AddArc(r.Right - d, r.Y, d, d, 270, 90) Else path.AddLine(r.Right, r.Y, r.Right, r.Y)
+        If (which And Corners.BottomRight) <> 0 Then path.AddArc(r.Right - d, r.Bottom - d, d, d, 0, 90) Else path.AddLine(r.Right, r.Bottom, r.Right, r.Bottom)
+        If (which And Corners.BottomLeft) <> 0 Then path.AddArc(r.X, r.Bottom - d, d, d, 90, 90) Else path.AddLine(r.X, r.Bottom, r.X, r.Bottom)
+        path.CloseFigure()
+        Return path
+    End Function
+
 End Module
