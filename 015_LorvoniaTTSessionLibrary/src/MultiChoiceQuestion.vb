@@ -584,6 +584,17 @@ Public Class MultiChoiceQuestion
         End Get
     End Property
 
+    ''' <summary>
+    ''' Best score a response can earn: the highest positive answer points, one per allowed key,
+    ''' or under all-or-nothing scoring the larger question value, never below zero.
+    ''' </summary>
+    Public Overrides ReadOnly Property MaxPoints As Double
+        Get
+            If AllOrNothingScoring Then Return Math.Max(0, Math.Max(ScoringInfo.Correct, ScoringInfo.Incorrect))
+            Return _answers.Select(Function(a) a.Points).Where(Function(p) p > 0).OrderByDescending(Function(p) p).Take(_responseLimit).Sum()
+        End Get
+    End Property
+
     Private Function AddSingleResponse(deviceID As String, response As String, timeStamp As Date) As TTResponse
         Dim tr As TTResponse
         ' A single-response question takes exactly one key. Longer input goes to DealWithInvalid.

@@ -893,13 +893,13 @@ Partial Public Class TTSession
         End If
     End Sub
 #Region "Participant Info"
-    Private ReadOnly Property ITTQuestionList_Participants(index As Integer) As TTParticipant
+    Public ReadOnly Property Participants(index As Integer) As TTParticipant
         Get
             Return ParticipantList.Participants(index)
         End Get
     End Property
 
-    Private ReadOnly Property ITTQuestionList_Participants(deviceID As String) As TTParticipant Implements ITTQuestionList.Participant
+    Public ReadOnly Property Participants(deviceID As String) As TTParticipant Implements ITTQuestionList.Participant
         Get
             Return ParticipantList.Participants(deviceID)
         End Get

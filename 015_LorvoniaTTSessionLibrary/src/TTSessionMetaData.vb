@@ -806,7 +806,7 @@ Public Class TTSessionMetaData
     If _tags.Count > 0 Then
       xWriter.WriteStartElement("tags")
       For Each t In _tags
-        ConditionalNode(xWriter, "tags", t)
+        ConditionalNode(xWriter, "tag", t)
       Next
       xWriter.WriteEndElement()
     End If
@@ -912,6 +912,8 @@ Public Class TTSessionMetaData
         Case "tags"
           ' Only the start tag is consumed, so the child nodes are matched by this same Select.
           srData.Read()
+        Case "tag"
+          _tags.Add(ReadXMLString(srData))
         Case "questionlistsource"
           If Not srData.IsEmptyElement Then
             srData.Read()
@@ -941,7 +943,7 @@ Public Class TTSessionMetaData
         Case "overriddenmaxpoints"
           _isOverriden = True
           _overridenPoints = ReadXMLDouble(srData)
-        Case "uploadedscore"
+        Case "updatablescores"
           _updatableScores = CInt(ReadXMLDouble(srData))
         Case "gradeentries"
           If srData.IsEmptyElement Then
