@@ -10,9 +10,9 @@ mapfile -t dlls < <(find tests -path '*/bin/Debug/*.Tests.dll' -not -path '*/obj
 out="$(mktemp)"
 status=0
 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "${dlls[@]}" -noshadow -parallel none 2>&1 | tee "$out" || status=$?
-awk '/Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+/ && !/GRAND TOTAL/ {
+awk '/Total: +[0-9]+, Errors: +[0-9]+, Failed: +[0-9]+, Skipped: +[0-9]+/ && !/GRAND TOTAL/ {
   for (i = 1; i <= NF; i++) { v = $(i + 1); gsub(",", "", v)
     if ($i == "Total:") t += v; if ($i == "Errors:") e += v; if ($i == "Failed:") f += v; if ($i == "Skipped:") s += v }
 } END { printf "%d passed, %d failed, %d skipped\n", t - e - f - s, f + e, s }' "$out"
-grep -Eq 'Total: [0-9]+' "$out" || status=1
+grep -Eq 'Total: +[0-9]+' "$out" || status=1
 exit $status

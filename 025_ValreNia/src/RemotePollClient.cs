@@ -156,7 +156,7 @@ namespace ValreNia
             connectedClients.Add(this);
             if (RemotePollServer.dispatcher != null)
             {
-                RemotePollServer.dispatcher.BeginInvoke(new Action(() => { RemotePollServer.HandleClientsChanged(); }));
+                RemotePollServer.dispatcher.BeginInvoke(System.Windows.Threading.DispatcherPriority.Normal, new Action(() => { RemotePollServer.HandleClientsChanged(); }));
             }
             worker = new BackgroundWorker();
             worker.DoWork += new DoWorkEventHandler(ClientListen);
@@ -207,7 +207,7 @@ namespace ValreNia
                 }
                 if (RemotePollServer.dispatcher != null)
                 {
-                    RemotePollServer.dispatcher.BeginInvoke(new Action(() => { RemotePollServer.HandleClientsChanged(); }));
+                    RemotePollServer.dispatcher.BeginInvoke(System.Windows.Threading.DispatcherPriority.Normal, new Action(() => { RemotePollServer.HandleClientsChanged(); }));
                 }
                 status = RemotePollServer.RPClientStatus.DISCONNECTED;
             }
@@ -319,7 +319,7 @@ namespace ValreNia
                     }
                     else
                     {
-                        RemotePollServer.dispatcher.BeginInvoke(new Action(() => { RemotePollServer.HandleMessage(newMessage); }));
+                        RemotePollServer.dispatcher.BeginInvoke(System.Windows.Threading.DispatcherPriority.Normal, new Action(() => { RemotePollServer.HandleMessage(newMessage); }));
                     }
                 }
                 else

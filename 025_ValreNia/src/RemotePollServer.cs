@@ -213,10 +213,10 @@ namespace ValreNia
 
             switch (question.TPQuestionType)
             {
-                case TTQuestionType.MultipleChoice:
-                case TTQuestionType.TruthTable:
+                case TTQuestionType.SingleResponse:
+                case TTQuestionType.PriorityRanking:
                 case TTQuestionType.Matching:
-                case TTQuestionType.MultipleMultipleChoice:
+                case TTQuestionType.MultiResponse:
                     newQuestion = new OpenPolling.QuestionModel()
                     {
                         type = "MULTIPLE_CHOICE",
@@ -230,7 +230,7 @@ namespace ValreNia
                         {
                             OpenPolling.MatchModel match = new OpenPolling.MatchModel()
                             {
-                                displayText = q.get_Match(i).Text,
+                                displayText = q[i].Text,
                                 bulletText = q.GetMatchBullet(i),
                             };
                             if (match.displayText != null && match.displayText.Length > 50)
@@ -251,7 +251,7 @@ namespace ValreNia
                             {
                                 displayValue = multiQuestion.MultichoiceBase.GetBullet(i),
                             };
-                            if (multiQuestion.MultichoiceBase.BulletStyle == TTBulletStyle.Numeric)
+                            if (multiQuestion.MultichoiceBase.BulletStyle == TTBulletStyle.NUMERIC_ZERO)
                             {
                                 answer.transmitValue = i.ToString();
                             }
@@ -265,7 +265,7 @@ namespace ValreNia
                             }
                             else
                             {
-                                answer.text = multiQuestion.get_Answers(i).Text;
+                                answer.text = multiQuestion.MultichoiceBase.get_Answers(i).Text;
                             }
                             if (answer.text != null && answer.text.Length > 50)
                             {
@@ -278,13 +278,13 @@ namespace ValreNia
                     newQuestion.allowDuplicates = multiQuestion.MultichoiceBase.AllowDuplicates;
                     newQuestion.responseLimit = multiQuestion.MultichoiceBase.ResponseLimit;
                     newQuestion.anonymous = question.Base.Anonymous;
-                    if (question.TPQuestionType == TTQuestionType.MultipleChoice)
+                    if (question.TPQuestionType == TTQuestionType.SingleResponse)
                     {
                         newQuestion.firstResponseOnly = question.Base.FirstResponseOnly;
                     }
                     break;
-                case TTQuestionType.WordBag:
-                case TTQuestionType.Random:
+                case TTQuestionType.Numeric:
+                case TTQuestionType.ShortAnswer:
                 case TTQuestionType.Essay:
                     newQuestion = new OpenPolling.QuestionModel()
                     {
@@ -297,7 +297,7 @@ namespace ValreNia
 
                     switch (question.TPQuestionType)
                     {
-                        case TTQuestionType.Random:
+                        case TTQuestionType.ShortAnswer:
                             newQuestion.responseType = "ALPHA_NUMERIC";
                             newQuestion.length = 5000;
                             newQuestion.autoCapitalization = "NONE";
@@ -307,7 +307,7 @@ namespace ValreNia
                             newQuestion.length = 5000;
                             newQuestion.autoCapitalization = "SENTENCES";
                             break;
-                        case TTQuestionType.WordBag:
+                        case TTQuestionType.Numeric:
                             newQuestion.responseType = "NUMERIC";
                             newQuestion.length = 16;
                             break;

@@ -11,6 +11,7 @@ namespace ValreNia
     {
         #region Settings
         internal static IsoDateTimeConverter JsonDateConverter = new IsoDateTimeConverter();
+        public static IPAddress BindAddress = IPAddress.Any;
         #endregion
 
         static TcpListener listener;
@@ -67,7 +68,7 @@ namespace ValreNia
         {
             try
             {
-                listener = new TcpListener(System.Net.IPAddress.Any, Port);
+                listener = new TcpListener(BindAddress, Port);
                 worker = new BackgroundWorker();
                 listener.Start();
                 worker.DoWork += workHandler;

@@ -1,6 +1,6 @@
 using System;
 using System.Net.Sockets;
-using TTSessionLibrary;
+using Lorvonia.TTSessionLibrary;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
 
