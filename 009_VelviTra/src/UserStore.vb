@@ -50,8 +50,8 @@ Module UserStore
 
 	Friend Function GetOfflinePassword() As String
 		Dim password As String = Nothing
-		If _lookup.ContainsKey(LorviLor.Email) Then
-			password = Common.GenerateTurningEncryption(LorviLor.OriginalKey, LorviLor.OriginalIV).Decrypt(_lookup(LorviLor.Email).offlinePassword)
+		If _lookup.ContainsKey(LCase(LorviLor.Email)) Then
+			password = Common.GenerateTurningEncryption(LorviLor.OriginalKey, LorviLor.OriginalIV).Decrypt(_lookup(LCase(LorviLor.Email)).offlinePassword)
 		End If
 
 		Return password
