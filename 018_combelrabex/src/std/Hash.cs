@@ -78,3 +78,10 @@ namespace com.belrabex.std
 		}
 	}
 }
+
+namespace com.belrabex.std
+{
+	// Non-generic form of Hash, holding any kind of value.
+	public class Hash : Hash<object> {
+	}
+}

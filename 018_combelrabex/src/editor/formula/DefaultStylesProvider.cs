@@ -5,7 +5,7 @@ namespace com.belrabex.editor.formula
 		/// <summary>
 		/// Gives the default style for a single box.
 		/// </summary>
-		com.belrabex.editor.formula.BoxStyle getDefaultStyle(com.belrabex.editor.formula.box.AbstractBox b);
+		com.belrabex.editor.BoxStyle getDefaultStyle(com.belrabex.editor.formula.box.AbstractBox b);
 
 		com.belrabex.editor.BoxStyleInterface getDefaultStyles();
 		void setDefaultStyles(com.belrabex.editor.BoxStyleInterface styles);

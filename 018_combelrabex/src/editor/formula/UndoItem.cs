@@ -65,7 +65,7 @@ namespace com.belrabex.editor.formula {
 		    if (undoMode == INSERT)
             {
 			    f.setCaretMode(x0, x1 - x0, mode);
-                f.insertBoxImpl(b,(int) EditAction.PASTE,0,null, null);
+                f.insertBoxImpl(b,FormulaModel.PASTE_REASON,0,null, null);
 		    }
             else if (undoMode == DELETE)
             {
