@@ -1,6 +1,6 @@
 Imports RTFConverter
 Imports System.IO
-Imports Lorvonia.Repository.Repository
+Imports Turning.Repository.Repository
 Imports Lorvonia.TTSessionLibrary
 Public Class TTImportRTF
     Public Const kRTFFLAG As String = "RTFIMPORT"
@@ -11,7 +11,7 @@ Public Class TTImportRTF
         oQuestion.TTProperty(kHTMLTEXT) = Replace(oData.QuestionHTML(I), "<img src=", "<img src=", Compare:=vbTextCompare)
         oQuestion.TTProperty(kRTFFLAG) = "True"
         oQuestion.ScoringInfo.Correct = oData.QuestionPoints(I)
-        oQuestion.ScoringInfo.KeywordValueType = TTValueType.CorrectFlag
+        oQuestion.ScoringInfo.KeywordValueType = TTValueType.Correct
         ' A standard is added even when the exported standard is empty.
         oQuestion.Standards.Add(New TTStandard("", oData.QuestionStandard(I), "", ""))
         If oData.QuestionImages(I) IsNot Nothing Then
@@ -69,7 +69,7 @@ Public Class TTImportRTF
                 ' Type names match case-insensitively. An unknown type adds no question.
                 Select Case UCase(oData.QuestionType(I))
                     Case "SINGLE"
-                        Dim oQ As TTQuestion = oSession.AddQuestion(TTQuestionType.MultipleChoice)
+                        Dim oQ As TTQuestion = oSession.AddQuestion(TTQuestionType.SingleResponse)
                         Dim oMC As MultiChoiceQuestion = oQ
                         LoadQuestion(oQ, oData, I)
                         ' With no lettered answers, a single-choice question is built as
@@ -77,20 +77,20 @@ Public Class TTImportRTF
                         ' leaves no answer correct. Exit Select skips the letter mapping
                         ' below.
                         If oData.AnswerCount(I) = 0 Then
-                            oMC.AddAnswer("True", TTValueType.Unset)    'True
-                            oMC.AddAnswer("False", TTValueType.Unset)    'False
+                            oMC.AddAnswer("True", TTValueType.NoValue)    'True
+                            oMC.AddAnswer("False", TTValueType.NoValue)    'False
                             Select Case UCase(oData.QuestionCorrectAnswer(I))
                                 Case "T"
-                                    oMC.Answers(0).ValueType = TTValueType.CorrectFlag
+                                    oMC.Answers(0).ValueType = TTValueType.Correct
                                 Case "F"
-                                    oMC.Answers(1).ValueType = TTValueType.CorrectFlag
+                                    oMC.Answers(1).ValueType = TTValueType.Correct
                             End Select
                             Exit Select
                         End If
 
                         Dim J As Integer
                         For J = 0 To oData.AnswerCount(I) - 1
-                            oMC.AddAnswer(oData.AnswerText(I, J), TTValueType.Unset)
+                            oMC.AddAnswer(oData.AnswerText(I, J), TTValueType.NoValue)
                             With oMC.Answers(J)
                                 .Text = oData.AnswerText(I, J)
                                 .TTProperty(kHTMLTEXT) = Replace(oData.AnswerHTML(I, J), "<img src=", "<img src=", Compare:=vbTextCompare)
@@ -100,15 +100,15 @@ Public Class TTImportRTF
                         ' 2, the third answer. An empty answer string makes AscW throw, and
                         ' the Catch below drops the rest of this question.
                         J = AscW(UCase(oData.QuestionCorrectAnswer(I))) - AscW("A"c)
-                        oMC.Answers(J).ValueType = TTValueType.CorrectFlag
+                        oMC.Answers(J).ValueType = TTValueType.Correct
 
                     Case "MULTI"
-                        Dim oQ As TTQuestion = oSession.AddQuestion(TTQuestionType.MultipleChoice)
+                        Dim oQ As TTQuestion = oSession.AddQuestion(TTQuestionType.SingleResponse)
                         Dim oMC As MultiChoiceQuestion = oQ
                         LoadQuestion(oQ, oData, I)
                         Dim J As Integer
                         For J = 0 To oData.AnswerCount(I) - 1
-                            oMC.AddAnswer(oData.AnswerText(I, J), TTValueType.Unset)
+                            oMC.AddAnswer(oData.AnswerText(I, J), TTValueType.NoValue)
                             With oMC.Answers(J)
                                 .Text = oData.AnswerText(I, J)
                                 .TTProperty(kHTMLTEXT) = Replace(oData.AnswerHTML(I, J), "<img src=", "<img src=", Compare:=vbTextCompare)
@@ -120,7 +120,7 @@ Public Class TTImportRTF
                         Dim Letters() As String = Split(UCase(oData.QuestionCorrectAnswer(I)), ",", , vbBinaryCompare)
                         For Each s As String In Letters
                             J = AscW(Trim(s)) - AscW("A"c)
-                            oMC.Answers(J).ValueType = TTValueType.CorrectFlag
+                            oMC.Answers(J).ValueType = TTValueType.Correct
                         Next
                         oMC.ResponseLimit = Letters.Length
                     Case "SHORT ANSWER"
@@ -132,11 +132,11 @@ Public Class TTImportRTF
                         Dim oQ As TTQuestion = oSession.AddQuestion(TTQuestionType.Essay)
                         LoadQuestion(oQ, oData, I)
                     Case "NUMERIC"
-                        Dim oQ As TTQuestion = oSession.AddQuestion(TTQuestionType.NumericResponse)
+                        Dim oQ As TTQuestion = oSession.AddQuestion(TTQuestionType.Numeric)
                         LoadQuestion(oQ, oData, I)
                         Dim [oN] As NumericResponseQuestion = oQ
                         With [oN]
-                            .NumericValueType = NumericResponseValueType.Exact
+                            .NumericValueType = NumericResponseValueType.CorrectOnly
                             ' CDbl uses the current culture, and a non-numeric key throws into
                             ' the Catch.
                             .ScoringInfo.Correct = CDbl(oData.QuestionCorrectAnswer(I))

@@ -54,7 +54,7 @@ Public Class TTImportTKY
         If oNode.Name <> "answerkey" Then : Return Nothing : End If
 
         ' Initializes the session to hold the answer key
-        oSession = New TTSession(TTSessionType.TURNINGANSWERKEYV2)
+        oSession = New TTSession(TTSessionType.QuestionList)
         oSession.Description = Common.GetAttrValue(oNode.Attributes("description"))
         ' The key-wide values are copied into each question by LoadQuestion before that
         ' question's own correctvalue and incorrectvalue attributes can override them.
@@ -87,52 +87,52 @@ Public Class TTImportTKY
                 Select Case oQuestionNode.Attributes("type").Value
                     Case "Q"
                         bIsSingle = True
-                        oQuestion = oSession.AddQuestion(TTQuestionType.MultipleChoice)
-                        oCounts.AddAccepted(TTQuestionType.MultipleChoice)
+                        oQuestion = oSession.AddQuestion(TTQuestionType.SingleResponse)
+                        oCounts.AddAccepted(TTQuestionType.SingleResponse)
                     Case "U"
-                        oQuestion = oSession.AddQuestion(TTQuestionType.MultiSelect)
-                        oCounts.AddAccepted(TTQuestionType.MultiSelect)
+                        oQuestion = oSession.AddQuestion(TTQuestionType.MultiResponse)
+                        oCounts.AddAccepted(TTQuestionType.MultiResponse)
                     Case "E"
-                        oQuestion = oSession.AddQuestion(TTQuestionType.Ranking)
-                        oCounts.AddAccepted(TTQuestionType.Ranking)
+                        oQuestion = oSession.AddQuestion(TTQuestionType.Essay)
+                        oCounts.AddAccepted(TTQuestionType.Essay)
                     Case "F"
-                        oQuestion = oSession.AddQuestion(TTQuestionType.FillInTheBlank)
-                        oCounts.AddAccepted(TTQuestionType.FillInTheBlank)
+                        oQuestion = oSession.AddQuestion(TTQuestionType.ShortAnswer)
+                        oCounts.AddAccepted(TTQuestionType.ShortAnswer)
                     Case "N"       ' Numeric Response
-                        oQuestion = oSession.AddQuestion(TTQuestionType.NumericResponse)
-                        oCounts.AddAccepted(TTQuestionType.NumericResponse)
+                        oQuestion = oSession.AddQuestion(TTQuestionType.Numeric)
+                        oCounts.AddAccepted(TTQuestionType.Numeric)
                     Case "H"
                         oQuestion = oSession.AddQuestion(TTQuestionType.Matching)
                         oCounts.AddAccepted(TTQuestionType.Matching)
                     ' True/false is stored as MultipleChoice. The flag alone triggers the
                     ' fixed True/False options and the T/F mapping of answers and responses.
                     Case "T"
-                        oQuestion = oSession.AddQuestion(TTQuestionType.MultipleChoice)
-                        oCounts.AddAccepted(TTQuestionType.MultipleChoice)
+                        oQuestion = oSession.AddQuestion(TTQuestionType.SingleResponse)
+                        oCounts.AddAccepted(TTQuestionType.SingleResponse)
                         bIsTrueFalse = True
                     Case Else
                         oQuestion = Nothing
-                        oCounts.AddSkipped(TTQuestionType.NotSupported)
+                        oCounts.AddSkipped(TTQuestionType.Unknown)
                 End Select
 
                 If Not oQuestion Is Nothing Then
 
-                    ' Shows results for every question type except Ranking
-                    If oQuestion.TPQuestionType <> TTQuestionType.Ranking Then
+                    ' Shows results for every question type except Essay
+                    If oQuestion.TPQuestionType <> TTQuestionType.Essay Then
                         oQuestion.ShowResults = True
                     End If
 
                     LoadQuestion(oQuestionNode)
                     oQuestion.Text = Common.DisplayString(My.Resources.Localization.TorleViaQuestionName, oVersion.Code, iQuestion)
                     ' TrueFalse is only set by LoadQuestion for type "T". When both options
-                    ' were keyed correct, they are switched to TRUE_FALSE_DEFAULT.
-                    If oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                    ' were keyed correct, they are switched to Incorrect.
+                    If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                         'set true-false questions meeting requirements to true-false type
                         Dim temp As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
                         If temp.TrueFalse Then
-                            If temp.Answers(0).ValueType = TTValueType.MULTI_CHOICE_CORRECT AndAlso temp.Answers(1).ValueType = TTValueType.MULTI_CHOICE_CORRECT Then
-                                temp.Answers(0).ValueType = TTValueType.TRUE_FALSE_DEFAULT
-                                temp.Answers(1).ValueType = TTValueType.TRUE_FALSE_DEFAULT
+                            If temp.Answers(0).ValueType = TTValueType.Correct AndAlso temp.Answers(1).ValueType = TTValueType.Correct Then
+                                temp.Answers(0).ValueType = TTValueType.Incorrect
+                                temp.Answers(1).ValueType = TTValueType.Incorrect
                             End If
                         End If
                     End If
@@ -202,7 +202,7 @@ Public Class TTImportTKY
             Case "answers"
 
                 ' Handles options for MultipleChoice, MultiSelect, and TrueFalse
-                If oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
 
                     Dim oMQuestion As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
 
@@ -212,9 +212,9 @@ Public Class TTImportTKY
                     If oChild.ChildNodes.Count > 0 Then
                         For iMQAns As Integer = 0 To oMQuestion.AnswerCount - 1
                             If oQuestion.TPQuestionType = TTQuestionType.Matching Then
-                                oMQuestion.Answers(iMQAns).ValueType = TTValueType.MULTI_CHOICE_NO_VALUE
+                                oMQuestion.Answers(iMQAns).ValueType = TTValueType.NoValue
                             Else
-                                oMQuestion.Answers(iMQAns).ValueType = TTValueType.MULTI_CHOICE_DEFAULT
+                                oMQuestion.Answers(iMQAns).ValueType = TTValueType.Incorrect
                             End If
                             oMQuestion.Answers(iMQAns).UnsetPoints()
                         Next
@@ -232,21 +232,21 @@ Public Class TTImportTKY
                         Select Case sAnswer
                             Case "TRUE", "T"
                                 iAnswer = 0
-                                oMQuestion.BulletStyle = TTBulletStyle.NUMBER
+                                oMQuestion.BulletStyle = TTBulletStyle.NUMERIC
 
                             Case "FALSE"
                                 iAnswer = 1
-                                oMQuestion.BulletStyle = TTBulletStyle.NUMBER
+                                oMQuestion.BulletStyle = TTBulletStyle.NUMERIC
 
                             ' "F" is ambiguous. On a true/false question it means False.
                             ' Otherwise it is the sixth letter, index 5.
                             Case "F"
                                 If bIsTrueFalse Then
                                     iAnswer = 1
-                                    oMQuestion.BulletStyle = TTBulletStyle.NUMBER
+                                    oMQuestion.BulletStyle = TTBulletStyle.NUMERIC
                                 Else
                                     iAnswer = 5
-                                    oMQuestion.BulletStyle = TTBulletStyle.LETTER
+                                    oMQuestion.BulletStyle = TTBulletStyle.ALPHA_UPPER
                                 End If
 
                             Case Else
@@ -255,10 +255,10 @@ Public Class TTImportTKY
                                         ' Digit keys are 1-based, with 0 standing for the
                                         ' tenth option. "1" gives 0, "9" gives 8, "0" gives 9.
                                         iAnswer = (CInt(sAnswer) + 9) Mod 10
-                                        oMQuestion.BulletStyle = TTBulletStyle.NUMBER
+                                        oMQuestion.BulletStyle = TTBulletStyle.NUMERIC
                                     Else
                                         iAnswer = AscW(sAnswer.Chars(0)) - 65
-                                        oMQuestion.BulletStyle = TTBulletStyle.LETTER
+                                        oMQuestion.BulletStyle = TTBulletStyle.ALPHA_UPPER
                                     End If
                                 Else
                                     iAnswer = -1
@@ -276,41 +276,41 @@ Public Class TTImportTKY
                                 oMatchingQ.SetMatch(i, sProposition, sProposition, oMQuestion.Answers(iAnswer))
                                 oMatchingQ.Match(i).UnsetOverride()
                             Else
-                                oMQuestion.Answers(iAnswer).ValueType = TTValueType.MULTI_CHOICE_CORRECT
+                                oMQuestion.Answers(iAnswer).ValueType = TTValueType.Correct
                                 oMQuestion.Answers(i).UnsetPoints()
                             End If
                         End If
                         i += 1
                     Next
 
-                ElseIf oQuestion.TPQuestionType = TTQuestionType.NumericResponse Then
+                ElseIf oQuestion.TPQuestionType = TTQuestionType.Numeric Then
                     ' What is this for? it doesn't seem like it has a complete answer in the answerkey
                     Dim oNRQuestion As NumericResponseQuestion = CType(oQuestion, NumericResponseQuestion)
                     ' Exactly two children are read as minimum then maximum. Equal bounds
                     ' become a single acceptable value. Any other count leaves the question
                     ' with no value.
                     If oChild.ChildNodes.Count = 2 Then
-                        oQuestion.ScoringInfo.KeywordValueType = TTValueType.NUMERIC_RESPONSE_RANGE
-                        oNRQuestion.NumericValueType = NumericResponseValueType.RANGE
+                        oQuestion.ScoringInfo.KeywordValueType = TTValueType.Correct
+                        oNRQuestion.NumericValueType = NumericResponseValueType.RangeOnly
                         Dim oOption As XmlElement = CType(oChild.FirstChild, XmlElement)
                         oNRQuestion.MinimumValue = CDbl(oOption.InnerText)
                         oOption = CType(oOption.NextSibling, XmlElement)
                         oNRQuestion.MaximumValue = CDbl(oOption.InnerText)
                         If (oNRQuestion.MinimumValue = oNRQuestion.MaximumValue) Then
                             oNRQuestion.AcceptableValue = oNRQuestion.MinimumValue
-                            oNRQuestion.NumericValueType = NumericResponseValueType.SINGLE
+                            oNRQuestion.NumericValueType = NumericResponseValueType.CorrectOnly
                         End If
                     Else
                         oQuestion.ScoringInfo.KeywordValueType = TTValueType.NoValue
-                        oNRQuestion.NumericValueType = NumericResponseValueType.NO_VALUE
+                        oNRQuestion.NumericValueType = NumericResponseValueType.None
                     End If
-                ElseIf oQuestion.TPQuestionType = TTQuestionType.FillInTheBlank Then
+                ElseIf oQuestion.TPQuestionType = TTQuestionType.ShortAnswer Then
                     ' What is this for? it doesn't seem like it has a complete answer in the answerkey
                     Dim oFQuestion As ShortAnswerQuestion = CType(oQuestion, ShortAnswerQuestion)
                     ' Keywords found here are scored as full matches. An empty node means the
                     ' question has no value.
                     If oChild.ChildNodes.Count > 0 Then
-                        oQuestion.ScoringInfo.KeywordValueType = TTValueType.FIB_FULLMATCH
+                        oQuestion.ScoringInfo.KeywordValueType = TTValueType.Correct
                     Else
                         oQuestion.ScoringInfo.KeywordValueType = TTValueType.NoValue
                     End If
@@ -322,7 +322,7 @@ Public Class TTImportTKY
             Case "keywords"
 
                 ' Handles keywords for ShortAnswer and NumericResponse
-                If oQuestion.TPQuestionType = TTQuestionType.NumericResponse OrElse oQuestion.TPQuestionType = TTQuestionType.FillInTheBlank Then
+                If oQuestion.TPQuestionType = TTQuestionType.Numeric OrElse oQuestion.TPQuestionType = TTQuestionType.ShortAnswer Then
 
                     ' Checks all answers set with a value
                     ' If no value of "No value" or no keyword node is given, 
@@ -334,7 +334,7 @@ Public Class TTImportTKY
                             oQuestion.ScoringInfo.KeywordValue = 0
                             ' If the value is "Correct", sets to correct value
                         Case "correct"
-                            oQuestion.ScoringInfo.KeywordValueType = TTValueType.ValueMode
+                            oQuestion.ScoringInfo.KeywordValueType = TTValueType.Correct
                             oQuestion.ScoringInfo.KeywordValue = oQuestion.ScoringInfo.Correct
                         Case "incorrect"
                             oQuestion.ScoringInfo.KeywordValueType = TTValueType.NoValue
@@ -342,7 +342,7 @@ Public Class TTImportTKY
                         Case Else
                             ' If the value is a number, parses and applies it to the keywordType
                             Dim dValue As Double = CDbl(sKeywordValue)
-                            oQuestion.ScoringInfo.KeywordValueType = TTValueType.ValueMode
+                            oQuestion.ScoringInfo.KeywordValueType = TTValueType.Correct
                             oQuestion.ScoringInfo.KeywordValue = dValue
                             oQuestion.ScoringInfo.Correct = dValue
                     End Select
@@ -353,13 +353,13 @@ Public Class TTImportTKY
                         Return
                     End If
 
-                    If oQuestion.BaseQuestionType = TTQuestionType.FillInTheBlank Then
+                    If oQuestion.BaseQuestionType = TTQuestionType.ShortAnswer Then
                         Dim oFQuestion As ShortAnswerQuestion = CType(oQuestion, ShortAnswerQuestion)
                         ' Split keeps empty entries. "a;;b" gives three keywords, and "a;b;"
                         ' ends with an empty one.
                         Dim sKeywordOptions As String() = Split(oChild.InnerText, ";")
                         oFQuestion.SetKeywords(sKeywordOptions)
-                    ElseIf oQuestion.BaseQuestionType = TTQuestionType.NumericResponse Then
+                    ElseIf oQuestion.BaseQuestionType = TTQuestionType.Numeric Then
                         Dim oNRQuestion As NumericResponseQuestion = CType(oQuestion, NumericResponseQuestion)
                         Dim sValue As String() = Split(oChild.InnerText, ";")
                         oNRQuestion.SetAnswers(sValue)
@@ -420,7 +420,7 @@ Public Class TTImportTKY
                             sText = GetAnswerIndex(sText)
                         End If
                         oResponse = oQuestion.AddResponse(sVoterKey, sText, ModifiedDate)
-                    ElseIf oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                    ElseIf oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                         oResponse = oQuestion.AddResponse(sVoterKey, GetAnswerIndex(oNode.InnerText), ModifiedDate)
                     Else
                         oResponse = oQuestion.AddResponse(sVoterKey, oNode.InnerText, ModifiedDate)
@@ -451,12 +451,12 @@ Public Class TTImportTKY
                 If bIsSingle Then
                     oMQuestion.ResponseLimit = 1
                     For i = 0 To CInt(oAttr.Value) - 1
-                        oMQuestion.AddAnswer(Common.DisplayString(My.Resources.Localization.AnswerText, i + 1), TTValueType.MULTI_CHOICE_NO_VALUE)
+                        oMQuestion.AddAnswer(Common.DisplayString(My.Resources.Localization.AnswerText, i + 1), TTValueType.NoValue)
                     Next
                 Else
                     oMQuestion.ResponseLimit = CInt(oAttr.Value)
                     For i = 0 To 9
-                        oMQuestion.AddAnswer(Common.DisplayString(My.Resources.Localization.AnswerText, i + 1), TTValueType.MULTI_CHOICE_NO_VALUE)
+                        oMQuestion.AddAnswer(Common.DisplayString(My.Resources.Localization.AnswerText, i + 1), TTValueType.NoValue)
                     Next
                 End If
             Case "correctvalue"
@@ -481,13 +481,13 @@ Public Class TTImportTKY
         ' two answers for true false questions (one for true and one for false)
         If bIsTrueFalse Then
             Dim oTFQuestion As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
-            oTFQuestion.AddAnswer("True", TTValueType.MULTI_CHOICE_NO_VALUE)
-            oTFQuestion.AddAnswer("False", TTValueType.MULTI_CHOICE_NO_VALUE)
+            oTFQuestion.AddAnswer("True", TTValueType.NoValue)
+            oTFQuestion.AddAnswer("False", TTValueType.NoValue)
             oTFQuestion.TrueFalse = True
-        ElseIf oNode.Attributes("maxresponse") Is Nothing AndAlso oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+        ElseIf oNode.Attributes("maxresponse") Is Nothing AndAlso oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
             Dim oMCQuestion As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
             For i As Integer = 1 To 10
-                oMCQuestion.AddAnswer(Common.DisplayString(My.Resources.Localization.AnswerText, i), TTValueType.MULTI_CHOICE_NO_VALUE)
+                oMCQuestion.AddAnswer(Common.DisplayString(My.Resources.Localization.AnswerText, i), TTValueType.NoValue)
             Next
             If Not bIsSingle Then
                 oMCQuestion.ResponseLimit = 10
@@ -602,8 +602,8 @@ Public Class TTImportTKY
     Private Function LoadParticipant(ByVal oPart As XmlElement) As Boolean
 
         If (oPart.HasAttribute("id")) Then
-            ' The id is passed through Common.LTrimZeros before registering.
-            oParticipant.Register(Common.LTrimZeros(oPart.Attributes("id").Value))
+            ' The id is passed through LTrimZeros before registering.
+            oParticipant.Register(LTrimZeros(oPart.Attributes("id").Value))
         End If
 
         For Each oNode As XmlNode In oPart.ChildNodes

@@ -51,7 +51,7 @@ Public Class TTImportTKZ
             Return Nothing
         Else
 
-            oSession = New TTSession(TTSessionType.FullSession_Computer)
+            oSession = New TTSession(TTSessionType.TorleVia)
 
             ' An empty or missing id gets a new Guid. An id that is not a Guid makes the
             ' constructor throw.
@@ -131,11 +131,11 @@ Public Class TTImportTKZ
                                 Select Case oQNode.Attributes("type").Value
                                     Case "Q"
                                         bIsSingle = True
-                                        oQuestion = oSession.AddQuestion(TTQuestionType.MultipleChoice)
-                                        oCounts.AddAccepted(TTQuestionType.MultipleChoice)
+                                        oQuestion = oSession.AddQuestion(TTQuestionType.SingleResponse)
+                                        oCounts.AddAccepted(TTQuestionType.SingleResponse)
                                     Case "U"
-                                        oQuestion = oSession.AddQuestion(TTQuestionType.SurveyChoice)
-                                        oCounts.AddAccepted(TTQuestionType.SurveyChoice)
+                                        oQuestion = oSession.AddQuestion(TTQuestionType.MultiResponse)
+                                        oCounts.AddAccepted(TTQuestionType.MultiResponse)
                                     Case "E"
                                         oQuestion = oSession.AddQuestion(TTQuestionType.Essay)
                                         oCounts.AddAccepted(TTQuestionType.Essay)
@@ -149,14 +149,14 @@ Public Class TTImportTKZ
                                         oQuestion = oSession.AddQuestion(TTQuestionType.Matching)
                                         oCounts.AddAccepted(TTQuestionType.Matching)
                                     Case "T"
-                                        oQuestion = oSession.AddQuestion(TTQuestionType.MultipleChoice)
-                                        oCounts.AddAccepted(TTQuestionType.MultipleChoice)
+                                        oQuestion = oSession.AddQuestion(TTQuestionType.SingleResponse)
+                                        oCounts.AddAccepted(TTQuestionType.SingleResponse)
                                         bIsTrueFalse = True
                                     ' Unknown types are counted as skipped, and their responses
                                     ' are never read.
                                     Case Else
                                         oQuestion = Nothing
-                                        oCounts.AddSkipped(TTQuestionType.NoType)
+                                        oCounts.AddSkipped(TTQuestionType.Unknown)
                                 End Select
 
                                 If Not oQuestion Is Nothing Then
@@ -170,7 +170,7 @@ Public Class TTImportTKZ
                                     ' true/false check below.
                                     LoadQuestion(oQNode)
                                     oQuestion.Text = Common.DisplayString(My.Resources.Localization.TorleViaQuestionName, oVersion.Code, CStr(iQuestion))
-                                    If oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                                    If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                                         Dim oMC As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
                                         ' A true/false key that names both True and False leaves
                                         ' neither answer correct.
@@ -206,9 +206,9 @@ Public Class TTImportTKZ
                                 oSession.Responder(sDevID).DeviceTestIndex = CInt(oDevInd.InnerText)
 
                                 If bTest Then
-                                    oSession.Responder(sDevID).TestState = TTResponder.TTTestState.OverlapTest
+                                    oSession.Responder(sDevID).TestState = TTResponder.TTTestState.Provisional
                                 Else
-                                    oSession.Responder(sDevID).TestState = TTResponder.TTTestState.Session
+                                    oSession.Responder(sDevID).TestState = TTResponder.TTTestState.Finalized
                                 End If
                             End If
                         Next
@@ -281,7 +281,7 @@ Public Class TTImportTKZ
                 Dim oSA As ShortAnswerQuestion
                 Dim i, j, k As Integer
                 Dim sTemp, sMatch As String
-                If oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                     oMC = CType(Me.oQuestion, MultiChoiceQuestion)
                     ' Answers are reset only when the key has entries, so that only the listed
                     ' ones end up Correct. An empty answers element leaves the answers as they
@@ -315,19 +315,19 @@ Public Class TTImportTKZ
                             ' as a letter.
                             Case "TRUE", "T"
                                 j = 0   ' we need this one to be true and we'll set answers in a moment
-                                oMC.BulletStyle = TTBulletStyle.Numerical
+                                oMC.BulletStyle = TTBulletStyle.NUMERIC
                             Case "FALSE"
                                 j = 1 'this one needs to be false 
-                                oMC.BulletStyle = TTBulletStyle.Numerical
+                                oMC.BulletStyle = TTBulletStyle.NUMERIC
                             ' "F" means False only on a true/false question; on any other
                             ' multiple-choice question it is read as the letter F, index 5.
                             Case "F"
                                 If bIsTrueFalse Then
                                     j = 1 'this one needs to be false 
-                                    oMC.BulletStyle = TTBulletStyle.Numerical
+                                    oMC.BulletStyle = TTBulletStyle.NUMERIC
                                 Else
                                     j = 5
-                                    oMC.BulletStyle = TTBulletStyle.Letters
+                                    oMC.BulletStyle = TTBulletStyle.ALPHA_UPPER
                                 End If
                             Case Else
                                 ' Any other key text longer than one character marks nothing
@@ -337,14 +337,14 @@ Public Class TTImportTKZ
                                         ' A single digit counts with 0 as the tenth answer, so "1"
                                         ' gives index 0, "9" gives 8 and "0" gives 9.
                                         j = (CInt(sTemp) + 9) Mod 10
-                                        oMC.BulletStyle = TTBulletStyle.Numerical
+                                        oMC.BulletStyle = TTBulletStyle.NUMERIC
                                     Else
                                         ' Letters count from A, so "A" gives 0 and "J" gives 9. A
                                         ' letter beyond the answer count, or a character that
                                         ' sorts before "A", falls outside the range check below
                                         ' and is ignored.
                                         j = AscW(sTemp(0)) - AscW("A"c)
-                                        oMC.BulletStyle = TTBulletStyle.Letters
+                                        oMC.BulletStyle = TTBulletStyle.ALPHA_UPPER
                                     End If
                                 Else
                                     j = -1
@@ -373,21 +373,21 @@ Public Class TTImportTKZ
                     ' accept the single value 5. Any other count leaves the question unscored.
                     If oChild.ChildNodes.Count = 2 Then
                         oQuestion.ScoringInfo.KeywordValueType = TTValueType.Correct
-                        oNum.NumericValueType = NumericResponseValueType.Range
+                        oNum.NumericValueType = NumericResponseValueType.RangeOnly
                         oElement = CType(oChild.FirstChild, XmlElement)
                         oNum.MinimumValue = CDbl(oElement.InnerText)
                         oElement = CType(oElement.NextSibling, XmlElement)
                         oNum.MaximumValue = CDbl(oElement.InnerText)
                         If oNum.MinimumValue = oNum.MaximumValue Then
                             oNum.AcceptableValue = oNum.MinimumValue
-                            oNum.NumericValueType = NumericResponseValueType.Value
+                            oNum.NumericValueType = NumericResponseValueType.CorrectOnly
                             Exit Sub
                         Else
                             Exit Sub
                         End If
                     Else
                         oQuestion.ScoringInfo.KeywordValueType = TTValueType.NoValue
-                        oNum.NumericValueType = NumericResponseValueType.NoValue
+                        oNum.NumericValueType = NumericResponseValueType.None
                         Exit Sub
                     End If
                 ElseIf oQuestion.TPQuestionType = TTQuestionType.ShortAnswer Then
@@ -488,7 +488,7 @@ Public Class TTImportTKZ
                         oResponse = oQuestion.AddResponse(sResp, sAnswerValue, ModifiedDate)
                     Else
                         ' If it is multiple choice change out letters to numbers
-                        If oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                        If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                             sAnswerValue = GetAnswerIndex(oRespNode.InnerText)
                         Else
                             sAnswerValue = oRespNode.InnerText
@@ -551,7 +551,7 @@ Public Class TTImportTKZ
 
             ' Without maxresponse, a multiple-choice question gets 10 answers. Only non-single
             ' questions get a response limit of 10.
-            If oNode.Attributes("maxresponse") Is Nothing AndAlso oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+            If oNode.Attributes("maxresponse") Is Nothing AndAlso oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                 Dim oMC As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
                 Dim i As Integer
                 For i = 1 To 10
@@ -662,7 +662,7 @@ Public Class TTImportTKZ
                 Case "group"
                     ' Every group header gets the single choice "Yes". The checked attribute must
                     ' convert with CBool.
-                    Dim ggrief As TTGroupingHeader = oPartList.AddGroupHeader(oHeader.InnerText, CBool(oHeader.Attributes("checked").Value))
+                    Dim ggrief As TTParticipantHeader = oPartList.AddGroupHeader(oHeader.InnerText, CBool(oHeader.Attributes("checked").Value))
                     ggrief.AddChoice("Yes")
             End Select
         Next

@@ -36,7 +36,7 @@ Public Class TTImportTPQ
 
 
         ' Each call starts a new session, replacing the one held from any earlier call.
-        oSession = New TTSession(TTSessionType.None)
+        oSession = New TTSession(TTSessionType.Unknown)
 
         For Each oChild As XmlNode In oParent.ChildNodes
             Select Case oChild.Name
@@ -47,24 +47,24 @@ Public Class TTImportTPQ
                     ' numeric response and press-to-answer.
                     Select Case oChild.Attributes("type").Value
                         Case "Q"
-                            oQuestion = oSession.AddQuestion(TTQuestionType.MultipleChoice)
+                            oQuestion = oSession.AddQuestion(TTQuestionType.SingleResponse)
                         Case "F"
                             oQuestion = oSession.AddQuestion(TTQuestionType.ShortAnswer)
                         Case "N"
-                            oQuestion = oSession.AddQuestion(TTQuestionType.NumericResponse)
+                            oQuestion = oSession.AddQuestion(TTQuestionType.Numeric)
                         Case "E"
-                            oQuestion = oSession.AddQuestion(TTQuestionType.PressToAnswer)
+                            oQuestion = oSession.AddQuestion(TTQuestionType.Essay)
                     End Select
 
                     ' Every question type except press-to-answer shows results.
-                    If oQuestion.TPQuestionType <> TTQuestionType.PressToAnswer Then oQuestion.ShowResults = True
+                    If oQuestion.TPQuestionType <> TTQuestionType.Essay Then oQuestion.ShowResults = True
 
                     LoadQuestion(oChild)
 
                     ' This runs after LoadQuestion because Team and GroupAssignment come from the
                     ' "team" and "demo" attributes. Checked any earlier, they would still hold
                     ' their defaults.
-                    If oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                    If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                         'Multiple choice specific settings
                         Dim oMCQ As MultiChoiceQuestion = oQuestion
                         ' Team and demo questions are forced to be non-anonymous with one response
@@ -76,7 +76,7 @@ Public Class TTImportTPQ
 
                             For Each oAnswer As TTAnswer In oMCQ.Answers
                                 oAnswer.UnsetPoints()
-                                oAnswer.ValueType = TTValueType.Undefined
+                                oAnswer.ValueType = TTValueType.NoValue
                             Next
                         End If
                     End If
@@ -107,7 +107,7 @@ Public Class TTImportTPQ
             Return Nothing
         End If
 
-        oSession = New TTSession(TTSessionType.None)
+        oSession = New TTSession(TTSessionType.Unknown)
 
 
         For Each oChild As XmlNode In oParent.ChildNodes
@@ -117,20 +117,20 @@ Public Class TTImportTPQ
 
                     Select Case oChild.Attributes("type").Value
                         Case "Q"
-                            oQuestion = oSession.AddQuestion(TTQuestionType.MultipleChoice)
+                            oQuestion = oSession.AddQuestion(TTQuestionType.SingleResponse)
                         Case "F"
                             oQuestion = oSession.AddQuestion(TTQuestionType.ShortAnswer)
                         Case "N"
-                            oQuestion = oSession.AddQuestion(TTQuestionType.NumericResponse)
+                            oQuestion = oSession.AddQuestion(TTQuestionType.Numeric)
                         Case "E"
-                            oQuestion = oSession.AddQuestion(TTQuestionType.PressToAnswer)
+                            oQuestion = oSession.AddQuestion(TTQuestionType.Essay)
                     End Select
 
-                    If oQuestion.TPQuestionType <> TTQuestionType.PressToAnswer Then oQuestion.ShowResults = True
+                    If oQuestion.TPQuestionType <> TTQuestionType.Essay Then oQuestion.ShowResults = True
 
                     LoadQuestionFromSession(oChild)
 
-                    If oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                    If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                         'Multiple choice specific settings
                         Dim oMCQ As MultiChoiceQuestion = oQuestion
                         ' Unlike the slide list loader, only answer points and value types are
@@ -139,7 +139,7 @@ Public Class TTImportTPQ
                         If oMCQ.Team OrElse oMCQ.GroupAssignment Then
                             For Each oAnswer As TTAnswer In oMCQ.Answers
                                 oAnswer.UnsetPoints()
-                                oAnswer.ValueType = TTValueType.Undefined
+                                oAnswer.ValueType = TTValueType.NoValue
                             Next
                         End If
                     End If
@@ -180,13 +180,13 @@ Public Class TTImportTPQ
             Case "ivalue"
                 oQuestion.ScoringInfo.Incorrect = CDbl(oAttr.Value)
             Case "multiresponse"
-                If oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                     ' The multiresponse and allowduplicates attributes apply only to
                     ' multiple-choice questions; other types ignore them.
                     CType(oQuestion, MultiChoiceQuestion).ResponseLimit = oAttr.Value
                 End If
             Case "allowduplicates"
-                If oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                     CType(oQuestion, MultiChoiceQuestion).AllowDuplicates = ReadBoolean(oAttr.Value)
                 End If
             Case "team"
@@ -230,11 +230,11 @@ Public Class TTImportTPQ
                     End Try
                 Next
             Case "answers"
-                If oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                     Dim oMCQ As MultiChoiceQuestion = oQuestion
                     ' Every child of answers must be an element that carries a value attribute.
                     For Each oAnswerNode As XmlElement In oChild.ChildNodes
-                        Dim oAnswer As TTAnswer = oMCQ.AddAnswer(oAnswerNode.InnerText, TTValueType.Undefined)
+                        Dim oAnswer As TTAnswer = oMCQ.AddAnswer(oAnswerNode.InnerText, TTValueType.NoValue)
 
                         ' Value names are matched case-sensitively. A number decides the type by
                         ' its sign and is kept as the answer's points: "2" gives Correct with 2
@@ -245,7 +245,7 @@ Public Class TTImportTPQ
                             Case "Incorrect"
                                 oAnswer.ValueType = TTValueType.Incorrect
                             Case "No Value", ""
-                                oAnswer.ValueType = TTValueType.Undefined
+                                oAnswer.ValueType = TTValueType.NoValue
                             Case Else
                                 Dim dPoints As Double = CDbl(oAnswerNode.Attributes("value").Value)
                                 If dPoints > 0 Then
@@ -271,19 +271,19 @@ Public Class TTImportTPQ
                             Case "Incorrect"
                                 oSAQ.ScoringInfo.KeywordValueType = TTValueType.Incorrect
                             Case "No Value", ""
-                                oSAQ.ScoringInfo.KeywordValueType = TTValueType.Undefined
+                                oSAQ.ScoringInfo.KeywordValueType = TTValueType.NoValue
                             Case Else
                                 Dim dPoints As Double = CDbl(oKeywordNode.Attributes("value").Value)
                                 oSAQ.ScoringInfo.KeywordValueType = TTValueType.Correct
                                 oSAQ.ScoringInfo.Correct = dPoints
                         End Select
                     Next
-                ElseIf oQuestion.BaseQuestionType = TTQuestionType.NumericResponse Then
+                ElseIf oQuestion.BaseQuestionType = TTQuestionType.Numeric Then
                     Dim oNRquestion As NumericResponseQuestion = oQuestion
                     Dim oACNode As XmlElement
                     ' These flags set NumericValueType after the loop. Acceptable alone gives
-                    ' Acceptable, acceptable with min or max gives AcceptableMinMax, min or max
-                    ' alone (either one is enough) gives Range, and none gives Undefined.
+                    ' CorrectOnly, acceptable with min or max gives CorrectAndRange, min or max
+                    ' alone (either one is enough) gives RangeOnly, and none gives None.
                     Dim bHasAcceptable As Boolean = False
                     Dim bHasMinMax As Boolean = False
 
@@ -305,7 +305,7 @@ Public Class TTImportTPQ
                             Case "Correct"
                                 oNRquestion.ScoringInfo.KeywordValueType = TTValueType.Correct
                             Case "No Value", ""
-                                oNRquestion.ScoringInfo.KeywordValueType = TTValueType.Undefined
+                                oNRquestion.ScoringInfo.KeywordValueType = TTValueType.NoValue
                             Case Else
                                 Dim dPoints As Double = CDbl(oACNode.Attributes("value").Value)
                                 oNRquestion.ScoringInfo.KeywordValueType = TTValueType.Correct
@@ -315,13 +315,13 @@ Public Class TTImportTPQ
 
                     'set the NR value type
                     If bHasAcceptable And Not bHasMinMax Then
-                        oNRquestion.NumericValueType = NumericResponseValueType.Acceptable
+                        oNRquestion.NumericValueType = NumericResponseValueType.CorrectOnly
                     ElseIf bHasAcceptable And bHasMinMax Then
-                        oNRquestion.NumericValueType = NumericResponseValueType.AcceptableMinMax
+                        oNRquestion.NumericValueType = NumericResponseValueType.CorrectAndRange
                     ElseIf bHasMinMax Then
-                        oNRquestion.NumericValueType = NumericResponseValueType.Range
+                        oNRquestion.NumericValueType = NumericResponseValueType.RangeOnly
                     Else
-                        oNRquestion.NumericValueType = NumericResponseValueType.Undefined
+                        oNRquestion.NumericValueType = NumericResponseValueType.None
                     End If
                 End If
 
@@ -362,11 +362,11 @@ Public Class TTImportTPQ
             Case "picture"
                 oQuestion.Picture = ReadBoolean(oAttr.Value)
             Case "multiresponse"
-                If oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                     CType(oQuestion, MultiChoiceQuestion).ResponseLimit = oAttr.Value
                 End If
             Case "allowduplicates"
-                If oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                     CType(oQuestion, MultiChoiceQuestion).AllowDuplicates = ReadBoolean(oAttr.Value)
                 End If
         End Select
@@ -392,13 +392,13 @@ Public Class TTImportTPQ
                     oSAQ.SetKeywords(sKeywords)
 
                     ' Any value other than "Correct" or "Incorrect", including a number, leaves
-                    ' the keywords Undefined. Points are not read from this format.
+                    ' the keywords NoValue. Points are not read from this format.
                     If oChild.Attributes("value").Value = "Correct" Then
                         oSAQ.ScoringInfo.KeywordValueType = TTValueType.Correct
                     ElseIf oChild.Attributes("value").Value = "Incorrect" Then
                         oSAQ.ScoringInfo.KeywordValueType = TTValueType.Incorrect
                     Else
-                        oSAQ.ScoringInfo.KeywordValueType = TTValueType.Undefined
+                        oSAQ.ScoringInfo.KeywordValueType = TTValueType.NoValue
                     End If
                 End If
             Case "files"
@@ -427,7 +427,7 @@ Public Class TTImportTPQ
                     End Try
                 Next
             Case "answers"
-                If oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                     Dim oMCQ As MultiChoiceQuestion = oQuestion
                     For Each oAnswerNode As XmlElement In oChild.ChildNodes
                         ' AddAnswer runs before the value is parsed, so an answer whose value or
@@ -436,7 +436,7 @@ Public Class TTImportTPQ
                         Try
                             ' GetElementsByTagName searches all descendants, so the first text
                             ' element found at any depth becomes the answer text.
-                            Dim oAnswer As TTAnswer = oMCQ.AddAnswer(oAnswerNode.GetElementsByTagName("text")(0).InnerText, TTValueType.Undefined)
+                            Dim oAnswer As TTAnswer = oMCQ.AddAnswer(oAnswerNode.GetElementsByTagName("text")(0).InnerText, TTValueType.NoValue)
 
                             Select Case oAnswerNode.Attributes("value").Value
                                 Case "Correct"
@@ -444,7 +444,7 @@ Public Class TTImportTPQ
                                 Case "Incorrect"
                                     oAnswer.ValueType = TTValueType.Incorrect
                                 Case "No Value", ""
-                                    oAnswer.ValueType = TTValueType.Undefined
+                                    oAnswer.ValueType = TTValueType.NoValue
                                 Case Else
                                     Dim dPoints As Double = CDbl(oAnswerNode.Attributes("value").Value)
                                     If dPoints > 0 Then
@@ -477,7 +477,7 @@ Public Class TTImportTPQ
 
                         End Try
                     Next
-                ElseIf oQuestion.BaseQuestionType = TTQuestionType.NumericResponse Then
+                ElseIf oQuestion.BaseQuestionType = TTQuestionType.Numeric Then
                     Dim oNRquestion As NumericResponseQuestion = oQuestion
                     Dim oACNode As XmlElement
                     Dim bHasAcceptable As Boolean = False
@@ -499,7 +499,7 @@ Public Class TTImportTPQ
                             Case "Correct"
                                 oNRquestion.ScoringInfo.KeywordValueType = TTValueType.Correct
                             Case "No Value", ""
-                                oNRquestion.ScoringInfo.KeywordValueType = TTValueType.Undefined
+                                oNRquestion.ScoringInfo.KeywordValueType = TTValueType.NoValue
                             Case Else
                                 Dim dPoints As Double = CDbl(oACNode.Attributes("value").Value)
                                 oNRquestion.ScoringInfo.KeywordValueType = TTValueType.Correct
@@ -509,13 +509,13 @@ Public Class TTImportTPQ
 
                     'set the NR value type
                     If bHasAcceptable And Not bHasMinMax Then
-                        oNRquestion.NumericValueType = NumericResponseValueType.Acceptable
+                        oNRquestion.NumericValueType = NumericResponseValueType.CorrectOnly
                     ElseIf bHasAcceptable And bHasMinMax Then
-                        oNRquestion.NumericValueType = NumericResponseValueType.AcceptableMinMax
+                        oNRquestion.NumericValueType = NumericResponseValueType.CorrectAndRange
                     ElseIf bHasMinMax Then
-                        oNRquestion.NumericValueType = NumericResponseValueType.Range
+                        oNRquestion.NumericValueType = NumericResponseValueType.RangeOnly
                     Else
-                        oNRquestion.NumericValueType = NumericResponseValueType.Undefined
+                        oNRquestion.NumericValueType = NumericResponseValueType.None
                     End If
                 End If
 

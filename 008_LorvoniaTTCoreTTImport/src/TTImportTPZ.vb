@@ -39,7 +39,7 @@ Public Class TTImportTPZ
 
         If oSessionNode.Name <> "session" Then Return Nothing
 
-        oSession = New TTSession(TTSessionType.Legacy)
+        oSession = New TTSession(TTSessionType.TPAW)
         Dim sGUID As String = Common.GetAttrValue(oSessionNode.Attributes("id"))
         Dim iFileVersion As Integer
 
@@ -108,8 +108,8 @@ Public Class TTImportTPZ
                                     oCounts.AddAccepted(TTQuestionType.PriorityRanking)
 
                                 ElseIf oQuestionNode.Attributes("multiresponse") Is Nothing OrElse oQuestionNode.Attributes("multiresponse").Value = 1 Then
-                                    oQuestion = oSession.AddQuestion(TTQuestionType.MultiChoice)
-                                    oCounts.AddAccepted(TTQuestionType.MultiChoice)
+                                    oQuestion = oSession.AddQuestion(TTQuestionType.SingleResponse)
+                                    oCounts.AddAccepted(TTQuestionType.SingleResponse)
 
                                 Else
                                     oQuestion = oSession.AddQuestion(TTQuestionType.MultiResponse)
@@ -118,12 +118,13 @@ Public Class TTImportTPZ
                                 End If
 
                             Case "E" 'True/False questions
-                                oQuestion = oSession.AddQuestion(TTQuestionType.TrueFalse)
-                                oCounts.AddAccepted(TTQuestionType.TrueFalse)
+                                oQuestion = oSession.AddQuestion(TTQuestionType.SingleResponse)
+                                CType(oQuestion, MultiChoiceQuestion).TrueFalse = True
+                                oCounts.AddAccepted(TTQuestionType.SingleResponse)
 
                             Case "M" 'Many to many questions
-                                oQuestion = oSession.AddQuestion(TTQuestionType.ManyToMany)
-                                oCounts.AddAccepted(TTQuestionType.ManyToMany)
+                                oQuestion = oSession.AddQuestion(TTQuestionType.M2M)
+                                oCounts.AddAccepted(TTQuestionType.M2M)
 
                             Case "F" 'Free response questions
                                 ' The match is case-sensitive, so only "True" makes a numeric
@@ -144,7 +145,7 @@ Public Class TTImportTPZ
                             ' read.
                             Case Else
                                 oQuestion = Nothing
-                                oCounts.AddSkipped(TTQuestionType.None)
+                                oCounts.AddSkipped(TTQuestionType.Unknown)
                         End Select
 
                         If oQuestion Is Nothing Then
@@ -162,9 +163,9 @@ Public Class TTImportTPZ
                             If oQuestion.Anonymous Then oQuestion.MakeAnonymous()
                             ' True/False questions keep their default ShowResults; all other types
                             ' are forced to show results.
-                            If oQuestion.TPQuestionType <> TTQuestionType.TrueFalse Then oQuestion.ShowResults = True
+                            If Not (TypeOf oQuestion Is MultiChoiceQuestion AndAlso CType(oQuestion, MultiChoiceQuestion).TrueFalse) Then oQuestion.ShowResults = True
 
-                            If oQuestion.BaseQuestionType = TTQuestionType.MultiChoice Then
+                            If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                                 Dim oMultiChq As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
                                 ' Team and group-assignment questions drop every answer value and
                                 ' point, including those read from the file.
@@ -203,7 +204,7 @@ Public Class TTImportTPZ
     Protected Sub LoadQuestionChild(ByVal oChild As XmlNode)
         Select Case LCase(oChild.Name)
             Case "answers"
-                If (oQuestion.BaseQuestionType = TTQuestionType.MultiChoice) Then
+                If (oQuestion.BaseQuestionType = TTQuestionType.SingleResponse) Then
                     Dim oMCQ As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
                     For Each oNode As XmlElement In oChild.ChildNodes
                         ' Each answer needs a "text" element and a "value" attribute. The new
@@ -353,7 +354,7 @@ Public Class TTImportTPZ
                 Next
 
             Case "responses"
-                If oQuestion.TPQuestionType = TTQuestionType.ManyToMany Then
+                If oQuestion.TPQuestionType = TTQuestionType.M2M Then
                     Dim oM2MQ As M2MQuestion = CType(oQuestion, M2MQuestion)
                     oQuestion.EndTime = ConvertTicks2Date(CLng(oChild.Attributes("endtime").Value))
                     oQuestion.StartTime = ConvertTicks2Date(CLng(oChild.Attributes("starttime").Value))
@@ -476,21 +477,21 @@ Public Class TTImportTPZ
                 oQuestion.CountdownTimer = True
                 'starttime is set from the "responses" section
             Case "multiresponse"
-                If oQuestion.BaseQuestionType = TTQuestionType.MultiChoice Then
+                If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                     Dim oMCQ As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
                     oMCQ.ResponseLimit = CInt(oAttr.Value)
                 End If
             Case "zerobased"
-                If oQuestion.BaseQuestionType = TTQuestionType.MultiChoice Then
+                If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                     Dim oMCQ As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
                     If Common.ReadBoolean(oAttr.Value) Then
-                        oMCQ.BulletStyle = TTBulletStyle.Zeroed
+                        oMCQ.BulletStyle = TTBulletStyle.NUMERIC_ZERO
                     Else
-                        oMCQ.BulletStyle = TTBulletStyle.Numbered
+                        oMCQ.BulletStyle = TTBulletStyle.NUMERIC
                     End If
                 End If
             Case "allowduplicates"
-                If oQuestion.BaseQuestionType = TTQuestionType.MultiChoice Then
+                If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                     Dim oMCQ As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
                     oMCQ.AllowDuplicates = Common.ReadBoolean(oAttr.Value)
                 End If

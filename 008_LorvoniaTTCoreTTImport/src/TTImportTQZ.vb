@@ -30,7 +30,7 @@ Public Class TTImportTQZ
         End If
 
         ' Create a new session as a template
-        oSession = New TTSession(TTSessionType.tpTemplate)
+        oSession = New TTSession(TTSessionType.QuestionList)
 
         Dim oChildNode As XmlNode
         Dim oQuestionNodes As XmlNode
@@ -43,15 +43,16 @@ Public Class TTImportTQZ
                         Select Case oQuestionNodes.Attributes("type").Value
                             ' Create a multichoice question
                             Case "MultiChoice"
-                                oQuestion = oSession.AddQuestion(TTQuestionType.tpMultiChoice)
+                                oQuestion = oSession.AddQuestion(TTQuestionType.SingleResponse)
                                 ' Create an essay question
                             Case "Essay"
-                                oQuestion = oSession.AddQuestion(TTQuestionType.tpEssay)
+                                oQuestion = oSession.AddQuestion(TTQuestionType.Essay)
                             Case Else
                                 ' Do nothing
                         End Select
+                        If oQuestion Is Nothing Then Continue For
                         ' Default to show results
-                        If oQuestion.TPQuestionType <> TTQuestionType.tpEssay Then
+                        If oQuestion.TPQuestionType <> TTQuestionType.Essay Then
                             oQuestion.ShowResults = True
                         End If
                         LoadQuestion(oQuestionNodes)
@@ -95,19 +96,19 @@ Public Class TTImportTQZ
             Case "id"
                 oQuestion.SourceID = PublicMethods.ShowGUID(New Guid(oAttr.Value))
             Case "bullettype"
-                If oQuestion.BaseQuestionType = TTQuestionType.tpMultiChoice Then
+                If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                     Dim oAnswer As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
                     Select Case oAttr.Value
                         Case "A"
-                            oAnswer.BulletStyle = TTBulletStyle.eLetter
+                            oAnswer.BulletStyle = TTBulletStyle.ALPHA_UPPER
                         Case "0"
-                            oAnswer.BulletStyle = TTBulletStyle.eNumber
+                            oAnswer.BulletStyle = TTBulletStyle.NUMERIC
                         Case "1"
-                            oAnswer.BulletStyle = TTBulletStyle.eNumber0
+                            oAnswer.BulletStyle = TTBulletStyle.NUMERIC_ZERO
                         Case "a"
-                            oAnswer.BulletStyle = TTBulletStyle.eLetterLC
+                            oAnswer.BulletStyle = TTBulletStyle.ALPHA_LOWER
                         Case Else
-                            oAnswer.BulletStyle = TTBulletStyle.eNumber0
+                            oAnswer.BulletStyle = TTBulletStyle.NUMERIC_ZERO
                     End Select
                 End If
             Case "groupid"
@@ -119,7 +120,7 @@ Public Class TTImportTQZ
             Case "incorrectvalue"
                 oQuestion.ScoringInfo.Incorrect = oAttr.Value
             Case "multiresponse"
-                If oQuestion.BaseQuestionType = TTQuestionType.tpMultiChoice Then
+                If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                     CType(oQuestion, MultiChoiceQuestion).ResponseLimit = oAttr.Value
                 End If
             Case Else
@@ -183,16 +184,16 @@ Public Class TTImportTQZ
                     oQuestion.AddFile(oImage.Attributes("filename").Value)
                 Next
             Case "answers"
-                If oQuestion.BaseQuestionType = TTQuestionType.tpMultiChoice Then
+                If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                     Dim oQ As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
                     Dim oA As TTAnswer
                     For Each oAnswer In oChild.ChildNodes
                         Dim oANode As XmlElement = CType(oAnswer, XmlElement)
                         oA = oQ.AddAnswer(oANode.GetElementsByTagName("answertext").Item(0).InnerText, 0)
                         If Common.ReadBoolean(Common.GetAttrValue(oANode.Attributes("iscorrect"))) Then
-                            oA.ValueType = TTValueType.eCorrect
+                            oA.ValueType = TTValueType.Correct
                         Else
-                            oA.ValueType = TTValueType.eIncorrect
+                            oA.ValueType = TTValueType.Incorrect
                         End If
                         oA.HTML = oANode.GetElementsByTagName("answerhtml").Item(0).InnerText
                         If oANode.GetElementsByTagName("images").Count = 1 Then

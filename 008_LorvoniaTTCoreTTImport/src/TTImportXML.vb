@@ -45,7 +45,7 @@ Public Class TTImportXML
             End If
 
             ' Create a new session
-            m_Session = New TTSession(TTSessionType.tpTemplate)
+            m_Session = New TTSession(TTSessionType.QuestionList)
 
             ' Get the question bank information
             If Not LoadQuestionBank() Then
@@ -146,8 +146,8 @@ Public Class TTImportXML
                 ' Multiple choice
                 Case "mc"
                     ' Create the question
-                    oQuestion = m_Session.AddQuestion(TTQuestionType.tpMultiChoice)
-                    oQuestion.BulletStyle = TTBulletStyle.eLetter
+                    oQuestion = m_Session.AddQuestion(TTQuestionType.SingleResponse)
+                    oQuestion.BulletStyle = TTBulletStyle.ALPHA_UPPER
                     oQuestion.ScoringInfo.Correct = 0
                     oQuestion.ScoringInfo.Incorrect = 0
 
@@ -205,9 +205,9 @@ Public Class TTImportXML
 
                         If nCorrectAnswer >= 0 AndAlso oQuestion.AnswerCount > nCorrectAnswer Then
                             For Each oAnswerItem In oQuestion.Answers
-                                oAnswerItem.ValueType = TTValueType.eIncorrect
+                                oAnswerItem.ValueType = TTValueType.Incorrect
                             Next
-                            oQuestion.Answers(nCorrectAnswer).ValueType = TTValueType.eCorrect
+                            oQuestion.Answers(nCorrectAnswer).ValueType = TTValueType.Correct
                         End If
                     End If
 

@@ -55,7 +55,7 @@ Public Class TTSchemeList
     Public Function LoadSchemes(Optional schemeLoadType As eSchemeLoadType = eSchemeLoadType.Both) As Boolean
         ' Takes the folder of the running assembly and appends Resources\Schemes. For example,
         ' C:\App\Core.dll gives C:\App\Resources\Schemes.
-        Dim strSchemePath As String = System.Reflection.Assembly.GetExecutingAssembly.Location.Substring(0, System.Reflection.Assembly.GetExecutingAssembly.Location.LastIndexOf("\")) + "\Resources\Schemes"
+        Dim strSchemePath As String = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) + "\Resources\Schemes"
         Try
             Dim directory As New System.IO.DirectoryInfo(strSchemePath)
             Dim userDirectory As New System.IO.DirectoryInfo(CStr(Turning.Repository.Repository.SchemesDirectory))
