@@ -205,6 +205,8 @@ Friend Class RWRequestObject
                             exception = New ResponseWareServer.ResponseWareException(ErrorCodes.UNKNOWN_ERROR, Nothing)
                     End Select
                 End If
+                ' The response is closed so its connection goes back to the pool.
+                If response IsNot Nothing Then response.Close()
                 ' Setting Result is what ends the loop after a successful attempt.
                 If exception Is Nothing Then
                     message.Result = ResponseWareResult.CreateSuccess

@@ -4,7 +4,7 @@ Imports System.Web
 Imports WebSocket4Net
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Serialization
-Imports Lorvonia.Repository
+Imports Turning.Repository
 Imports System.ComponentModel
 
 Partial Public Class ResponseWareServer
@@ -12,7 +12,7 @@ Partial Public Class ResponseWareServer
 #Region "ResponseWareBase"
 #Region "Events"
     Public Event UserInfoReceived As ResponseWareSelfPaced.UserInfoReceivedEventHandler Implements ResponseWareSelfPaced.UserInfoReceived
-    Private Event ParticipantEventReceived As ResponseWareSelfPaced.NewParticipantEventEventHandler Implements ResponseWareSelfPaced.NewParticipantEvent
+    Public Event ParticipantEventReceived As ResponseWareSelfPaced.NewParticipantEventEventHandler Implements ResponseWareSelfPaced.NewParticipantEvent
     Public Event FailedMessageSend As ResponseWareSelfPaced.FailedMessageSendEventHandler Implements ResponseWareSelfPaced.FailedMessageSend
     Public Event ErrorLogEvent As ResponseWareSelfPaced.ErrorLogEventEventHandler Implements ResponseWareSelfPaced.ErrorLogEvent
     Public Event LogEvent As ResponseWareSelfPaced.LogEventEventHandler Implements ResponseWareSelfPaced.LogEvent
@@ -37,7 +37,7 @@ Partial Public Class ResponseWareServer
         RaiseEvent LogEvent(message, body)
     End Sub
 
-    Friend Shared Sub RaiseLogEvent(ByVal message As String, ByVal body As String)
+    Friend Shared Sub RaiseLogEvent(ByVal message As String, Optional ByVal body As String = Nothing)
         If (_instance IsNot Nothing) Then
             _instance.InternalRaiseLogEvent(message, body)
         End If
@@ -145,11 +145,11 @@ Partial Public Class ResponseWareServer
         End If
     End Sub
 
-    Private Sub RaiseFailedMessageSend(ByVal message As LorvoniaCommMessage)
+    Private Sub RaiseFailedMessageSend(ByVal message As TurningCommMessage)
         RaiseEvent FailedMessageSend(message)
     End Sub
 
-    Private Sub CallFailedMessageSend(ByVal message As LorvoniaCommMessage)
+    Private Sub CallFailedMessageSend(ByVal message As TurningCommMessage)
         If (_syncObject IsNot Nothing) Then
             _syncObject.BeginInvoke(_RaiseFailedMessageSend, New Object() {message})
         Else
@@ -185,9 +185,9 @@ Partial Public Class ResponseWareServer
 
 #Region "URL Stuff"
 
-    Private _proxy As System.Net.IWebProxy = Nothing
-    Private _baseUrl As String
-    Private _instructorUrl As String
+    Friend _proxy As System.Net.IWebProxy = Nothing
+    Friend _baseUrl As String
+    Friend _instructorUrl As String
     Private _pollingUrl As String
     Private _oldUrl As String
     Private _lastCommunication As Date = Now
@@ -240,7 +240,7 @@ Partial Public Class ResponseWareServer
 
 #Region "Authentication"
     Private _status As New RWStatus
-    Private _cookies As New List(Of System.Net.Cookie)
+    Friend _cookies As New List(Of System.Net.Cookie)
     Private _isLicensed As Boolean = False
     Private _firstName As String = ""
     Private _lastName As String = ""
@@ -373,7 +373,7 @@ Partial Public Class ResponseWareServer
         Get
             ' The text-only setting forces True before session options are consulted. A missing
             ' options object also falls back to True.
-            If Lorvonia.Repository.Repository.Settings.ResponseWareTextOnly Then Return True
+            If Turning.Repository.Repository.Settings.ResponseWareTextOnly Then Return True
             If _sessionOptions IsNot Nothing Then
                 Return _sessionOptions.displayQuestion
             End If
@@ -601,7 +601,7 @@ Partial Public Class ResponseWareServer
     Private _pollingStartTime As Date = Now
 
     'remove a participant vars
-    Private _waitingForQueueClear As Boolean = False
+    Friend _waitingForQueueClear As Boolean = False
     Private _waitingForQueueClear_MessageCount As Integer = 0
 
     ' Health check
@@ -612,12 +612,11 @@ Partial Public Class ResponseWareServer
     'Bundle Vars
     'This is to do the event bundling
     Private _oldBundleIds As New SortedList(Of String, Integer)
-    Private _bundleMessages As New Queue(Of LorvoniaCommEvent)
+    Private _bundleMessages As New Queue(Of TurningCommEvent)
 
     'JSON converters and stuff
-    Private _responsewareJsonConverter As JsonConverter = New LorvoniaJSONConverter() 'Cool Lorvonia contrete classes
-    Private _jsonDateConverter As JsonConverter = New Newtonsoft.Json.Converters.IsoDateTimeConverter() 'Make dates just right
-    Private _jsonSettings As New JsonSerializerSettings 'Settings so that I can use defaults too
+    Friend _jsonDateConverter As JsonConverter = New Newtonsoft.Json.Converters.IsoDateTimeConverter() 'Make dates just right
+    Friend _jsonSettings As New JsonSerializerSettings 'Settings so that I can use defaults too
 
     ' Participant Lookups for Events (BlackBox and Names are used to tell device #)
     Public ActiveParticipants As New SortedList(Of String, String)
@@ -625,14 +624,14 @@ Partial Public Class ResponseWareServer
     ''' Keyed lookups. A key can appear only once, so adding an existing key throws instead of
     ''' replacing the entry.
     ''' </summary>
-    Public SessionParticipants As New SortedList(Of String, ParticipantConnectedMessage) 'as provided in PRE_SESSION
-    Public JoinAwaitingConnect As New SortedList(Of String, ParticipantEventMessage) 'as provided during a live session
+    Friend SessionParticipants As New SortedList(Of String, ParticipantConnectedMessage) 'as provided in PRE_SESSION
+    Friend JoinAwaitingConnect As New SortedList(Of String, ParticipantEventMessage) 'as provided during a live session
 
     'Health check bleh
     Private _averageHealthCheckTime As Integer = 0
 
-    Private _criticalMessageQueue As New Queue(Of LorvoniaCommMessage)
-    Private _nonCriticalMessageQueue As New Queue(Of LorvoniaCommMessage)
+    Private _criticalMessageQueue As New Queue(Of TurningCommMessage)
+    Private _nonCriticalMessageQueue As New Queue(Of TurningCommMessage)
 
     'Alerts for control structures
     Private _participantAlerts As New Queue(Of ParticipantAlertMessage.ParticipantAlert)
@@ -670,7 +669,7 @@ Partial Public Class ResponseWareServer
 
 
 #Region "Private Variables"
-    Private ReconnectDelayFactor As Double = 1
+    Public Property ReconnectDelayFactor As Double = 1
     Private _isReconnecting As Boolean = False
     Friend _testState As ResponseWareSelfPaced.TestStatus = ResponseWareSelfPaced.TestStatus.None
     Private _testLookup As New SortedList(Of String, String) 'converts the generic question ID back into the intenral question ID

@@ -177,6 +177,8 @@ Partial Public Class ResponseWareServer
                         body = ""
                     End If
                 End If
+                ' The response is closed so its connection goes back to the pool.
+                If response IsNot Nothing Then response.Close()
 
             Catch wex As WebException
                 'Force a time-out status on the transmission error, otherwise return Unknown Error
@@ -260,6 +262,11 @@ Partial Public Class ResponseWareServer
                 End If
 
                 RaiseLogEvent("Attempting to reconnect to Atmosphere.", Nothing)
+                ' Any partly received bundle is dropped before the attempt, so the first ACK on the new
+                ' connection starts from a clean state.
+                _currentBundleId = Nothing
+                _bundleMessages.Clear()
+                _bundleMessagesCount = 0
                 Try
                     success = _atmosphere.Connect(New Uri(_webSocketUrl), _cookies)
                 Catch ex As Exception
@@ -276,11 +283,6 @@ Partial Public Class ResponseWareServer
             End While
 
             If success Then
-                ' Any partly received bundle is dropped so the next ACK starts from a clean
-                ' state.
-                _currentBundleId = Nothing
-                _bundleMessages.Clear()
-                _bundleMessagesCount = 0
                 RaiseLogEvent("Reconnected to Atmosphere.", Nothing)
                 _isReconnecting = False
                 Exit Sub

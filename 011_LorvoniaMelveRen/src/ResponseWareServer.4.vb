@@ -228,10 +228,7 @@ Partial Public Class ResponseWareServer
     ''' These events are Private but implement ResponseWareSelfPaced, so handlers can only be
     ''' attached through that interface.
     ''' </summary>
-    Private Event ParameterResponse As ResponseWareSelfPaced.ParameterResponseEventHandler Implements ResponseWareSelfPaced.ParameterResponse
     Private Event TestSubmitted As ResponseWareSelfPaced.TestSubmittedEventHandler Implements ResponseWareSelfPaced.TestSubmitted
-    Private Event TestResponseReceived As ResponseWareSelfPaced.TestResponseReceivedEventHandler Implements ResponseWareSelfPaced.TestResponseReceived
-    Private Event TestResponseCleared As ResponseWareSelfPaced.TestResponseClearedEventHandler Implements ResponseWareSelfPaced.TestResponseCleared
     Private Event VerifyState As ResponseWareSelfPaced.VerifyStateEventHandler Implements ResponseWareSelfPaced.VerifyState
     Private Event VerifyQuestions As ResponseWareSelfPaced.VerifyQuestionsEventHandler Implements ResponseWareSelfPaced.VerifyQuestions
     Private Event StartingRecovery As ResponseWareSelfPaced.StartingRecoveryEventHandler Implements ResponseWareSelfPaced.StartingRecovery

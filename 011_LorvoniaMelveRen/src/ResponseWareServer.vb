@@ -59,7 +59,7 @@ Partial Public Class ResponseWareServer
     ''' detaches them from the previous one.
     ''' </summary>
     Private WithEvents _atmosphere As Atmosphere                      'the main server applicaiton
-    Friend WithEvents _responsewareJsonConverter As LorvoniaJSONConverter
+    Friend WithEvents _responsewareJsonConverter As New TurningJSONConverter
 
     Private _currentBundleId As String
     Private _bundleMessagesCount As Integer
@@ -115,8 +115,6 @@ Partial Public Class ResponseWareServer
     ''' </summary>
     Private Const INTERNET_COOKIE_HTTPONLY As Integer = &H2000
 
-    Private _ReconnectDelayFactor As Double
-
 #End Region
 
 
@@ -136,7 +134,7 @@ Partial Public Class ResponseWareServer
     Private _testAssignmentQueue As Queue(Of KeyValuePair(Of String, String))
 
     Private _messageQueue As Queue(Of KeyValuePair(Of String, String))
-    Private _selfPacedResponseHold As Queue(Of LorvoniaCommEvent)
+    Private _selfPacedResponseHold As Queue(Of TurningCommEvent)
 
 #End Region
 
