@@ -267,7 +267,7 @@ Friend Class FTDIReceiver
         End Get
     End Property
 
-    ReadOnly Property Disabled() As Boolean Implements iReceiver.Disabled
+    ReadOnly Property Disabled() As Boolean
         Get
             Return bDisabled
         End Get
@@ -738,7 +738,7 @@ Friend Class FTDIReceiver
         End If
     End Function
 
-    Public Sub AddMessage(ByVal Message As Byte()) Implements iReceiver.AddMessage
+    Public Sub AddMessage(ByVal Message As Byte())
         _OutgoingQueue.Enqueue(Message)
     End Sub
 
@@ -1180,7 +1180,7 @@ Done:
         End If
     End Function
 
-    Public Function ToggleTestStart(ByVal bShouldAllow As Boolean) As Boolean
+    Public Function ToggleTestStart(ByVal bShouldAllow As Boolean) As Boolean Implements iReceiver.ToggleTestStart
         SetPollingMode(HIDDevice.NXT_TEST_QUESTION_ENABLED, bShouldAllow)
         Return True
     End Function

@@ -125,7 +125,7 @@ Friend Class HIDReceiver
       Return True
    End Function
 
-   Public Event Feedback(ByVal Text As String) Implements iReceiver.Feedback
+   Public Event Feedback As iReceiver.FeedbackEventHandler Implements iReceiver.Feedback
 
    Public ReadOnly Property IsOpen() As Boolean Implements iReceiver.IsOpen
       Get
@@ -137,10 +137,10 @@ Friend Class HIDReceiver
       Return True
    End Function
 
-   Public Event PacketError(ByVal Packet As String, ByVal PacketArray As System.Collections.Generic.List(Of Integer)) Implements iReceiver.PacketError
-   Public Event Response(ByVal Value As String, ByVal Time As Integer) Implements iReceiver.Response
-   Public Event MultiDigitResponse(ByVal Value As String, ByVal Time As Integer, oDevice As Devices.ResponseDevice) Implements iReceiver.MultiDigitResponse
-   Public Event PresentationData(ByVal Packet As String) Implements iReceiver.PresentationData
+   Public Event PacketError As iReceiver.PacketErrorEventHandler Implements iReceiver.PacketError
+   Public Event Response As iReceiver.ResponseEventHandler Implements iReceiver.Response
+   Public Event MultiDigitResponse As iReceiver.MultiDigitResponseEventHandler Implements iReceiver.MultiDigitResponse
+   Public Event PresentationData As iReceiver.PresentationDataEventHandler Implements iReceiver.PresentationData
    Public ReadOnly Property SerialNumber() As String Implements iReceiver.SerialNumber
       Get
          Return sSerial
@@ -186,7 +186,7 @@ Friend Class HIDReceiver
       Return True
    End Function
 
-   Public Event TestData(ByVal Packet As String) Implements iReceiver.TestData
+   Public Event TestData As iReceiver.TestDataEventHandler Implements iReceiver.TestData
 
    Public ReadOnly Property Type() As String Implements iReceiver.Type
       Get
@@ -209,7 +209,7 @@ Friend Class HIDReceiver
       End Get
    End Property
 
-   Public Event UserData(ByVal Packet As String) Implements iReceiver.UserData
+   Public Event UserData As iReceiver.UserDataEventHandler Implements iReceiver.UserData
 
    Public ReadOnly Property Version() As String Implements iReceiver.Version
       Get
@@ -223,7 +223,7 @@ Friend Class HIDReceiver
       End Get
    End Property
 
-   Public Sub WriteLicense(license() As Byte) Implements iReceiver.WriteLicense
+   Public Sub WriteLicense(license() As Byte)
       oHID.SetLicenseData(sSerial, license)
    End Sub
 #End Region

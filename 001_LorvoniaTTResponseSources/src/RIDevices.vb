@@ -17,6 +17,15 @@ Friend Class RIDevices
         SingleDigitTestData = 256
         SpecialUserData = 512
         StreamData = 65536
+        ' The names TTResponseSource builds its modes from, each on the receiver's bit for that data.
+        AllowSingleMultiResponse = KeyData
+        AllowIDs = UserData
+        AllowEssay = AlphaData
+        AllowMultiResponse = MultiDigitData
+        AllowMessaging = QuestionData
+        AllowTestData = SingleDigitTestData
+        AllowMomentByMoment = StreamData
+        CheckSumValidation = 1024
     End Enum
 
     Public Enum AdvancedReceiverModes
@@ -36,6 +45,13 @@ Friend Class RIDevices
         SingleNumeric = 142
         SingleAlpha = 143
         StudentID = 144
+        ' The names TTResponseSource uses, on the receiver's mode byte for that poll.
+        SingleResponse_Multi_Alpha = SingleAlpha
+        SingleResponse_Multi_NoAlpha = SingleNumeric
+        MultiResponse_Multi_Alpha = MultRespAlpha
+        MultiResponse_Multi_NoAlpha = MultRespNumeric
+        FillInBlank = Alpha
+        TestData = AscW("t")
     End Enum
 
 #Region " === Private data members  ================================================"

@@ -8,11 +8,11 @@ Imports System.IO
 
 
 Imports System.Windows.Forms
-Imports TurningHID
+Imports LorvoniaHID
 Imports Lorvonia.TTSessionLibrary
 Imports SelreTec
 Imports EvdeVio
-Imports Turning.VelviTra
+Imports VelviTra
 Imports System.Linq
 
 Partial Public Class TTResponseSource
@@ -809,7 +809,7 @@ Partial Public Class TTResponseSource
                 newMode = TPPollingMode.HotSpot
                 Dim q As HotSpotQuestion = CType(question, HotSpotQuestion)
                 firstResponseOnly = q.FirstResponseOnly
-            Case TTQuestionType.MCSS ' MC/SR
+            Case TTQuestionType.SingleResponse ' MC/SR
                 newMode = TPPollingMode.SingleResponse
                 Dim q As MultiChoiceQuestion = CType(question, MultiChoiceQuestion)
                 Dim n As Integer = 0
@@ -822,7 +822,7 @@ Partial Public Class TTResponseSource
                 newResponseLimit = q.ResponseLimit
                 newAllowDuplicates = q.AllowDuplicates
                 firstResponseOnly = q.FirstResponseOnly
-            Case TTQuestionType.MCMS, TTQuestionType.Euken ' MC/MR
+            Case TTQuestionType.MultiResponse, TTQuestionType.PriorityRanking ' MC/MR, ranking
                 newMode = TPPollingMode.MultiResponse
                 Dim q As MultiChoiceQuestion = CType(question, MultiChoiceQuestion)
                 Dim n As Integer = 0
@@ -842,9 +842,9 @@ Partial Public Class TTResponseSource
                 firstResponseOnly = q.FirstResponseOnly
 
 
-            Case TTQuestionType.TrueFalse ' True/False   
+            Case TTQuestionType.Matching ' Matching   
                 Dim q As MultiChoiceQuestion = CType(question, MultiChoiceQuestion)
-                ' True/False follows its response limit: allowing more than one response makes it
+                ' Matching follows its response limit: allowing more than one response makes it
                 ' a multi-response poll.
                 If q.ResponseLimit > 1 Then
                     newMode = TPPollingMode.MultiResponse
@@ -862,22 +862,13 @@ Partial Public Class TTResponseSource
                 newAllowDuplicates = q.AllowDuplicates
                 firstResponseOnly = q.FirstResponseOnly
 
-            Case TTQuestionType.MomentByMoment ' Moment to moment
+            Case TTQuestionType.M2M ' Moment to moment
                 newMode = TPPollingMode.MomentToMoment
                 ' Moment-to-moment always offers the five answers "1" to "5". Bullet style,
                 ' response limit and duplicates keep their defaults.
                 ReDim newAnswers(4)
                 newAnswers = {"1", "2", "3", "4", "5"}
 
-
-            Case TTQuestionType.FillInBlank ' Fill in the Blank
-                ' This returns before any state is committed, but the previous poll was already
-                ' ended above. Polling therefore stays closed and no source is started; the same
-                ' holds for Message and Web.
-                Exit Sub
-
-            Case TTQuestionType.Message, TTQuestionType.Web ' Message, Web
-                Exit Sub
 
         End Select
 
@@ -921,7 +912,7 @@ Partial Public Class TTResponseSource
         If newAnswers Is Nothing OrElse newAnswers.Length = 0 Then
             Me.sValid = kVALID.Substring(1, 10)
         Else
-            If Me.BulletStyle = TTBulletStyle.Numeric Then ' numeric
+            If Me.BulletStyle = TTBulletStyle.NUMERIC_ZERO Then ' numeric from zero
                 Me.bZeroBased = True
                 ' kVALID has 11 characters, so at most 11 numeric-bulleted answers and at most 10
                 ' others fit. More than that makes Substring throw ArgumentOutOfRangeException.
@@ -942,7 +933,7 @@ Partial Public Class TTResponseSource
                 ' Adding a flag that is already set would carry into another bit.
                 Me.iReceiverMode += RIDevices.ReceiverModes.AllowSingleMultiResponse
                 Select Case Me.BulletStyle
-                    Case TTBulletStyle.NoneCorrect, TTBulletStyle.OneCorrect, TTBulletStyle.MultipleCorrect
+                    Case TTBulletStyle.NUMERIC, TTBulletStyle.NUMERIC_ZERO
                         iAdvancedReceiverMode = RIDevices.AdvancedReceiverModes.SingleResponse_Multi_NoAlpha
                     Case Else
                         iAdvancedReceiverMode = RIDevices.AdvancedReceiverModes.SingleResponse_Multi_Alpha
@@ -951,7 +942,7 @@ Partial Public Class TTResponseSource
             Case TPPollingMode.MultiResponse ' Multiple Choice Multi Answer
                 Me.iReceiverMode += RIDevices.ReceiverModes.AllowSingleMultiResponse + RIDevices.ReceiverModes.AllowMultiResponse
                 Select Case Me.BulletStyle
-                    Case TTBulletStyle.NoneCorrect, TTBulletStyle.OneCorrect, TTBulletStyle.MultipleCorrect
+                    Case TTBulletStyle.NUMERIC, TTBulletStyle.NUMERIC_ZERO
                         iAdvancedReceiverMode = RIDevices.AdvancedReceiverModes.MultiResponse_Multi_NoAlpha
                     Case Else
                         iAdvancedReceiverMode = RIDevices.AdvancedReceiverModes.MultiResponse_Multi_Alpha
@@ -1132,7 +1123,7 @@ Partial Public Class TTResponseSource
             If Not bInvalidResponseNotification OrElse PollingMode <> TPPollingMode.SingleResponse Then
                 oHIDDevices.StartPolling()
 
-                If (Me.iReceiverMode And TurningHID.HIDDevice.recvSingleDigitTestData) = TurningHID.HIDDevice.recvSingleDigitTestData Then
+                If (Me.iReceiverMode And LorvoniaHID.HIDDevice.recvSingleDigitTestData) = LorvoniaHID.HIDDevice.recvSingleDigitTestData Then
                     ' start test stopwatch on the device
                     oHIDDevices.ToggleTestStart(True)
                 End If
@@ -1178,13 +1169,13 @@ Partial Public Class TTResponseSource
         ' matches the list index.
         For Each question As ITTQuestion In questionList.Questions
             Select Case question.TPQuestionType
-                Case Lorvonia.TTSessionLibrary.TTQuestionType.MCSS ' MC/SR
+                Case Lorvonia.TTSessionLibrary.TTQuestionType.SingleResponse ' MC/SR
                     Dim q As ITTMultiChoiceQuestion = DirectCast(question, ITTMultiChoiceQuestion)
                     Select Case q.MultichoiceBase.BulletStyle
-                        Case TTBulletStyle.NoneCorrect, TTBulletStyle.OneCorrect, TTBulletStyle.MultipleCorrect
+                        Case TTBulletStyle.NUMERIC, TTBulletStyle.NUMERIC_ZERO
                             receiverPollMode = New PollMode(EvdeVio.Receiver.PollingModes.SingleResponse_Multi_NoAlpha)
 
-                        Case TTBulletStyle.Alpha
+                        Case TTBulletStyle.ALPHA_UPPER, TTBulletStyle.ALPHA_LOWER
                             receiverPollMode = New PollMode(EvdeVio.Receiver.PollingModes.SingleResponse_Multi_Alpha)
 
                         Case Else
@@ -1193,14 +1184,14 @@ Partial Public Class TTResponseSource
                     End Select
                     receiverPollMode.Answers = System.Text.Encoding.ASCII.GetBytes(q.MultichoiceBase.Valid)
 
-                Case Lorvonia.TTSessionLibrary.TTQuestionType.MCMS, Lorvonia.TTSessionLibrary.TTQuestionType.Euken, Lorvonia.TTSessionLibrary.TTQuestionType.TrueFalse ' MC/MR / Euken / True-False
+                Case Lorvonia.TTSessionLibrary.TTQuestionType.MultiResponse, Lorvonia.TTSessionLibrary.TTQuestionType.PriorityRanking, Lorvonia.TTSessionLibrary.TTQuestionType.Matching ' MC/MR / ranking / matching
                     Dim q As Lorvonia.TTSessionLibrary.ITTMultiChoiceQuestion = DirectCast(question, ITTMultiChoiceQuestion)
 
                     Select Case q.MultichoiceBase.BulletStyle
-                        Case TTBulletStyle.NoneCorrect, TTBulletStyle.OneCorrect, TTBulletStyle.MultipleCorrect
+                        Case TTBulletStyle.NUMERIC, TTBulletStyle.NUMERIC_ZERO
                             receiverPollMode = New PollMode(EvdeVio.Receiver.PollingModes.MultiResponse_Multi_NoAlpha)
 
-                        Case TTBulletStyle.Alpha
+                        Case TTBulletStyle.ALPHA_UPPER, TTBulletStyle.ALPHA_LOWER
                             receiverPollMode = New PollMode(EvdeVio.Receiver.PollingModes.MultiResponse_Multi_Alpha)
 
                         Case Else
@@ -1308,9 +1299,9 @@ Partial Public Class TTResponseSource
 
         Dim correctAnswerInfo As RWCorrectAnswerInfo = Nothing
 
-        ' True/False, Euken and any other type not listed send nothing.
+        ' Matching, ranking and any other type not listed send nothing.
         Select Case question.TPQuestionType
-            Case TTQuestionType.MCSS, TTQuestionType.MCMS
+            Case TTQuestionType.SingleResponse, TTQuestionType.MultiResponse
                 Dim q As MultiChoiceQuestion = DirectCast(question, MultiChoiceQuestion)
 
                 If q.HasCorrectAnswer Then
@@ -1341,17 +1332,17 @@ Partial Public Class TTResponseSource
                 Select Case q.NumericValueType
 
 
-                    Case NumericResponseValueType.AcceptedValue
+                    Case NumericResponseValueType.CorrectOnly
                         Dim acceptableValues As New List(Of String)
                         acceptableValues.Add(q.AcceptableValue.ToString)
                         correctAnswerInfo = New RWCorrectAnswerInfo(acceptableValues)
 
-                    Case NumericResponseValueType.Range
+                    Case NumericResponseValueType.RangeOnly
                         Dim min As String = q.MinimumValue.ToString
                         Dim max As String = q.MaximumValue.ToString
                         correctAnswerInfo = New RWCorrectAnswerInfo(min, max)
 
-                    Case NumericResponseValueType.RangePlusAcceptedValue
+                    Case NumericResponseValueType.CorrectAndRange
                         Dim acceptableValues As New List(Of String)
                         acceptableValues.Add(q.AcceptableValue.ToString)
                         Dim min As String = q.MinimumValue.ToString
@@ -1368,13 +1359,10 @@ Partial Public Class TTResponseSource
                     correctAnswerInfo = New RWCorrectAnswerInfo(BuildCorrectAnswerRectangles(q))
                 End If
 
-            Case TTQuestionType.FillInBlank
-                ' nothing?
-
             Case TTQuestionType.Essay
                 ' nothing?
 
-            Case TTQuestionType.MomentByMoment
+            Case TTQuestionType.M2M
                 ' nothing?
 
         End Select
@@ -1623,7 +1611,7 @@ Partial Public Class TTResponseSource
     Public ReadOnly Property RWWState() As ResponseWareServer.ResponseWareState
         Get
             If _responseWareServer Is Nothing Then
-                Return ResponseWareServer.ResponseWareState.WaitingToStartSession
+                Return ResponseWareServer.ResponseWareState.NO_SESSION
             End If
             Return _responseWareServer.CurrentState
         End Get
@@ -1840,10 +1828,10 @@ Partial Public Class TTResponseSource
             Case "PARTICIPANT_CHAT_MESSAGE"
                 Dim chatMessage As ParticipantChatMessage = DirectCast(failedMessage, ParticipantChatMessage)
                 Select Case failedMessage.Result.Failure
-                    Case ErrorCodes.MessageTooLong
+                    Case ErrorCodes.MESSAGE_TOO_LONG
                         CallFailedChatSendDel(TTResponseSourceCodes.RWWMessageTooLong, chatMessage.message)
 
-                    Case ErrorCodes.ParticipantNotInSession
+                    Case ErrorCodes.PARTICIPANT_NOT_IN_SESSION
                         CallFailedChatSendDel(TTResponseSourceCodes.RWWParticipantNotInSession, chatMessage.message)
 
                     Case Else
@@ -1853,10 +1841,10 @@ Partial Public Class TTResponseSource
             Case "SESSION_CHAT_MESSAGE"
                 Dim sessMessage As SessionChatMessage = DirectCast(failedMessage, SessionChatMessage)
                 Select Case failedMessage.Result.Failure
-                    Case ErrorCodes.MessageTooLong
+                    Case ErrorCodes.MESSAGE_TOO_LONG
                         CallFailedChatSendDel(TTResponseSourceCodes.RWWMessageTooLong, sessMessage.message)
 
-                    Case ErrorCodes.ParticipantNotInSession
+                    Case ErrorCodes.PARTICIPANT_NOT_IN_SESSION
                         CallFailedChatSendDel(TTResponseSourceCodes.RWWParticipantNotInSession, sessMessage.message)
 
                     Case Else
@@ -2310,7 +2298,7 @@ Partial Public Class TTResponseSource
 
 
                         For Y As Integer = 0 To oPolls(X).Count - 1
-                            Dim oMC As MultiChoiceQuestion = oTemp.AddQuestion(TTQuestionType.MCSS)
+                            Dim oMC As MultiChoiceQuestion = oTemp.AddQuestion(TTQuestionType.SingleResponse)
                             oMC.Text = My.Resources.Localization.Question & " " & (Y + 1)
 
                             ' Each stored poll becomes one single-response question with up to ten
@@ -2438,7 +2426,7 @@ Partial Public Class TTResponseSource
 #End Region
 #Region " Test Driver Responses "
 
-    Public Sub SendTestStartResponse(ByVal DeviceID As String, ByVal bVersionPrompt As Boolean, ByVal bHighStakes As Boolean, ByVal iStudentIDMode As TurningHID.HIDDevice.StudentIDMode, ByVal iResultsMode As TurningHID.HIDDevice.ResultsMode, ByVal iUserIDInput As TurningHID.HIDDevice.UserIDInput, ByVal iVersionInput As TurningHID.HIDDevice.VersionInput, ByVal bNameVerify As Boolean, ByVal bTimed As Boolean, ByVal bWipe As Boolean, ByVal iTotalSeconds As Integer, ByVal iTestStartMode As TurningHID.HIDDevice.TestStartMode, ByVal DeviceIndex As Integer)
+    Public Sub SendTestStartResponse(ByVal DeviceID As String, ByVal bVersionPrompt As Boolean, ByVal bHighStakes As Boolean, ByVal iStudentIDMode As LorvoniaHID.HIDDevice.StudentIDMode, ByVal iResultsMode As LorvoniaHID.HIDDevice.ResultsMode, ByVal iUserIDInput As LorvoniaHID.HIDDevice.UserIDInput, ByVal iVersionInput As LorvoniaHID.HIDDevice.VersionInput, ByVal bNameVerify As Boolean, ByVal bTimed As Boolean, ByVal bWipe As Boolean, ByVal iTotalSeconds As Integer, ByVal iTestStartMode As LorvoniaHID.HIDDevice.TestStartMode, ByVal DeviceIndex As Integer)
         ' Test replies go to every attached receiver type, HID first, then RI.
         If Not oHIDDevices Is Nothing Then
             Me.oHIDDevices.oHID.SendTestStartResponse(DeviceID, bVersionPrompt, bHighStakes, iStudentIDMode, iResultsMode, iUserIDInput, iVersionInput, bNameVerify, bTimed, bWipe, iTotalSeconds, iTestStartMode, DeviceIndex)
@@ -2447,7 +2435,7 @@ Partial Public Class TTResponseSource
         If Not oRIDevice Is Nothing Then Me.oRIDevice.SendTestStartResponse(DeviceID, bVersionPrompt, bHighStakes, iStudentIDMode, iResultsMode, iUserIDInput, iVersionInput, bNameVerify, bTimed, bWipe, iTotalSeconds, iTestStartMode, DeviceIndex)
     End Sub
 
-    Public Sub SendTestVersionResponse(ByVal DeviceID As String, ByVal bVersionPrompt As Boolean, ByVal bHighStakes As Boolean, ByVal iStudentIDMode As TurningHID.HIDDevice.StudentIDMode, ByVal iResultsMode As TurningHID.HIDDevice.ResultsMode, ByVal iUserIDInput As TurningHID.HIDDevice.UserIDInput, ByVal iVersionInput As TurningHID.HIDDevice.VersionInput, ByVal bNameVerify As Boolean, ByVal bTimed As Boolean, ByVal bWipe As Boolean, ByVal iTotalSeconds As Integer, ByVal bVersionAccepted As Boolean, ByVal TotalQuestions As Integer)
+    Public Sub SendTestVersionResponse(ByVal DeviceID As String, ByVal bVersionPrompt As Boolean, ByVal bHighStakes As Boolean, ByVal iStudentIDMode As LorvoniaHID.HIDDevice.StudentIDMode, ByVal iResultsMode As LorvoniaHID.HIDDevice.ResultsMode, ByVal iUserIDInput As LorvoniaHID.HIDDevice.UserIDInput, ByVal iVersionInput As LorvoniaHID.HIDDevice.VersionInput, ByVal bNameVerify As Boolean, ByVal bTimed As Boolean, ByVal bWipe As Boolean, ByVal iTotalSeconds As Integer, ByVal bVersionAccepted As Boolean, ByVal TotalQuestions As Integer)
         If Not oHIDDevices Is Nothing Then
             Me.oHIDDevices.oHID.SendTestVersionResponse(DeviceID, bVersionPrompt, bHighStakes, iStudentIDMode, iResultsMode, iUserIDInput, iVersionInput, bNameVerify, bTimed, bWipe, iTotalSeconds, bVersionAccepted, TotalQuestions)
         End If
@@ -2455,7 +2443,7 @@ Partial Public Class TTResponseSource
         If Not oRIDevice Is Nothing Then Me.oRIDevice.SendTestVersionResponse(DeviceID, bVersionPrompt, bHighStakes, iStudentIDMode, iResultsMode, iUserIDInput, iVersionInput, bNameVerify, bTimed, bWipe, iTotalSeconds, bVersionAccepted, TotalQuestions)
     End Sub
 
-    Public Sub SendTestUserIDVerifyResponse(ByVal DeviceID As String, ByVal bVersionPrompt As Boolean, ByVal bHighStakes As Boolean, ByVal iStudentIDMode As TurningHID.HIDDevice.StudentIDMode, ByVal iResultsMode As TurningHID.HIDDevice.ResultsMode, ByVal iUserIDInput As TurningHID.HIDDevice.UserIDInput, ByVal iVersionInput As TurningHID.HIDDevice.VersionInput, ByVal bNameVerify As Boolean, ByVal bTimed As Boolean, ByVal bWipe As Boolean, ByVal iTotalSeconds As Integer, ByVal bUserIDAccepted As Boolean, ByVal TotalQuestions As Integer)
+    Public Sub SendTestUserIDVerifyResponse(ByVal DeviceID As String, ByVal bVersionPrompt As Boolean, ByVal bHighStakes As Boolean, ByVal iStudentIDMode As LorvoniaHID.HIDDevice.StudentIDMode, ByVal iResultsMode As LorvoniaHID.HIDDevice.ResultsMode, ByVal iUserIDInput As LorvoniaHID.HIDDevice.UserIDInput, ByVal iVersionInput As LorvoniaHID.HIDDevice.VersionInput, ByVal bNameVerify As Boolean, ByVal bTimed As Boolean, ByVal bWipe As Boolean, ByVal iTotalSeconds As Integer, ByVal bUserIDAccepted As Boolean, ByVal TotalQuestions As Integer)
         If Not oHIDDevices Is Nothing Then
             Me.oHIDDevices.oHID.SendTestUserIDVerifyResponse(DeviceID, bVersionPrompt, bHighStakes, iStudentIDMode, iResultsMode, iUserIDInput, iVersionInput, bNameVerify, bTimed, bWipe, iTotalSeconds, bUserIDAccepted, TotalQuestions)
         End If
@@ -2463,7 +2451,7 @@ Partial Public Class TTResponseSource
         If Not oRIDevice Is Nothing Then Me.oRIDevice.SendTestUserIDVerifyResponse(DeviceID, bVersionPrompt, bHighStakes, iStudentIDMode, iResultsMode, iUserIDInput, iVersionInput, bNameVerify, bTimed, bWipe, iTotalSeconds, bUserIDAccepted, TotalQuestions)
     End Sub
 
-    Public Sub SendTestDescriptionResponse(ByVal DeviceID As String, ByVal bVersionPrompt As Boolean, ByVal bHighStakes As Boolean, ByVal iStudentIDMode As TurningHID.HIDDevice.StudentIDMode, ByVal iResultsMode As TurningHID.HIDDevice.ResultsMode, ByVal iUserIDInput As TurningHID.HIDDevice.UserIDInput, ByVal iVersionInput As TurningHID.HIDDevice.VersionInput, ByVal bNameVerify As Boolean, ByVal bTimed As Boolean, ByVal bWipe As Boolean, ByVal iTestStartMode As TurningHID.HIDDevice.TestStartMode, ByVal Description() As Byte)
+    Public Sub SendTestDescriptionResponse(ByVal DeviceID As String, ByVal bVersionPrompt As Boolean, ByVal bHighStakes As Boolean, ByVal iStudentIDMode As LorvoniaHID.HIDDevice.StudentIDMode, ByVal iResultsMode As LorvoniaHID.HIDDevice.ResultsMode, ByVal iUserIDInput As LorvoniaHID.HIDDevice.UserIDInput, ByVal iVersionInput As LorvoniaHID.HIDDevice.VersionInput, ByVal bNameVerify As Boolean, ByVal bTimed As Boolean, ByVal bWipe As Boolean, ByVal iTestStartMode As LorvoniaHID.HIDDevice.TestStartMode, ByVal Description() As Byte)
         If Not oHIDDevices Is Nothing Then
             Me.oHIDDevices.oHID.SendTestDescriptionResponse(DeviceID, bVersionPrompt, bHighStakes, iStudentIDMode, iResultsMode, iUserIDInput, iVersionInput, bNameVerify, bTimed, bWipe, iTestStartMode, Description)
         End If
@@ -2471,7 +2459,7 @@ Partial Public Class TTResponseSource
         If Not oRIDevice Is Nothing Then Me.oRIDevice.SendTestDescriptionResponse(DeviceID, bVersionPrompt, bHighStakes, iStudentIDMode, iResultsMode, iUserIDInput, iVersionInput, bNameVerify, bTimed, bWipe, iTestStartMode, Description)
     End Sub
 
-    Public Sub SendTestInfoResponse(ByVal DeviceID As String, ByVal bVersionPrompt As Boolean, ByVal bHighStakes As Boolean, ByVal iStudentIDMode As TurningHID.HIDDevice.StudentIDMode, ByVal iResultsMode As TurningHID.HIDDevice.ResultsMode, ByVal iUserIDInput As TurningHID.HIDDevice.UserIDInput, ByVal iVersionInput As TurningHID.HIDDevice.VersionInput, ByVal bNameVerify As Boolean, ByVal bTimed As Boolean, ByVal bWipe As Boolean, ByVal iTotalSeconds As Integer, ByVal iTestStartMode As TurningHID.HIDDevice.TestStartMode, ByVal TotalQuestions As Integer)
+    Public Sub SendTestInfoResponse(ByVal DeviceID As String, ByVal bVersionPrompt As Boolean, ByVal bHighStakes As Boolean, ByVal iStudentIDMode As LorvoniaHID.HIDDevice.StudentIDMode, ByVal iResultsMode As LorvoniaHID.HIDDevice.ResultsMode, ByVal iUserIDInput As LorvoniaHID.HIDDevice.UserIDInput, ByVal iVersionInput As LorvoniaHID.HIDDevice.VersionInput, ByVal bNameVerify As Boolean, ByVal bTimed As Boolean, ByVal bWipe As Boolean, ByVal iTotalSeconds As Integer, ByVal iTestStartMode As LorvoniaHID.HIDDevice.TestStartMode, ByVal TotalQuestions As Integer)
         If Not oHIDDevices Is Nothing Then
             Me.oHIDDevices.oHID.SendTestInfoResponse(DeviceID, bVersionPrompt, bHighStakes, iStudentIDMode, iResultsMode, iUserIDInput, iVersionInput, bNameVerify, bTimed, bWipe, iTotalSeconds, iTestStartMode, TotalQuestions)
         End If
@@ -2508,7 +2496,7 @@ Partial Public Class TTResponseSource
     Private Sub oPollingObject_StartPolling() Handles oPollingObject.StartPolling
         ' A polling object gets a single-response multiple-choice question built from its title,
         ' bullet style and answers, in a simulated session.
-        Dim oSession As TTSession = New TTSession(TTSessionType.Simulated)
+        Dim oSession As TTSession = New TTSession(TTSessionType.Manual)
         oSession.Template.AnswerFont = "Verdana"
         oSession.Template.AnswerFontSize = 12
         oSession.Template.QuestionFont = "Verdana"

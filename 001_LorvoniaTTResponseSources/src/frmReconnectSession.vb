@@ -56,11 +56,11 @@ Public Class frmReconnectSession
         Else
             ' Failures keep the dialog open so another session can be tried.
             Select Case result.Failure
-                Case ErrorCodes.ActivitiesLost
+                Case ErrorCodes.EXISTING_SESSION_DATA
                     ShowForm(My.Resources.Localization.SelfPacedRecoveryWarning, MsgBoxStyle.OkOnly, My.Resources.Localization.RecoveryFailedTitle, Me, "OK")
-                Case ErrorCodes.ActivitiesMissing, ErrorCodes.AnotherReconnectInProgress, ErrorCodes.SessionNotInCleanup
+                Case ErrorCodes.SELF_PACED_SESSION, ErrorCodes.NO_QUESTION_LIST, ErrorCodes.NOT_AUTO_LIST
                     ShowForm(My.Resources.Localization.SelfPacedRecoveryRequirements, MsgBoxStyle.OkOnly, My.Resources.Localization.RecoveryFailedTitle, Me, "OK")
-                Case ErrorCodes.QuestionListMismatch
+                Case ErrorCodes.QUESTIONLIST_DOES_NOT_MATCH
                     ShowForm(My.Resources.Localization.SelfPacedRecoveryQListMismatch, MsgBoxStyle.OkOnly, My.Resources.Localization.RecoveryFailedTitle, Me, "OK")
                 Case Else
                     ShowForm(My.Resources.Localization.ServerErrorMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.ServerErrorTitle, Me, "OK")

@@ -34,23 +34,23 @@ Public Class frmReserveSession
             Me.Close()
         Else
             Select Case rwResult.Failure
-                Case ErrorCodes.DatabaseError, ErrorCodes.InternalError
+                Case ErrorCodes.INTERNAL_ERROR, ErrorCodes.BAD_GATEWAY
                     ShowForm(My.Resources.Localization.ServerErrorMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.ServerErrorTitle, Me, "OK")
                 ' Abort lets the caller tell a timeout from a user cancel. Other failures keep the
                 ' dialog open for another try.
-                Case ErrorCodes.TimeOut
+                Case ErrorCodes.TIME_OUT
                     ShowForm(My.Resources.Localization.TimeOutMessage, MsgBoxStyle.OkOnly, Me.ProductName, Me, "OK")
                     DialogResult = DialogResult.Abort
                     Me.Close()
-                Case ErrorCodes.AuthenticationTokenExpired, ErrorCodes.ServerCommunicationFailed, ErrorCodes.TTSAuthenticationFailure, ErrorCodes.TTSInvalidAuthenticationToken, ErrorCodes.TTSProxyMissing
+                Case ErrorCodes.UNAUTHORIZED, ErrorCodes.NOT_RESPONSE_WARE_SERVER, ErrorCodes.NAME_RESOLUTION_FAILED, ErrorCodes.PROXY_RESOLUTION_FAILED, ErrorCodes.PROXY_AUTHENTICATION_FAILED
                     ShowForm(My.Resources.Localization.ConnectionErrorMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.ConnectionErrorTitle, Me, "OK")
-                Case ErrorCodes.ReservedSessionID
+                Case ErrorCodes.SESSION_NOT_AVAILABLE
                     ShowForm(My.Resources.Localization.ReservedIdMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.ReservedIdTitle, Me, "OK")
-                Case ErrorCodes.SessionAlreadyActive
+                Case ErrorCodes.SESSION_IN_USE
                     ShowForm(My.Resources.Localization.InUseIdMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.InUseIdTitle, Me, "OK")
-                Case ErrorCodes.InvalidSessionID
+                Case ErrorCodes.VALIDATION_ERROR
                     ShowForm(My.Resources.Localization.InvalidIdMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.InvalidIdTitle, Me, "OK")
-                Case ErrorCodes.ReservedSessionLimitReached
+                Case ErrorCodes.RESERVED_LIMIT_EXCEEDED
                     ShowForm(My.Resources.Localization.ReserveLimitMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.ReserveLimitTitle, Me, "OK")
                 Case Else
                     ShowForm(My.Resources.Localization.ServerErrorMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.ServerErrorTitle, Me, "OK")

@@ -29,14 +29,14 @@ Partial Class frmResponseWareLogin
         Me.FlowLayoutPanel1 = New System.Windows.Forms.FlowLayoutPanel()
         Me.lblSelectSession = New System.Windows.Forms.Label()
         Me.cboSessionIDs = New System.Windows.Forms.ComboBox()
-        Me.btnReserve = New LorvoniaControls.StandardButton()
-        Me.btnRemove = New LorvoniaControls.StandardButton()
-        Me.btnClose = New LorvoniaControls.StandardButton()
-        Me.btnStart = New LorvoniaControls.StandardButton()
-        Me.btnOptions = New LorvoniaControls.StandardButton()
+        Me.btnReserve = New TurningControls.StandardButton()
+        Me.btnRemove = New TurningControls.StandardButton()
+        Me.btnClose = New TurningControls.StandardButton()
+        Me.btnStart = New TurningControls.StandardButton()
+        Me.btnOptions = New TurningControls.StandardButton()
         Me.pnlStatus = New System.Windows.Forms.Panel()
-        Me.btnCloseStatus = New LorvoniaControls.StandardButton()
-        Me.btnEndSession = New LorvoniaControls.StandardButton()
+        Me.btnCloseStatus = New TurningControls.StandardButton()
+        Me.btnEndSession = New TurningControls.StandardButton()
         Me.grpStatus = New CYVIRO.TTGroupBox()
         Me.lblSignalValue = New System.Windows.Forms.Label()
         Me.lblSignal = New System.Windows.Forms.Label()
@@ -129,45 +129,45 @@ Partial Class frmResponseWareLogin
         'btnReserve
         '
         resources.ApplyResources(Me.btnReserve, "btnReserve")
-        Me.btnReserve.ButtonStyle = LorvoniaControls.LorvoniaButtonStyle.PrimaryButton
+        Me.btnReserve.ButtonStyle = TurningControls.TurningButtonStyle.PrimaryButton
         Me.btnReserve.HoverColor = System.Drawing.Color.FromArgb(CType(CType(24, Byte), Integer), CType(CType(61, Byte), Integer), CType(CType(78, Byte), Integer))
-        Me.btnReserve.Icon = LorvoniaControls.LorvoniaIcon.LorvoniaIconEnum.NoIcon
+        Me.btnReserve.Icon = TurningControls.TurningIcon.TurningIconEnum.NoIcon
         Me.btnReserve.Name = "btnReserve"
         Me.btnReserve.UseVisualStyleBackColor = True
         '
         'btnRemove
         '
         resources.ApplyResources(Me.btnRemove, "btnRemove")
-        Me.btnRemove.ButtonStyle = LorvoniaControls.LorvoniaButtonStyle.PrimaryButton
+        Me.btnRemove.ButtonStyle = TurningControls.TurningButtonStyle.PrimaryButton
         Me.btnRemove.HoverColor = System.Drawing.Color.FromArgb(CType(CType(24, Byte), Integer), CType(CType(61, Byte), Integer), CType(CType(78, Byte), Integer))
-        Me.btnRemove.Icon = LorvoniaControls.LorvoniaIcon.LorvoniaIconEnum.NoIcon
+        Me.btnRemove.Icon = TurningControls.TurningIcon.TurningIconEnum.NoIcon
         Me.btnRemove.Name = "btnRemove"
         Me.btnRemove.UseVisualStyleBackColor = True
         '
         'btnClose
         '
         resources.ApplyResources(Me.btnClose, "btnClose")
-        Me.btnClose.ButtonStyle = LorvoniaControls.LorvoniaButtonStyle.PrimaryButton
+        Me.btnClose.ButtonStyle = TurningControls.TurningButtonStyle.PrimaryButton
         Me.btnClose.HoverColor = System.Drawing.Color.FromArgb(CType(CType(24, Byte), Integer), CType(CType(61, Byte), Integer), CType(CType(78, Byte), Integer))
-        Me.btnClose.Icon = LorvoniaControls.LorvoniaIcon.LorvoniaIconEnum.NoIcon
+        Me.btnClose.Icon = TurningControls.TurningIcon.TurningIconEnum.NoIcon
         Me.btnClose.Name = "btnClose"
         Me.btnClose.UseVisualStyleBackColor = True
         '
         'btnStart
         '
         resources.ApplyResources(Me.btnStart, "btnStart")
-        Me.btnStart.ButtonStyle = LorvoniaControls.LorvoniaButtonStyle.PrimaryButton
+        Me.btnStart.ButtonStyle = TurningControls.TurningButtonStyle.PrimaryButton
         Me.btnStart.HoverColor = System.Drawing.Color.FromArgb(CType(CType(24, Byte), Integer), CType(CType(61, Byte), Integer), CType(CType(78, Byte), Integer))
-        Me.btnStart.Icon = LorvoniaControls.LorvoniaIcon.LorvoniaIconEnum.NoIcon
+        Me.btnStart.Icon = TurningControls.TurningIcon.TurningIconEnum.NoIcon
         Me.btnStart.Name = "btnStart"
         Me.btnStart.UseVisualStyleBackColor = True
         '
         'btnOptions
         '
-        Me.btnOptions.ButtonStyle = LorvoniaControls.LorvoniaButtonStyle.PrimaryButton
+        Me.btnOptions.ButtonStyle = TurningControls.TurningButtonStyle.PrimaryButton
         resources.ApplyResources(Me.btnOptions, "btnOptions")
         Me.btnOptions.HoverColor = System.Drawing.Color.FromArgb(CType(CType(24, Byte), Integer), CType(CType(61, Byte), Integer), CType(CType(78, Byte), Integer))
-        Me.btnOptions.Icon = LorvoniaControls.LorvoniaIcon.LorvoniaIconEnum.NoIcon
+        Me.btnOptions.Icon = TurningControls.TurningIcon.TurningIconEnum.NoIcon
         Me.btnOptions.Name = "btnOptions"
         Me.btnOptions.UseVisualStyleBackColor = True
         '
@@ -182,18 +182,18 @@ Partial Class frmResponseWareLogin
         'btnCloseStatus
         '
         resources.ApplyResources(Me.btnCloseStatus, "btnCloseStatus")
-        Me.btnCloseStatus.ButtonStyle = LorvoniaControls.LorvoniaButtonStyle.PrimaryButton
+        Me.btnCloseStatus.ButtonStyle = TurningControls.TurningButtonStyle.PrimaryButton
         Me.btnCloseStatus.HoverColor = System.Drawing.Color.FromArgb(CType(CType(24, Byte), Integer), CType(CType(61, Byte), Integer), CType(CType(78, Byte), Integer))
-        Me.btnCloseStatus.Icon = LorvoniaControls.LorvoniaIcon.LorvoniaIconEnum.NoIcon
+        Me.btnCloseStatus.Icon = TurningControls.TurningIcon.TurningIconEnum.NoIcon
         Me.btnCloseStatus.Name = "btnCloseStatus"
         Me.btnCloseStatus.UseVisualStyleBackColor = True
         '
         'btnEndSession
         '
         resources.ApplyResources(Me.btnEndSession, "btnEndSession")
-        Me.btnEndSession.ButtonStyle = LorvoniaControls.LorvoniaButtonStyle.PrimaryButton
+        Me.btnEndSession.ButtonStyle = TurningControls.TurningButtonStyle.PrimaryButton
         Me.btnEndSession.HoverColor = System.Drawing.Color.FromArgb(CType(CType(24, Byte), Integer), CType(CType(61, Byte), Integer), CType(CType(78, Byte), Integer))
-        Me.btnEndSession.Icon = LorvoniaControls.LorvoniaIcon.LorvoniaIconEnum.NoIcon
+        Me.btnEndSession.Icon = TurningControls.TurningIcon.TurningIconEnum.NoIcon
         Me.btnEndSession.Name = "btnEndSession"
         Me.btnEndSession.UseVisualStyleBackColor = True
         '
@@ -438,21 +438,21 @@ Partial Class frmResponseWareLogin
 
     End Sub
     Friend WithEvents pnlStartSession As System.Windows.Forms.Panel
-    Friend WithEvents btnClose As LorvoniaControls.StandardButton
-    Friend WithEvents btnStart As LorvoniaControls.StandardButton
-    Friend WithEvents btnOptions As LorvoniaControls.StandardButton
-    Friend WithEvents btnRemove As LorvoniaControls.StandardButton
-    Friend WithEvents btnReserve As LorvoniaControls.StandardButton
+    Friend WithEvents btnClose As TurningControls.StandardButton
+    Friend WithEvents btnStart As TurningControls.StandardButton
+    Friend WithEvents btnOptions As TurningControls.StandardButton
+    Friend WithEvents btnRemove As TurningControls.StandardButton
+    Friend WithEvents btnReserve As TurningControls.StandardButton
     Friend WithEvents cboSessionIDs As System.Windows.Forms.ComboBox
     Friend WithEvents lblSelectSession As System.Windows.Forms.Label
     Friend WithEvents pnlStatus As System.Windows.Forms.Panel
     Friend WithEvents lblActiveSessionId As System.Windows.Forms.Label
-    Friend WithEvents btnEndSession As LorvoniaControls.StandardButton
+    Friend WithEvents btnEndSession As TurningControls.StandardButton
     Friend WithEvents grpSession As CYVIRO.TTGroupBox
     Friend WithEvents grpStatus As CYVIRO.TTGroupBox
     Friend WithEvents lblActiveSessionIDValue As System.Windows.Forms.Label
     Friend WithEvents lblUserId As System.Windows.Forms.Label
-    Friend WithEvents btnCloseStatus As LorvoniaControls.StandardButton
+    Friend WithEvents btnCloseStatus As TurningControls.StandardButton
     Friend WithEvents lblSignalValue As System.Windows.Forms.Label
     Friend WithEvents lblSignal As System.Windows.Forms.Label
     Friend WithEvents lblConnectionsValue As System.Windows.Forms.Label

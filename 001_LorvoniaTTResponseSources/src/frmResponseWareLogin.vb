@@ -13,7 +13,7 @@ Public Class frmResponseWareLogin
     Private baAES_IV As Byte() = {&H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0}
     Friend MasterCrypto As New AESEncryption(baAES_Key, baAES_IV)
 
-    Private WithEvents _responseWareServer As TTResponseWare.ResponseWareServer
+    Private WithEvents _responseWareServer As Lorvonia.MelveRen.ResponseWareServer
     ''' <summary>
     ''' Set at the start of FormClosing and never cleared, so IsClosing stays true once closing has
     ''' begun.
@@ -23,7 +23,7 @@ Public Class frmResponseWareLogin
     ''' Messages taken from the server queue, oldest first. After each tick it holds at most the
     ''' five newest.
     ''' </summary>
-    Private latestMessages As New List(Of TTResponseWare.RWStatus.MessageStatus)
+    Private latestMessages As New List(Of Lorvonia.MelveRen.RWStatus.MessageStatus)
 
     Public lastAddress As String = String.Empty
 
@@ -33,7 +33,7 @@ Public Class frmResponseWareLogin
         End Get
     End Property
 
-    Sub New(ByRef responseWareServer As TTResponseWare.ResponseWareServer)
+    Sub New(ByRef responseWareServer As Lorvonia.MelveRen.ResponseWareServer)
 
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
@@ -48,7 +48,7 @@ Public Class frmResponseWareLogin
     Private Sub frmResponseWareLogin_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' From here on the form uses the shared instance from GetInstance, not the one passed to
         ' New.
-        _responseWareServer = TTResponseWare.ResponseWareServer.GetInstance
+        _responseWareServer = Lorvonia.MelveRen.ResponseWareServer.GetInstance
         ' Shown before the blocking sign-in calls so the connecting panel is on screen and the
         ' message boxes have a visible owner.
         Me.Show()
@@ -81,7 +81,7 @@ Public Class frmResponseWareLogin
 
     Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStart.Click
         Me.Cursor = Cursors.WaitCursor
-        Dim rwResult As TTResponseWare.ResponseWareResult
+        Dim rwResult As Lorvonia.MelveRen.ResponseWareResult
 
         ' Index 0 is always the random entry that FillSessionList adds first. Nothing asks the
         ' server to pick an ID, and clearing the saved ID makes the next fill default back to
@@ -105,25 +105,25 @@ Public Class frmResponseWareLogin
             ShowStatus()
         Else
             Select Case rwResult.Failure
-                Case TTResponseWare.ErrorCodes.Timeout
+                Case Lorvonia.MelveRen.ErrorCodes.TIME_OUT
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.TimeOutMessage, MsgBoxStyle.OkOnly _
                                      , Application.ProductName, Me, "OK")
                     ' A timeout ends the sign-in and closes the form. Other failures keep the form
                     ' open so the user can try again.
                     _responseWareServer.Logout()
                     Me.Close()
-                Case TTResponseWare.ErrorCodes.ServerError, TTResponseWare.ErrorCodes.NotConnected
+                Case Lorvonia.MelveRen.ErrorCodes.INTERNAL_ERROR, Lorvonia.MelveRen.ErrorCodes.BAD_GATEWAY
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ServerErrorMessage, MsgBoxStyle.OkOnly _
                                      , My.Resources.Localization.ServerErrorTitle, Me, "OK")
-                Case TTResponseWare.ErrorCodes.InvalidSessionId
+                Case Lorvonia.MelveRen.ErrorCodes.VALIDATION_ERROR
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.InvalidIdMessage, MsgBoxStyle.OkOnly _
                                      , My.Resources.Localization.InvalidIdTitle, Me, "OK")
-                Case TTResponseWare.ErrorCodes.IdAlreadyCreated
+                Case Lorvonia.MelveRen.ErrorCodes.SESSION_IN_USE
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.UnavailableIDMessage, MsgBoxStyle.OkOnly _
                                      , My.Resources.Localization.UnavailableIDTitle, Me, "OK")
-                Case TTResponseWare.ErrorCodes.HostDNRSocks4, TTResponseWare.ErrorCodes.HostDNRSocks5 _
-                    , TTResponseWare.ErrorCodes.HostUnrachable, TTResponseWare.ErrorCodes.TtlExpired _
-                    , TTResponseWare.ErrorCodes.SocketType
+                Case Lorvonia.MelveRen.ErrorCodes.NAME_RESOLUTION_FAILED, Lorvonia.MelveRen.ErrorCodes.PROXY_RESOLUTION_FAILED _
+                    , Lorvonia.MelveRen.ErrorCodes.PROXY_AUTHENTICATION_FAILED _
+                    , Lorvonia.MelveRen.ErrorCodes.NOT_RESPONSE_WARE_SERVER
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ConnectionErrorMessage, MsgBoxStyle.OkOnly _
                                      , My.Resources.Localization.ConnectionErrorTitle, Me, "OK")
                 Case Else
@@ -170,7 +170,7 @@ Public Class frmResponseWareLogin
 
     Private Sub btnRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemove.Click
         Dim sessionId As String = cboSessionIDs.SelectedItem.ToString
-        Dim rwResult As TTResponseWare.ResponseWareResult
+        Dim rwResult As Lorvonia.MelveRen.ResponseWareResult
         Me.Cursor = Cursors.WaitCursor
         rwResult = _responseWareServer.DeleteReservedSession(sessionId)
         Me.Cursor = Cursors.Default
@@ -182,21 +182,21 @@ Public Class frmResponseWareLogin
             FillSessionList()
         Else
             Select Case rwResult.Failure
-                Case TTResponseWare.ErrorCodes.Timeout
+                Case Lorvonia.MelveRen.ErrorCodes.TIME_OUT
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.TimeOutMessage, MsgBoxStyle.OkOnly _
                                      , Application.ProductName, Me, "OK")
                     _responseWareServer.Logout()
                     Me.Close()
-                Case TTResponseWare.ErrorCodes.ServerError, TTResponseWare.ErrorCodes.NotConnected
+                Case Lorvonia.MelveRen.ErrorCodes.INTERNAL_ERROR, Lorvonia.MelveRen.ErrorCodes.BAD_GATEWAY
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ServerErrorMessage, MsgBoxStyle.OkOnly _
                     , My.Resources.Localization.ServerErrorTitle, Me, "OK")
                 ' The server no longer has this ID, so it is dropped locally without a message.
-                Case TTResponseWare.ErrorCodes.SessionDoesNotExist
+                Case Lorvonia.MelveRen.ErrorCodes.SESSION_NOT_FOUND
                     _responseWareServer.ReservedSessions.Remove(sessionId)
                     Exit Sub
-                Case TTResponseWare.ErrorCodes.HostDNRSocks4, TTResponseWare.ErrorCodes.HostDNRSocks5 _
-                    , TTResponseWare.ErrorCodes.HostUnrachable, TTResponseWare.ErrorCodes.TtlExpired _
-                    , TTResponseWare.ErrorCodes.SocketType
+                Case Lorvonia.MelveRen.ErrorCodes.NAME_RESOLUTION_FAILED, Lorvonia.MelveRen.ErrorCodes.PROXY_RESOLUTION_FAILED _
+                    , Lorvonia.MelveRen.ErrorCodes.PROXY_AUTHENTICATION_FAILED _
+                    , Lorvonia.MelveRen.ErrorCodes.NOT_RESPONSE_WARE_SERVER
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ConnectionErrorMessage, MsgBoxStyle.OkOnly _
                     , My.Resources.Localization.ConnectionErrorTitle, Me, "OK")
                 Case Else
@@ -215,7 +215,7 @@ Public Class frmResponseWareLogin
     End Sub
 
     Private Sub btnEndSession_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEndSession.Click
-        Dim rwResult As TTResponseWare.ResponseWareResult
+        Dim rwResult As Lorvonia.MelveRen.ResponseWareResult
         Me.Cursor = Cursors.WaitCursor
         rwResult = _responseWareServer.DestroySession()
         Me.Cursor = Cursors.Default
@@ -224,12 +224,12 @@ Public Class frmResponseWareLogin
             ShowStartSession()
         Else
             Select Case rwResult.Failure
-                Case TTResponseWare.ErrorCodes.Timeout
+                Case Lorvonia.MelveRen.ErrorCodes.TIME_OUT
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.TimeOutMessage, MsgBoxStyle.OkOnly _
                                      , Application.ProductName, Me, "OK")
                     _responseWareServer.Logout()
                     Me.Close()
-                Case TTResponseWare.ErrorCodes.NotConnected, TTResponseWare.ErrorCodes.ServerError
+                Case Lorvonia.MelveRen.ErrorCodes.BAD_GATEWAY, Lorvonia.MelveRen.ErrorCodes.INTERNAL_ERROR
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ServerErrorMessage, MsgBoxStyle.OkOnly _
                     , My.Resources.Localization.ServerErrorTitle, Me, "OK")
                 Case Else
@@ -295,14 +295,14 @@ Public Class frmResponseWareLogin
         SetStatusText()
         ' Setting Checked raises CheckedChanged, which writes the same value back to the settings.
         chkAlwaysReconnectOnAddressChange.Checked = _
-            TTResponseWare.ResponseWareServer.Settings.AlwaysDisconnectOnNetworkChange
+            Lorvonia.MelveRen.ResponseWareServer.Settings.AlwaysDisconnectOnNetworkChange
         chkPreferOriginalWebsockets.Checked = _
-            TTResponseWare.ResponseWareServer.Settings.PreferOriginalWebsockets
+            Lorvonia.MelveRen.ResponseWareServer.Settings.PreferOriginalWebsockets
 
         cboResponder.Items.Clear()
         ' The responder list is a snapshot taken when the status view opens. The timer does not
         ' refresh it.
-        For Each participant In TTResponseWare.ResponseWareServer.GetInstance.ActiveParticipants.Keys
+        For Each participant In Lorvonia.MelveRen.ResponseWareServer.GetInstance.ActiveParticipants.Keys
             cboResponder.Items.Add(participant)
         Next
         ' Ticks every 1000 ms, so the status view updates once a second.
@@ -389,7 +389,7 @@ Public Class frmResponseWareLogin
 
             ' Any messages over the last 5 are displayed in the TextBox
             Dim newMessageStr As String = ""
-            Dim msg As TTResponseWare.RWStatus.MessageStatus
+            Dim msg As Lorvonia.MelveRen.RWStatus.MessageStatus
 
             ' Anything beyond the five newest is formatted once, appended to the history box and
             ' removed. For example, 8 messages move the 3 oldest and leave 5.
@@ -492,7 +492,7 @@ Public Class frmResponseWareLogin
         Authenticate = False
 
         If _responseWareServer Is Nothing Then
-            _responseWareServer = TTResponseWare.ResponseWareServer.GetInstance
+            _responseWareServer = Lorvonia.MelveRen.ResponseWareServer.GetInstance
         End If
 
         ' A proxy URL, when set, replaces the main URL. The old URL is always passed as the second
@@ -504,17 +504,17 @@ Public Class frmResponseWareLogin
             _responseWareServer.SetURL(Common.m_oSettings.ResponseWareProxyUrl, Repository.TTConfig.OldResponsewareUrl)
         End If
 
-        Dim resultAuthenicate As TTResponseWare.ResponseWareResult
+        Dim resultAuthenicate As Lorvonia.MelveRen.ResponseWareResult
 
         Me.Cursor = Cursors.WaitCursor
         ' Signs in with the account cookies, so no password is asked for here.
         resultAuthenicate = DirectCast(_responseWareServer.Authenticate(VelviTra.LorviLor.AuthCookie, _
-                                                                        VelviTra.LorviLor.IdentCookie), TTResponseWare.ResponseWareResult)
+                                                                        VelviTra.LorviLor.IdentCookie), Lorvonia.MelveRen.ResponseWareResult)
 
         If resultAuthenicate.Success Then
             ' Each call runs only if the one before succeeded. rwResult keeps the first failure,
             ' and any failure ends in the generic server error.
-            Dim rwResult As TTResponseWare.ResponseWareResult = _responseWareServer.GetReservedSessions()
+            Dim rwResult As Lorvonia.MelveRen.ResponseWareResult = _responseWareServer.GetReservedSessions()
 
             If rwResult.Success Then
                 rwResult = _responseWareServer.GetLicenseInformation()
@@ -550,7 +550,7 @@ Public Class frmResponseWareLogin
 
                 If _responseWareServer.ActiveSessions IsNot Nothing _
                 AndAlso _responseWareServer.ActiveSessions.Count > 0 Then
-                    Dim orphanedSessions As New List(Of TTResponseWare.ActiveSessionInfo)
+                    Dim orphanedSessions As New List(Of Lorvonia.MelveRen.ActiveSessionInfo)
                     For Each session In _responseWareServer.ActiveSessions
                         If session.isOrphaned Then
                             orphanedSessions.Add(session)
@@ -574,23 +574,23 @@ Public Class frmResponseWareLogin
         Else
             Me.Cursor = Cursors.Default
             Select Case resultAuthenicate.Failure
-                Case TTResponseWare.ErrorCodes.Timeout
+                Case Lorvonia.MelveRen.ErrorCodes.TIME_OUT
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.TimeOutMessage, MsgBoxStyle.OkOnly _
                                      , Application.ProductName, Me, "OK")
-                Case TTResponseWare.ErrorCodes.InvalidCredentials
+                Case Lorvonia.MelveRen.ErrorCodes.UNAUTHORIZED
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.InvalidCredentialsMessage, MsgBoxStyle.OkOnly _
                                      , My.Resources.Localization.InvalidCredentialsTitle, Me, "OK")
-                Case TTResponseWare.ErrorCodes.ServerError, TTResponseWare.ErrorCodes.NotConnected
+                Case Lorvonia.MelveRen.ErrorCodes.INTERNAL_ERROR, Lorvonia.MelveRen.ErrorCodes.BAD_GATEWAY
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ServerErrorMessage, MsgBoxStyle.OkOnly _
                                      , My.Resources.Localization.ServerErrorTitle, Me, "OK")
-                Case TTResponseWare.ErrorCodes.InvalidApiKey
+                Case Lorvonia.MelveRen.ErrorCodes.INVALID_API
                     CYVIRO.TTMsgBox.ShowForm(DisplayString(My.Resources.Localization.InvalidApiAlertMessage, My.Application.Info.ProductName) _
                                            , MsgBoxStyle.OkOnly _
                                            , DisplayString(My.Resources.Localization.InvalidApiAlertTitle, My.Application.Info.ProductName) _
                                            , Me, "OK")
-                Case TTResponseWare.ErrorCodes.HostDNRSocks4, TTResponseWare.ErrorCodes.HostDNRSocks5 _
-                    , TTResponseWare.ErrorCodes.HostUnrachable, TTResponseWare.ErrorCodes.TtlExpired _
-                    , TTResponseWare.ErrorCodes.SocketType
+                Case Lorvonia.MelveRen.ErrorCodes.NAME_RESOLUTION_FAILED, Lorvonia.MelveRen.ErrorCodes.PROXY_RESOLUTION_FAILED _
+                    , Lorvonia.MelveRen.ErrorCodes.PROXY_AUTHENTICATION_FAILED _
+                    , Lorvonia.MelveRen.ErrorCodes.NOT_RESPONSE_WARE_SERVER
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ConnectionErrorMessage, MsgBoxStyle.OkOnly _
                                      , My.Resources.Localization.ConnectionErrorTitle, Me, "OK")
                 Case Else
@@ -634,21 +634,21 @@ Public Class frmResponseWareLogin
     End Sub
 
     Private Sub chkAlwaysReconnectOnAddressChange_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkAlwaysReconnectOnAddressChange.CheckedChanged
-        TTResponseWare.ResponseWareServer.Settings.AlwaysDisconnectOnNetworkChange = chkAlwaysReconnectOnAddressChange.Checked
+        Lorvonia.MelveRen.ResponseWareServer.Settings.AlwaysDisconnectOnNetworkChange = chkAlwaysReconnectOnAddressChange.Checked
     End Sub
 
     Private Sub chkPreferOriginalWebsockets_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkPreferOriginalWebsockets.CheckedChanged
-        TTResponseWare.ResponseWareServer.Settings.PreferOriginalWebsockets = chkPreferOriginalWebsockets.Checked
+        Lorvonia.MelveRen.ResponseWareServer.Settings.PreferOriginalWebsockets = chkPreferOriginalWebsockets.Checked
     End Sub
 
     Private Sub btnSendToAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSendToAll.Click
-        TTResponseWare.ResponseWareServer.GetInstance.SendSessionAlert(txtAlert.Text)
+        Lorvonia.MelveRen.ResponseWareServer.GetInstance.SendSessionAlert(txtAlert.Text)
     End Sub
 
     Private Sub btnSendToResponder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSendToResponder.Click
         ' Uses the combo text, so a typed participant name works as well as one picked from the
         ' list.
-        TTResponseWare.ResponseWareServer.GetInstance.SendParticipantAlert(cboResponder.Text, txtAlert.Text)
+        Lorvonia.MelveRen.ResponseWareServer.GetInstance.SendParticipantAlert(cboResponder.Text, txtAlert.Text)
     End Sub
 
     Private Sub cboResponder_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboResponder.SelectedIndexChanged

@@ -49,9 +49,9 @@ Partial Class frmSessionOptions
         Me.rdoFullQuestion = New System.Windows.Forms.RadioButton()
         Me.lblQuestionDisplay = New System.Windows.Forms.Label()
         Me.pnlButtons = New System.Windows.Forms.Panel()
-        Me.btnCancel = New LorvoniaControls.StandardButton()
-        Me.btnSave = New LorvoniaControls.StandardButton()
-        Me.btnRestoreDefaults = New LorvoniaControls.StandardButton()
+        Me.btnCancel = New TurningControls.StandardButton()
+        Me.btnSave = New TurningControls.StandardButton()
+        Me.btnRestoreDefaults = New TurningControls.StandardButton()
         Me.pnlTopOptions = New System.Windows.Forms.Panel()
         Me.grpMainContainer = New CYVIRO.TTGroupBox()
         Me.rdoTextOnly = New System.Windows.Forms.RadioButton()
@@ -252,27 +252,27 @@ Partial Class frmSessionOptions
         'btnCancel
         '
         resources.ApplyResources(Me.btnCancel, "btnCancel")
-        Me.btnCancel.ButtonStyle = LorvoniaControls.LorvoniaButtonStyle.NoBorder
+        Me.btnCancel.ButtonStyle = TurningControls.TurningButtonStyle.NoBorder
         Me.btnCancel.HoverColor = System.Drawing.Color.FromArgb(CType(CType(24, Byte), Integer), CType(CType(61, Byte), Integer), CType(CType(78, Byte), Integer))
-        Me.btnCancel.Icon = CType(0, LorvoniaControls.LorvoniaIcon.LorvoniaIconEnum)
+        Me.btnCancel.Icon = CType(0, TurningControls.TurningIcon.TurningIconEnum)
         Me.btnCancel.Name = "btnCancel"
         Me.btnCancel.UseVisualStyleBackColor = True
         '
         'btnSave
         '
         resources.ApplyResources(Me.btnSave, "btnSave")
-        Me.btnSave.ButtonStyle = LorvoniaControls.LorvoniaButtonStyle.NoBorder
+        Me.btnSave.ButtonStyle = TurningControls.TurningButtonStyle.NoBorder
         Me.btnSave.HoverColor = System.Drawing.Color.FromArgb(CType(CType(24, Byte), Integer), CType(CType(61, Byte), Integer), CType(CType(78, Byte), Integer))
-        Me.btnSave.Icon = CType(0, LorvoniaControls.LorvoniaIcon.LorvoniaIconEnum)
+        Me.btnSave.Icon = CType(0, TurningControls.TurningIcon.TurningIconEnum)
         Me.btnSave.Name = "btnSave"
         Me.btnSave.UseVisualStyleBackColor = True
         '
         'btnRestoreDefaults
         '
         resources.ApplyResources(Me.btnRestoreDefaults, "btnRestoreDefaults")
-        Me.btnRestoreDefaults.ButtonStyle = LorvoniaControls.LorvoniaButtonStyle.NoBorder
+        Me.btnRestoreDefaults.ButtonStyle = TurningControls.TurningButtonStyle.NoBorder
         Me.btnRestoreDefaults.HoverColor = System.Drawing.Color.FromArgb(CType(CType(24, Byte), Integer), CType(CType(61, Byte), Integer), CType(CType(78, Byte), Integer))
-        Me.btnRestoreDefaults.Icon = CType(0, LorvoniaControls.LorvoniaIcon.LorvoniaIconEnum)
+        Me.btnRestoreDefaults.Icon = CType(0, TurningControls.TurningIcon.TurningIconEnum)
         Me.btnRestoreDefaults.Name = "btnRestoreDefaults"
         Me.btnRestoreDefaults.UseVisualStyleBackColor = True
         '
@@ -360,9 +360,9 @@ Partial Class frmSessionOptions
     Friend WithEvents rdoFullQuestion As System.Windows.Forms.RadioButton
     Friend WithEvents lblQuestionDisplay As System.Windows.Forms.Label
     Friend WithEvents pnlButtons As System.Windows.Forms.Panel
-    Friend WithEvents btnCancel As LorvoniaControls.StandardButton
-    Friend WithEvents btnSave As LorvoniaControls.StandardButton
-    Friend WithEvents btnRestoreDefaults As LorvoniaControls.StandardButton
+    Friend WithEvents btnCancel As TurningControls.StandardButton
+    Friend WithEvents btnSave As TurningControls.StandardButton
+    Friend WithEvents btnRestoreDefaults As TurningControls.StandardButton
     Friend WithEvents pnlTopOptions As System.Windows.Forms.Panel
     Friend WithEvents grpMainContainer As CYVIRO.TTGroupBox
     Friend WithEvents cboEmail As System.Windows.Forms.ComboBox

@@ -82,7 +82,7 @@ Public Class frmSessionOptions
             Select Case rr.Failure
                 ' A timeout closes with Abort and every other failure closes with Cancel, so the
                 ' caller can tell a timeout from other errors.
-                Case (ErrorCodes.TimeOutError)
+                Case (ErrorCodes.TIME_OUT)
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.TimeOutMessage, MsgBoxStyle.OkOnly, Application.ProductName, Me, "OK")
                     Me.DialogResult = Windows.Forms.DialogResult.Abort
                     Me.Close()
@@ -124,14 +124,14 @@ Public Class frmSessionOptions
             Select Case rr.Failure
                 ' A missing JSON reply or an unknown error keeps the form open, so the user can
                 ' retry the save without losing their edits.
-                Case ErrorCodes.NoJSONReturned
+                Case ErrorCodes.INVALID_RESPONSE
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ServerErrorMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.ServerErrorTitle, Me, "OK")
                 ' Only a timeout closes the dialog, using Abort to match the load path.
-                Case (ErrorCodes.TimeOutError)
+                Case (ErrorCodes.TIME_OUT)
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.TimeOutMessage, MsgBoxStyle.OkOnly, Application.ProductName, Me, "OK")
                     Me.DialogResult = Windows.Forms.DialogResult.Abort
                     Me.Close()
-                Case (ErrorCodes.UnknownError)
+                Case (ErrorCodes.UNKNOWN_ERROR)
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ServerErrorMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.ServerErrorTitle, Me, "OK")
                 Case Else
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ServerErrorMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.ServerErrorTitle, Me, "OK")
@@ -182,15 +182,15 @@ Public Class frmSessionOptions
 
             Else
                 Select Case rr.Failure
-                    Case ErrorCodes.NoJSONReturned
+                    Case ErrorCodes.INVALID_RESPONSE
                         CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ServerErrorMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.ServerErrorTitle, Me, "OK")
                     ' A timeout while restoring defaults closes the dialog with Abort, the same as
                     ' in load and save.
-                    Case (ErrorCodes.TimeOutError)
+                    Case (ErrorCodes.TIME_OUT)
                         CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.TimeOutMessage, MsgBoxStyle.OkOnly, Application.ProductName, Me, "OK")
                         Me.DialogResult = Windows.Forms.DialogResult.Abort
                         Me.Close()
-                    Case (ErrorCodes.UnknownError)
+                    Case (ErrorCodes.UNKNOWN_ERROR)
                         CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ServerErrorMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.ServerErrorTitle, Me, "OK")
                     Case Else
                         CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ServerErrorMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.ServerErrorTitle, Me, "OK")

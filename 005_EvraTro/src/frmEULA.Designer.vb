@@ -1,3 +1,4 @@
+Namespace Global.CYVIRO
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmEULA
     Inherits CYVIRO.TTForm
@@ -133,3 +134,4 @@ Partial Class frmEULA
     Friend WithEvents webEula As System.Windows.Forms.WebBrowser
 
 End Class
+End Namespace

@@ -4,6 +4,8 @@ Imports ExpertPdf.HtmlToPdf
 Imports PdfViewer4WinNet
 Imports CYVIRO
 
+' Declared in CYVIRO's namespace: the program opens it as CYVIRO.frmEULA.
+Namespace Global.CYVIRO
 ''' <summary>
 ''' Agreement dialog. In first-use mode OK means accepted and Cancel means declined.
 ''' </summary>
@@ -31,12 +33,12 @@ Public Class frmEULA
         If _FirstTime Then
             btnAcceptClose.Enabled = False
             chkAccept.Checked = False
-            btnAcceptClose.ButtonText = My.Resources.Localization.Accept
+            btnAcceptClose.ButtonText = Global.EvraTro.My.Resources.Localization.Accept
             btnDecline.Visible = True
             chkAccept.Visible = True
         Else
             btnAcceptClose.Enabled = True
-            btnAcceptClose.ButtonText = My.Resources.Localization.Close
+            btnAcceptClose.ButtonText = Global.EvraTro.My.Resources.Localization.Close
             btnDecline.Visible = False
             chkAccept.Visible = False
         End If
@@ -119,3 +121,4 @@ Public Class frmEULA
 
     End Sub
 End Class
+End Namespace

@@ -108,6 +108,6 @@ Public Class TTExceptionForm
     End Sub
 
     Private Sub lnkCopyDetails_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkCopyDetails.LinkClicked
-        System.Windows.Clipboard.SetText(lblError.Text & vbCrLf & "==================================" & vbCrLf & txtDetails.Text)
+        System.Windows.Forms.Clipboard.SetText(lblError.Text & vbCrLf & "==================================" & vbCrLf & txtDetails.Text)
     End Sub
 End Class

@@ -2,6 +2,11 @@ Imports Turning
 Public Class TTMsgBox
     Private Declare Auto Function SetForegroundWindow Lib "user32.dll" (ByVal hWnd As IntPtr) As Long
 
+    ' Turning.Repository shows its message boxes through this part's themed dialog.
+    Shared Sub New()
+        Turning.Repository.TTMessageBox.DisplayHandler = AddressOf TTMessageBox.Display
+    End Sub
+
     ''' <summary>
     ''' SupressState returns whether the user ticked the "show again" option.
     ''' </summary>

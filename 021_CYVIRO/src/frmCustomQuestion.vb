@@ -83,8 +83,9 @@ Public Class frmCustomQuestion
             Exit Sub
         End If
 
-        Me.DialogResult = DialogResult.OK
+        ' Set first: on some runtimes setting DialogResult raises Closing at once.
         m_bGood = True
+        Me.DialogResult = DialogResult.OK
         Me.Close()
 
     End Sub

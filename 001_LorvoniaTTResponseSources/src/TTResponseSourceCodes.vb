@@ -1,0 +1,30 @@
+' Codes raised through TTResponseSource.ErrorMessage and FailedChatSend, and returned by the sign-in forms.
+Public Enum TTResponseSourceCodes
+    Success = 0
+    NoResponseSources = 1
+    UnknownDevice = 2000
+    ReceiverNotLicensed = 2001
+    ReceiverLicenseExpired = 2002
+    ReceiverNeedsUpdated = 2003
+    EventLicensedReceiver = 2004
+    PulseReceiverSelfPacedWarning = 2005
+    ERROR_RWW = 3000
+    BadURL = 3001
+    EventRequired = 3002
+    EventOver = 3003
+    EventNotStarted = 3004
+    EventInvalid = 3005
+    EventUnlicensed = 3006
+    ConnectionTimeout = 3007
+    LoginInvalid = 3008
+    LoginDisabled = 3009
+    LoginNoHost = 3010
+    AccountDisabled = 3011
+    AccountNotLicensed = 3012
+    AttempReconnectPrompt = 3013
+    CommunicationFailure = 3014
+    BadMessage = 3015
+    RWWMessageTooLong = 3016
+    RWWParticipantNotInSession = 3017
+    RWWUnknownMessageError = 3018
+End Enum

@@ -1,0 +1,108 @@
+' The response source's network listeners: a remote-poll client (025's server) and PresenterWare's remote control.
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Text
+Imports System.Threading
+Imports Lorvonia.TTResponseSources
+Imports Newtonsoft.Json.Linq
+
+<Collection("source")>
+Public Class NetworkTests
+    Private ReadOnly _fixture As SourceFixture
+    Private ReadOnly _rs As TTResponseSource
+
+    Public Sub New(fixture As SourceFixture)
+        _fixture = fixture
+        _rs = fixture.Source
+    End Sub
+
+    ''' <summary>A remote-poll frame: STX, type, four hex id characters, JSON body, ETX.</summary>
+    Private Shared Function Frame(kind As Byte, id As Integer, json As String) As Byte()
+        Dim body = Encoding.UTF8.GetBytes(json)
+        Dim data(body.Length + 6) As Byte
+        data(0) = 2 : data(1) = kind
+        Encoding.ASCII.GetBytes(id.ToString("x4")).CopyTo(data, 2)
+        body.CopyTo(data, 6)
+        data(data.Length - 1) = 3
+        Return data
+    End Function
+
+    ''' <summary>Reads data frames (acknowledging each) until one of the given type comes.</summary>
+    Private Shared Function ReadUntil(stream As NetworkStream, type As String) As JObject
+        Dim pending As New List(Of Byte)
+        Do
+            Dim b = stream.ReadByte()
+            If b < 0 Then Return Nothing
+            pending.Add(CByte(b))
+            If b = 3 Then
+                Dim f = pending.ToArray()
+                pending.Clear()
+                If f(1) = 0 Then
+                    Dim ack = Frame(6, Integer.Parse(Encoding.ASCII.GetString(f, 2, 4), Globalization.NumberStyles.HexNumber), "")
+                    stream.Write(ack, 0, ack.Length)
+                    Dim message = JObject.Parse(Encoding.UTF8.GetString(f, 6, f.Length - 7))
+                    If message("type").ToString() = type Then Return message
+                End If
+            End If
+        Loop
+    End Function
+
+    <Fact>
+    Public Sub RemotePollClientGetsTheQuestionAndItsResponseArrivesFromRemotePoll()
+        Dim got As New List(Of String)
+        Dim arrived As New ManualResetEventSlim()
+        Dim handler As TTResponseSource.NewResponseEventHandler = Sub(ByRef source As String, ByRef deviceId As String, ByRef response As String)
+                                                                      got.Add(source & "|" & deviceId & "|" & response)
+                                                                      arrived.Set()
+                                                                  End Sub
+        AddHandler _rs.NewResponse, handler
+        Try
+            Using client As New TcpClient()
+                client.Connect(IPAddress.Loopback, _fixture.Settings.RemotePollPort)
+                Dim stream = client.GetStream()
+                stream.ReadTimeout = 10000
+                Dim hello = Frame(5, 1, "{""messageType"":""CONNECTION_REQUEST"",""appName"":""Phone"",""appId"":""dev-1"",""description"":""test phone"",""commVersion"":1}")
+                stream.Write(hello, 0, hello.Length)
+                ReadUntil(stream, "WAITING")
+
+                _rs.StartPolling(ResponseSourceTests.McQuestion("Red", "Blue"))
+                Dim poll = ReadUntil(stream, "PRESENTATION_POLLING")
+                Assert.Equal("Best colour?", poll("question")("questionText").ToString())
+                Dim submit = Frame(0, 2, "{""type"":""SUBMIT_DATA"",""responseData"":{""questionId"":""" & poll("question")("id").ToString() &
+                                   """,""bundledResponses"":[{""deviceId"":""A1B2C3"",""responses"":[""2""]}]}}")
+                stream.Write(submit, 0, submit.Length)
+                Assert.True(arrived.Wait(5000))
+                Assert.Equal({"RemotePoll|A1B2C3|2"}, got)
+                _rs.EndPolling(True)
+            End Using
+        Finally
+            RemoveHandler _rs.NewResponse, handler
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PresenterWareListenerTakesACommandAndRaisesItsEvent()
+        Dim pw = _rs.PresenterWare
+        Dim moved As New ManualResetEventSlim()
+        AddHandler pw.MoveForward, Sub() moved.Set()
+        pw.LocalPort = SourceFixture.FreePort()
+        pw.AcceptData = True
+        Try
+            Using client As New TcpClient()
+                Dim deadline = Date.Now.AddSeconds(5)
+                Do
+                    Try
+                        client.Connect(IPAddress.Loopback, pw.LocalPort)
+                    Catch ex As SocketException When Date.Now < deadline
+                        Thread.Sleep(50)
+                    End Try
+                Loop Until client.Connected
+                Dim command = Encoding.ASCII.GetBytes("<moveforward />")
+                client.GetStream().Write(command, 0, command.Length)
+                Assert.True(moved.Wait(5000))
+            End Using
+        Finally
+            pw.AcceptData = False
+        End Try
+    End Sub
+End Class

@@ -1,0 +1,103 @@
+Imports CYVIRO
+
+Public Class ControlTests
+
+    <Fact>
+    Public Sub Button_ToggleFlipsSelectedBeforeClickHandlers()
+        Dim seen As New List(Of Boolean)
+        Using b As New TTButton With {.Toggleable = True}
+            AddHandler b.Click, Sub() seen.Add(b.Selected)
+            b.PerformClick()
+            b.PerformClick()
+        End Using
+        Assert.Equal({True, False}, seen)
+    End Sub
+
+    <Fact>
+    Public Sub NumericBox_ClampsToRangeAndRefusesLetters()
+        Using box As New TTNumericBox With {.Minimum = 1, .Maximum = 10, .ValidateOnTextChange = True}
+            box.Text = "25"
+            Assert.Equal("10", box.Text)
+            Assert.Equal(10.0, box.Value)
+            Assert.True(TTNumericBox.NumbersOnly(box, "x"c, 1, 10, False))
+            Assert.False(TTNumericBox.NumbersOnly(box, "7"c, 1, 10, False))
+        End Using
+    End Sub
+
+    Private Class PercentBoxUnderTest
+        Inherits TTPercentBox
+        Public Sub Press(key As Keys)
+            OnKeyDown(New KeyEventArgs(key))
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub PercentBox_StepsWithArrowsAndFallsBackToZero()
+        Using box As New PercentBoxUnderTest With {.Text = "45"}
+            box.Press(Keys.Up)
+            Assert.Equal("46", box.Text)
+            box.Press(Keys.PageDown)
+            Assert.Equal("36", box.Text)
+            box.Text = ""
+            Assert.Equal("0", box.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RestrictedTextBox_DropsCharactersNotAllowed()
+        Using box As New TTRestrictedTextBox With {.ValidCharacters = "0123456789"}
+            box.Text = "12ab3"
+            Assert.Equal("123", box.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DataGridView_MovesRowsWithinTheGrid()
+        Using f As New Form, grid As New TTDataGridView With {.AllowUserToAddRows = False}
+            f.Controls.Add(grid)
+            grid.Columns.Add("Name", "Name")
+            For Each n In {"A", "B", "C"}
+                grid.Rows.Add(n)
+            Next
+            f.Show()
+            Assert.True(grid.MoveRow(grid.Rows(0), 2))
+            Assert.Equal({"B", "C", "A"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(0).Value)))
+            Assert.True(grid.Rows(2).Selected)
+            Assert.False(grid.MoveRow(grid.Rows(0), -1))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ColorPicker_TakesTheSwatchPickedInThePalette()
+        Dim changes = 0
+        Dim swatch As Color
+        Using f As New Form, picker As New TTColorPicker With {.UseLimitedColors = True}
+            f.Controls.Add(picker)
+            AddHandler picker.ColorChanged, Sub() changes += 1
+            WhenShown(Of frmColors)(Sub(palette)
+                                        Dim lbl = Find(Of Label)(palette, "lblPalette35")
+                                        swatch = lbl.BackColor
+                                        UserClick(lbl)
+                                    End Sub)
+            UserClick(picker)
+            Assert.Equal(swatch, picker.Color)
+            Assert.Equal(36, picker.ColorIndex)
+            Assert.Equal(1, changes)
+            Assert.Equal(swatch.ToArgb(), TTColorPicker.GetColorValue(36))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Style_ThemesControlsFromTheSharedInstance()
+        Dim style = TTStyle.GetInstance()
+        Assert.Same(style, TTStyle.GetInstance())
+        Dim button As Object = New TTButton With {.CornerRadius = 7}
+        style.StyleControl(button)
+        Assert.Equal(0, CType(button, TTButton).CornerRadius)
+        Assert.Equal(style.ControlBackColor, CType(button, TTButton).BackColor)
+        Assert.Equal(Color.White, TTStyle.TextColor(Color.FromArgb(20, 20, 20)))
+        Assert.Equal(Color.FromArgb(240, 0, 0, 0), TTStyle.TextColor(Color.White))
+        Assert.Equal(Color.FromArgb(79, 79, 79), TTStyle.LightenColor(Color.FromArgb(20, 20, 20), 25))
+    End Sub
+
+End Class
