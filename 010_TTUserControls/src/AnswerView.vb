@@ -130,9 +130,9 @@ Public Class AnswerView
         ' Otherwise the cast fails.
         Dim ans=DirectCast(_Question, MultiChoiceQuestion)
         If (ans.IsGraded) Then
-            oAnswer = ans.AddAnswer("", TTValueType.ttvtIncorrect)
+            oAnswer = ans.AddAnswer("", TTValueType.Incorrect)
         Else
-            oAnswer = ans.AddAnswer("", TTValueType.ttvtNoScore)
+            oAnswer = ans.AddAnswer("", TTValueType.NoValue)
         End If
         ' A Nothing result means no answer was added, so no item is made.
         If oAnswer Is Nothing Then
@@ -202,27 +202,27 @@ Public Class AnswerView
         ' In a graded question, choosing No Score turns every Correct answer into No Score, and
         ' choosing Correct turns every No Score answer into Incorrect. Choosing Incorrect changes
         ' no other answer. Listeners are told in every case.
-        If oAnswer.ValueType = TTValueType.ttvtNoScore Then
+        If oAnswer.ValueType = TTValueType.NoValue Then
             If _Question.IsGraded Then
                 For i = 0 To _Question.AnswerCount - 1
                     oRespSourceAnswer = _Question.Answers(i)
 
-                    If oRespSourceAnswer.ValueType = TTValueType.ttvtCorrect Then
-                        oRespSourceAnswer.ValueType = TTValueType.ttvtNoScore
+                    If oRespSourceAnswer.ValueType = TTValueType.Correct Then
+                        oRespSourceAnswer.ValueType = TTValueType.NoValue
                     End If
                 Next
                 UpdateQuestion()
             End If
-        ElseIf oAnswer.ValueType = TTValueType.ttvtCorrect Then
+        ElseIf oAnswer.ValueType = TTValueType.Correct Then
             For i = 0 To _Question.AnswerCount - 1
                 oRespSourceAnswer = _Question.Answers(i)
 
-                If oRespSourceAnswer.ValueType = TTValueType.ttvtNoScore Then
-                    oRespSourceAnswer.ValueType = TTValueType.ttvtIncorrect
+                If oRespSourceAnswer.ValueType = TTValueType.NoValue Then
+                    oRespSourceAnswer.ValueType = TTValueType.Incorrect
                 End If
             Next
             UpdateQuestion()
-        ElseIf oAnswer.ValueType = TTValueType.ttvtIncorrect Then
+        ElseIf oAnswer.ValueType = TTValueType.Incorrect Then
         End If
         RaiseEvent AnswersChanged(_Question)
     End Sub
@@ -419,7 +419,7 @@ Public Class AnswerView
 
         For Each oAVItem In oAnswerViewItems
             ' If Answer is correct then reset the answer value
-            If oAVItem.Answer.ValueType = TTValueType.ttvtCorrect Then
+            If oAVItem.Answer.ValueType = TTValueType.Correct Then
                 oAVItem.cboAnsValue.SelectedIndex = 2
             End If
         Next

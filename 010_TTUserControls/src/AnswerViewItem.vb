@@ -238,19 +238,19 @@ Partial Public Class AnswerViewItem : Inherits UserControl
         End If
 
         ' The bullet arrays hold ten entries, so for these styles _Index must be 0 to 9 or the
-        ' lookup throws. Numbered uses the index itself.
+        ' lookup throws. NUMERIC_ZERO uses the index itself.
         Select Case oAnswer.Question.BulletStyle
-            Case TTBulletStyle.Numbered
+            Case TTBulletStyle.NUMERIC_ZERO
                 sBullet = _Index
-            Case TTBulletStyle.None
+            Case TTBulletStyle.NUMERIC
                 sBullet = kBulletNormal(_Index)
-            Case TTBulletStyle.LowerRoman
+            Case TTBulletStyle.ROMAN_LOWER
                 sBullet = kBulletLowerRoman(_Index)
-            Case TTBulletStyle.UpperRoman
+            Case TTBulletStyle.ROMAN_UPPER
                 sBullet = kBulletUpperRoman(_Index)
-            Case TTBulletStyle.LowerAlpha
+            Case TTBulletStyle.ALPHA_LOWER
                 sBullet = kBulletLowerAlpha(_Index)
-            Case TTBulletStyle.UpperAlpha
+            Case TTBulletStyle.ALPHA_UPPER
                 sBullet = kBulletUpperAlpha(_Index)
 
         End Select

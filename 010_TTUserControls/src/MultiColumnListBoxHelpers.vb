@@ -81,7 +81,7 @@ Public Class MultiColumnListBoxHelpers
 
    ' Accessible Object for the list box itself
    Friend Class MultiColumnListBoxAccessibleObject
-      Inherits ControlAccessibleObject
+      Inherits Control.ControlAccessibleObject
 
       Private mclParent As MultiColumnListBox = Nothing
 

@@ -13,6 +13,8 @@ Public Interface TTPollingObject
     Property IsPolling As Boolean
     Property BulletStyle As TTBulletStyle
     ReadOnly Property OverrideHTML As String
+    ReadOnly Property Title As String
+    ReadOnly Property Answer(ByVal Index As Integer) As String
     ReadOnly Property AnswerCount As Int32
     ''' <summary>
     ''' Response and Feedback take the same source and device identifier pair.

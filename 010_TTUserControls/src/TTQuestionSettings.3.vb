@@ -214,27 +214,26 @@ Partial Public Class TTQuestionSettings
         ' type would otherwise inherit that.
         chkSpeedScoring.Visible = True
 
-        ' Question must not be Nothing here. Fill in the blank adds no type-specific controls.
+        ' Question must not be Nothing here.
         Select Case oQuestion.TPQuestionType
-            Case TTQuestionType.clsTypeMultipleChoice, TTQuestionType.clsTypeTrueFalse
+            Case TTQuestionType.SingleResponse, TTQuestionType.MultiResponse
                 AddMultipleChoiceControls()
-            Case TTQuestionType.clsTypeShortAnswer
+            Case TTQuestionType.ShortAnswer
                 AddShortAnswerControls()
-            Case TTQuestionType.clsTypeNumeric
+            Case TTQuestionType.Numeric
                 AddNumericControls()
-            Case TTQuestionType.clsTypeEssay
+            Case TTQuestionType.Essay
                 AddEssayControls()
-            Case TTQuestionType.clsTypePriorityRank
+            Case TTQuestionType.PriorityRanking
                 AddPriorityRankingControls()
-            Case TTQuestionType.clsTypeMatching
+            Case TTQuestionType.Matching
                 AddMatchingControls()
-            Case TTQuestionType.clsTypeHotSpot
+            Case TTQuestionType.HotSpot
                 AddHotSpotControls()
                 chkSpeedScoring.Visible = False
                 chkCorrectAnswerIndicator.Visible = False
-            Case TTQuestionType.clsTypeMultipleMultipleChoice
+            Case TTQuestionType.M2M
                 AddM2MControls()
-            Case TTQuestionType.clsTypeFillInTheBlank
 
         End Select
 
@@ -324,7 +323,7 @@ Partial Public Class TTQuestionSettings
     Public Sub LoseFocus()
         If Not (oQuestion Is Nothing) Then
             Dim args As System.EventArgs = New EventArgs
-            If (oQuestion.TPQuestionType = TTQuestionType.clsTypeNumeric) Then
+            If (oQuestion.TPQuestionType = TTQuestionType.Numeric) Then
                 If (Me.ActiveControl Is tbAcceptableValue) Then
                     Me.InvokeLostFocus(tbAcceptableValue, args)
                 End If
@@ -338,7 +337,7 @@ Partial Public Class TTQuestionSettings
                 End If
             End If
 
-            If (oQuestion.TPQuestionType = TTQuestionType.clsTypeShortAnswer) Then
+            If (oQuestion.TPQuestionType = TTQuestionType.ShortAnswer) Then
                 If (Me.ActiveControl Is tbKeywords) Then
                     Me.InvokeLostFocus(tbKeywords, args)
                 End If

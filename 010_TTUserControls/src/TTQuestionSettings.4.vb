@@ -24,7 +24,7 @@ Partial Public Class TTQuestionSettings
                     shortAnswer = CType(oQuestion.Base, ShortAnswerQuestion)
                 Case TTQuestionType.Numeric
                     numericResponse = CType(oQuestion.Base, NumericResponseQuestion)
-                Case TTQuestionType.MultipleChoice, TTQuestionType.TrueFalse, TTQuestionType.SurveyQuestion
+                Case TTQuestionType.SingleResponse, TTQuestionType.MultiResponse
                     ' This casts oQuestion itself, not oQuestion.Base, because the answers are
                     ' read through the interface.
                     mcQuestion = CType(oQuestion, ITTMultiChoiceQuestion)
@@ -49,13 +49,13 @@ Partial Public Class TTQuestionSettings
                             ' Answers(0) is the True answer and Answers(1) the False answer. The
                             ' radio is only checked when the model agrees and is never cleared
                             ' here.
-                            If mcQuestion.Answers(0).ValueType = TTValueType.CorrectValue Then
+                            If mcQuestion.Answers(0).ValueType = TTValueType.Correct Then
                                 rdoTrue.Checked = True
                             End If
                         End If
                     Case "IsFalse"
                         If Not mcQuestion Is Nothing Then
-                            If mcQuestion.Answers(1).ValueType = TTValueType.CorrectValue Then
+                            If mcQuestion.Answers(1).ValueType = TTValueType.Correct Then
                                 rdoFalse.Checked = True
                             End If
                         End If
@@ -63,7 +63,7 @@ Partial Public Class TTQuestionSettings
                         If Not mcQuestion Is Nothing Then
                             ' "No correct answer" applies only when neither the True nor the False
                             ' answer is marked correct.
-                            If mcQuestion.Answers(0).ValueType <> TTValueType.CorrectValue AndAlso mcQuestion.Answers(1).ValueType <> TTValueType.CorrectValue Then
+                            If mcQuestion.Answers(0).ValueType <> TTValueType.Correct AndAlso mcQuestion.Answers(1).ValueType <> TTValueType.Correct Then
                                 rdoNoCorrect.Checked = True
                             End If
                         End If
@@ -73,7 +73,7 @@ Partial Public Class TTQuestionSettings
                         ' The acceptable value only applies to inclusive range and exact value
                         ' types. Otherwise the box is cleared so a stale number is not left
                         ' showing.
-                        If Not numericResponse Is Nothing AndAlso (numericResponse.NumericValueType = NumericResponseValueType.InclusiveRange Or numericResponse.NumericValueType = NumericResponseValueType.ExactValue) Then
+                        If Not numericResponse Is Nothing AndAlso (numericResponse.NumericValueType = NumericResponseValueType.CorrectAndRange Or numericResponse.NumericValueType = NumericResponseValueType.CorrectOnly) Then
                             tbAcceptableValue.Text = numericResponse.AcceptableValue
                         Else
                             tbAcceptableValue.Text = ""
@@ -82,14 +82,14 @@ Partial Public Class TTQuestionSettings
                     Case "MinValue"
                         ' The minimum applies to inclusive range and minimum value types. For any
                         ' other type, or a non-numeric question, the box is emptied.
-                        If Not numericResponse Is Nothing AndAlso (numericResponse.NumericValueType = NumericResponseValueType.InclusiveRange Or numericResponse.NumericValueType = NumericResponseValueType.MinimumValue) Then
+                        If Not numericResponse Is Nothing AndAlso (numericResponse.NumericValueType = NumericResponseValueType.CorrectAndRange Or numericResponse.NumericValueType = NumericResponseValueType.RangeOnly) Then
                             tbMinimum.Text = numericResponse.MinimumValue
                         Else
                             tbMinimum.Text = ""
                         End If
 
                     Case "MaxValue"
-                        If Not numericResponse Is Nothing AndAlso (numericResponse.NumericValueType = NumericResponseValueType.InclusiveRange Or numericResponse.NumericValueType = NumericResponseValueType.MinimumValue) Then
+                        If Not numericResponse Is Nothing AndAlso (numericResponse.NumericValueType = NumericResponseValueType.CorrectAndRange Or numericResponse.NumericValueType = NumericResponseValueType.RangeOnly) Then
                             tbMaximum.Text = numericResponse.MaximumValue
                         Else
                             tbMaximum.Text = ""
@@ -213,7 +213,7 @@ Partial Public Class TTQuestionSettings
 
             ' Conversion is offered only in the session editor, and only for plain multiple choice
             ' that is not true/false, anonymous or group assignment.
-            If m_IsInSessionEditor AndAlso multipleChoice.TPQuestionType = TTQuestionType.MultipleChoice AndAlso Not multipleChoice.GroupAssignment AndAlso Not multipleChoice.TrueFalse AndAlso Not multipleChoice.Anonymous Then
+            If m_IsInSessionEditor AndAlso (multipleChoice.TPQuestionType = TTQuestionType.SingleResponse OrElse multipleChoice.TPQuestionType = TTQuestionType.MultiResponse) AndAlso Not multipleChoice.GroupAssignment AndAlso Not multipleChoice.TrueFalse AndAlso Not multipleChoice.Anonymous Then
                 pnlConvert.Visible = True
             End If
 
@@ -535,9 +535,7 @@ Partial Public Class TTQuestionSettings
 
             'SHOW Show Results: OPTION
             chkShowResults.Visible = True
-            ' Live charting is not offered for the drag-and-drop checkbox type, even when results
-            ' are shown.
-            If bInDraleZa AndAlso oQuestion.TPQuestionType <> TTQuestionType.TTQuestionType_raCheckBoxesDragAndDrop AndAlso priorityRank.ShowResults Then
+            If bInDraleZa AndAlso priorityRank.ShowResults Then
                 SetLiveChartingVisibility(True)
             End If
 
@@ -719,23 +717,23 @@ Partial Public Class TTQuestionSettings
     'Almost all types
     Private Sub cboBulletStyle_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboBulletStyle.SelectedIndexChanged
         If Not bUpdating Then
-            Dim bullet As TTBulletStyle = TTBulletStyle.A_B_C_D
+            Dim bullet As TTBulletStyle = TTBulletStyle.ALPHA_UPPER
 
-            ' Styles are matched by the visible item text. Any text not listed keeps the A_B_C_D
+            ' Styles are matched by the visible item text. Any text not listed keeps the ALPHA_UPPER
             ' default, so renaming a list item silently maps it to that style.
             Select Case cboBulletStyle.Text
                 Case "a, b, c, d"
-                    bullet = TTBulletStyle.Lower_a_b_c_d
+                    bullet = TTBulletStyle.ALPHA_LOWER
                 Case "i, ii, iii, iv"
-                    bullet = TTBulletStyle.Lower_i_ii_iii_iv
+                    bullet = TTBulletStyle.ROMAN_LOWER
                 Case "1, 2, 3, 4"
-                    bullet = TTBulletStyle.Numbers_Start_1
+                    bullet = TTBulletStyle.NUMERIC
                 Case "A, B, C, D"
-                    bullet = TTBulletStyle.A_B_C_D
+                    bullet = TTBulletStyle.ALPHA_UPPER
                 Case "I, II, III, IV"
-                    bullet = TTBulletStyle.I_II_III_IV
+                    bullet = TTBulletStyle.ROMAN_UPPER
                 Case "0, 1, 2, 3"
-                    bullet = TTBulletStyle.Numbers_Start_0
+                    bullet = TTBulletStyle.NUMERIC_ZERO
                 Case Else
                     'do nothing
             End Select

@@ -481,13 +481,13 @@ Partial Public Class TTQuestionSettings
         ' The strings must match the combo items exactly. Unknown styles show as upper-case
         ' letters.
         Select Case oBase.BulletStyle
-            Case TTBulletStyle.LowerAlpha
+            Case TTBulletStyle.ALPHA_LOWER
                 cboBulletStyle.SelectedItem = "a, b, c, d"
-            Case TTBulletStyle.UpperAlpha
+            Case TTBulletStyle.ALPHA_UPPER
                 cboBulletStyle.SelectedItem = "A, B, C, D"
-            Case TTBulletStyle.Numeric0
+            Case TTBulletStyle.NUMERIC_ZERO
                 cboBulletStyle.SelectedItem = "0, 1, 2, 3"
-            Case TTBulletStyle.Numeric1
+            Case TTBulletStyle.NUMERIC
                 cboBulletStyle.SelectedItem = "1, 2, 3, 4"
             Case Else
                 cboBulletStyle.SelectedItem = "A, B, C, D"
@@ -514,9 +514,9 @@ Partial Public Class TTQuestionSettings
         If oBase.TrueFalse Then
             ' Answer 0 is True and answer 1 is False. When neither is correct, the question has no
             ' correct choice.
-            If oBase.Answers(0).ValueType = TTValueType.TTCorrect Then
+            If oBase.Answers(0).ValueType = TTValueType.Correct Then
                 rdoTrue.Checked = True
-            ElseIf oBase.Answers(1).ValueType = TTValueType.TTCorrect Then
+            ElseIf oBase.Answers(1).ValueType = TTValueType.Correct Then
                 rdoFalse.Checked = True
             Else
                 'must be a no correct choice
@@ -637,13 +637,13 @@ Partial Public Class TTQuestionSettings
         End If
 
         Select Case oPriorityRanking.BulletStyle
-            Case TTBulletStyle.LowerAlpha
+            Case TTBulletStyle.ALPHA_LOWER
                 cboBulletStyle.SelectedItem = "a, b, c, d"
-            Case TTBulletStyle.UpperAlpha
+            Case TTBulletStyle.ALPHA_UPPER
                 cboBulletStyle.SelectedItem = "A, B, C, D"
-            Case TTBulletStyle.Numeric0
+            Case TTBulletStyle.NUMERIC_ZERO
                 cboBulletStyle.SelectedItem = "0, 1, 2, 3"
-            Case TTBulletStyle.Numeric1
+            Case TTBulletStyle.NUMERIC
                 cboBulletStyle.SelectedItem = "1, 2, 3, 4"
             Case Else
                 cboBulletStyle.SelectedItem = "A, B, C, D"
@@ -704,7 +704,7 @@ Partial Public Class TTQuestionSettings
         tbKeywords.Text = sKeywords
         chkEnforceCapitalization.Checked = CBool(oShortAnswer.IsCaseSensitive)
 
-        If oShortAnswer.ScoringInfo.KeywordValueType = TTValueType.TTCorrect Then
+        If oShortAnswer.ScoringInfo.KeywordValueType = TTValueType.Correct Then
             cboCorrectValue.SelectedIndex = 1
             ChangeCorrectValueColor(True)
         Else
@@ -738,15 +738,15 @@ Partial Public Class TTQuestionSettings
             Exit Sub
         End If
 
-        ' SpecificValue fills only the acceptable value, Range fills only minimum and maximum, and
-        ' ValuewithErrorAllowance fills all three.
-        If oNumeric.NumericValueType = NumericResponseValueType.SpecificValue Or oNumeric.NumericValueType = NumericResponseValueType.ValuewithErrorAllowance Then
+        ' CorrectOnly fills only the acceptable value, RangeOnly fills only minimum and maximum, and
+        ' CorrectAndRange fills all three.
+        If oNumeric.NumericValueType = NumericResponseValueType.CorrectOnly Or oNumeric.NumericValueType = NumericResponseValueType.CorrectAndRange Then
             tbAcceptableValue.Text = CStr(oNumeric.AcceptableValue)
         Else
             tbAcceptableValue.Text = ""
         End If
 
-        If oNumeric.NumericValueType = NumericResponseValueType.Range Or oNumeric.NumericValueType = NumericResponseValueType.ValuewithErrorAllowance Then
+        If oNumeric.NumericValueType = NumericResponseValueType.RangeOnly Or oNumeric.NumericValueType = NumericResponseValueType.CorrectAndRange Then
             tbMinimum.Text = CStr(oNumeric.MinimumValue)
             tbMaximum.Text = CStr(oNumeric.MaximumValue)
         Else
@@ -756,7 +756,7 @@ Partial Public Class TTQuestionSettings
 
         ' Filling the three boxes above fires NumericResponse_TextChanged, which picks the index
         ' from the box contents; this block must come after it so the stored value type wins.
-        If oNumeric.ScoringInfo.KeywordValueType = TTValueType.TTCorrect Then
+        If oNumeric.ScoringInfo.KeywordValueType = TTValueType.Correct Then
             cboCorrectValue.SelectedIndex = 1
             ChangeCorrectValueColor(True)
         Else

@@ -88,9 +88,9 @@ Partial Public Class TTQuestionSettings
         Dim bullet = ""
 
         Select Case bulletStyle
-            Case TTBulletStyle.ABCAnswers, TTBulletStyle.LowerABCAnswers
+            Case TTBulletStyle.ALPHA_UPPER, TTBulletStyle.ALPHA_LOWER
                 bullet = CStr(index + 1)
-            Case TTBulletStyle.NumAnswers1, TTBulletStyle.NumAnswers0
+            Case TTBulletStyle.NUMERIC, TTBulletStyle.NUMERIC_ZERO
                 Select Case index
                     Case 0
                         bullet = "A"
@@ -247,13 +247,13 @@ Partial Public Class TTQuestionSettings
             If oMatching IsNot Nothing Then
                 'get the bullet style and set the combobox value
                 Select Case CType(oMatching, MultiChoiceQuestion).BulletStyle
-                    Case TTBulletStyle.LowerABCAnswers
+                    Case TTBulletStyle.ALPHA_LOWER
                         cboBulletStyle.SelectedItem = "a, b, c, d"
-                    Case TTBulletStyle.ABCAnswers
+                    Case TTBulletStyle.ALPHA_UPPER
                         cboBulletStyle.SelectedItem = "A, B, C, D"
-                    Case TTBulletStyle.NumAnswers0
+                    Case TTBulletStyle.NUMERIC_ZERO
                         cboBulletStyle.SelectedItem = "0, 1, 2, 3"
-                    Case TTBulletStyle.NumAnswers1
+                    Case TTBulletStyle.NUMERIC
                         cboBulletStyle.SelectedItem = "1, 2, 3, 4"
                     Case Else
                         cboBulletStyle.SelectedItem = "A, B, C, D"
@@ -377,19 +377,19 @@ Partial Public Class TTQuestionSettings
 
     Private Sub SetResponseGrid(baseQuestion As TTQuestion)
         With baseQuestion
-            ' None and Chartview both select the Table entry. They differ only in whether the
+            ' None and TABLE both select the Table entry. They differ only in whether the
             ' check box is ticked.
             Select Case .ResponseGrid
                 Case TTQuestion.TTResponseGrid.None
                     chkResponseGrid.Checked = False
                     cboResponseGrid.SelectedItem = My.Resources.Localization.ResponseGridTable
-                Case TTQuestion.TTResponseGrid.NonResponseColumn
+                Case TTQuestion.TTResponseGrid.NONRESPONSE
                     chkResponseGrid.Checked = True
                     cboResponseGrid.SelectedItem = My.Resources.Localization.ResponseGridNonResponse
-                Case TTQuestion.TTResponseGrid.ResponseColumn
+                Case TTQuestion.TTResponseGrid.RESPONSE
                     chkResponseGrid.Checked = True
                     cboResponseGrid.SelectedItem = My.Resources.Localization.ResponseGridResponse
-                Case TTQuestion.TTResponseGrid.Chartview
+                Case TTQuestion.TTResponseGrid.TABLE
                     chkResponseGrid.Checked = True
                     cboResponseGrid.SelectedItem = My.Resources.Localization.ResponseGridTable
             End Select
@@ -435,8 +435,8 @@ Partial Public Class TTQuestionSettings
     Private Sub UpdateAdvancedScores()
         'refresh the advanced scoring row columns - should refresh themselves?
         If Me.oQuestion IsNot Nothing Then
-            If Me.oQuestion.Base.TPQuestionType = TTQuestionType.MC Or
-           Me.oQuestion.Base.TPQuestionType = TTQuestionType.TF Then
+            If Me.oQuestion.Base.TPQuestionType = TTQuestionType.SingleResponse Or
+           Me.oQuestion.Base.TPQuestionType = TTQuestionType.MultiResponse Then
                 Dim oExisting = CType(Me.oQuestion, ITTMultiChoiceQuestion)
 
                 If oExisting IsNot Nothing Then
@@ -481,9 +481,9 @@ Partial Public Class TTQuestionSettings
             Me.oQuestion.Base.ShowResults = showResults
 
             If bInDraleZa Then
-                ' Live charting is toggled only in DraleZa and never for poll or essay
+                ' Live charting is toggled only in DraleZa and never for matching or essay
                 ' questions.
-                If Me.oQuestion.TPQuestionType <> TTQuestionType.Poll AndAlso
+                If Me.oQuestion.TPQuestionType <> TTQuestionType.Matching AndAlso
                Me.oQuestion.TPQuestionType <> TTQuestionType.Essay Then
                     If showResults Then
                         'add live charting and discussion stage
@@ -524,12 +524,12 @@ Partial Public Class TTQuestionSettings
                 ' enum's default value.
                 Select Case cboResponseGrid.SelectedItem
                     Case "Table"
-                        responseGrid = TTQuestion.TTResponseGrid.Chartview
+                        responseGrid = TTQuestion.TTResponseGrid.TABLE
                     Case "Response"
-                        responseGrid = TTQuestion.TTResponseGrid.ResponseColumn
+                        responseGrid = TTQuestion.TTResponseGrid.RESPONSE
 
                     Case "Non-Response"
-                        responseGrid = TTQuestion.TTResponseGrid.NonResponseColumn
+                        responseGrid = TTQuestion.TTResponseGrid.NONRESPONSE
                 End Select
             Else
                 responseGrid = TTQuestion.TTResponseGrid.None
@@ -580,8 +580,8 @@ Partial Public Class TTQuestionSettings
                 Else
                     CType(oExisting.Base, MultiChoiceQuestion).BulletStyle = style
 
-                    If oExisting.TPQuestionType = TTQuestionType.MC Or
-                       oExisting.TPQuestionType = TTQuestionType.TF Then
+                    If oExisting.TPQuestionType = TTQuestionType.SingleResponse Or
+                       oExisting.TPQuestionType = TTQuestionType.MultiResponse Then
                         sCorrect = GetMultiChoiceCorrectText(oExisting)
                         bIgnoreBladePropertyChange = True
                         RaiseEvent QuestionCorrectText(sCorrect)

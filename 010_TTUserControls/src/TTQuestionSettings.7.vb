@@ -29,15 +29,15 @@ Partial Public Class TTQuestionSettings
 
                 ' Only these four patterns change the value type. If just one of minimum or
                 ' maximum is filled, none of them matches and the previous type is kept.
-                If sAcceptableValue = "" And sMinimum = "" And sMaximum = "" Then oNumeric.NumericValueType = NumericResponseValueType.AnySingleNumber
-                If sAcceptableValue <> "" And sMinimum = "" And sMaximum = "" Then oNumeric.NumericValueType = NumericResponseValueType.ParticularSingleNumber
-                If sAcceptableValue = "" And sMinimum <> "" And sMaximum <> "" Then oNumeric.NumericValueType = NumericResponseValueType.ParticularRangeNumber
-                If sAcceptableValue <> "" And sMinimum <> "" And sMaximum <> "" Then oNumeric.NumericValueType = NumericResponseValueType.ParticularSingleOrRangeNumber
+                If sAcceptableValue = "" And sMinimum = "" And sMaximum = "" Then oNumeric.NumericValueType = NumericResponseValueType.None
+                If sAcceptableValue <> "" And sMinimum = "" And sMaximum = "" Then oNumeric.NumericValueType = NumericResponseValueType.CorrectOnly
+                If sAcceptableValue = "" And sMinimum <> "" And sMaximum <> "" Then oNumeric.NumericValueType = NumericResponseValueType.RangeOnly
+                If sAcceptableValue <> "" And sMinimum <> "" And sMaximum <> "" Then oNumeric.NumericValueType = NumericResponseValueType.CorrectAndRange
 
                 ' The flag is True only while the value events below are raised, and goes back to
                 ' False once they are done.
                 bIgnoreBladePropertyChange = True
-                If oNumeric.NumericValueType = NumericResponseValueType.AnySingleNumber Then
+                If oNumeric.NumericValueType = NumericResponseValueType.None Then
                     ' Any number is accepted, so the editor is sent empty strings for all three
                     ' values.
                     RaiseEvent QuestionAccValue("")
@@ -46,14 +46,14 @@ Partial Public Class TTQuestionSettings
                 Else
                     ' A single value and "single or range" both carry an acceptable value. For
                     ' example, "5", "", "" stores 5 and raises only QuestionAccValue.
-                    If oNumeric.NumericValueType = NumericResponseValueType.ParticularSingleNumber Or oNumeric.NumericValueType = NumericResponseValueType.ParticularSingleOrRangeNumber Then
+                    If oNumeric.NumericValueType = NumericResponseValueType.CorrectOnly Or oNumeric.NumericValueType = NumericResponseValueType.CorrectAndRange Then
                         oNumeric.AcceptableValue = CDbl(sAcceptableValue)
                         RaiseEvent QuestionAccValue(oNumeric.AcceptableValue)
                     End If
 
                     ' A range and "single or range" both carry the bounds. For example, "", "1",
                     ' "10" stores minimum 1 and maximum 10.
-                    If oNumeric.NumericValueType = NumericResponseValueType.ParticularRangeNumber Or oNumeric.NumericValueType = NumericResponseValueType.ParticularSingleOrRangeNumber Then
+                    If oNumeric.NumericValueType = NumericResponseValueType.RangeOnly Or oNumeric.NumericValueType = NumericResponseValueType.CorrectAndRange Then
                         oNumeric.MinimumValue = CDbl(sMinimum)
                         oNumeric.MaximumValue = CDbl(sMaximum)
                         RaiseEvent QuestionMinValue(oNumeric.MinimumValue)
@@ -125,8 +125,8 @@ Partial Public Class TTQuestionSettings
                     oMC.Answers(0).ValueType = TTValueType.Incorrect
                     RaiseEvent QuestionIsFalse()
                 Else
-                    oMC.Answers(0).ValueType = TTValueType.Unknown
-                    oMC.Answers(1).ValueType = TTValueType.Unknown
+                    oMC.Answers(0).ValueType = TTValueType.NoValue
+                    oMC.Answers(1).ValueType = TTValueType.NoValue
                     RaiseEvent QuestionIsNeither()
                 End If
             End If
@@ -400,7 +400,7 @@ Partial Public Class TTQuestionSettings
             ' runs.
             For Each oAnswer As TTAnswer In MC.Answers
                 oAnswer.SetPoints(0)
-                oAnswer.ValueType = TTValueType.Unknown
+                oAnswer.ValueType = TTValueType.NoValue
             Next
             MC.Score()
             ' The converted question is released before QuestionTypeChanged is raised, so the
@@ -411,13 +411,13 @@ Partial Public Class TTQuestionSettings
     End Sub
 
     Private Sub btnExcludeFromGrading_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnExcludeFromGrading.Click
-        If oQuestion.TPQuestionType = TTQuestionType.MultiChoice OrElse oQuestion.TPQuestionType = TTQuestionType.Poll OrElse oQuestion.TPQuestionType = TTQuestionType.Fill OrElse oQuestion.TPQuestionType = TTQuestionType.Text OrElse oQuestion.TPQuestionType = TTQuestionType.Matching Then
+        If oQuestion.TPQuestionType = TTQuestionType.SingleResponse OrElse oQuestion.TPQuestionType = TTQuestionType.MultiResponse OrElse oQuestion.TPQuestionType = TTQuestionType.ShortAnswer OrElse oQuestion.TPQuestionType = TTQuestionType.Numeric OrElse oQuestion.TPQuestionType = TTQuestionType.Matching Then
             tbCorrectValue.Text = 0
             tbIncorrectValue.Text = 0
             SetCorrect(0)
             SetIncorrect(0)
         End If
-        If oQuestion.TPQuestionType = TTQuestionType.MultiChoice OrElse oQuestion.TPQuestionType = TTQuestionType.Poll Then
+        If oQuestion.TPQuestionType = TTQuestionType.SingleResponse OrElse oQuestion.TPQuestionType = TTQuestionType.MultiResponse Then
             Dim MC As MultiChoiceQuestion = DirectCast(oQuestion.Base, MultiChoiceQuestion)
             ' True/false and group-assignment questions keep their answers. Only other multiple
             ' choice and poll questions are reset.
@@ -442,7 +442,7 @@ Partial Public Class TTQuestionSettings
                 Next
             Next
         End If
-        If oQuestion.TPQuestionType = TTQuestionType.Fill OrElse oQuestion.TPQuestionType = TTQuestionType.Text Then
+        If oQuestion.TPQuestionType = TTQuestionType.ShortAnswer OrElse oQuestion.TPQuestionType = TTQuestionType.Numeric Then
             cboCorrectValue.SelectedIndex = 0
         End If
     End Sub
@@ -492,10 +492,6 @@ Partial Public Class TTQuestionSettings
     End Sub
 
 
-    Private Sub AnswerChoiceChanged(ByVal Question As Lorvonia.TTSessionLibrary.ITTMultiChoiceQuestion) Handles avAnswers.AnswersChanged
-
-    End Sub
-
     Public Delegate Sub SaveSlideEventHandler()
     Public Delegate Sub AnswerValueChangeEventHandler()
     Public Delegate Sub BulletStyleChangedEventHandler(ByVal newStyle As Lorvonia.TTSessionLibrary.TTBulletStyle)
@@ -534,7 +530,7 @@ Partial Public Class TTQuestionSettings
         cmbNarratives.Items.Clear()
         Dim selectedNarrativeTitle As String = String.Empty
         If Me.oQuestion IsNot Nothing Then
-            For Each narr As TTNarrative In oQuestion.Base.QuestionListParent.Narratives
+            For Each narr As TTNarrative In oQuestion.Base.Parent.Narratives
                 ' Narratives with a repeated title are listed once. Selection works by title, so
                 ' only the first narrative with that title can be chosen.
                 If Not (cmbNarratives.Items.Contains(narr.title)) Then
@@ -556,8 +552,8 @@ Partial Public Class TTQuestionSettings
     Private Sub cmbNarratives_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The narrative is looked up by the selected title, so with repeated titles the first
         ' match is used.
-        Dim selectedGuid As Guid = Me.oQuestion.Base.QuestionListParent.Narratives.Find(Function(s As TTNarrative) s.title = cmbNarratives.SelectedItem).GUID
-        Dim selectedNarrativeTitle As String = Me.oQuestion.Base.QuestionListParent.Narratives.Find(Function(s As TTNarrative) s.title = cmbNarratives.SelectedItem).title
+        Dim selectedGuid As Guid = Me.oQuestion.Base.Parent.Narratives.Find(Function(s As TTNarrative) s.title = cmbNarratives.SelectedItem).GUID
+        Dim selectedNarrativeTitle As String = Me.oQuestion.Base.Parent.Narratives.Find(Function(s As TTNarrative) s.title = cmbNarratives.SelectedItem).title
 
         Me.oQuestion.Base.NarrativeGUID = selectedGuid
         Me.oQuestion.Parent.MakeDirty()

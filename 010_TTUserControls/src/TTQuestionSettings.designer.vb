@@ -316,7 +316,7 @@ Partial Class TTQuestionSettings
         resources.ApplyResources(Me.tbMaximum, "tbMaximum")
         Me.tbMaximum.AllowDecimal = True
         Me.tbMaximum.AllowNoValue = True
-        Me.tbMaximum.BlankAction = CYVIRO.TTNumericBox.RevertType.NoAction
+        Me.tbMaximum.BlankAction = CYVIRO.TTNumericBox.RevertType.LeaveBlank
         Me.tbMaximum.ForeColor = System.Drawing.Color.Black
         Me.tbMaximum.Name = "tbMaximum"
         Me.tbMaximum.RemoveLeadingZeroes = True
@@ -334,7 +334,7 @@ Partial Class TTQuestionSettings
         resources.ApplyResources(Me.tbMinimum, "tbMinimum")
         Me.tbMinimum.AllowDecimal = True
         Me.tbMinimum.AllowNoValue = True
-        Me.tbMinimum.BlankAction = CYVIRO.TTNumericBox.RevertType.NoAction
+        Me.tbMinimum.BlankAction = CYVIRO.TTNumericBox.RevertType.LeaveBlank
         Me.tbMinimum.ForeColor = System.Drawing.Color.Black
         Me.tbMinimum.Name = "tbMinimum"
         Me.tbMinimum.RemoveLeadingZeroes = True
@@ -358,7 +358,7 @@ Partial Class TTQuestionSettings
         resources.ApplyResources(Me.tbAcceptableValue, "tbAcceptableValue")
         Me.tbAcceptableValue.AllowDecimal = True
         Me.tbAcceptableValue.AllowNoValue = True
-        Me.tbAcceptableValue.BlankAction = CYVIRO.TTNumericBox.RevertType.NoAction
+        Me.tbAcceptableValue.BlankAction = CYVIRO.TTNumericBox.RevertType.LeaveBlank
         Me.tbAcceptableValue.ForeColor = System.Drawing.Color.Black
         Me.tbAcceptableValue.Name = "tbAcceptableValue"
         Me.tbAcceptableValue.RemoveLeadingZeroes = True

@@ -67,7 +67,7 @@ Public Class frmAttendance
     End Function
 
 
-    Public ReadOnly Property Answer(ByVal Index As Integer) As String
+    Public ReadOnly Property Answer(ByVal Index As Integer) As String Implements TTPollingObject.Answer
         Get
             Return ""
         End Get
@@ -81,7 +81,7 @@ Public Class frmAttendance
 
     Public Property BulletStyle() As TTBulletStyle Implements TTPollingObject.BulletStyle
         Get
-            Return TTBulletStyle.None
+            Return TTBulletStyle.NUMERIC
         End Get
         Set(ByVal value As TTBulletStyle)
         End Set
@@ -122,7 +122,7 @@ Public Class frmAttendance
         Dim responder = _session.AddResponder(DeviceID, Nothing, Nothing, Nothing, Nothing)
         MarkParticipantAttended(responder)
     End Sub
-    Public Shadows ReadOnly Property Title() As String
+    Public Shadows ReadOnly Property Title() As String Implements TTPollingObject.Title
         Get
             Return Text
         End Get

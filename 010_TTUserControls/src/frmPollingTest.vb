@@ -31,7 +31,7 @@ Public Class frmPollingTest
 
     Public Property BulletStyle() As Lorvonia.TTSessionLibrary.TTBulletStyle Implements iTTPollingObject.BulletStyle
         Get
-            Return Lorvonia.TTSessionLibrary.TTBulletStyle.None
+            Return Lorvonia.TTSessionLibrary.TTBulletStyle.NUMERIC
         End Get
         Set(value As Lorvonia.TTSessionLibrary.TTBulletStyle)
             'Do nothing

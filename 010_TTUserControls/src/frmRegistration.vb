@@ -534,7 +534,7 @@ Public Class frmRegistration
 
 #Region "Polling Override Members"
 
-    Private _BulletStyle As TTBulletStyle = TTBulletStyle.NONE
+    Private _BulletStyle As TTBulletStyle = TTBulletStyle.NUMERIC
     Public Property BulletStyle() As TTBulletStyle Implements TTPollingObject.BulletStyle
         Get
             Return Me._BulletStyle
@@ -596,7 +596,7 @@ Public Class frmRegistration
         End If
     End Sub
 
-    Public ReadOnly Property Title() As String
+    Public ReadOnly Property Title() As String Implements TTPollingObject.Title
         Get
             Return My.Resources.Localization.RegistrationOpen
         End Get
@@ -696,7 +696,7 @@ Public Class frmRegistration
 
 #Region "Unused Properties and Methods"
 
-    Public ReadOnly Property Answer(ByVal Index As Integer) As String
+    Public ReadOnly Property Answer(ByVal Index As Integer) As String Implements TTPollingObject.Answer
         Get
             Return (Index + 1)
         End Get
