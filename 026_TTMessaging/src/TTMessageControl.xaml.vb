@@ -1,4 +1,4 @@
-Imports System.ComponentModel
+﻿Imports System.ComponentModel
 Imports System.Runtime.CompilerServices
 Imports System.Windows
 Imports System.Windows.Input
@@ -10,7 +10,7 @@ Imports Lorvonia.TTSessionLibrary
 Imports TTPollingController
 
 Partial Public Class TTMessageControl
-    Implements ITTMessagingViewer, ITTParticipantListViewer
+    Implements ITTMessagingViewer, ITTParticipantListViewer, IMessagePanel
 
     ''' <summary>
     ''' This is shared by every instance, and each Initialize call replaces it.
@@ -28,7 +28,7 @@ Partial Public Class TTMessageControl
 
     Private _responseWareSessionActive As Boolean = False
 
-    Public Property ResponseWareSessionIsActive As Boolean
+    Public Property ResponseWareSessionIsActive As Boolean Implements IMessagePanel.ResponseWareSessionIsActive
         Get
             Return _responseWareSessionActive
         End Get
@@ -116,13 +116,13 @@ Partial Public Class TTMessageControl
 
 
         Select Case type
-            Case TTMessage.MessageType.Instructor_Text, TTMessage.MessageType.Local_Text
+            Case TTMessage.MessageType.PRESENTER_TO_ALL
                 _everyone.Conversation.AddMessage(m)
                 If _currentRecipient Is _everyone AndAlso Me.Visibility = Windows.Visibility.Visible Then
                     updateChatPosition = ScrollIfAtBottom()
                 End If
 
-            Case TTMessage.MessageType.Student_Text, TTMessage.MessageType.Instructor_Device_Text, TTMessage.MessageType.Answer_Request, TTMessage.MessageType.Answer_Resp, TTMessage.MessageType.Flag_Request
+            Case TTMessage.MessageType.INDIVIDUAL_TO_PRESENTER, TTMessage.MessageType.INDIVIDUAL_TO_ALL
                 ' Incoming device traffic is filed under the sender's device id. Instructor
                 ' private messages below are filed under the recipient's device id.
                 Dim conversation As Conversation = Conversation.FindConversation(m.SourceDeviceID)
@@ -141,7 +141,7 @@ Partial Public Class TTMessageControl
                 End If
                 PlaceNewestSenderAtTop(recipient)
 
-            Case TTMessage.MessageType.Instructor_PM
+            Case TTMessage.MessageType.PRESENTER_TO_INDIVIDUAL
                 Dim conversation As Conversation = Conversation.FindConversation(m.RecipientDeviceID)
                 If conversation Is Nothing Then
                     conversation = New Conversation(m.RecipientDeviceID)
@@ -653,18 +653,18 @@ Partial Public Class TTMessageControl
         If String.IsNullOrEmpty(destination) Then
             ' An empty destination means a broadcast; instructor messages carry no sender device
             ' id.
-            AddMessage(Nothing, message, timeStamp, TTMessage.MessageType.Instructor_Text)
+            AddMessage(Nothing, message, timeStamp, TTMessage.MessageType.PRESENTER_TO_ALL)
         Else
-            AddMessage(Nothing, message, timeStamp, TTMessage.MessageType.Instructor_PM, destination)
+            AddMessage(Nothing, message, timeStamp, TTMessage.MessageType.PRESENTER_TO_INDIVIDUAL, destination)
         End If
     End Sub
 
     Public Sub OnFailedChatSend(ByVal errorCode As ITTMessagingController.ChatErrorCode, messageText As String) Implements ITTMessagingViewer.OnFailedChatSend
         Select Case errorCode
-            Case ITTMessagingController.ChatErrorCode.NotInSession
+            Case ITTMessagingController.ChatErrorCode.ParticipantNotInSession
                 RaiseEvent ShowAlert(My.Resources.Localization.DeviceLeftSessionAlertMessage, My.Resources.Localization.DeviceLeftSessionAlertTitle)
 
-            Case ITTMessagingController.ChatErrorCode.PMFailed
+            Case ITTMessagingController.ChatErrorCode.MessageTooLong, ITTMessagingController.ChatErrorCode.UnknownMessageError
                 ' The resource text holds a literal backslash-n, which is turned into a real line
                 ' break here.
                 RaiseEvent ShowAlert(Common.DisplayString(My.Resources.Localization.MessageFailedAlertMessage, messageText).Replace("\n", vbNewLine), My.Resources.Localization.MessageFailedAlertTitle)
@@ -672,7 +672,7 @@ Partial Public Class TTMessageControl
     End Sub
 
 #Region "Complex Filter not Implemented Here"
-    Public Sub OnFilterChanged() Implements ITTMessagingViewer.OnFilterChanged
+    Public Sub OnFilterChanged() Implements ITTParticipantListViewer.OnFilterChanged
     End Sub
 #End Region
 
@@ -684,10 +684,6 @@ Partial Public Class TTMessageControl
         If Recipient.CreateWithParticipant(newParticipant, Me) Is Nothing Then
             RecipientSort()
         End If
-    End Sub
-
-    Public Sub OnParticipantListChanged() Implements ITTParticipantListViewer.OnParticipantListChanged
-
     End Sub
 
     Public Sub OnParticipantMoved(ByVal participant As TTParticipant, ByVal oldPosition As Integer, ByVal newPosition As Integer) Implements ITTParticipantListViewer.OnParticipantMoved
@@ -719,7 +715,7 @@ Partial Public Class TTMessageControl
     ''' The reset empties everything. Stored feedback is then replayed through AddMessage. The
     ''' replayed history is marked as read and set to scroll to the bottom when first opened.
     ''' </summary>
-    Public Sub OnContinueSession(ByRef session As TTSession) Implements ITTMessagingViewer.OnContinueSession
+    Public Sub OnContinueSession(ByRef session As TTSession)
         OnResetSession(session)
         txtMessage.Clear()
 
@@ -741,7 +737,7 @@ Partial Public Class TTMessageControl
         End If
     End Sub
 
-    Public Sub OnResetSession(ByRef session As TTSession) Implements ITTMessagingViewer.OnResetSession
+    Public Sub OnResetSession(ByRef session As TTSession)
 
         If Recipient.Recipients IsNot Nothing AndAlso Recipient.Recipients.Count > 0 Then
             Recipient.Recipients.Clear()
@@ -824,7 +820,7 @@ Partial Public Class TTMessageControl
         RecipientSort()
     End Sub
 
-    Public Sub OnParticipantListChanged(ByVal participantList As TTParticipantList) Implements ITTParticipantListViewer.OnParticipantListChanged, ITTMessagingViewer.OnParticipantListChanged
+    Public Sub OnParticipantListChanged() Implements ITTParticipantListViewer.OnParticipantListChanged
 
         txtMessage.Text = ""
 
@@ -840,7 +836,7 @@ Partial Public Class TTMessageControl
         _allChat.Conversation.ScrollToBottomWhenNextSelected = True
         _allChat.IsSelected = True
 
-        _pList = participantList
+        _pList = If(_session Is Nothing, Nothing, _session.ParticipantList)
 
         If _pList IsNot Nothing Then
             _pList = _session.ParticipantList

@@ -176,7 +176,7 @@ Public MustInherit Class BaseController
         Analytics.EndPollingSession(_session)
 
         _currentResultsQuestion = Nothing
-        _session = New TTSession(TTSessionType.Standard)
+        _session = New TTSession(TTSessionType.DraleZa)
         _session.WorkingDirectory = Repository.WorkingSessionPath
         _session.ProductName = "DraleZa"
 
@@ -552,7 +552,7 @@ Public MustInherit Class BaseController
 
             ' The question lives in a throwaway session that copies the fonts, so it renders like
             ' session questions without being added to the session.
-            Dim tempSession As New TTSession(TTSessionType.Standard)
+            Dim tempSession As New TTSession(TTSessionType.DraleZa)
             tempSession.Template.AnswerFont = _session.Template.AnswerFont
             tempSession.Template.AnswerFontSize = _session.Template.AnswerFontSize
             tempSession.Template.QuestionFont = _session.Template.QuestionFont
@@ -623,7 +623,7 @@ Public MustInherit Class BaseController
 
         ' Stored in the session before sending. MessageSent uses an empty destination to mean
         ' broadcast.
-        CurrentSession.AddFeedback(New TTMessage(TTMessage.MessageType.Broadcast, message, "", ""))
+        CurrentSession.AddFeedback(New TTMessage(TTMessage.MessageType.PRESENTER_TO_ALL, message, "", ""))
         _responseSource.SendSessionMessage(message)
 
         RaiseEvent MessageSent("", message, Now)
@@ -652,7 +652,7 @@ Public MustInherit Class BaseController
 
         If String.IsNullOrEmpty(destination) Then Exit Sub
 
-        CurrentSession.AddFeedback(New TTMessage(TTMessage.MessageType.Private, message, String.Empty, destination))
+        CurrentSession.AddFeedback(New TTMessage(TTMessage.MessageType.PRESENTER_TO_INDIVIDUAL, message, String.Empty, destination))
         _responseSource.SendDeviceMessage(destination, message)
 
         RaiseEvent MessageSent(destination, message, messageTime)
@@ -756,7 +756,7 @@ Public MustInherit Class BaseController
 
         _channelManager = _responseSource.ChannelManager
         _presenterWare = _responseSource.PresenterWare
-        _presenterWare.PollingApp = Lorvonia.TTResponseSources.TTPresenterWare.ePollingApp.DraleZa
+        _presenterWare.PollingApp = Lorvonia.TTResponseSources.TTPresenterWare.ePollingApp.TPAW
         ' The mobile presenter only accepts data when the setting allows it.
         _presenterWare.AcceptData = _settings.EnableiPadPresenter
 
@@ -784,6 +784,8 @@ Public MustInherit Class BaseController
         TTLog.LogMessage(TTLog.LogEventType.Warning, [Enum].GetName(errorCode.GetType, errorCode), message)
 
         Select Case errorCode
+            ' 001's TTResponseSourceCodes declares (and raises) no Bad* codes; these cases build once it does.
+#If RESPONSE_SOURCE_BAD_CODES Then
             Case TTResponseSourceCodes.BadDeviceID
                 If _session IsNot Nothing Then
                     _session.AddEvent(New BadDeviceIdEvent(message))
@@ -830,6 +832,7 @@ Public MustInherit Class BaseController
                         _session.AddEvent(New BadUserInfoEvent("", ""))
                     End If
                 End If
+#End If
             Case Else
                 ' Other error codes are only logged, unless the message is this disconnect marker,
                 ' which shows a modal box.
@@ -842,7 +845,7 @@ Public MustInherit Class BaseController
 
     Private Sub ResponseSource_ClearResponse(ByRef deviceID As String) Handles _responseSource.ClearResponse
         ' Nothing is cleared when polling is disabled or there is no current question.
-        If _responseSource.PollingMode <> TTResponseSource.TPPollingMode.Disabled AndAlso _session.CurrentQuestion IsNot Nothing Then
+        If _responseSource.PollingMode <> TTResponseSource.TPPollingMode.Closed AndAlso _session.CurrentQuestion IsNot Nothing Then
             Dim response As TTResponse = _session.CurrentQuestion.Responses(deviceID)
             If response IsNot Nothing Then
                 response.Remove()
@@ -868,8 +871,8 @@ Public MustInherit Class BaseController
                 If Not _settings.AllowMessaging OrElse Not IsValidDevice(deviceID) OrElse (feedback = "?" AndAlso Not AllowFeedback(deviceID)) Then Exit Sub
             End If
 
-            _session.AddFeedback(New TTMessage(TTMessage.MessageType.Response, feedback, deviceID, ""))
-            RaiseEvent MessageReceived(deviceID, feedback, timeStamp, TTMessage.MessageType.Response)
+            _session.AddFeedback(New TTMessage(TTMessage.MessageType.INDIVIDUAL_TO_PRESENTER, feedback, deviceID, ""))
+            RaiseEvent MessageReceived(deviceID, feedback, timeStamp, TTMessage.MessageType.INDIVIDUAL_TO_PRESENTER)
         End If
     End Sub
 
@@ -883,8 +886,8 @@ Public MustInherit Class BaseController
             If Not _settings.AllowMessaging OrElse Not IsValidDevice(deviceID) OrElse (message = "?" AndAlso Not AllowFeedback(deviceID)) Then Exit Sub
         End If
 
-        _session.AddFeedback(New TTMessage(TTMessage.MessageType.Chat, message, deviceID, ""))
-        RaiseEvent MessageReceived(deviceID, message, timeStamp, TTMessage.MessageType.Chat)
+        _session.AddFeedback(New TTMessage(TTMessage.MessageType.INDIVIDUAL_TO_ALL, message, deviceID, ""))
+        RaiseEvent MessageReceived(deviceID, message, timeStamp, TTMessage.MessageType.INDIVIDUAL_TO_ALL)
     End Sub
 
     Public Sub ResponseSource_NewEvent(newEvent As ITTEvent) Handles _responseSource.NewEvent
@@ -898,7 +901,7 @@ Public MustInherit Class BaseController
     End Sub
 
     Public Sub ResponseSource_NewResponse(ByRef source As String, ByRef deviceID As String, ByRef response As String) Handles _responseSource.NewResponse
-        If _responseSource.PollingMode <> TTResponseSource.TPPollingMode.Disabled Then
+        If _responseSource.PollingMode <> TTResponseSource.TPPollingMode.Closed Then
             ' A polling object receives raw responses without validation, and they are not counted
             ' in the response totals.
             If _pollingObject IsNot Nothing Then
@@ -922,7 +925,7 @@ Public MustInherit Class BaseController
     End Sub
 
     Public Sub ResponseSource_NewPointResponse(ByRef source As String, ByRef deviceID As String, ByRef response As PointF) Handles _responseSource.NewPointResponse
-        If _responseSource.PollingMode <> TTResponseSource.TPPollingMode.Disabled Then
+        If _responseSource.PollingMode <> TTResponseSource.TPPollingMode.Closed Then
             If source = "ResponseWare" Then
                 If Not isValidRWDevice(deviceID) Then Exit Sub
             Else
@@ -970,11 +973,11 @@ Public MustInherit Class BaseController
     Public Sub ResponseSource_FailedChatSend(errorCode As TTResponseSourceCodes, messageText As String) Handles _responseSource.FailedChatSend
         ' Other codes are not forwarded to viewers.
         Select Case errorCode
-            Case TTResponseSourceCodes.FailedChat_MessageTooLong
+            Case TTResponseSourceCodes.RWWMessageTooLong
                 RaiseEvent FailedChatSend(ITTMessagingController.ChatErrorCode.MessageTooLong, messageText)
-            Case TTResponseSourceCodes.FailedChat_ParticipantNotInSession
+            Case TTResponseSourceCodes.RWWParticipantNotInSession
                 RaiseEvent FailedChatSend(ITTMessagingController.ChatErrorCode.ParticipantNotInSession, messageText)
-            Case TTResponseSourceCodes.FailedChat_UnknownError
+            Case TTResponseSourceCodes.RWWUnknownMessageError
                 RaiseEvent FailedChatSend(ITTMessagingController.ChatErrorCode.UnknownMessageError, messageText)
         End Select
     End Sub

@@ -7,7 +7,7 @@ Module TTQuestionExtensions
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()> _
     Public Function AnswerCount(ByVal oQuestion As TTQuestion) As Integer
-        If oQuestion.BaseQuestionType = TTQuestionType.MultiChoice Then
+        If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
             Return CType(oQuestion, MultiChoiceQuestion).AnswerCount
         Else
             Return 0
@@ -19,7 +19,7 @@ Module TTQuestionExtensions
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()> _
     Public Function Answers(ByVal oQuestion As ITTQuestion, ByVal Index As Integer) As TTAnswer
-        If oQuestion.Base.BaseQuestionType = TTQuestionType.MultiChoice Then
+        If oQuestion.Base.BaseQuestionType = TTQuestionType.SingleResponse Then
             Return CType(oQuestion, ITTMultiChoiceQuestion).Answers(Index)
         Else
             Return Nothing
@@ -27,7 +27,7 @@ Module TTQuestionExtensions
     End Function
     <System.Runtime.CompilerServices.Extension()> _
     Public Function Answers(ByVal oQuestion As TTQuestion) As IEnumerable(Of TTAnswer)
-        If oQuestion.BaseQuestionType = TTQuestionType.MultiChoice Then
+        If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
             Return CType(oQuestion, MultiChoiceQuestion).Answers
         Else
             Return Nothing
@@ -38,7 +38,7 @@ Module TTQuestionExtensions
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()> _
     Public Sub RemoveAnswer(ByVal oQuestion As TTQuestion, ByVal Index As Integer)
-        If oQuestion.BaseQuestionType = TTQuestionType.MultiChoice Then
+        If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
             CType(oQuestion, MultiChoiceQuestion).RemoveAnswer(Index)
         End If
     End Sub
@@ -47,7 +47,7 @@ Module TTQuestionExtensions
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()> _
     Public Function ResponseLimit(ByVal oQuestion As TTQuestion) As Integer
-        If oQuestion.BaseQuestionType = TTQuestionType.MultiChoice Then
+        If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
             Return CType(oQuestion, MultiChoiceQuestion).ResponseLimit
         Else
             Return 0
@@ -59,21 +59,21 @@ Module TTQuestionExtensions
         ' duplicates.
         If oQuestion.TPQuestionType = TTQuestionType.Essay Then
             Return True
-        ElseIf oQuestion.BaseQuestionType = TTQuestionType.MultiChoice Then
+        ElseIf oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
             Return CType(oQuestion, MultiChoiceQuestion).AllowDuplicates
         Else
             Return False
         End If
     End Function
     ''' <summary>
-    ''' Returns TTBulletStyle.None for a question that is not multiple-choice.
+    ''' Returns TTBulletStyle.NUMERIC for a question that is not multiple-choice.
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()> _
     Public Function BulletStyle(ByVal oQuestion As TTQuestion) As TTBulletStyle
-        If oQuestion.BaseQuestionType = TTQuestionType.MultiChoice Then
+        If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
             Return CType(oQuestion, MultiChoiceQuestion).BulletStyle
         Else
-            Return TTBulletStyle.None
+            Return TTBulletStyle.NUMERIC
         End If
     End Function
 End Module
