@@ -247,7 +247,7 @@ Friend MustInherit Class BaseSSOServiceAdapter
         ' and reported as False.
         Try
             Dim oCourse As New Turning.Repository.TTCourse
-            oCourse = Turning.Repository.Repository.CreateCourse(objPartList, False)
+            oCourse = Global.Turning.Repository.Repository.CreateCourse(objPartList, False)
             oCourse.UpdateLMSInfo(objPartList.LMSSource, objPartList.LMSSource, objPartList.LmsUrl)
             oCourse.SaveFile()
             Return True
@@ -302,7 +302,7 @@ Friend MustInherit Class BaseSSOServiceAdapter
             ' is known.
             httpData = LMSRestRequester.RequestApi.Instance.Request(LMSRestRequester.RequestApi.ConstructUri(host, GET_AUTHORIZATION_PATH, Nothing), "GET", Nothing, 10000)
 
-            Turning.Repository.TTLog.LogMessage(TTLog.LogEventType.ErrorType, "Authentication Data", httpData)
+            Global.Turning.Repository.TTLog.LogMessage(TTLog.LogEventType.ErrorType, "Authentication Data", httpData)
 
             'deserialize data
             Dim authenticationInfo As GetDefaultSSOAuthenticationPageResponse = JsonConvert.DeserializeObject(Of GetDefaultSSOAuthenticationPageResponse)(httpData)

@@ -40,13 +40,13 @@ Public Module LMSRegServerMerges
 		End If
 		Dim res = LorviLor.GetLMSParticipants(lmsurl, lmsIds, lmsParticipants)
 
-		' A timeout shows the server alert and then returns False below, like any other non-OK
+		' A failed request (a timeout too) shows the server alert and then returns False below, like any other non-OK
 		' result.
-		If res = LorviLor.TASResult.Timedout Then
+		If res = LorviLor.TASResult.UNKNOWN_ERROR Then
 			TTMsgBox.ShowForm(My.Resources.Localization.RegistrationServerErrorAlertMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.RegistrationServerErrorAlertTitle, Nothing, "OK")
 		End If
 
-		If res <> LorviLor.TASResult.OK Then
+		If res <> LorviLor.TASResult.SUCCESS Then
 			RemoveHandler LorviLor.DisplayReauthenticatePrompt, AddressOf DisplayReauthenticatePrompt
 			Return False
 		End If
@@ -125,7 +125,7 @@ Public Module LMSRegServerMerges
 		' Only the request URL is lowercased. LmsUrl later stores the value before lowercasing.
 		Dim res = LorviLor.GetLMSParticipants(LCase(lmsUrl), lmsIds, lmsParticipants)
 
-		If res = LorviLor.TASResult.Timedout Then
+		If res = LorviLor.TASResult.UNKNOWN_ERROR Then
 			TTMsgBox.ShowForm(My.Resources.Localization.RegistrationServerErrorAlertMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.RegistrationServerErrorAlertTitle, Nothing, "OK")
 		End If
 
@@ -138,7 +138,7 @@ Public Module LMSRegServerMerges
 
 		' The handler is removed on every exit. Leaving it attached would subscribe it twice on
 		' the next call.
-		If res <> LorviLor.TASResult.OK Then
+		If res <> LorviLor.TASResult.SUCCESS Then
 			RemoveHandler LorviLor.DisplayReauthenticatePrompt, AddressOf DisplayReauthenticatePrompt
 			Return False
 		End If

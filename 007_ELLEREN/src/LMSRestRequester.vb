@@ -104,7 +104,7 @@ Friend Module LMSRestRequester
                 resp = CType(req.GetResponse, HttpWebResponse)
                 If resp.Cookies.Count > 0 Then
                     ' Only cookie names are logged, never their values.
-                    TTLog.LogMessage(TTLog.LogEventType.Informational, "Cookies update", JsonConvert.SerializeObject(resp.Cookies.Cast(Of Cookie)().Select(Function(ck) ck.Name), Formatting.Indented))
+                    TTLog.LogMessage(TTLog.LogEventType.Informational, "Cookies update", JsonConvert.SerializeObject(resp.Cookies.Cast(Of Cookie)().Select(Function(ck) ck.Name), Newtonsoft.Json.Formatting.Indented))
                     For Each cookie As Cookie In resp.Cookies
                         AddCookie(cookie)
                     Next

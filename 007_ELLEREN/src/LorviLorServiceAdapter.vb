@@ -11,6 +11,15 @@ Public Class ILMSCourseComparer
     End Function
 End Class
 
+Public Class ParticipantInfoComparer
+    Implements IComparer(Of ParticipantInfo)
+
+    Public Function Compare(x As ParticipantInfo, y As ParticipantInfo) As Integer Implements IComparer(Of ParticipantInfo).Compare
+        Dim result As Integer = String.Compare(x.lastName, y.lastName, StringComparison.CurrentCultureIgnoreCase)
+        Return If(result <> 0, result, String.Compare(x.firstName, y.firstName, StringComparison.CurrentCultureIgnoreCase))
+    End Function
+End Class
+
 Public Class LorviLorServiceAdapter
 
     Public Function GetCourse(ByRef parentForm As Form) As List(Of ILMSCourse)
@@ -20,9 +29,9 @@ Public Class LorviLorServiceAdapter
 
         errorCode = LorviLor.GetParticipantLists(courses)
 
-        If errorCode = LorviLor.TASResult.eWebRegistrationToolError Then
+        If errorCode = LorviLor.TASResult.UNKNOWN_ERROR Then
             CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.RegistrationServerErrorAlertMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.RegistrationServerErrorAlertTitle, parentForm, "OK")
-        ElseIf errorCode = LorviLor.TASResult.eSuccess AndAlso courses IsNot Nothing Then
+        ElseIf errorCode = LorviLor.TASResult.SUCCESS AndAlso courses IsNot Nothing Then
             If courses.Count > 0 Then
 
                 cCourses = New List(Of ILMSCourse)
@@ -49,7 +58,7 @@ Public Class LorviLorServiceAdapter
         Dim participList As TTParticipantList = Nothing
         Dim participants As List(Of ParticipantInfo) = Nothing
 
-        If LorviLor.GetListParticipants(courseId, participants) = LorviLor.TASResult.eSuccess Then
+        If LorviLor.GetListParticipants(courseId, participants) = LorviLor.TASResult.SUCCESS Then
 
             participList = New Lorvonia.TTSessionLibrary.TTParticipantList()
             participList.Name = courseName
@@ -102,9 +111,9 @@ Public Class LorviLorServiceAdapter
         Dim loggedIn As Boolean = False
 
         Select Case LorviLor.LoginWithCookie()
-            Case LorviLor.AuthenticationResult.eSuccess
+            Case LorviLor.AuthenticationResult.AUTHENTICATED
                 loggedIn = True
-            Case LorviLor.AuthenticationResult.eCommunicationError
+            Case LorviLor.AuthenticationResult.SERVER_NOT_REACHABLE
                 loggedIn = False
                 CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.CommunicationErrorAlertMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.CommunicationErrorAlertTitle, parentForm, "OK")
             Case Else

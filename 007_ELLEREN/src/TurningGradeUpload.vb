@@ -9,8 +9,8 @@ Public Module TurningGradeUpload
     ''' upload fails or is cancelled.
     ''' </summary>
     Public Function UploadGradesAfterSave(session As TTSession) As Boolean
-        Turning.Repository.TTLog.LogMessage(TTLog.LogEventType.Info, "Uploading Grades After Save", Nothing)
-        If session Is Nothing OrElse Not session.HasRecordableData Then
+        Global.Turning.Repository.TTLog.LogMessage(TTLog.LogEventType.Info, "Uploading Grades After Save", Nothing)
+        If session Is Nothing OrElse Not session.HasResponses Then
             Return False
         End If
 
@@ -23,7 +23,7 @@ Public Module TurningGradeUpload
             Dim validatedParticipants As List(Of TTParticipant) = EnforceLicensing(session.ParticipantList, False)
 
             If validatedParticipants IsNot Nothing Then
-                Dim course As TTCourse = Turning.Repository.Repository.FindCourse(session.ParticipantList.GUID).OpenCourse
+                Dim course As TTCourse = Global.Turning.Repository.Repository.FindCourse(session.ParticipantList.GUID).OpenCourse
 
                 ' make sure that there's Meta-data in the session
                 session.MetaData = course.BuildNewMetadata(session, Nothing)

@@ -52,7 +52,7 @@ Partial Public Class frmLMS
     ''' object for Service.
     ''' </summary>
     ''' <remarks></remarks>
-    Private objILMSService As ILMSService
+    Private objILMSService As LMSServiceAdapter.ILMSServiceAdapter
     Private UpdatePart As Boolean = False
     Private chkcoursename As String = ""
     Private chkcourseid As String = ""
@@ -121,7 +121,7 @@ Partial Public Class frmLMS
 
 #Region " Friend Variables "
 
-    Friend LastParticipantListId As Guid = Guid.Empty
+    Public LastParticipantListId As Guid = Guid.Empty
 
 #End Region
 
@@ -312,7 +312,7 @@ Partial Public Class frmLMS
                         oDescriptor.Password = txtPwd.Text.Trim()
                         oDescriptor.LMSUrl = help.AdjustServerName(txtServerName.Text.Trim())
                     End If
-                    If objILMSService.UseSSOLogin Then
+                    If objILMSService IsNot Nothing AndAlso objILMSService.UseSSOLogin Then
                         strparameters = objILMSService.GetLDAPData(oDescriptor)
                         EnableDisableControlsWhilelogin_WRT(False)
                         pnlLogin.Hide()

@@ -355,7 +355,7 @@ Partial Public Class frmLMS
             If lstCourse.Count > 0 Then
                 For index = 1 To lstCourse.Count
                     Dim objCourse As ILMSCourse = lstCourse(index - 1)
-                    Dim item As CCBoxItem = New CCBoxItem(objCourse.Id, objCourse.Name)
+                    Dim item As CCBoxItem = New CCBoxItem(objCourse.Name, objCourse.Id)
                     chkCourseImport.Items.Add(item)
                 Next
             Else
@@ -491,7 +491,7 @@ Partial Public Class frmLMS
         Else
             lblUserMessage.Text = Language.DisplayString(Localization.Update_Participant_Success, updatedCount)
         End If
-        Turning.Repository.Analytics.LMSUpdate(Analytics.GetLMSType(UCase(Me.cboLMS.Text)))
+        Global.Turning.Repository.Analytics.LMSUpdate(Analytics.GetLMSType(UCase(Me.cboLMS.Text)))
     End Sub
 
     Private Sub btnUpdateParticipant_Click(sender As Object, e As EventArgs) Handles btnUpdateParticipant.Click

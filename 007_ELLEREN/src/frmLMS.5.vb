@@ -223,7 +223,7 @@ Partial Public Class frmLMS
             Else
                 AppendNode(TestRootNode, "testName", PMSessionTestName(session.SessionID))
             End If
-            AppendNode(TestRootNode, "PMTestId", Me(session.SessionID))
+            AppendNode(TestRootNode, "PMTestId", PMSessionTestId(session.SessionID))
 
             'Create Question(s) node
             Dim QuestionsRootNode As XmlNode = AppendNode(TestRootNode, "questions")
@@ -248,7 +248,7 @@ Partial Public Class frmLMS
                 ' the variable the answers block needs is always assigned for the current
                 ' question.
                 Select Case question.TPQuestionType
-                    Case TTQuestionType.MultipleChoice
+                    Case TTQuestionType.SingleResponse
                         mcq = CType(question, ITTMultiChoiceQuestion)
                         If Not (mcq.MultichoiceBase.TrueFalse) Then
                             ' SR is used for ordinary multiple choice, TF for true/false, and GR
@@ -257,7 +257,7 @@ Partial Public Class frmLMS
                         Else
                             PMQuestionType = "TF"
                         End If
-                    Case TTQuestionType.NumericResponse
+                    Case TTQuestionType.Numeric
                         xq = CType(question, NumericResponseQuestion)
                         PMQuestionType = "GR"
                     Case TTQuestionType.ShortAnswer
@@ -303,11 +303,11 @@ Partial Public Class frmLMS
                 Dim AnswersRootNode As XmlNode = AppendNode(QuestionNode, "answers")
                 Dim AnswerNode As XmlNode = Nothing
                 Select Case question.TPQuestionType
-                    Case TTQuestionType.MultipleChoice
+                    Case TTQuestionType.SingleResponse
                         Dim theAnswer As TTAnswer = Nothing
                         Dim correctValue As Double = 0
                         For ans As Integer = 0 To mcq.AnswerCount - 1
-                            theAnswer = mcq.Answers(ans)
+                            theAnswer = mcq.MultichoiceBase.Answers(ans)
 
                             ' A correct answer worth zero points is reported as 1 so it still
                             ' counts as correct, and incorrect answers report 0. IsValidPMQuestion
@@ -324,17 +324,17 @@ Partial Public Class frmLMS
 
                             AnswerNode = AppendNode(AnswersRootNode, "answer")
                             AppendNode(AnswerNode, "answerNumber", mcq.GetBullet(theAnswer))
-                            ' Numerals and LetterImparted bullets are reported as numeric answers;
+                            ' Numeric bullets are reported as numeric answers;
                             ' every other bullet style is reported as alphanumeric.
                             Select Case mcq.MultichoiceBase.BulletStyle
-                                Case TTBulletStyle.Numerals, TTBulletStyle.LetterImparted
+                                Case TTBulletStyle.NUMERIC, TTBulletStyle.NUMERIC_ZERO
                                     AppendNode(AnswerNode, "answerType", "numeric")
                                 Case Else
                                     AppendNode(AnswerNode, "answerType", "alphanumeric")
                             End Select
                             AppendNode(AnswerNode, "correctValue", correctValue.ToString())
                         Next
-                    Case TTQuestionType.NumericResponse
+                    Case TTQuestionType.Numeric
                         AnswerNode = AppendNode(AnswersRootNode, "answer")
                         AppendNode(AnswerNode, "answerNumber", xq.AcceptableValue.ToString())
                         AppendNode(AnswerNode, "answerType", "numeric")
@@ -355,7 +355,7 @@ Partial Public Class frmLMS
                     If pp.ResponseCount < 1 OrElse String.IsNullOrEmpty(pp.Userinfo) OrElse String.IsNullOrEmpty(pp.Header("lmsid")) Then : Continue For : End If
                     ' Responses are keyed by assigned device. Participants with no response to
                     ' this question are skipped.
-                    response = question.Responses(pp.AssignedDeviceID)
+                    response = question.Base.Responses(pp.AssignedDeviceID)
                     If IsNothing(response) Then : Continue For : End If
 
                     ResponseNode = AppendNode(ResponsesNode, "response")
@@ -396,26 +396,26 @@ Partial Public Class frmLMS
     End Function
 
     ''' <summary>
-    ''' Admits only multiple choice with exactly one correct answer, numeric responses other than
-    ''' dates and fractions, and short answer with a single numeric keyword. Every other question
+    ''' Admits only multiple choice with exactly one correct answer, numeric responses with a correct
+    ''' value, and short answer with a single numeric keyword. Every other question
     ''' type is rejected.
     ''' </summary>
     Private Function IsValidPMQuestion(ByVal question As ITTQuestion) As Boolean
         Select Case question.TPQuestionType
-            Case TTQuestionType.MultipleChoice
+            Case TTQuestionType.SingleResponse
                 Dim multiChoiceQuestion As ITTMultiChoiceQuestion = CType(question, ITTMultiChoiceQuestion)
                 Dim correctAnswers As Integer = 0
                 For idx As Integer = 0 To multiChoiceQuestion.AnswerCount - 1
-                    If multiChoiceQuestion.Answers(idx).IsCorrect Then
+                    If multiChoiceQuestion.MultichoiceBase.Answers(idx).IsCorrect Then
                         correctAnswers += 1
                     End If
                 Next
                 If correctAnswers <> 1 Then
                     Return False
                 End If
-            Case TTQuestionType.NumericResponse
+            Case TTQuestionType.Numeric
                 Dim numericResponseQuestion As NumericResponseQuestion = CType(question, NumericResponseQuestion)
-                If numericResponseQuestion.NumericValueType = NumericResponseValueType.Date OrElse numericResponseQuestion.NumericValueType = NumericResponseValueType.Fraction Then
+                If numericResponseQuestion.NumericValueType = NumericResponseValueType.None OrElse numericResponseQuestion.NumericValueType = NumericResponseValueType.RangeOnly Then
                     Return False
                 End If
             Case TTQuestionType.ShortAnswer

@@ -277,14 +277,14 @@ Partial Public Class frmLMS
 
     Protected Sub AddResponse(ByVal question As ITTQuestion)
         Select Case question.TPQuestionType
-            Case TTQuestionType.Numeric, TTQuestionType.MultiChoice, TTQuestionType.MultiSelect
+            Case TTQuestionType.Numeric, TTQuestionType.SingleResponse, TTQuestionType.MultiResponse
                 ' DirectCast makes the call bind to the ITTMultiChoiceQuestion overload. Passed as
                 ' ITTQuestion, it would resolve to this method again.
                 AddResponse(DirectCast(question, ITTMultiChoiceQuestion))
-            Case TTQuestionType.ShortAnswer, TTQuestionType.YesNo, TTQuestionType.Mix, TTQuestionType.Sort, TTQuestionType.TrueFalse, TTQuestionType.FillBlank, TTQuestionType.ExplanationText
+            Case TTQuestionType.ShortAnswer, TTQuestionType.Essay, TTQuestionType.HotSpot
                 ' none of these types are given in responses.
 
-            Case TTQuestionType.Priority, TTQuestionType.Matchpair
+            Case TTQuestionType.PriorityRanking, TTQuestionType.Matching
 
         End Select
     End Sub
@@ -426,7 +426,7 @@ Partial Public Class frmLMS
                     End If
                     LastParticipantListId = help.SaveIntoRepository(objPartList)
 
-                    Turning.Repository.Analytics.LMSImport(Analytics.GetLMSType(UCase(cboLMS.Text)))
+                    Global.Turning.Repository.Analytics.LMSImport(Analytics.GetLMSType(UCase(cboLMS.Text)))
                     UpdatedCount = UpdatedCount + 1
                 End If
             Next
@@ -500,10 +500,9 @@ Partial Public Class frmLMS
                 updatedCount = oCourse.UpdateParticipantList(objPartList, False, True)
             End If
 
-            ' Upper bound 1 gives two arguments for ShowCourse: the course and Nothing.
-            Dim objMainCourse(1) As Object
+            ' ShowCourse takes the course as its one argument.
+            Dim objMainCourse(0) As Object
             objMainCourse(0) = oCourse 'object of course instance  
-            objMainCourse(1) = Nothing
             Call help.CreatePrarameterisedAssemblyObject("DraleZa.frmResultsManager", "ShowCourse", objMainCourse)
             Return updateWorker.Result
         Catch LMSex As LMSException
@@ -690,7 +689,7 @@ Partial Public Class frmLMS
                 If pmTestSelection.ShowDialog() = Windows.Forms.DialogResult.OK Then
                     ' The chosen test is stored per SessionID, and column 3 of the grid shows its
                     ' name.
-                    Me.PMSessionAssignedExam(sess.SessionID) = pmTestSelection.TestId
+                    Me.PMSessionTestId(sess.SessionID) = pmTestSelection.TestId
                     Me.PMSessionTestName(sess.SessionID) = pmTestSelection.TestName
                     dgvExportInfo.SelectedRows(0).Cells(3).Value = pmTestSelection.TestName
                 End If

@@ -55,7 +55,7 @@ Public Class frmManualAccountUpdate
 
         ' LMS IDs are sent upper-cased, and the address is sent lower-cased with a trailing slash.
         Dim result = VelviTra.LorviLor.GetLMSParticipants(LCase(lmsUrl), queryList, participants)
-        If result = LorviLor.TASResult.WebCommunicationError Then
+        If result = LorviLor.TASResult.UNKNOWN_ERROR Then
             CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.RegistrationServerErrorAlertMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.RegistrationServerErrorAlertTitle)
         End If
 

@@ -129,6 +129,10 @@ Partial Public Module Repository
         Dim courseID As Guid = oList.GUID
         If Not bKeepGUID OrElse courseID = Guid.Empty OrElse FindCourse(courseID) IsNot Nothing Then courseID = Guid.NewGuid
         Dim oCourse As New TTLiveCourse(courseID, oList.MakeCopy(True))
+        ' Grade entries are keyed by participant ID; an imported roster comes without IDs.
+        For Each oPart In oCourse.MasterList.Participants.Where(Function(p) String.IsNullOrEmpty(p.ID))
+            oPart.ID = Guid.NewGuid.ToString
+        Next
         Dim info As New TTCourseInfo(oCourse)
         _courses.Add(info)
         oCourse.SaveFile()

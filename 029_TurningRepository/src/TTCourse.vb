@@ -241,14 +241,16 @@ Partial Public Module Repository
         Public Function UpdateParticipantList(ByVal oList As TTParticipantList, ByVal bReplace As Boolean, ByVal bRemoveMissing As Boolean) As Integer
             Dim count As Integer = 0
             For Each oSource In oList.Participants.ToList
-                If String.IsNullOrEmpty(oSource.ID) Then Continue For
-                Dim oTarget As TTParticipant = MasterList.FindParticipantByID(oSource.ID)
+                If String.IsNullOrEmpty(oSource.ID) AndAlso String.IsNullOrEmpty(oSource.Header("lmsid")) Then Continue For
+                Dim oTarget As TTParticipant = FindMatch(MasterList, oSource)
                 If oTarget Is Nothing Then oTarget = MasterList.AddParticipant()
+                Dim sID As String = If(String.IsNullOrEmpty(oTarget.ID), If(String.IsNullOrEmpty(oSource.ID), Guid.NewGuid.ToString, oSource.ID), oTarget.ID)
                 oSource.CopyInfoTo(oTarget)
+                oTarget.ID = sID
                 count += 1
             Next
             If bRemoveMissing Then
-                For Each oPart In MasterList.Participants.Where(Function(p) oList.FindParticipantByID(p.ID) Is Nothing).ToList
+                For Each oPart In MasterList.Participants.Where(Function(p) FindMatch(oList, p) Is Nothing).ToList
                     oPart.CopyInfoTo(RemovedList.AddParticipant())
                     oPart.Remove()
                 Next
@@ -257,6 +259,17 @@ Partial Public Module Repository
             MasterList.ModifiedDate = Now
             SaveFile()
             Return count
+        End Function
+
+        ''' <summary>The participant of oList that stands for oPart: same ID, or for an LMS roster (no IDs) the same LMS ID.</summary>
+        Private Shared Function FindMatch(ByVal oList As TTParticipantList, ByVal oPart As TTParticipant) As TTParticipant
+            If Not String.IsNullOrEmpty(oPart.ID) Then
+                Dim oFound As TTParticipant = oList.FindParticipantByID(oPart.ID)
+                If oFound IsNot Nothing Then Return oFound
+            End If
+            Dim sLmsID As String = oPart.Header("lmsid")
+            If String.IsNullOrEmpty(sLmsID) Then Return Nothing
+            Return oList.Participants.FirstOrDefault(Function(p) p.Header("lmsid") = sLmsID)
         End Function
 
         ''' <summary>An LMS list that the LMS owns: it replaces the participants' details and membership.</summary>

@@ -196,10 +196,10 @@ Namespace Helper
             DirectoryPath = AppDomain.CurrentDomain.BaseDirectory
             Dim di As New IO.DriveInfo(IO.Path.GetPathRoot(Application.ExecutablePath))
             Try
-                If Not System.IO.File.Exists(DirectoryPath & "lms_properties.xml") Then
+                If Not System.IO.File.Exists(IO.Path.Combine(DirectoryPath, "lms_properties.xml")) Then
                     Throw (New Exception)
                 End If
-                Return Convert.ToString(DirectoryPath) & "\lms_properties.xml"
+                Return IO.Path.Combine(DirectoryPath, "lms_properties.xml")
 
             Catch ex As Exception
                 ' Any failure, including a missing file, reaches the caller as LMSException of
@@ -284,13 +284,14 @@ Namespace Helper
         '' <returns></returns>
         Public Function CreatePrarameterisedAssemblyObject(ByVal ObjectName As String, ByVal MethodName As String, ByVal Parameters As Object) As Object
 
-            Dim CurrentAssembly As [Assembly] = [Assembly].GetEntryAssembly
-            Dim TypeToLoad As Type = CurrentAssembly.GetType(ObjectName.Trim())
+            ' The type is looked up in every loaded assembly (a host such as the slide-show add-in is not the entry assembly), and
+            ' an open form of that type is used, so the window the user sees shows the result.
+            Dim TypeToLoad As Type = AppDomain.CurrentDomain.GetAssemblies().Select(Function(a) a.GetType(ObjectName.Trim())).FirstOrDefault(Function(t) t IsNot Nothing)
             Dim ObjectReference As Object = Nothing
             Dim rForm As Form
 
             Try
-                ObjectReference = Activator.CreateInstance(TypeToLoad)
+                ObjectReference = If(Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) TypeToLoad.IsInstanceOfType(f)), Activator.CreateInstance(TypeToLoad))
                 rForm = DirectCast(ObjectReference, Form)
                 ' Parameters must be an Object array whose items match the method's parameters in
                 ' order.

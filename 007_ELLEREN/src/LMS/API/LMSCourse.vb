@@ -17,19 +17,19 @@ Public Class LMSCourse
 
     Public Property Id() As String Implements ILMSCourse.Id
         Get
-            Return iName
+            Return iId
         End Get
         Set(ByVal value As String)
-            iName = value
+            iId = value
         End Set
     End Property
 
     Public Property Name() As String Implements ILMSCourse.Name
         Get
-            Return iId
+            Return iName
         End Get
         Set(ByVal value As String)
-            iId = value
+            iName = value
         End Set
     End Property
 

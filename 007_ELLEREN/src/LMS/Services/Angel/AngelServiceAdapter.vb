@@ -330,7 +330,7 @@ Namespace LMS.Services.Angel
                 objCourse = New Turning.Repository.TTCourse
                 ' The course built from the roster replaces the instance created on the line
                 ' above.
-                objCourse = Turning.Repository.Repository.CreateCourse(objPartList, False)
+                objCourse = Global.Turning.Repository.Repository.CreateCourse(objPartList, False)
                 objCourse.UpdateLMSInfo(objPartList.LMSSource, objPartList.LMSSource, objPartList.LmsUrl)
                 objCourse.SaveFile()
                 Return True

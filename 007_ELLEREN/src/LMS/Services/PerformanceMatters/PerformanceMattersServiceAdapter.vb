@@ -335,7 +335,7 @@ Namespace LMS.Services.PerformanceMatters
 
                     participant = participantList.AddParticipant
 
-                    participant.set_Header("lmsid", pmStudentId)
+                    participant.Header("lmsid") = pmStudentId
                     participant.Userinfo = SISStudentId
                     participant.LastName = Lastname
                     participant.FirstName = Firstname
