@@ -64,7 +64,7 @@ Module Common
                     Return False
                 End If
 
-                Dim bIsEmpty As Boolean = Not m_oSession.HasRecordableData
+                Dim bIsEmpty As Boolean = Not m_oSession.HasResponses
                 If bIsEmpty Then
                     ShowForm(Localization.NoSessionData, MsgBoxStyle.OkOnly, My.Application.Info.ProductName, Nothing, "OK")
                     Return True
@@ -119,7 +119,7 @@ Module Common
                         UploadGradesAfterSave(m_oSession)
                     End If
                     If noCancel Then
-                        DR = PowerPointExitSave(m_oSession, m_oSession.FileName, True)
+                        DR = SaveSessionFile(m_oSession, m_oSession.MetaData, m_oSession.FileName, True)
                     ElseIf isAuto Then
                         DR = AutoSaveSessionFile(m_oSession, m_oSession.FileName, True)
                     Else
@@ -153,7 +153,7 @@ Module Common
 
         If m_oSession Is Nothing Then Return True
 
-        If m_oSession.HasRecordableData = False Then
+        If m_oSession.HasResponses = False Then
             ShowForm(Localization.NoSessionData, MsgBoxStyle.OkOnly, My.Application.Info.ProductName, Nothing, "OK")
             Return True
         End If
@@ -186,7 +186,7 @@ Module Common
                 UploadGradesAfterSave(m_oSession)
             End If
             If noCancel Then
-                DR = PowerPointExitSave(m_oSession, oSaveFile.FileName, True)
+                DR = SaveSessionFile(m_oSession, m_oSession.MetaData, oSaveFile.FileName, True)
             Else
                 DR = SaveSessionFile(m_oSession, m_oSession.MetaData, oSaveFile.FileName, True)
 

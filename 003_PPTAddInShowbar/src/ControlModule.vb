@@ -13,11 +13,12 @@ Imports TurningControls
 Imports TTUserControls
 Imports TTChart
 Imports Lorvonia.TTCore
-Imports Turning.MivoRia
+Imports MivoRia
 Imports Lorvonia.TTSessionLibrary.TTEvents
 Imports TTParticipantEditor
 Imports CYVIRO
 Imports TTResponseGrids
+Imports TTMessage = Turning.TTNamedPipe.TTMessage
 
 ''' <summary>
 ''' Module-level state for the polling toolbar: the pipe to the slide add-in, the current session,
@@ -310,7 +311,7 @@ Module ControlModule
     ''' loaded the participants.
     ''' </summary>
     Public Sub CreateSession()
-        m_oSession = New TTSession(TTSessionType.TTPPT)
+        m_oSession = New TTSession(TTSessionType.DraleZa)
         m_oSession.WorkingDirectory = m_WorkingSessionPath
 
         Select Case m_oPListType
@@ -322,7 +323,7 @@ Module ControlModule
                 m_oSession.ApplyParticipantList(m_oParticipantList, Nothing, False)
         End Select
 
-        m_oSession.SessionType = TTSessionType.TTPPT
+        m_oSession.SessionType = TTSessionType.DraleZa
         m_oSession.ProductName = My.Application.Info.ProductName
         m_oSession.ProductVersion = Application.ProductVersion
         m_oGrid.LoadParticipants(m_oSession.ParticipantList)
@@ -392,7 +393,7 @@ Module ControlModule
                     oMsg.Value("id") = ShowGUID(_continuedSessionPList.GUID) Then
                         ' A copy is applied so that choosing this entry again starts from the list
                         ' as loaded, not from the session's edited one.
-                        m_oSession.ApplyParticipantList(_continuedSessionPList.MakeCopy, Nothing, False)
+                        m_oSession.ApplyParticipantList(_continuedSessionPList.MakeCopy(True), Nothing, False)
                     ElseIf oMsg.Value("id") = _LastParticipantListType Then
                         If OpenParticipantListFile(_LastParticipantListFile) Then
                             m_oSession.ApplyParticipantList(m_oParticipantList, Nothing, False)
@@ -408,7 +409,7 @@ Module ControlModule
                         End If
                         ' The course master list is copied so session edits do not change the
                         ' stored course.
-                        m_oParticipantList = ParticipantList.OpenCourse.MasterList.MakeCopy()
+                        m_oParticipantList = ParticipantList.OpenCourse.MasterList.MakeCopy(True)
                         m_oSession.ApplyParticipantList(m_oParticipantList, Nothing, False)
                     End If
             End Select
@@ -504,7 +505,7 @@ Module ControlModule
                 If oNewSession Is Nothing Then
                     oNewSession = Nothing
                 Else
-                    If oNewSession.SessionType = TTSessionType.TTPL Then
+                    If oNewSession.SessionType = TTSessionType.TorleVia Then
                         oNewSession = Nothing
                         TTMsgBox.ShowForm(My.Resources.Localization.SelfPacedNotLoadedMessage, MsgBoxStyle.OkOnly, "", Nothing, "OK")
                     End If
@@ -548,7 +549,7 @@ Module ControlModule
                         m_oPListType = "plist"
                         ' A copy without unassigned participants is kept, so the list can be
                         ' offered and reapplied by its GUID later.
-                        _continuedSessionPList = oNewSession.ParticipantList.MakeCopy
+                        _continuedSessionPList = oNewSession.ParticipantList.MakeCopy(True)
                         _continuedSessionPList.StripUnassignedParticipants()
                         m_oParticipantList = _continuedSessionPList
                     End If
@@ -575,7 +576,7 @@ Module ControlModule
                 Next
                 ' Any loaded session runs as a slide-show session. The device mode follows whether
                 ' the session was recorded with simulated responses.
-                m_oSession.SessionType = TTSessionType.TTPPT
+                m_oSession.SessionType = TTSessionType.DraleZa
                 If m_oSession.Simulated() = True Then
                     ResponseDevices.UseSimulated = True
                 Else
@@ -979,7 +980,7 @@ Module ControlModule
             oMsg.Value("ir") = False
         End If
 
-        oMsg.Value("hasdata") = m_oSession.HasRecordableData
+        oMsg.Value("hasdata") = m_oSession.HasResponses
         oMsg.Value("dirtysession") = m_oSession.IsDirty
 
         oMsg.Value("participantcount") = m_oSession.ParticipantCount()
@@ -1190,21 +1191,21 @@ Module ControlModule
             For iResultIndex = 0 To oResults.Results.Count - 2
                 Select Case iDataFormat
                     Case TTChart.ITTChartSettings.DataValueFormat.Count
-                        sResult = CStr(oResults.Result(iResultIndex).Count()) & vbTab
+                        sResult = CStr(oResults.Result(iResultIndex).Count) & vbTab
                     Case TTChart.ITTChartSettings.DataValueFormat.PercentWhole
                         ' Percent of responses: 1 of 3 gives "33", "33.3" or "33.33" for whole,
                         ' one and two decimals. A format outside these four leaves the cell empty.
                         sResult = DisplayString(
                             My.Resources.Localization.Number_Percent, FormatNumber(
-                                100 * oResults.Result(iResultIndex).Count() / oResults.Responses, 0)) & vbTab
+                                100 * oResults.Result(iResultIndex).Count / oResults.Responses, 0)) & vbTab
                     Case TTChart.ITTChartSettings.DataValueFormat.PercentOneDecimal
                         sResult = DisplayString(
                             My.Resources.Localization.Number_Percent, FormatNumber(
-                                100 * oResults.Result(iResultIndex).Count() / oResults.Responses, 1)) & vbTab
+                                100 * oResults.Result(iResultIndex).Count / oResults.Responses, 1)) & vbTab
                     Case TTChart.ITTChartSettings.DataValueFormat.PercentTwoDecimals
                         sResult = DisplayString(
                             My.Resources.Localization.Number_Percent, FormatNumber(
-                                100 * oResults.Result(iResultIndex).Count() / oResults.Responses, 2)) & vbTab
+                                100 * oResults.Result(iResultIndex).Count / oResults.Responses, 2)) & vbTab
                 End Select
                 ' The local decimal separator becomes "." so the add-in reads the same number
                 ' under any culture.
@@ -1216,22 +1217,22 @@ Module ControlModule
 
             Select Case iDataFormat
                 Case TTChart.ITTChartSettings.DataValueFormat.Count
-                    sResult = CStr(oResults.Result(iResultIndex).Count())
+                    sResult = CStr(oResults.Result(iResultIndex).Count)
 
                 Case TTChart.ITTChartSettings.DataValueFormat.PercentWhole
                     sResult = DisplayString(
                         My.Resources.Localization.Number_Percent, FormatNumber(
-                            100 * oResults.Result(iResultIndex).Count() / oResults.Responses, 0))
+                            100 * oResults.Result(iResultIndex).Count / oResults.Responses, 0))
 
                 Case TTChart.ITTChartSettings.DataValueFormat.PercentOneDecimal
                     sResult = DisplayString(
                         My.Resources.Localization.Number_Percent, FormatNumber(
-                            100 * oResults.Result(iResultIndex).Count() / oResults.Responses, 1))
+                            100 * oResults.Result(iResultIndex).Count / oResults.Responses, 1))
 
                 Case TTChart.ITTChartSettings.DataValueFormat.PercentTwoDecimals
                     sResult = DisplayString(
                         My.Resources.Localization.Number_Percent, FormatNumber(
-                            100 * oResults.Result(iResultIndex).Count() / oResults.Responses, 2))
+                            100 * oResults.Result(iResultIndex).Count / oResults.Responses, 2))
 
             End Select
 
@@ -1317,25 +1318,25 @@ Module ControlModule
             For iResultIndex = 0 To oQuestion.AnswerCount - 2
                 Select Case iDataFormat
                     Case TTChart.ITTChartSettings.DataValueFormat.Count
-                        sResult = CStr(oResults.Result(iResultIndex).Count()) & vbTab
+                        sResult = CStr(oResults.Result(iResultIndex).Count) & vbTab
                     Case TTChart.ITTChartSettings.DataValueFormat.PercentWhole
                         ' Divisors below 1 are taken as 1, so an empty group shows 0% instead of
                         ' failing. Example: 3 of 12 responders gives "25".
                         sResult = DisplayString(My.Resources.Localization.Number_Percent, _
                                 FormatNumber(
-                                    100 * oResults.Result(iResultIndex).Count() _
+                                    100 * oResults.Result(iResultIndex).Count _
                                     / IIf(iResponseDivisor < 1, 1, iResponseDivisor), 0)) _
                                     & vbTab
                     Case TTChart.ITTChartSettings.DataValueFormat.PercentOneDecimal
                         sResult = DisplayString(My.Resources.Localization.Number_Percent, _
                                 FormatNumber(
-                                    100 * oResults.Result(iResultIndex).Count() _
+                                    100 * oResults.Result(iResultIndex).Count _
                                     / IIf(iResponseDivisor < 1, 1, iResponseDivisor), 1)) _
                                     & vbTab
                     Case TTChart.ITTChartSettings.DataValueFormat.PercentTwoDecimals
                         sResult = DisplayString(My.Resources.Localization.Number_Percent, _
                                 FormatNumber(
-                                    100 * oResults.Result(iResultIndex).Count() _
+                                    100 * oResults.Result(iResultIndex).Count _
                                     / IIf(iResponseDivisor < 1, 1, iResponseDivisor), 2)) _
                                     & vbTab
                 End Select
@@ -1347,21 +1348,21 @@ Module ControlModule
 
             Select Case iDataFormat
                 Case TTChart.ITTChartSettings.DataValueFormat.Count
-                    sResult = CStr(oResults.Result(iResultIndex).Count())
+                    sResult = CStr(oResults.Result(iResultIndex).Count)
                 Case TTChart.ITTChartSettings.DataValueFormat.PercentWhole
                     sResult = DisplayString(My.Resources.Localization.Number_Percent, _
                                 FormatNumber(
-                                    100 * oResults.Result(iResultIndex).Count() _
+                                    100 * oResults.Result(iResultIndex).Count _
                                     / IIf(iResponseDivisor < 1, 1, iResponseDivisor), 0))
                 Case TTChart.ITTChartSettings.DataValueFormat.PercentOneDecimal
                     sResult = DisplayString(My.Resources.Localization.Number_Percent, _
                                 FormatNumber(
-                                    100 * oResults.Result(iResultIndex).Count() _
+                                    100 * oResults.Result(iResultIndex).Count _
                                     / IIf(iResponseDivisor < 1, 1, iResponseDivisor), 1))
                 Case TTChart.ITTChartSettings.DataValueFormat.PercentTwoDecimals
                     sResult = DisplayString(My.Resources.Localization.Number_Percent, _
                                 FormatNumber(
-                                    100 * oResults.Result(iResultIndex).Count() _
+                                    100 * oResults.Result(iResultIndex).Count _
                                     / IIf(iResponseDivisor < 1, 1, iResponseDivisor), 2))
             End Select
             sResult = Replace(sResult, Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
@@ -1488,9 +1489,9 @@ Module ControlModule
 
             m_ofrmMain.StartWorking(My.Resources.Localization.ShowingResults)
 
-            If question.TPQuestionType = TTQuestionType.MultipleChoice _
-               OrElse question.TPQuestionType = TTQuestionType.TrueFalse _
-               OrElse question.TPQuestionType = TTQuestionType.WordCloudV2 Then
+            If question.TPQuestionType = TTQuestionType.SingleResponse _
+               OrElse question.TPQuestionType = TTQuestionType.MultiResponse _
+               OrElse question.TPQuestionType = TTQuestionType.SingleResponse Then
 
                 chartColors = New List(Of List(Of Integer))
                 Dim mcQuestion As MultiChoiceQuestion = CType(question, MultiChoiceQuestion)
@@ -1601,7 +1602,7 @@ Module ControlModule
     End Sub
     Private Sub EndReview()
 
-        If g_oResponseSource.RWWState = Lorvonia.MelveRen.ResponseWareServer.ResponseWareState.ReviewingResults AndAlso IsPolling = False Then
+        If g_oResponseSource.RWWState = Lorvonia.MelveRen.ResponseWareServer.ResponseWareState.PRESENTATION_REVIEW AndAlso IsPolling = False Then
             g_oResponseSource.EndReview()
 
         End If
@@ -1658,7 +1659,7 @@ Module ControlModule
             End If
         End If
 
-        Dim oNewSession As New TTSession(TTSessionType.TTNL)
+        Dim oNewSession As New TTSession(TTSessionType.QuestionList)
         Dim bytes = Encoding.UTF8.GetBytes(message.Value("Question"))
         Dim stream = New MemoryStream(bytes)
         oNewSession.LoadQuestionList(stream, Nothing, True)
@@ -1781,14 +1782,14 @@ Module ControlModule
     Private Sub PollWager(ByVal message As TTMessage)
         Analytics.PollingSession.used_wagers = True
 
-        Dim oNewSession As New TTSession(TTSessionType.TTNL)
+        Dim oNewSession As New TTSession(TTSessionType.QuestionList)
         Dim bytes = Encoding.UTF8.GetBytes(message.Value("Question"))
         Dim stream = New MemoryStream(bytes)
         oNewSession.LoadQuestionList(stream, Nothing, True)
         _ExpectedParticipantCount = 0
 
         m_oActiveWager = New WagerHandler(message.Value("QuestionHTML"))
-        m_oActiveWager.BulletStyle = oNewSession.Question(0).BulletStyle()
+        m_oActiveWager.BulletStyle = CType(oNewSession.Question(0), MultiChoiceQuestion).BulletStyle()
         IsWagerPolling = True
         ResponseDevices.SetPollingObject(m_oActiveWager)
         ResponseDevices.StartPolling(m_oActiveWager)
@@ -1911,7 +1912,7 @@ Module ControlModule
                 Case ClientMessages.Client_PollM2M
                     Dim bytes = Encoding.UTF8.GetBytes(oMsg.Value("Question"))
                     Dim stream = New MemoryStream(bytes)
-                    Dim oNewSession As New TTSession(TTSessionType.TTNL)
+                    Dim oNewSession As New TTSession(TTSessionType.QuestionList)
                     oNewSession.LoadQuestionList(stream, Nothing, True)
                     m_oSession.CurrentQuestion = m_oSession.PollQuestion(oNewSession.Question(0))
                     oM2M = CType(m_oSession.CurrentQuestion, M2MQuestion)
@@ -1996,7 +1997,7 @@ Module ControlModule
                     ' Live updates are spaced 1 s for multiple choice, 2 s for hot spot and 5 s
                     ' for other types. With no current question this throws and the catch answers
                     ' instead.
-                    If m_oSession.CurrentQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                    If m_oSession.CurrentQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                         _LiveResultsTime = 1000
                     ElseIf m_oSession.CurrentQuestion.BaseQuestionType = TTQuestionType.HotSpot Then
                         _LiveResultsTime = 2000
@@ -2241,7 +2242,7 @@ Module ControlModule
                     g_oPipeServer.SendMessage(oMsgResponse)
 
                 Case ClientMessages.Client_FindStandards
-                    Dim oNewSession As New TTSession(TTSessionType.MivoRia)
+                    Dim oNewSession As New TTSession(TTSessionType.QuestionList)
                     Dim bytes = Encoding.UTF8.GetBytes(oMsg.Value("Session"))
                     Dim stream = New MemoryStream(bytes)
                     Dim oMsgResponse As TTMessage
@@ -2403,11 +2404,11 @@ Module ControlModule
                     End If
 
                 Case ClientMessages.Client_ExpandResponseGrid
-                    ShowResponseGrid(Lorvonia.TTSessionLibrary.TTQuestion.TTResponseGrid.Large)
+                    ShowResponseGrid(Lorvonia.TTSessionLibrary.TTQuestion.TTResponseGrid.TABLE)
                 Case ClientMessages.Client_ShowResponseGrid
-                    ShowResponseGrid(Lorvonia.TTSessionLibrary.TTQuestion.TTResponseGrid.Small)
+                    ShowResponseGrid(Lorvonia.TTSessionLibrary.TTQuestion.TTResponseGrid.TABLE)
                 Case ClientMessages.Client_HideResponseGrid
-                    ShowResponseGrid(Lorvonia.TTSessionLibrary.TTQuestion.TTResponseGrid.None)
+                    ShowResponseGrid(Lorvonia.TTSessionLibrary.TTQuestion.TTResponseGrid.NONE)
 
                 Case ClientMessages.Client_CreateParticipantList
                     frmTPActivity.ShowForm()
@@ -2545,7 +2546,7 @@ Module ControlModule
                 If Repository.isOfflineLogin() Then
                     Return
                 End If
-                Dim ofrmLMSImport As New ELLEREN.frmLMS(ELLEREN.frmLMS.LMSActionType.Import, g_oSettings)
+                Dim ofrmLMSImport As New ELLEREN.frmLMS(ELLEREN.frmLMS.LMSActionType.Download, g_oSettings)
                 ofrmLMSImport.ShowDialog(Nothing)
                 If ofrmLMSImport.LastParticipantListId <> Guid.Empty Then
                     Dim oCourseInfo As TTCourseInfo = Repository.FindCourse(ofrmLMSImport.LastParticipantListId)
@@ -2566,7 +2567,7 @@ Module ControlModule
                     Return
                 End If
                 If oImport.RemovedDuplicates.Count > 0 Then
-                    frmDuplicatesRemoved._delegateDisplay.Invoke(oImport.RemovedDuplicates)
+                    Repository.RaiseRemoveDuplicates(oImport.RemovedDuplicates)
                 End If
 
                 SetParticipantList(pList.MasterList)
@@ -2653,17 +2654,17 @@ Module ControlModule
                         HideResponseGrid()
                     Else
                         Dim eType As TTQuestion.TTResponseGrid = GetResponseGridType()
-                        If eType = TTQuestion.TTResponseGrid.Automatic Then
+                        If eType = TTQuestion.TTResponseGrid.NONE Then
                             eType = g_oSettings.TPResponseGridType
                         End If
 
                         Select Case eType
-                            Case TTQuestion.TTResponseGrid.Small
-                                ShowResponseGrid(TTQuestion.TTResponseGrid.Small)
-                            Case TTQuestion.TTResponseGrid.Large
-                                ShowResponseGrid(TTQuestion.TTResponseGrid.Large)
-                            Case TTQuestion.TTResponseGrid.None
-                                ShowResponseGrid(TTQuestion.TTResponseGrid.None)
+                            Case TTQuestion.TTResponseGrid.TABLE
+                                ShowResponseGrid(TTQuestion.TTResponseGrid.TABLE)
+                            Case TTQuestion.TTResponseGrid.RESPONSE
+                                ShowResponseGrid(TTQuestion.TTResponseGrid.RESPONSE)
+                            Case TTQuestion.TTResponseGrid.NONE
+                                ShowResponseGrid(TTQuestion.TTResponseGrid.NONE)
                         End Select
                     End If
 
@@ -2915,7 +2916,7 @@ Module ControlModule
         ResponseDevices.SetPollingObject(frmAttendanceForm)
         SetForegroundWindow(m_ofrmMain.Handle)
         If m_ofrmMain Is Nothing OrElse m_ofrmMain.IsDisposed Then
-            frmAttendanceForm.ShowDialog()
+            frmAttendanceForm.ShowDialog(Nothing)
         Else
             frmAttendanceForm.ShowDialog(m_ofrmMain)
         End If
@@ -2992,7 +2993,7 @@ Module ControlModule
                         ' repository course.
                         If _LastParticipantListType = ShowGUID(m_oSession.ParticipantList.GUID) Then
                             ofrm.ApplyRegistrations()
-                            Dim oPLCopy = m_oSession.ParticipantList.MakeCopy
+                            Dim oPLCopy = m_oSession.ParticipantList.MakeCopy(True)
                             If Not String.IsNullOrEmpty(oPLCopy.Password) Then
                                 If Not TurningFileIO.SaveParticipantListFileWithPassword(oPLCopy, _LastParticipantListFile, oPLCopy.Password) Then
                                     TTMsgBox.ShowForm(My.Resources.Localization.ParticipantListCountNotBeUpdated, MsgBoxStyle.OkOnly, My.Resources.Localization.ParticipantListUpdateFailed, Nothing, "OK")
@@ -3028,8 +3029,8 @@ Module ControlModule
                             Dim ofrmCourse As TTCourseInfo = Repository.FindCourse(m_oSession.ParticipantList.GUID)
                             If Not ofrmCourse Is Nothing Then
                                 Dim oCourse As TTCourse = ofrmCourse.OpenCourse
-                                oCourse.UpdateParticipantList(m_oSession.ParticipantList.MakeCopy, False, False)
-                                m_oParticipantList = oCourse.MasterList.MakeCopy
+                                oCourse.UpdateParticipantList(m_oSession.ParticipantList.MakeCopy(True), False, False)
+                                m_oParticipantList = oCourse.MasterList.MakeCopy(True)
                             End If
                             bRemainInRealTime = True
                         End If

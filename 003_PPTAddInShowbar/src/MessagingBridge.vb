@@ -4,6 +4,7 @@ Imports TTMessaging
 Imports System.ComponentModel
 Imports Lorvonia.TTResponseSources
 
+Namespace Bridges
 Partial Public Class MessagingBridge
 	Implements ITTMessagingController, ITTParticipantListController
 
@@ -45,7 +46,7 @@ Partial Public Class MessagingBridge
 	End Sub
 
 
-	Public Sub Dispose() Implements ITTMessagingController.Dispose
+	Public Sub Dispose()
 		' Without a form this does nothing, and the session references stay set. Viewers are
 		' detached before the form is cleaned up and disposed.
 		If _frmMessaging IsNot Nothing Then
@@ -63,7 +64,7 @@ Partial Public Class MessagingBridge
 
 	Public Sub BroadcastMessage(ByVal sender As String, ByVal message As String) Implements ITTMessagingController.BroadcastMessage
 		g_oResponseSource.SendSessionMessage(message)
-		m_oSession.AddFeedback(New TTMessage(TTMessage.MessageType.PrivateMessage, message, "", ""))
+		m_oSession.AddFeedback(New TTMessage(TTMessage.MessageType.PRESENTER_TO_ALL, message, "", ""))
 		' An empty destination in MessageSent marks the message as a broadcast.
 		RaiseEvent MessageSent("", message, Now())
 	End Sub
@@ -84,7 +85,7 @@ Partial Public Class MessagingBridge
 		' With a null or empty destination, nothing is logged, sent or raised. This method
 		' does not fall back to a broadcast.
 		If Not String.IsNullOrEmpty(destination) Then
-			m_oSession.AddFeedback(New TTMessage(TTMessage.MessageType.DirectMessage, message, String.Empty, destination))
+			m_oSession.AddFeedback(New TTMessage(TTMessage.MessageType.PRESENTER_TO_INDIVIDUAL, message, String.Empty, destination))
 			g_oResponseSource.SendDeviceMessage(destination, message)
 			RaiseEvent MessageSent(destination, message, timeStamp)
 		End If
@@ -97,7 +98,7 @@ Partial Public Class MessagingBridge
 		End Get
 	End Property
 
-	Public Sub ChangeParticipantList(ByVal newParticipantList As TTParticipantList)
+	Public Sub ChangeParticipantList(ByVal newParticipantList As TTParticipantList) Implements ITTParticipantListController.ChangeParticipantList
 		_sessionParticipants = newParticipantList
 		_frmMessaging.OnParticipantListChanged(newParticipantList)
 	End Sub
@@ -131,7 +132,7 @@ Partial Public Class MessagingBridge
 				' Participant-exit and student-identified messages notify only when
 				' ShowParticipantEvents is on. Every other type notifies whenever the window
 				' is hidden or lacks focus.
-				If CType(ControlModule.g_oSettings, TTMessaging.iTTMessageSettings).ShowParticipantEvents OrElse (type <> TTMessage.MessageType.ParticipantExited AndAlso type <> TTMessage.MessageType.StudentIdentified) Then
+				If CType(ControlModule.g_oSettings, TTMessaging.iTTMessageSettings).ShowParticipantEvents OrElse (type <> TTMessage.MessageType.LEAVE_EVENT AndAlso type <> TTMessage.MessageType.JOIN_EVENT) Then
 					RaiseEvent RaiseNotification()
 				End If
 			End If
@@ -141,12 +142,15 @@ Partial Public Class MessagingBridge
 	Public Sub RaiseFailedChatSend(ByVal errorCode As TTResponseSourceCodes, ByVal messageText As String)
 		' Codes other than these three raise no FailedChatSend.
 		Select Case errorCode
-			Case TTResponseSourceCodes.ssrcLostCommunications
-				RaiseEvent FailedChatSend(TTPollingController.ITTMessagingController.ChatErrorCode.LostCommunications, messageText)
+			Case TTResponseSourceCodes.RWWParticipantNotInSession
+				RaiseEvent FailedChatSend(TTPollingController.ITTMessagingController.ChatErrorCode.ParticipantNotInSession, messageText)
+			' 001 and 027 have no unknown- or invalid-device chat codes; these cases build once they do.
+#If CHAT_DEVICE_CODES Then
 			Case TTResponseSourceCodes.ssrcUnknownDevice
 				RaiseEvent FailedChatSend(TTPollingController.ITTMessagingController.ChatErrorCode.UnknownDevice, messageText)
 			Case TTResponseSourceCodes.ssrcInvalidDevice
 				RaiseEvent FailedChatSend(TTPollingController.ITTMessagingController.ChatErrorCode.InvalidDevice, messageText)
+#End If
 		End Select
 	End Sub
 
@@ -197,3 +201,4 @@ Partial Public Class MessagingBridge
 
 
 End Class
+End Namespace

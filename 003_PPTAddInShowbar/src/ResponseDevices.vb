@@ -154,8 +154,8 @@ Module ResponseDevices
                     ' Trims answers above the highest one anyone chose, counting down so earlier
                     ' indexes stay valid while removing. With 10 answers and HighestResponse 3,
                     ' indexes 9 to 4 are removed and 0 to 3 remain.
-                    For i As Integer = ControlModule.m_oSession.CurrentQuestion.AnswerCount - 1 To oQ.HighestResponse + 1 Step -1
-                        ControlModule.m_oSession.CurrentQuestion.RemoveAnswer(i)
+                    For i As Integer = oQ.AnswerCount - 1 To oQ.HighestResponse + 1 Step -1
+                        oQ.RemoveAnswer(i)
                     Next
                 End If
                 m_bOnTheFlyTeamSlide = False
@@ -223,7 +223,7 @@ Module ResponseDevices
         UseSimulated = False
         oValidDevices.Clear()
         m_oPresenterware = m_oResponseSource.PresenterWare
-        m_oPresenterware.PollingApp = Lorvonia.TTResponseSources.TTPresenterWare.ePollingApp.Showbar
+        m_oPresenterware.PollingApp = Lorvonia.TTResponseSources.TTPresenterWare.ePollingApp.TPADDIN
         ' The presenter app is only served when the iPad presenter setting is enabled.
         m_oPresenterware.AcceptData = g_oSettings.EnableiPadPresenter
 
@@ -328,6 +328,8 @@ Module ResponseDevices
     Private Sub m_oResponseSource_ErrorMessage(ByVal ErrorCode As Lorvonia.TTResponseSources.TTResponseSourceCodes, ByVal Message As String, ByRef response As String) Handles m_oResponseSource.ErrorMessage
         Turning.Repository.TTLog.LogMessage(Turning.Repository.TTLog.LogEventType.Error, System.Enum.GetName(ErrorCode.GetType, ErrorCode), Message)
         Select Case ErrorCode
+            ' 001's TTResponseSourceCodes declares (and raises) no Bad* codes; these cases build once it does.
+#If RESPONSE_SOURCE_BAD_CODES Then
             Case Lorvonia.TTResponseSources.TTResponseSourceCodes.BadDeviceId  '2002
                 If ControlModule.m_oSession IsNot Nothing Then
                     ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadDeviceIdEvent(Message))
@@ -375,6 +377,7 @@ Module ResponseDevices
                         ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadUserInfoEvent("", ""))
                     End If
                 End If
+#End If
 
             Case Else
                 ' Error codes not listed above are only logged. The one message shown to the user
@@ -418,8 +421,8 @@ Module ResponseDevices
             End If
             ' The session stores the ID with leading zeros trimmed, while the messaging bridge
             ' receives it untrimmed.
-            ControlModule.m_oSession.AddFeedback(New TTSessionLibrary.TTMessage(TTSessionLibrary.TTMessage.MessageType.FeedBack, Feedback, Common.LTrimZeros(DeviceID), ""))
-            ControlModule.messagingBridge?.RaiseMessageReceived(DeviceID, Feedback, timeStamp, TTSessionLibrary.TTMessage.MessageType.FeedBack)
+            ControlModule.m_oSession.AddFeedback(New TTSessionLibrary.TTMessage(TTSessionLibrary.TTMessage.MessageType.INDIVIDUAL_TO_PRESENTER, Feedback, Common.LTrimZeros(DeviceID), ""))
+            ControlModule.messagingBridge?.RaiseMessageReceived(DeviceID, Feedback, timeStamp, TTSessionLibrary.TTMessage.MessageType.INDIVIDUAL_TO_PRESENTER)
 
         End If
 
@@ -442,8 +445,8 @@ Module ResponseDevices
                     End If
                 End If
 
-                ControlModule.m_oSession.AddFeedback(New TTSessionLibrary.TTMessage(TTSessionLibrary.TTMessage.MessageType.Chat, message, DeviceID, ""))
-                ControlModule.messagingBridge?.RaiseMessageReceived(DeviceID, message, timeStamp, TTSessionLibrary.TTMessage.MessageType.Chat)
+                ControlModule.m_oSession.AddFeedback(New TTSessionLibrary.TTMessage(TTSessionLibrary.TTMessage.MessageType.INDIVIDUAL_TO_ALL, message, DeviceID, ""))
+                ControlModule.messagingBridge?.RaiseMessageReceived(DeviceID, message, timeStamp, TTSessionLibrary.TTMessage.MessageType.INDIVIDUAL_TO_ALL)
             End If
         End If
     End Sub
@@ -454,7 +457,7 @@ Module ResponseDevices
         DeviceID = NewDeviceID(DeviceID)
         ' Responses that arrive while no polling mode is active are dropped before reaching the
         ' polling object or the session.
-        If m_oResponseSource.PollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.None Then Exit Sub
+        If m_oResponseSource.PollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.Closed Then Exit Sub
 
         ' When an ad-hoc polling object is active, it gets every response unvalidated. Roster and
         ' capacity checks apply only to session questions.
@@ -502,7 +505,7 @@ Module ResponseDevices
     Public Sub m_oResponseSource_NewPointResponse(ByRef Source As String, ByRef DeviceID As String, ByRef Response As System.Drawing.PointF) Handles m_oResponseSource.NewPointResponse
         Dim oResponse As TTResponse
         DeviceID = NewDeviceID(DeviceID)
-        If m_oResponseSource.PollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.None Then Exit Sub
+        If m_oResponseSource.PollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.Closed Then Exit Sub
 
         If oPollingObject Is Nothing Then
             If Source = "ResponseWare" Then
@@ -548,7 +551,7 @@ Module ResponseDevices
 
         Dim oResponse As TTResponse
 
-        If m_oResponseSource.PollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.None Then Exit Sub
+        If m_oResponseSource.PollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.Closed Then Exit Sub
         If ControlModule.m_oSession.CurrentQuestion Is Nothing Then Exit Sub
 
         oResponse = ControlModule.m_oSession.CurrentQuestion.Responses(DeviceID)
@@ -740,6 +743,9 @@ Module ResponseDevices
         ' Only the listed question types go on to start polling. Ranking and any unlisted type
         ' return here without polling, and the response counter has already been reset to "0".
         Select Case ControlModule.m_oSession.CurrentQuestion.TPQuestionType
+            ' 015 has no wager or Likert question type (both are multiple choice there), and its numeric
+            ' question has no answers or response limit: it polls with the text types below.
+#If SESSION_LIBRARY_WAGER_LIKERT_TYPES Then
             Case Lorvonia.TTSessionLibrary.TTQuestionType.Wager
                 iIndex = 0
                 ReDim sAnswers(ControlModule.m_oSession.CurrentQuestion.AnswerCount - 1)
@@ -753,15 +759,17 @@ Module ResponseDevices
                 ' Likert polling always uses the five fixed labels "1" to "5", whatever answers
                 ' the question holds.
                 sAnswers = {"1", "2", "3", "4", "5"}
+#End If
 
-            Case Lorvonia.TTSessionLibrary.TTQuestionType.MultipleChoice, Lorvonia.TTSessionLibrary.TTQuestionType.TrueFalse
+            Case Lorvonia.TTSessionLibrary.TTQuestionType.SingleResponse, Lorvonia.TTSessionLibrary.TTQuestionType.MultiResponse
                 iIndex = 0
-                ReDim sAnswers(ControlModule.m_oSession.CurrentQuestion.AnswerCount - 1)
-                For Each oAnswer In ControlModule.m_oSession.CurrentQuestion.Answers
+                ReDim sAnswers(CType(ControlModule.m_oSession.CurrentQuestion, MultiChoiceQuestion).AnswerCount - 1)
+                For Each oAnswer In CType(ControlModule.m_oSession.CurrentQuestion, MultiChoiceQuestion).Answers
                     sAnswers(iIndex) = oAnswer.Text
                     iIndex += 1
                 Next
 
+#If SESSION_LIBRARY_WAGER_LIKERT_TYPES Then
             Case Lorvonia.TTSessionLibrary.TTQuestionType.NumericResponse
                 Dim iResponseLimit As Integer = ControlModule.m_oSession.CurrentQuestion.ResponseLimit
 
@@ -771,10 +779,11 @@ Module ResponseDevices
                     sAnswers(iIndex) = oAnswer.Text
                     iIndex += 1
                 Next
+#End If
 
-            Case Lorvonia.TTSessionLibrary.TTQuestionType.ShortAnswer, Lorvonia.TTSessionLibrary.TTQuestionType.Essay, Lorvonia.TTSessionLibrary.TTQuestionType.SelectMultiple, _
-                Lorvonia.TTSessionLibrary.TTQuestionType.Custom, Lorvonia.TTSessionLibrary.TTQuestionType.HotSpot
-            Case Lorvonia.TTSessionLibrary.TTQuestionType.Ranking
+            Case Lorvonia.TTSessionLibrary.TTQuestionType.ShortAnswer, Lorvonia.TTSessionLibrary.TTQuestionType.Essay, _
+                Lorvonia.TTSessionLibrary.TTQuestionType.Numeric, Lorvonia.TTSessionLibrary.TTQuestionType.HotSpot
+            Case Lorvonia.TTSessionLibrary.TTQuestionType.PriorityRanking
                 Exit Sub
             Case Else
                 Exit Sub
@@ -793,7 +802,7 @@ Module ResponseDevices
         ' question closes with responses.
         ControlModule.m_ofrmMain.tsbDeleteLastQuestion.Enabled = False
         If Not ResponseGrids.m_oGrid Is Nothing Then ResponseGrids.m_oGrid.Clear()
-        If ControlModule.m_oSession.CurrentQuestion.ResponseGrid <> TTSessionLibrary.TTQuestion.TTResponseGrid.None Then
+        If ControlModule.m_oSession.CurrentQuestion.ResponseGrid <> TTSessionLibrary.TTQuestion.TTResponseGrid.NONE Then
             ResponseGrids.ShowResponseGrid(ControlModule.m_oSession.CurrentQuestion.ResponseGrid)
         End If
         ControlModule.responseDisplayBridge.StartPolling(ControlModule.m_oSession.CurrentQuestion)
@@ -1149,7 +1158,7 @@ Module ResponseDevices
                 If ControlModule.m_oSession IsNot Nothing AndAlso ControlModule.m_oSession.CurrentQuestion IsNot Nothing Then
                     ' Counts are returned only for multiple-choice and true/false questions. Other
                     ' types get a bare results element.
-                    If ControlModule.m_oSession.CurrentQuestion.TPQuestionType = TTQuestionType.MultipleChoice OrElse ControlModule.m_oSession.CurrentQuestion.TPQuestionType = TTQuestionType.TrueFalse Then
+                    If ControlModule.m_oSession.CurrentQuestion.TPQuestionType = TTQuestionType.SingleResponse OrElse ControlModule.m_oSession.CurrentQuestion.TPQuestionType = TTQuestionType.MultiResponse Then
                         Dim oResults As TTSessionLibrary.TTResults
                         Dim dData As Double()
                         Dim i As Integer

@@ -3,10 +3,11 @@ Imports System.Windows.Forms
 Imports TTPollingController
 
 
+Namespace Bridges
 Partial Public Class ResponseDisplayBridge
     Implements ITTPollingController, ITTParticipantListController
 
-    Private _pollingMode As Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.Continuous
+    Private _pollingMode As Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.Closed
     ''' <summary>
     ''' Start and stop begin equal, so before any poll PollingDuration counts from when this object
     ''' was created.
@@ -114,7 +115,7 @@ Partial Public Class ResponseDisplayBridge
     Public Sub EndPolling() Implements ITTPollingController.EndPolling
         _pollingStopTime = Now
         ' Ending always reports the Question polling type, whatever CurrentPollingType holds.
-        RaiseEvent PollingStateChanged(ITTPollingController.PollingType.Question, ITTPollingController.PollingState.NoPolling)
+        RaiseEvent PollingStateChanged(ITTPollingController.PollingType.Presentation, ITTPollingController.PollingState.Closed)
     End Sub
 
     Public ReadOnly Property IsReadyToPoll() As Boolean Implements ITTPollingController.IsReadyToPoll
@@ -192,7 +193,7 @@ Partial Public Class ResponseDisplayBridge
         ' The start time is set before the event is raised, so handlers reading PollingStartTime
         ' or PollingDuration see the new poll.
         _pollingStartTime = Now
-        RaiseEvent PollingStateChanged(ITTPollingController.PollingType.Question, ITTPollingController.PollingState.Started)
+        RaiseEvent PollingStateChanged(ITTPollingController.PollingType.Presentation, ITTPollingController.PollingState.Open)
         ' This shared flag is cleared on every new poll. ContinueSession sets it again for a
         ' continued session.
         TTResponseGrids.frmResponseDisplay.SessionContinued = False
@@ -297,3 +298,4 @@ Partial Public Class ResponseDisplayBridge
         SetSession(session)
     End Sub
 End Class
+End Namespace

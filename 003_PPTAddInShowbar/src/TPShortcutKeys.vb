@@ -186,7 +186,7 @@ Friend Module TPShortcutKeys
         ' The non-response grid can only be toggled while g_oResponseSource is polling. At other
         ' times the key press is ignored.
         If g_oResponseSource.IsPolling = True Then
-            ResponseGrids.ToggleResponseGrid(TTQuestion.TTResponseGrid.NonResponseGrid)
+            ResponseGrids.ToggleResponseGrid(TTQuestion.TTResponseGrid.NONRESPONSE)
         End If
 
     End Sub
@@ -199,7 +199,7 @@ Friend Module TPShortcutKeys
             ' Focus is read before the grid is toggled and restored only if the main form had it,
             ' so showing the grid does not keep focus away from the toolbar.
             Dim oFormFocused As Boolean = ControlModule.m_ofrmMain.Focused
-            ResponseGrids.ToggleResponseGrid(TTQuestion.TTResponseGrid.TTGrid)
+            ResponseGrids.ToggleResponseGrid(TTQuestion.TTResponseGrid.TABLE)
             If oFormFocused Then ControlModule.m_ofrmMain.Focus()
         End If
 
@@ -228,7 +228,7 @@ Friend Module TPShortcutKeys
     Private Sub m_oRepollSlide_ShortCutPressed() Handles m_oRepollSlide.ShortCutPressed
         ' A repoll is only sent when response devices are not polling, so pressing the key during
         ' an active poll does nothing.
-        Dim bResponseDevicePolling As Boolean = Lorvonia.TTSessionLibrary.ResponseDevices.IsPolling
+        Dim bResponseDevicePolling As Boolean = ResponseDevices.IsPolling
         If bResponseDevicePolling = False Then
             ControlModule.SendPresenterCommand("REPOLL")
         End If

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Threading
 Imports System.Diagnostics
-Imports Turning.MivoRia
+Imports MivoRia
 Imports Turning.TTQuestionLibrary
 Imports Lorvonia.TTResponseSources
 Imports Lorvonia.TTSessionLibrary
@@ -38,6 +38,8 @@ Public Module TPShowBar
         HideSlide()
 
         Try
+            ' 011 has no content server upload or ShowSlide yet; this builds once it does.
+#If RESPONSEWARE_SHOW_SLIDE Then
             If ResponseWareServer.GetInstance().IsConnected Then
                 Dim slideUrl As String = ContentServer.Instance.UploadImage("image.jpg", image, True)
                 Dim baseSlide = RWBaseSlide.Create(slideUrl)
@@ -47,6 +49,7 @@ Public Module TPShowBar
                 ' and HideSlide will not call EndPolling.
                 showingSlide = True
             End If
+#End If
         Catch ex As Exception
 
         End Try
@@ -116,7 +119,7 @@ Public Module TPShowBar
             m_WorkingSessionPath = Turning.Repository.Repository.ActiveSessionPath
             If Directory.Exists(m_WorkingSessionPath) = False Then Directory.CreateDirectory(m_WorkingSessionPath)
 
-            m_oSession = New TTSession(TTSessionType.Polling)
+            m_oSession = New TTSession(TTSessionType.DraleZa)
             m_oSession.WorkingDirectory = m_WorkingSessionPath
 
 
@@ -128,7 +131,7 @@ Public Module TPShowBar
             End Select
 
             'make sure this is set correctly for the session
-            m_oSession.SessionType = TTSessionType.Polling
+            m_oSession.SessionType = TTSessionType.DraleZa
             m_oSession.ProductName = My.Application.Info.ProductName
             m_oSession.ProductVersion = Application.ProductVersion
 

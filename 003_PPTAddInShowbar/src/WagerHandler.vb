@@ -18,19 +18,19 @@ Public Class WagerHandler
 		_overrideHTML = overrideHTML
 	End Sub
 
-	Public Sub Feedback(ByVal Source As String, ByVal DeviceID As String, ByVal Feedback As String) Implements TTResponseDevice.Feedback
+	Public Sub Feedback(ByVal Source As String, ByVal DeviceID As String, ByVal Feedback As String) Implements TTPollingObject.Feedback
 		' The ID is shown with leading zeros trimmed, while wagers are keyed by the untrimmed
 		' ID.
-		ControlModule.m_oSession.AddFeedback(New TTMessage(TTMessage.MessageType.Warning, Feedback, Common.LTrimZeros(DeviceID), ""))
+		ControlModule.m_oSession.AddFeedback(New TTMessage(TTMessage.MessageType.INDIVIDUAL_TO_PRESENTER, Feedback, Common.LTrimZeros(DeviceID), ""))
 	End Sub
 
 	Public Property BulletStyle As TTBulletStyle Implements TTPollingObject.BulletStyle
 
 	'Tally responses
-	Public Sub Response(ByVal Source As String, ByVal DeviceID As String, ByVal Response As String) Implements TTResponseDevice.Response
+	Public Sub Response(ByVal Source As String, ByVal DeviceID As String, ByVal Response As String) Implements TTPollingObject.Response
 		' Numeric bullets are shifted up one ("0" becomes "1") so both bullet styles map onto
 		' the same five options.
-		If Me.BulletStyle = TTBulletStyle.Numbers Then
+		If Me.BulletStyle = TTBulletStyle.NUMERIC_ZERO Then
 			Response = CStr(CInt(Response) + 1)
 		End If
 
@@ -134,7 +134,7 @@ Public Class WagerHandler
 		End Get
 	End Property
 
-	Public Sub OnEndPolling() Implements TTUserControls.ITTPollingObj.OnEndPolling
+	Public Sub OnEndPolling() Implements TTPollingObject.OnEndPolling
 
 	End Sub
 End Class

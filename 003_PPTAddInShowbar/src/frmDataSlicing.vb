@@ -7,7 +7,7 @@ Public Class frmDataSlicing
     Private Sub PopulateQuestions()
         trvQuestions.Nodes.Clear()
         For Each oQuestion As TTQuestion In _Session.Questions
-            If oQuestion.BaseQuestionType = TTQuestionType.MultiChoice Then
+            If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                 Dim oMCQ As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
                 ' Shown numbers are 1-based, so a question at Index 0 is listed as "1. text".
                 Dim oQuestionNode As TreeNode = trvQuestions.Nodes.Add(CStr(oMCQ.Index + 1) & ". " & oMCQ.Text)
@@ -72,7 +72,7 @@ Public Class frmDataSlicing
             End If
             oDemographic = TTDemographic.MakeDemographic(_Session.ParticipantList.Participants, oQuestion, False)
             ' Add number identifiers to distinguish answers with identical text
-            For n = 0 To oQuestion.AnswerCount - 1
+            For n = 0 To CType(oQuestion, MultiChoiceQuestion).AnswerCount - 1
                 oDemographic.GroupName(n) = Common.DisplayString(My.Resources.Localization.GroupNameWithBullet, CStr(n + 1), oDemographic.GroupName(n))
             Next
         Else

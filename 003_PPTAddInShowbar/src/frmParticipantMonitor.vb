@@ -143,7 +143,7 @@ Public Class frmParticipantMonitor
 
                     If oQuestion.Anonymous Then
                         Row(1) = String.Empty
-                    ElseIf oQuestion.TPQuestionType = TTQuestionType.Unsupported OrElse oQuestion.TPQuestionType = TTQuestionType.BlankImported Then
+                    ElseIf oQuestion.TPQuestionType = TTQuestionType.Unknown OrElse oQuestion.TPQuestionType = TTQuestionType.Unknown Then
                         Row(1) = ""
                     ElseIf oSelectedParticipant IsNot Nothing AndAlso oSelectedParticipant.Responses IsNot Nothing Then
 
@@ -163,11 +163,11 @@ Public Class frmParticipantMonitor
                         .Rows(.RowCount - 1).Cells(1).Style.BackColor = System.Drawing.Color.White
                     Else
                         Select Case oResponse.State
-                            Case ResponseState.Correct
+                            Case TTValueType.Correct
                                 .Rows(.RowCount - 1).Cells(1).Style.BackColor = System.Drawing.Color.LightGreen
-                            Case ResponseState.Incorrect
+                            Case TTValueType.Incorrect
                                 .Rows(.RowCount - 1).Cells(1).Style.BackColor = System.Drawing.Color.Salmon
-                            Case ResponseState.Neutral
+                            Case TTValueType.NoValue
                                 .Rows(.RowCount - 1).Cells(1).Style.BackColor = System.Drawing.Color.White
                         End Select
                     End If

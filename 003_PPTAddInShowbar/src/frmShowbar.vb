@@ -355,16 +355,16 @@ Public Class frmShowbar
                 oResponseGrid = ResponseGrids.GetResponseGridType()
                 ' A grid type of 0 falls back to the grid type in the settings. Only 1, 2 and 3
                 ' show a grid; any other value shows nothing.
-                If oResponseGrid = 0 Then
+                If oResponseGrid = TTSessionLibrary.TTQuestion.TTResponseGrid.NONE Then
                     oResponseGrid = CType(g_oSettings, TTResponseGrids.iTTGridSettings).TPResponseGridType
                 End If
                 Select Case oResponseGrid
-                    Case 2
-                        ResponseGrids.ShowResponseGrid(TTSessionLibrary.TTQuestion.TTResponseGrid.DecimalResults)
-                    Case 3
-                        ResponseGrids.ShowResponseGrid(TTSessionLibrary.TTQuestion.TTResponseGrid.ResponseHistoryGrid)
-                    Case 1
-                        ResponseGrids.ShowResponseGrid(TTSessionLibrary.TTQuestion.TTResponseGrid.RollCallGrid)
+                    Case TTSessionLibrary.TTQuestion.TTResponseGrid.RESPONSE
+                        ResponseGrids.ShowResponseGrid(TTSessionLibrary.TTQuestion.TTResponseGrid.RESPONSE)
+                    Case TTSessionLibrary.TTQuestion.TTResponseGrid.NONRESPONSE
+                        ResponseGrids.ShowResponseGrid(TTSessionLibrary.TTQuestion.TTResponseGrid.NONRESPONSE)
+                    Case TTSessionLibrary.TTQuestion.TTResponseGrid.TABLE
+                        ResponseGrids.ShowResponseGrid(TTSessionLibrary.TTQuestion.TTResponseGrid.TABLE)
                 End Select
             End If
 

@@ -13,6 +13,7 @@ Public Interface iTTTPSettings
     Inherits Lorvonia.TTResponseSources.ITTResponseSourceSettings
     Inherits TTResponseGrids.iTTGridSettings
     Inherits TTChart.ITTChartSettings
+    Inherits System.ComponentModel.INotifyPropertyChanged
 
     ''' <summary>
     ''' Both the setting and its value are passed as strings, so handlers must parse non-string
