@@ -4,7 +4,7 @@ Imports Lorvonia.TTSessionLibrary
 
 Partial Public Class TTResponseSource
     ''' <summary>Nothing for a question type the web channel does not poll.</summary>
-    Private Function GenerateRWQuestion(ByVal question As ITTQuestion, ByVal overrideHTML As String, Optional ByVal hsImage As Byte() = Nothing) As RWBaseQuestion
+    Public Function GenerateRWQuestion(ByVal question As ITTQuestion, ByVal overrideHTML As String, Optional ByVal hsImage As Byte() = Nothing) As RWBaseQuestion
         Dim rwQuestion As RWBaseQuestion
         Select Case question.TPQuestionType
             Case TTQuestionType.SingleResponse, TTQuestionType.MultiResponse, TTQuestionType.Matching, TTQuestionType.PriorityRanking

@@ -1,7 +1,7 @@
 Imports Lorvonia.TTSessionLibrary
 Imports Lorvonia.TTResponseSources
 Imports System.Collections.Generic
-Imports TurningHID.HIDDevice
+Imports LorvoniaHID.HIDDevice
 Imports System.Threading
 Imports System.Reflection
 
@@ -153,8 +153,8 @@ Module ResponseDevices
         For Each d As TTResponder In pulseDevices
             ' Only pulse devices that answered at least once are marked Completed and Submitted.
             If d.ResponseCount > 0 Then
-                d.TestState = TTResponder.TTTestState.Completed
-                d.Participant.TestSubmitStatus = TTSubmitStatus.Submitted
+                d.TestState = TTResponder.TTTestState.Finalized
+                d.Participant.TestSubmitStatus = TTSubmitStatus.SubmitValid
                 ParticipantInfoChanged(d.Participant)
             End If
         Next
@@ -267,11 +267,11 @@ Module ResponseDevices
                 End If
             End If
         End If
-        ControlModule.m_oSession.AddFeedback(New TTMessage(TTMessage.MessageType.Chat, _
+        ControlModule.m_oSession.AddFeedback(New TTMessage(TTMessage.MessageType.INDIVIDUAL_TO_PRESENTER, _
                                                            message, _
                                                            sDeviceID, _
                                                            ""))
-        ControlModule.messagingBridge.RaiseMessageReceived(sDeviceID, message, timeStamp, TTMessage.MessageType.Chat)
+        ControlModule.messagingBridge.RaiseMessageReceived(sDeviceID, message, timeStamp, TTMessage.MessageType.INDIVIDUAL_TO_PRESENTER)
     End Sub
 
     Public Sub ResponseSource_NewEvent(ByVal newEvent As TTEvents.ITTEvent) Handles m_oResponseSource.NewEvent
@@ -304,13 +304,13 @@ Module ResponseDevices
         ' A lone "?" is stored and raised as an empty feedback message.
         If Feedback = "?" Then
             Feedback = ""
-            ControlModule.m_oSession.AddFeedback(New TTMessage(TTMessage.MessageType.Feedback, Feedback, sDeviceID, ""))
+            ControlModule.m_oSession.AddFeedback(New TTMessage(TTMessage.MessageType.INDIVIDUAL_TO_PRESENTER, Feedback, sDeviceID, ""))
         Else
             If Not ControlModule.m_oSession Is Nothing Then
-                ControlModule.m_oSession.AddFeedback(New TTMessage(TTMessage.MessageType.Feedback, Feedback, sDeviceID, ""))
+                ControlModule.m_oSession.AddFeedback(New TTMessage(TTMessage.MessageType.INDIVIDUAL_TO_PRESENTER, Feedback, sDeviceID, ""))
             End If
         End If
-        ControlModule.messagingBridge.RaiseMessageReceived(sDeviceID, Feedback, timeStamp, TTMessage.MessageType.Feedback)
+        ControlModule.messagingBridge.RaiseMessageReceived(sDeviceID, Feedback, timeStamp, TTMessage.MessageType.INDIVIDUAL_TO_PRESENTER)
     End Sub
 
     Private Sub ProcessNewTestData(ByVal Source As String,
@@ -347,7 +347,7 @@ Module ResponseDevices
             ' An unknown version code puts the device on the invalid-version list. It returns
             ' before any status change, scoring or submit event.
             If Not oVersion Is Nothing Then
-                oParticipant.TestSubmitStatus = TTSubmitStatus.Submitted
+                oParticipant.TestSubmitStatus = TTSubmitStatus.SubmitValid
                 ControlModule.m_ofrmMain.qParticipants.Enqueue(oParticipant)
                 frmInvalidVersion.RemoveInvalid(DeviceID)
                 oParticipant.ValidVersionRef = oVersion
@@ -365,7 +365,7 @@ Module ResponseDevices
                         sAnsw = ""
                     End If
                     If FromXR Then
-                        If oVersion.Questions(i).Base.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                        If oVersion.Questions(i).Base.BaseQuestionType = TTQuestionType.SingleResponse Then
                             If CType(oVersion.Questions(i).Base, MultiChoiceQuestion).TrueFalse Then
                                 ' Keypad letters are mapped to choice numbers. True/false takes T
                                 ' or A as 1 and F or B as 2.
@@ -395,8 +395,8 @@ Module ResponseDevices
                     ' response first, so the new one replaces it and is not merged with it.
                     If sAnsw <> "" And (oResponse Is Nothing OrElse _
                        (Not oResponse Is Nothing AndAlso oResponse.RawResponse <> sAnsw)) Then
-                        If oVersion.Questions(i).TPQuestionType = TTQuestionType.MultipleAnswer OrElse _
-                           oVersion.Questions(i).TPQuestionType = TTQuestionType.MultipleResponse OrElse _
+                        If oVersion.Questions(i).TPQuestionType = TTQuestionType.MultiResponse OrElse _
+                           oVersion.Questions(i).TPQuestionType = TTQuestionType.MultiResponse OrElse _
                            oVersion.Questions(i).TPQuestionType = TTQuestionType.PriorityRanking Then
                             oResponse = oVersion.Questions(i).Responses(DeviceID)
                             If Not oResponse Is Nothing Then
@@ -410,7 +410,7 @@ Module ResponseDevices
                     If Not oResponse Is Nothing Then
                         oResponse.Responder.SetVersion(oVersion)
                         oResponse.Responder.DeviceTestIndex = iIndex
-                        oResponse.Responder.TestState = TTResponder.TTTestState.Completed
+                        oResponse.Responder.TestState = TTResponder.TTTestState.Finalized
                         UpdateResponse(oResponse, i)
                     End If
                     oVersion.Questions(i).Score()
@@ -421,7 +421,7 @@ Module ResponseDevices
                 Exit Sub
             End If
         Else ' No versions
-            oParticipant.TestSubmitStatus = TTSubmitStatus.Submitted
+            oParticipant.TestSubmitStatus = TTSubmitStatus.SubmitValid
             ControlModule.m_ofrmMain.qParticipants.Enqueue(oParticipant)
             Dim sAnswer As String
             Dim oResponse As TTResponse
@@ -432,7 +432,7 @@ Module ResponseDevices
                     sAnswer = ""
                 End If
                 If FromXR Then
-                    If ControlModule.m_oSession.Question(i).BaseQuestionType = TTQuestionType.MultipleChoice Then
+                    If ControlModule.m_oSession.Question(i).BaseQuestionType = TTQuestionType.SingleResponse Then
                         If CType(ControlModule.m_oSession.Question(i), MultiChoiceQuestion).TrueFalse Then
                             If sAnswer.StartsWith("T") OrElse sAnswer.StartsWith("A") Then
                                 sAnswer = "1"
@@ -458,8 +458,8 @@ Module ResponseDevices
                 ' compares RawResponse.
                 If sAnswer <> "" And (oResponse Is Nothing OrElse _
                    (Not oResponse Is Nothing AndAlso oResponse.Response <> sAnswer)) Then
-                    If ControlModule.m_oSession.Question(i).TPQuestionType = TTQuestionType.MultipleAnswer OrElse _
-                        ControlModule.m_oSession.Question(i).TPQuestionType = TTQuestionType.MultipleResponse OrElse _
+                    If ControlModule.m_oSession.Question(i).TPQuestionType = TTQuestionType.MultiResponse OrElse _
+                        ControlModule.m_oSession.Question(i).TPQuestionType = TTQuestionType.MultiResponse OrElse _
                         ControlModule.m_oSession.Question(i).TPQuestionType = TTQuestionType.PriorityRanking Then
                         oResponse = ControlModule.m_oSession.Question(i).Responses(DeviceID)
                         If Not oResponse Is Nothing Then oResponse.Remove()
@@ -470,7 +470,7 @@ Module ResponseDevices
                 End If
                 If Not oResponse Is Nothing Then
                     oResponse.Responder.DeviceTestIndex = iIndex
-                    oResponse.Responder.TestState = TTResponder.TTTestState.Completed
+                    oResponse.Responder.TestState = TTResponder.TTTestState.Finalized
                     UpdateResponse(oResponse, i)
                 End If
                 ControlModule.m_oSession.Question(i).Score()
@@ -575,7 +575,7 @@ Module ResponseDevices
                 ProcessNewTestData(ReceiverID, 0, oDevice.DeviceID, Data, True)
             End If
         End If
-        oDevice.TestState = TTResponder.TTTestState.Completed
+        oDevice.TestState = TTResponder.TTTestState.Finalized
     End Sub
 
     Friend Sub m_oResponseSource_NewTestBlock(ByVal e As NXTTestResponseEventArgs) Handles m_oResponseSource.NewTestBlock
@@ -646,7 +646,7 @@ Module ResponseDevices
         ' the caller.
         oParticipant = oTest.ParticipantList.AddParticipant(oDevice, False)
         ' A participant added here is marked Joined and queued for the main form.
-        oParticipant.TestSubmitStatus = TTSubmitStatus.Joined
+        oParticipant.TestSubmitStatus = TTSubmitStatus.InProgress
         m_qParticipants.Enqueue(oParticipant)
     End Sub
 
@@ -669,7 +669,7 @@ Module ResponseDevices
         End If
 
         If oParticipant IsNot Nothing Then
-            oParticipant.TestSubmitStatus = TTSubmitStatus.ClearedOut
+            oParticipant.TestSubmitStatus = TTSubmitStatus.NoSubmit
             m_qParticipants.Enqueue(oParticipant)
             ParticipantInfoChanged(oParticipant)
         End If
@@ -723,7 +723,7 @@ Module ResponseDevices
                     Dim oPart As TTParticipant = oTest.ParticipantList.Participants(e.DeviceId)
                     ' E1 marks the participant as Login. The responder is rebuilt from the stored
                     ' login record and set to JoinedTest.
-                    oPart.TestSubmitStatus = TTSubmitStatus.Login
+                    oPart.TestSubmitStatus = TTSubmitStatus.InProgress
                     If TKLoginInfo.Contains(send_id) Then
                         oInfo = TKLoginInfo.GetInfo(send_id)
                         oTest.AddResponder(oInfo.DeviceId, oInfo.FirstName, oInfo.LastName,
@@ -733,7 +733,7 @@ Module ResponseDevices
                             oTest.Responder(send_id).SetVersion(oInfo.Version)
                         End If
                         oTest.Responder(send_id).DeviceTestIndex = oInfo.DeviceTestIndex
-                        oTest.Responder(send_id).TestState = TTResponder.TTTestState.JoinedTest
+                        oTest.Responder(send_id).TestState = TTResponder.TTTestState.LoggedIn
                         If oDeviceBuffer.Contains(send_id) Then
                             oDeviceBuffer.Remove(send_id)
                             If oInfo.Version IsNot Nothing Then
@@ -760,7 +760,7 @@ Module ResponseDevices
                     End If
 
                     If Not oParticipant Is Nothing Then
-                        oParticipant.TestSubmitStatus = TTSubmitStatus.ClearedOut
+                        oParticipant.TestSubmitStatus = TTSubmitStatus.NoSubmit
                         m_qParticipants.Enqueue(oParticipant)
                         ParticipantInfoChanged(oParticipant)
                     End If
@@ -775,7 +775,7 @@ Module ResponseDevices
                             oTest.Responder(send_id).SetVersion(oInfo.Version)
                         End If
                         oTest.Responder(send_id).DeviceTestIndex = oInfo.DeviceTestIndex
-                        oTest.Responder(send_id).TestState = TTResponder.TTTestState.EnteredTest
+                        oTest.Responder(send_id).TestState = TTResponder.TTTestState.Provisional
                     End If
                     If m_oUserIDBuffer.Contains(send_id) Then
                         m_oUserIDBuffer.Remove(send_id)
@@ -811,10 +811,10 @@ Module ResponseDevices
                     Dim oInvalid As TTResponder = oTest.Responder(send_id)
                     ' A responder left Invalid is cleared out and removed first. The request is
                     ' then handled as a new test for that device.
-                    If Not oInvalid Is Nothing AndAlso oInvalid.TestState = TTResponder.TTTestState.Invalid Then
+                    If Not oInvalid Is Nothing AndAlso oInvalid.TestState = ResponderStates.Invalid Then
                         Dim oPart As TTParticipant = oInvalid.Participant
                         If Not oPart Is Nothing Then
-                            oPart.TestSubmitStatus = TTSubmitStatus.ClearedOut
+                            oPart.TestSubmitStatus = TTSubmitStatus.NoSubmit
                             m_qParticipants.Enqueue(oPart)
                             ParticipantInfoChanged(oPart)
                         End If
@@ -827,8 +827,8 @@ Module ResponseDevices
                     ' clear itself.
                     If Not oInvalid Is Nothing AndAlso Val(e.Status) <> 0 Then
                         If Val(e.Status) = oInvalid.DeviceTestIndex Then 'Same test, same device
-                            If oInvalid.TestState = TTResponder.TTTestState.EnteredTest OrElse
-                               oInvalid.TestState = TTResponder.TTTestState.JoinedTest Then
+                            If oInvalid.TestState = TTResponder.TTTestState.Provisional OrElse
+                               oInvalid.TestState = TTResponder.TTTestState.LoggedIn Then
 
                                 m_oResponseSource.SendTestStartResponse(e.DeviceId, bRequestVersion,
                                                                         bUseHighStakes, eStudentIDRequest,
@@ -852,7 +852,7 @@ Module ResponseDevices
                     Else ' New test
                         ' A device reporting index 0 that already has a responder not in
                         ' JoinedTest is told to clear. No login info is created for it.
-                        If Val(e.Status) = 0 AndAlso Not oInvalid Is Nothing AndAlso oInvalid.TestState <> TTResponder.TTTestState.JoinedTest Then
+                        If Val(e.Status) = 0 AndAlso Not oInvalid Is Nothing AndAlso oInvalid.TestState <> TTResponder.TTTestState.LoggedIn Then
                             m_oResponseSource.SendTestStartResponse(e.DeviceId, bRequestVersion, bUseHighStakes, eStudentIDRequest, eResultMode, userInput, eVersionInput, bNameVerify, bTimed, bWipe, iTotalSeconds, TestStartMode.ClearDevice, CInt(Val(e.Status)))
                             Exit Sub
                         End If
@@ -1100,13 +1100,12 @@ Module ResponseDevices
                                 m_oResponseSource.BuildStringDown("", oLang))
                     End If
             End Select
-            ' TestSemaphore is still held while DoEvents pumps messages. Anything dispatched from
-            ' here that waits on it cannot continue until this handler returns.
-            System.Windows.Forms.Application.DoEvents()
         Catch ex As Exception
         Finally
             TestSemaphore.Release()
         End Try
+        ' Pumped once the semaphore is free: a test message dispatched from here waits on it.
+        System.Windows.Forms.Application.DoEvents()
     End Sub
 
     Friend Sub m_oResponseSource_NewTestResponse(ByVal e As NXTTestResponseEventArgs) Handles m_oResponseSource.NewTestResponse
@@ -1130,7 +1129,7 @@ Module ResponseDevices
                 pulse.SetVersion(pulseVersion)
             End If
             pulse.DeviceTestIndex = 0
-            pulse.TestState = TTResponder.TTTestState.JoinedTest
+            pulse.TestState = TTResponder.TTTestState.LoggedIn
             ' Pulse devices are tracked so EndPolling can mark them submitted.
             pulseDevices.Add(pulse)
             ParticipantInfoChanged(pulse.Participant)
@@ -1172,7 +1171,7 @@ Module ResponseDevices
                 If TKLoginInfo.Contains(userId) Then
                     dev.DeviceTestIndex = TKLoginInfo.GetInfo(userId).DeviceTestIndex
                 End If
-                dev.TestState = TTResponder.TTTestState.EnteredTest
+                dev.TestState = TTResponder.TTTestState.Provisional
 
                 data = response
                 Dim oPart As TTParticipant = oTest.ParticipantList.Participants(userId)
@@ -1180,7 +1179,7 @@ Module ResponseDevices
                     Exit Sub
                 End If
                 ' Any answer moves the participant to Tested, even after a previous submit.
-                oPart.TestSubmitStatus = TTSubmitStatus.Tested
+                oPart.TestSubmitStatus = TTSubmitStatus.InProgress
 
                 Dim oQ As ITTQuestion
 
@@ -1191,8 +1190,8 @@ Module ResponseDevices
                     oPart.ValidVersionRef = vr
 
                     'ENCE-1665 MultipleAnswer Clear the all the responses, if new response comes
-                    If vq.TPQuestionType = TTQuestionType.MultipleAnswer OrElse
-                        vq.TPQuestionType = TTQuestionType.MultipleResponse OrElse
+                    If vq.TPQuestionType = TTQuestionType.MultiResponse OrElse
+                        vq.TPQuestionType = TTQuestionType.MultiResponse OrElse
                         vq.TPQuestionType = TTQuestionType.PriorityRanking OrElse
                         vq.TPQuestionType = TTQuestionType.Matching Then
                         newResponse = vq.Responses(userId)
@@ -1205,14 +1204,14 @@ Module ResponseDevices
                     If Not newResponse Is Nothing Then
                         newResponse.Responder.SetVersion(vr)
                         newResponse.Responder.DeviceTestIndex = dev.DeviceTestIndex
-                        newResponse.Responder.TestState = TTResponder.TTTestState.EnteredTest
+                        newResponse.Responder.TestState = TTResponder.TTTestState.Provisional
                     End If
                     vq.Score()
                 Else
                     Dim q As TTQuestion = oTest.Question(questionIndex)
                     oQ = q
-                    If q.TPQuestionType = TTQuestionType.MultipleAnswer OrElse
-                        q.TPQuestionType = TTQuestionType.MultipleResponse OrElse
+                    If q.TPQuestionType = TTQuestionType.MultiResponse OrElse
+                        q.TPQuestionType = TTQuestionType.MultiResponse OrElse
                         q.TPQuestionType = TTQuestionType.PriorityRanking Then
                         ' For multi-answer types, the old answer is removed only when the new data
                         ' has at least one valid choice character, or is empty. Input with no
@@ -1247,12 +1246,12 @@ Module ResponseDevices
                     End If
 
                     newResponse = q.AddResponse(userId, data, Now)
-                    If Not newResponse Is Nothing Then newResponse.Responder.TestState = TTResponder.TTTestState.EnteredTest
+                    If Not newResponse Is Nothing Then newResponse.Responder.TestState = TTResponder.TTTestState.Provisional
                     q.Score()
                 End If
                 If Not newResponse Is Nothing Then
                     TestResponseReceived(newResponse, questionIndex)
-                ElseIf oQ.Responses(userId) Is Nothing Then
+                ElseIf oQ.Base.Responses(userId) Is Nothing Then
                     TestResponseCleared(oPart, questionIndex)
                 End If
                 m_qParticipants.Enqueue(oPart)
@@ -1321,7 +1320,7 @@ Module ResponseDevices
                 Else
                     ProcessNewTestData("", 0, oDevice.DeviceID, sAnswers)
                 End If
-                oDevice.TestState = TTResponder.TTTestState.Completed
+                oDevice.TestState = TTResponder.TTTestState.Finalized
             Else
                 If Not oTest Is Nothing Then
                     frmInvalidResponse.AddInvalid(e.DeviceId, oTest.ParticipantList.Participants(newId))
@@ -1398,43 +1397,43 @@ Module ResponseDevices
     Private Function SetbQuestion(ByVal oQuestion As TTQuestion, ByVal eAnswerCount As AnsCnt) As Byte
         Dim bToReturn As Byte = 0
         Select Case oQuestion.TPQuestionType
-            Case TTQuestionType.EssayNumeric
+            Case TTQuestionType.Essay
                 ' Each layout byte is a QType value in the low nibble plus an AnsCnt value in the
                 ' high nibble. A true/false question with 2 answers gives &H3 + &H20 = &H23, an
                 ' alpha single choice with 4 answers gives &H0 + &H40 = &H40, and an essay gives
                 ' &H6 + &HF0 = &HF6. The sum never exceeds &HFF, so the cast to Byte cannot
                 ' overflow.
                 bToReturn = CType(&H6 + eAnswerCount, Byte)
-            Case TTQuestionType.FillInTheBlank
+            Case TTQuestionType.ShortAnswer
                 bToReturn = CType(&H4 + eAnswerCount, Byte)
             Case TTQuestionType.Matching
                 Dim match As MatchingQuestion = CType(oQuestion, MatchingQuestion)
-                If match.BulletStyle = TTBulletStyle.Alpha Or match.BulletStyle = TTBulletStyle.Custom Then
+                If match.BulletStyle = TTBulletStyle.ALPHA_UPPER Or match.BulletStyle = TTBulletStyle.ALPHA_LOWER Then
                     bToReturn = CType(&HB + eAnswerCount, Byte)
-                ElseIf match.BulletStyle = TTBulletStyle.PlusMinus Then
+                ElseIf match.BulletStyle = TTBulletStyle.NUMERIC_ZERO Then
                     bToReturn = CType(&H7 + eAnswerCount, Byte)
                 Else
                     bToReturn = CType(&H8 + eAnswerCount, Byte)
                 End If
-            Case TTQuestionType.MultipleAnswer, TTQuestionType.MultipleChoice
+            Case TTQuestionType.MultiResponse, TTQuestionType.SingleResponse
                 Dim multi As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
                 Select Case multi.TPQuestionType
-                    Case TTQuestionType.MultipleChoice
+                    Case TTQuestionType.SingleResponse
                         If multi.TrueFalse Then
                             bToReturn = CType(&H3 + eAnswerCount, Byte)
-                        ElseIf multi.BulletStyle = TTBulletStyle.Alpha Or
-                                multi.BulletStyle = TTBulletStyle.Custom Then
+                        ElseIf multi.BulletStyle = TTBulletStyle.ALPHA_UPPER Or
+                                multi.BulletStyle = TTBulletStyle.ALPHA_LOWER Then
                             bToReturn = CType(&H0 + eAnswerCount, Byte)
-                        ElseIf multi.BulletStyle = TTBulletStyle.PlusMinus Then
+                        ElseIf multi.BulletStyle = TTBulletStyle.NUMERIC_ZERO Then
                             bToReturn = CType(&H1 + eAnswerCount, Byte)
                         Else
                             bToReturn = CType(&H2 + eAnswerCount, Byte)
                         End If
-                    Case TTQuestionType.MultipleAnswer
-                        If multi.BulletStyle = TTBulletStyle.Alpha Or
-                                multi.BulletStyle = TTBulletStyle.Custom Then
+                    Case TTQuestionType.MultiResponse
+                        If multi.BulletStyle = TTBulletStyle.ALPHA_UPPER Or
+                                multi.BulletStyle = TTBulletStyle.ALPHA_LOWER Then
                             bToReturn = CType(&HC + eAnswerCount, Byte)
-                        ElseIf multi.BulletStyle = TTBulletStyle.PlusMinus Then
+                        ElseIf multi.BulletStyle = TTBulletStyle.NUMERIC_ZERO Then
                             bToReturn = CType(&H9 + eAnswerCount, Byte)
                         Else
                             bToReturn = CType(&HA + eAnswerCount, Byte)
@@ -1447,19 +1446,19 @@ Module ResponseDevices
                 ' Ranking with a limit above 1 uses the multi-answer codes, and otherwise the
                 ' single-choice codes.
                 If pr.ResponseLimit > 1 Then
-                    If pr.BulletStyle = TTBulletStyle.Alpha Or
-                    pr.BulletStyle = TTBulletStyle.Custom Then
+                    If pr.BulletStyle = TTBulletStyle.ALPHA_UPPER Or
+                    pr.BulletStyle = TTBulletStyle.ALPHA_LOWER Then
                         bToReturn = CType(&HC + eAnswerCount, Byte)
-                    ElseIf pr.BulletStyle = TTBulletStyle.PlusMinus Then
+                    ElseIf pr.BulletStyle = TTBulletStyle.NUMERIC_ZERO Then
                         bToReturn = CType(&H9 + eAnswerCount, Byte)
                     Else
                         bToReturn = CType(&HA + eAnswerCount, Byte)
                     End If
                 Else
-                    If pr.BulletStyle = TTBulletStyle.Alpha Or
-                    pr.BulletStyle = TTBulletStyle.Custom Then
+                    If pr.BulletStyle = TTBulletStyle.ALPHA_UPPER Or
+                    pr.BulletStyle = TTBulletStyle.ALPHA_LOWER Then
                         bToReturn = CType(&H0 + eAnswerCount, Byte)
-                    ElseIf pr.BulletStyle = TTBulletStyle.PlusMinus Then
+                    ElseIf pr.BulletStyle = TTBulletStyle.NUMERIC_ZERO Then
                         bToReturn = CType(&H1 + eAnswerCount, Byte)
                     Else
                         bToReturn = CType(&H2 + eAnswerCount, Byte)
@@ -1475,7 +1474,7 @@ Module ResponseDevices
     Private Function GetAnswerCountEnum(ByVal oQuestion As TTQuestion) As AnsCnt
         Dim iCount As Integer
         Select Case oQuestion.TPQuestionType
-            Case TTQuestionType.MultipleChoice, TTQuestionType.MultipleAnswer
+            Case TTQuestionType.SingleResponse, TTQuestionType.MultiResponse
                 Dim mc As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
                 ' A response limit above 1 takes precedence over the number of answers shown.
                 If mc.ResponseLimit > 1 Then

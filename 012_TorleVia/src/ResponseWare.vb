@@ -74,7 +74,7 @@ Module ResponseWare
                 Thread.Sleep(100)
             End While
 
-            If _responseWareSession.TestUpload <> ResponseWareSelfPaced.TestUploadStatus.Complete Then
+            If _responseWareSession.TestUpload <> ResponseWareSelfPaced.TestUploadStatus.Completed Then
                 _responseWareSession.CloseTest()
 
                 ' The two size cases clear the prepared tests. Every other failure keeps them in
@@ -83,7 +83,7 @@ Module ResponseWare
                     Case ResponseWareSelfPaced.TestUploadStatus.QuestionsTooLarge
                         frmQuestionSizeWarning.DisplayDialog(m_oSession, _responseWareSession.RejectedQuestions)
                         tests.Clear()
-                    Case ResponseWareSelfPaced.TestUploadStatus.TooLarge
+                    Case ResponseWareSelfPaced.TestUploadStatus.TestsTooLarge
                         TTMsgBox.ShowForm(My.Resources.Localization.RW_TestTooLarge, vbOKOnly, Application.ProductName, Nothing, "OK")
                         tests.Clear()
                     Case Else
@@ -266,7 +266,7 @@ Module ResponseWare
     ''' <remarks></remarks>
     Private Sub ResponseWareSessionNewParticipantEvent(ByVal newEvent As RWParticipantEventInfo) Handles _responseWareSession.NewParticipantEvent
         ' Only accept tests after tests are finished uploading.
-        If _responseWareSession.TestUpload = ResponseWareSelfPaced.TestUploadStatus.Complete Then
+        If _responseWareSession.TestUpload = ResponseWareSelfPaced.TestUploadStatus.Completed Then
             If newEvent.EventType = "JOINED_SESSION" OrElse _
                           newEvent.EventType = "REJOINED_SESSION" Then
                 Dim client As TestClient = TestClient.FindClient(newEvent.DeviceId)
@@ -328,7 +328,7 @@ Module ResponseWare
 
         If client Is Nothing Then
             TTLog.LogTrace(TTLog.LogEventType.Warning, "Received Clear Response from unknown device", DeviceId)
-        ElseIf client.State < TestClient.TestLoginState.LoggedIn Then
+        ElseIf client.State < TestClient.TestLoginState.AcceptedTest Then
             TTLog.LogTrace(TTLog.LogEventType.ParticipantProblem, "Received Clear Response from unstarted test", DeviceId)
         ElseIf client.State < TestClient.TestLoginState.FinishedTest Then
             Dim question As TTSessionLibrary.ITTQuestion = Nothing
@@ -355,7 +355,7 @@ Module ResponseWare
             If question IsNot Nothing Then
                 ' Responses are keyed by device, so each device holds at most one response per
                 ' question.
-                response = question.Responses(client.deviceId)
+                response = question.Base.Responses(client.deviceId)
                 If response IsNot Nothing Then
                     response.Remove()
                     ' Clearing an answer also counts as activity, so a client still only logged in
@@ -387,7 +387,7 @@ Module ResponseWare
 
         If client Is Nothing Then
             TTLog.LogTrace(TTLog.LogEventType.Warning, "Received Response from unknown device", DeviceId)
-        ElseIf client.State < TestClient.TestLoginState.LoggedIn Then
+        ElseIf client.State < TestClient.TestLoginState.AcceptedTest Then
             TTLog.LogTrace(TTLog.LogEventType.ParticipantProblem, "Received Response from unstarted test", DeviceId)
         ElseIf client.State < TestClient.TestLoginState.FinishedTest Then
             Dim question As TTSessionLibrary.ITTQuestion = Nothing
@@ -408,7 +408,7 @@ Module ResponseWare
             End If
 
             If question IsNot Nothing Then
-                response = question.Responses(client.deviceId)
+                response = question.Base.Responses(client.deviceId)
                 ' A resend of the same raw answer is ignored: no rescoring, no dirty flag, no
                 ' progress event. A changed answer removes the old response before adding the new
                 ' one, which keeps one response per device.
@@ -472,7 +472,7 @@ Module ResponseWare
 
         If client Is Nothing Then
             TTLog.LogTrace(TTLog.LogEventType.Warning, "Received Test Submission from unknown device", DeviceId)
-        ElseIf client.State < TestClient.TestLoginState.FinishedTest AndAlso client.State >= TestClient.TestLoginState.LoggedIn Then
+        ElseIf client.State < TestClient.TestLoginState.FinishedTest AndAlso client.State >= TestClient.TestLoginState.AcceptedTest Then
             client.FinishTest()
             Dim submissionMessage As String = Nothing
 
@@ -494,7 +494,7 @@ Module ResponseWare
 
             ' An empty custom message also sends no alert.
             If Not String.IsNullOrEmpty(submissionMessage) Then _responseWareSession.SendParticipantAlert(client.deviceId, submissionMessage)
-        ElseIf client.State < TestClient.TestLoginState.LoggedIn Then
+        ElseIf client.State < TestClient.TestLoginState.AcceptedTest Then
             'Test submitted before it started, strange, but not a problem.
             TTLog.LogTrace(TTLog.LogEventType.ParticipantProblem, "Received test submit before test was assigned", DeviceId)
         Else
@@ -554,7 +554,7 @@ Module ResponseWare
                 End If
 
                 'Change test state
-                If _responseWareSession.TestState = ResponseWareSelfPaced.TestStatus.Running Then
+                If _responseWareSession.TestState = ResponseWareSelfPaced.TestStatus.Started Then
                     client.StartTest()
                 End If
 
@@ -578,15 +578,15 @@ Module ResponseWare
         ' Checks run in this order and the first failure is returned. Recovery succeeds only for a
         ' session that has questions, has recorded no data yet, and is an auto list.
         If m_oSession Is Nothing OrElse m_oSession.QuestionCount = 0 Then
-            result = ResponseWareSelfPaced.RecoveryResult.NotFound
+            result = ResponseWareSelfPaced.RecoveryResult.NoQuestionList
             Return
         End If
-        If m_oSession.HasRecordableData Then
-            result = ResponseWareSelfPaced.RecoveryResult.DataCollected
+        If m_oSession.HasResponses Then
+            result = ResponseWareSelfPaced.RecoveryResult.ExistingSessionData
             Return
         End If
         If m_oSession.IsAutoList = False Then
-            result = ResponseWareSelfPaced.RecoveryResult.WrongBaseList
+            result = ResponseWareSelfPaced.RecoveryResult.NotAutoList
             Return
         End If
         result = ResponseWareSelfPaced.RecoveryResult.Success
@@ -600,10 +600,10 @@ Module ResponseWare
             If versionCode = "MASTER" Then
                 ' questionIndex is used directly as a position in the list. It must match the
                 ' upload order from GenerateTest.
-                questionGuid = TTSessionLibrary.PublicMethods.ShowGUID(m_oSession.Question(questionIndex).GUID)
+                questionGuid = PublicMethods.ShowGUID(m_oSession.Question(questionIndex).GUID)
             Else
                 If m_oSession.Version(versionCode) IsNot Nothing Then
-                    questionGuid = TTSessionLibrary.PublicMethods.ShowGUID(m_oSession.Version(versionCode).Questions(questionIndex).Base.GUID)
+                    questionGuid = PublicMethods.ShowGUID(m_oSession.Version(versionCode).Questions(questionIndex).Base.GUID)
                 End If
             End If
         End If
@@ -615,15 +615,15 @@ Module ResponseWare
             ' An unversioned session matches only a single MASTER test with the same number of
             ' questions.
             If testData.versions(0).guid <> m_oSession.SourceID & ".MASTER" Then
-                result = ResponseWareSelfPaced.RecoveryResult.DifferentAssignments
+                result = ResponseWareSelfPaced.RecoveryResult.DoesNotMatch
                 Return
             End If
             If testData.versions.Count <> 1 Then
-                result = ResponseWareSelfPaced.RecoveryResult.DifferentAssignments
+                result = ResponseWareSelfPaced.RecoveryResult.DoesNotMatch
                 Return
             End If
             If m_oSession.QuestionCount <> testData.versions(0).ids.Count Then
-                result = ResponseWareSelfPaced.RecoveryResult.DifferentAssignments
+                result = ResponseWareSelfPaced.RecoveryResult.DoesNotMatch
                 Return
             End If
         Else
@@ -632,7 +632,7 @@ Module ResponseWare
             If versionCount > MAX_RESPONSEWARE_VERSIONS Then versionCount = MAX_RESPONSEWARE_VERSIONS
 
             If versionCount <> testData.versions.Count Then
-                result = ResponseWareSelfPaced.RecoveryResult.DifferentAssignments
+                result = ResponseWareSelfPaced.RecoveryResult.DoesNotMatch
                 Return
             End If
 
@@ -647,11 +647,11 @@ Module ResponseWare
                 parts = Split(testData.versions(index).guid, ".", 2)
                 version = m_oSession.Version(parts(1))
                 If version Is Nothing OrElse parts(0) <> m_oSession.SourceID Then
-                    result = ResponseWareSelfPaced.RecoveryResult.DifferentAssignments
+                    result = ResponseWareSelfPaced.RecoveryResult.DoesNotMatch
                     Return
                 End If
                 If version.QuestionCount <> testData.versions(index).ids.Count Then
-                    result = ResponseWareSelfPaced.RecoveryResult.DifferentAssignments
+                    result = ResponseWareSelfPaced.RecoveryResult.DoesNotMatch
                     Return
                 End If
             Next
@@ -692,10 +692,10 @@ Module ResponseWare
         SetupDefaultRecoveryState()
 
         Select Case state
-            Case ResponseWareSelfPaced.TestStatus.Open
+            Case ResponseWareSelfPaced.TestStatus.EnteringTest
                 'To accpet loginls, we need to prepare the temp list as well the form.
                 m_ofrmMain.StartAcceptingLoginsMode()
-            Case ResponseWareSelfPaced.TestStatus.Running
+            Case ResponseWareSelfPaced.TestStatus.Started
                 m_ofrmMain.StartPollingMode()
             Case ResponseWareSelfPaced.TestStatus.Ended
                 'Leave polling mode but allow recording should be all 

@@ -28,7 +28,7 @@ Public Module TKShowBar
         m_WorkingSessionPath = Repository.ActiveSessionPath
         ' Created here so it exists before the session uses it as its working directory.
         If Not IO.Directory.Exists(m_WorkingSessionPath) Then IO.Directory.CreateDirectory(m_WorkingSessionPath)
-        m_oSession = New TTSession(TTSessionType.Pulse)
+        m_oSession = New TTSession(TTSessionType.TorleVia)
         m_oSession.WorkingDirectory = m_WorkingSessionPath
 
         ResponseDevices.Initialize(g_oResponseSource)

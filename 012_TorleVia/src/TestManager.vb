@@ -240,7 +240,7 @@ Public Class TestClient
         If Not Responder Is Nothing Then
             Dim part As TTParticipant = Responder.Participant
             If Not part Is Nothing Then
-                part.TestSubmitStatus = TTSubmitStatus.normal
+                part.TestSubmitStatus = TTSubmitStatus.NoSubmit
                 m_ofrmMain.qParticipants.Enqueue(part)
                 ResponseDevices.ParticipantInfoChanged(part)
             End If
@@ -266,7 +266,7 @@ Public Class TestClient
 
         Responder.DeviceTestIndex = DeviceTestIndex
 
-        Responder.TestState = TTResponder.TTTestState.AcceptedTest
+        Responder.TestState = TTResponder.TTTestState.LoggedIn
         Responder.Participant.ValidVersionRef = Responder.Version
         m_ofrmMain.qParticipants.Enqueue(Participant)
         ResponseDevices.ParticipantInfoChanged(Participant)
@@ -293,11 +293,11 @@ Public Class TestClient
         lastName = source.LastName
         UserId = source.UserID
         Select Case Responder.TestState
-            Case TTResponder.TTTestState.AcceptedTest
+            Case TTResponder.TTTestState.LoggedIn
                 State = TestLoginState.AcceptedTest
-            Case TTResponder.TTTestState.StartedTest
+            Case TTResponder.TTTestState.Provisional
                 State = TestLoginState.StartedTest
-            Case TTResponder.TTTestState.FinishedTest
+            Case TTResponder.TTTestState.Finalized
                 State = TestLoginState.FinishedTest
         End Select
 
@@ -307,8 +307,8 @@ Public Class TestClient
     ''' Requires Responder and Participant to be set.
     ''' </summary>
     Public Sub StartTest()
-        Responder.TestState = TTResponder.TTTestState.StartedTest
-        Participant.TestSubmitStatus = TTSubmitStatus.prompted
+        Responder.TestState = TTResponder.TTTestState.Provisional
+        Participant.TestSubmitStatus = TTSubmitStatus.InProgress
         m_ofrmMain.qParticipants.Enqueue(Participant)
         ResponseDevices.ParticipantInfoChanged(Participant)
         If Not Version Is Nothing Then
@@ -320,8 +320,8 @@ Public Class TestClient
     End Sub
 
     Public Sub FinishTest()
-        Responder.TestState = TTResponder.TTTestState.FinishedTest
-        Participant.TestSubmitStatus = TTSubmitStatus.submitted
+        Responder.TestState = TTResponder.TTTestState.Finalized
+        Participant.TestSubmitStatus = TTSubmitStatus.SubmitValid
         State = TestLoginState.FinishedTest
         m_ofrmMain.qParticipants.Enqueue(Participant)
         ResponseDevices.ParticipantInfoChanged(Participant)
@@ -384,7 +384,7 @@ Public Class TestClient
 
             Responder.AddUserData(firstName, lastName, UserId, email)
             Participant.AssignResponder(Responder)
-            newParticipant.TestSubmitStatus = TTSubmitStatus.prompted
+            newParticipant.TestSubmitStatus = TTSubmitStatus.InProgress
             m_ofrmMain.qParticipants.Enqueue(newParticipant)
             ResponseDevices.ParticipantInfoChanged(newParticipant)
             bSuccess = True
@@ -399,7 +399,7 @@ Public Class TestClient
         ' participant is left as is.
         If _reserveLookup.ContainsKey(Participant.Key) Then
             _reserveLookup.Remove(Participant.Key)
-            Participant.TestSubmitStatus = TTSubmitStatus.normal
+            Participant.TestSubmitStatus = TTSubmitStatus.NoSubmit
             ' A participant that existed before it was reserved stays in the list and is only
             ' unassigned from the device.
             If _createdParticipant Then

@@ -111,7 +111,7 @@ Public Class UILoadTest
       End If
     End If
     If oTestResponder IsNot Nothing Then
-      oTestResponder.TestState = TTResponder.TTTestState.Responding
+      oTestResponder.TestState = TTResponder.TTTestState.Provisional
 
       Dim respstring As String = e_Response
 
@@ -119,7 +119,7 @@ Public Class UILoadTest
       Dim oParticipant As TTParticipant = m_oSession.ParticipantList.Participants(e_DeviceID)
       ' Nothing is recorded unless a participant exists for the untrimmed device ID.
       If oParticipant IsNot Nothing Then
-        oParticipant.TestSubmitStatus = TTSubmitStatus.Submitted
+        oParticipant.TestSubmitStatus = TTSubmitStatus.SubmitValid
         If m_oSession.HasVersions Then
           ' versioned tests are answered against the responder's version
           Dim oVersion As TTVersion = m_oSession.Version(oTestResponder.Version.Code)
@@ -132,7 +132,7 @@ Public Class UILoadTest
             ' version and test index.
             response.Responder.SetVersion(oVersion)
             response.Responder.DeviceTestIndex = oTestResponder.DeviceTestIndex
-            response.Responder.TestState = TTResponder.TTTestState.Responding
+            response.Responder.TestState = TTResponder.TTTestState.Provisional
           End If
           ' Scoring runs after every response so that question scores include it.
           oQuestion.Score()
@@ -141,7 +141,7 @@ Public Class UILoadTest
           response = oQuestion.AddResponse(e_DeviceID, respstring, Now())
           If response IsNot Nothing Then
             response.Responder.DeviceTestIndex = oTestResponder.DeviceTestIndex
-            response.Responder.TestState = TTResponder.TTTestState.Responding
+            response.Responder.TestState = TTResponder.TTTestState.Provisional
           End If
           oQuestion.Score()
         End If
@@ -166,7 +166,7 @@ Public Class UILoadTest
     ElseIf Feedback = "" Then
     Else
       If m_oSession IsNot Nothing AndAlso m_oSession.Responder(DeviceID) IsNot Nothing Then
-        m_oSession.AddFeedback(New TTMessage(TTMessage.MessageType.RTFeedback, Feedback, PublicMethods.LTrimZeros(DeviceID), ""))
+        m_oSession.AddFeedback(New TTMessage(TTMessage.MessageType.INDIVIDUAL_TO_PRESENTER, Feedback, PublicMethods.LTrimZeros(DeviceID), ""))
       End If
     End If
   End Sub

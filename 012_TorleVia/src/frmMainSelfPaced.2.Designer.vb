@@ -1,7 +1,7 @@
 Partial Class frmMainSelfPaced
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents mnuMain As TPMenuStrip
+    Friend WithEvents mnuMain As CYVIRO.TPMenuStrip
     Friend WithEvents mnuSession As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuTools As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents pnlMain As TPPanel

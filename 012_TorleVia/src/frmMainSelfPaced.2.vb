@@ -1,7 +1,6 @@
 Imports System.IO
 Imports Lorvonia.TTSessionLibrary
 Imports Lorvonia.TTSessionLibrary.TTEvents
-Imports Lorvonia.MelveRen.ResponseWareSelfPaced
 Imports Turning.TalvoLor
 Imports Turning.Repository
 Imports Lorvonia.MelveRen
@@ -32,7 +31,7 @@ Partial Public Class frmMainSelfPaced
 
 					' Only plain response sessions can be continued. Merged and anonymous sessions
 					' are rejected, and m_oSession and the UI stay as ResetSession left them.
-					If oPrevSession.SessionType <> TTSessionType.Response Then
+					If oPrevSession.SessionType <> TTSessionType.TorleVia Then
 						CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.InvalidSessionMsg, MsgBoxStyle.OkOnly, AKNAME, Nothing, "OK")
 
 					ElseIf oPrevSession.Merged Then
@@ -83,7 +82,7 @@ Partial Public Class frmMainSelfPaced
 		Dim oResponder As TTResponder
 
 		If m_oSession IsNot Nothing Then
-			m_oSession.SessionType = TTSessionType.Response
+			m_oSession.SessionType = TTSessionType.TorleVia
 			m_oSession.WorkingDirectory = ActiveSessionPath
 
 			For Each oParticipant As TTParticipant In m_oSession.Participants
@@ -98,12 +97,12 @@ Partial Public Class frmMainSelfPaced
 					' other state counts as still in progress. Participants without a responder
 					' keep their current status.
 					Select Case oResponder.TestState
-						Case TTResponder.TTTestState.Terminated
-							oParticipant.TestSubmitStatus = TTSubmitStatus.FlaggedForDeletion
-							oResponder.TestState = TTResponder.TTTestState.Terminated
+						Case ResponderStates.Terminated
+							oParticipant.TestSubmitStatus = TTSubmitStatus.NoSubmit
+							oResponder.TestState = ResponderStates.Terminated
 
-						Case TTResponder.TTTestState.Completed
-							oParticipant.TestSubmitStatus = TTSubmitStatus.Completed
+						Case TTResponder.TTTestState.Finalized
+							oParticipant.TestSubmitStatus = TTSubmitStatus.SubmitValid
 
 						Case Else
 							oParticipant.TestSubmitStatus = TTSubmitStatus.InProgress
@@ -303,10 +302,10 @@ Partial Public Class frmMainSelfPaced
 			If m_oSession IsNot Nothing AndAlso (m_oSession.VersionCount > 0 Or m_oSession.QuestionCount > 0) Then
 				' Sessions from Acuity or IGOR always enforce the participant list and refuse new
 				' devices. Otherwise AcceptNewDevices is the inverse of the enforce setting.
-				If m_oSession.get_QuestionListSource("lmsname") = "Acuity" Then
+				If m_oSession.QuestionListSource("lmsname") = "Acuity" Then
 					m_oSession.ParticipantList.EnforceParticipantList = True
 					m_oSession.AcceptNewDevices = False
-				ElseIf m_oSession.get_QuestionListSource("lmsname") = "IGOR" Then
+				ElseIf m_oSession.QuestionListSource("lmsname") = "IGOR" Then
 					m_oSession.ParticipantList.EnforceParticipantList = True
 					m_oSession.AcceptNewDevices = False
 				Else
@@ -353,7 +352,7 @@ Partial Public Class frmMainSelfPaced
 		Dim bReturn As Boolean = False
 
 		If m_oResponseSource.HasResponseWare Then
-			If ResponseWare.Status = ResponseWareSelfPaced.TestStatus.InProgress Then
+			If ResponseWare.Status = ResponseWareSelfPaced.TestStatus.Started Then
 				If TestClient.NotFinishedCount > 0 Then
 					' We want to warn the user that a test is not done
 					Dim dResult As DialogResult = CYVIRO.TTMsgBox.ShowForm(DisplayString(My.Resources.Localization.XMissingTestsWarning, CStr(TestClient.NotFinishedCount)), MsgBoxStyle.YesNo, My.Resources.Localization.MissingTestsWarningTitle, Nothing, "OK")
@@ -391,7 +390,7 @@ Partial Public Class frmMainSelfPaced
 		' Sessions with data to keep go to the Save state, and the next toggle saves them.
 		' Otherwise the session goes straight back to Accept Logins, login state is cleared and
 		' the ResponseWare test is closed.
-		If m_oSession IsNot Nothing AndAlso Not skipSave AndAlso (m_oResponseSource.HasResponseWare OrElse m_oSession.HasRecordableData OrElse m_oSession.ResponderCount > 0) Then
+		If m_oSession IsNot Nothing AndAlso Not skipSave AndAlso (m_oResponseSource.HasResponseWare OrElse m_oSession.HasResponses OrElse m_oSession.ResponderCount > 0) Then
 			btnPoll.Image = My.Resources.save_32
 			picPoll.Image = My.Resources.save_32
 			btnPoll.ButtonText = My.Resources.Localization.Save
@@ -443,7 +442,7 @@ Partial Public Class frmMainSelfPaced
 	''' Backups the current session
 	''' </summary>
 	Public Function BackupSessionData() As Boolean
-		Return SaveSessionData(m_oSession)
+		Return TurningFileIO.SaveSessionData(m_oSession)
 	End Function
 
 
@@ -589,7 +588,7 @@ Partial Public Class frmMainSelfPaced
 	Private Sub mnuSession_DropDownOpened() Handles mnuSession.DropDownOpened
 		' Save, Reset and Save As New need polling to be closed and either recordable data or at
 		' least one responder.
-		If (m_oSession IsNot Nothing) AndAlso (m_oSession.HasRecordableData Or m_oSession.ResponderCount > 0) And PollingState = TTPollingState.PollingClosed Then
+		If (m_oSession IsNot Nothing) AndAlso (m_oSession.HasResponses Or m_oSession.ResponderCount > 0) And PollingState = TTPollingState.PollingClosed Then
 			mnuSaveAnsKeySession.Enabled = True
 			mnuResetAnsKeySession.Enabled = True
 			mnuSaveAsNew.Enabled = True

@@ -16,7 +16,7 @@ Partial Public Class frmMainSelfPaced
         If Not oResp Is Nothing Then
             ' Only participants past TestCleared have a test to clear, and the user must confirm
             ' first.
-            If oResp.TestState > TTTestState.TestCleared Then
+            If oResp.TestState > TTResponder.TTTestState.Unknown Then
                 If CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ClearTestWarning, MsgBoxStyle.YesNo, Nothing, Nothing, "OK") = DialogResult.Yes Then
                     ClearDeviceOut(sDeviceID)
                 End If
@@ -125,7 +125,7 @@ Partial Public Class frmMainSelfPaced
     End Sub
 
     Private Function CheckRemoveParticipant(oPart As TTParticipant) As Boolean
-        If oPart.TestSubmitStatus = TTSubmitStatus.TestSubmitStatus_NotSet Then
+        If oPart.TestSubmitStatus = TTSubmitStatus.NoSubmit Then
             Return True
         Else
             Return False
@@ -151,11 +151,11 @@ Partial Public Class frmMainSelfPaced
         '3     = has a device assigned
         '4     = polling is running
 
-        If oParticipant.TestSubmitStatus = TTSubmitStatus.TestSubmitStatus_Submitted Then
+        If oParticipant.TestSubmitStatus = TTSubmitStatus.SubmitValid Then
             Return 1
-        ElseIf oParticipant.TestSubmitStatus = TTSubmitStatus.TestSubmitStatus_NoValidResponses Then
+        ElseIf oParticipant.TestSubmitStatus = TTSubmitStatus.SubmitInvalid Then
             Return 2
-        ElseIf oParticipant.TestSubmitStatus = TTSubmitStatus.TestSubmitStatus_Assigned Then
+        ElseIf oParticipant.TestSubmitStatus = TTSubmitStatus.InProgress Then
             If CInt(ResponseDevices.PollingState) = 0 Then
                 Return 3
             Else
@@ -177,7 +177,7 @@ Partial Public Class frmMainSelfPaced
         '3     = has a device assigned
         '4     = polling is running
 
-        If oParticipant.TestSubmitStatus = TTSubmitStatus.TestSubmitStatus_Submitted Then
+        If oParticipant.TestSubmitStatus = TTSubmitStatus.SubmitValid Then
             ' Status images are stored as PNG bytes to fit the Byte[] Status column. Submitted
             ' uses ilComplete image 1, NoValidResponses uses ilInvalid image 1, Assigned uses
             ' ilComplete 3 or 4 depending on PollingState, and anything else uses ilComplete 0.
@@ -194,7 +194,7 @@ Partial Public Class frmMainSelfPaced
                 dRow.Cells(5).ToolTipText = My.Resources.Localization.TestReceived
             End If
             Return bytes
-        ElseIf oParticipant.TestSubmitStatus = TTSubmitStatus.TestSubmitStatus_NoValidResponses Then
+        ElseIf oParticipant.TestSubmitStatus = TTSubmitStatus.SubmitInvalid Then
             Dim imgInvalid As Image = ilInvalid.Images(1)
             Dim stream As MemoryStream = Nothing
             Dim imgbytesInvalid() As Byte = Nothing
@@ -206,7 +206,7 @@ Partial Public Class frmMainSelfPaced
             Dim bytes() As Byte = imgbytesInvalid
             Return bytes
 
-        ElseIf oParticipant.TestSubmitStatus = TTSubmitStatus.TestSubmitStatus_Assigned Then
+        ElseIf oParticipant.TestSubmitStatus = TTSubmitStatus.InProgress Then
             If CInt(ResponseDevices.PollingState) = 0 Then
                 Dim imgLogin As Image = ilComplete.Images(3)
                 Dim stream As MemoryStream = Nothing

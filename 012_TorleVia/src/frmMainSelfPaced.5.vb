@@ -50,10 +50,10 @@ Partial Public Class frmMainSelfPaced
         ' Add any initialization after the InitializeComponent() call.
 
         'Need to create the turning session here so that the device manager has it.
-        ControlModule.m_oSession = New TTSession(TTSessionType.ttstDisconnected)
+        ControlModule.m_oSession = New TTSession(TTSessionType.Unknown)
         ' The constructor's session is disconnected but already typed as self-paced, so the device
         ' manager has a usable session before Load runs.
-        ControlModule.m_oSession.SessionType = TTSessionType.ttstSelfPaced
+        ControlModule.m_oSession.SessionType = TTSessionType.TorleVia
         ControlModule.m_oSession.ProductName = ControlModule.AKNAME
         ControlModule.m_oSession.ProductVersion = FileVersionInfo.GetVersionInfo(Application.ExecutablePath).ProductVersion
 
@@ -152,7 +152,7 @@ Partial Public Class frmMainSelfPaced
             m_oSession.FileName = ""
             m_oSession.WorkingDirectory = m_WorkingSessionPath
 
-            m_oSession.SessionType = TTSessionType.ttstSelfPaced
+            m_oSession.SessionType = TTSessionType.TorleVia
             m_oSession.ProductName = ControlModule.AKNAME
             m_oSession.ProductVersion = FileVersionInfo.GetVersionInfo(Application.ExecutablePath).ProductVersion
 
@@ -231,13 +231,13 @@ Partial Public Class frmMainSelfPaced
                 oQuestion.FirstResponseOnly = False
 
                 'This is so we can force the change to the grid seamlessly.
-                If oQuestion.TPQuestionType = TTQuestionType.MultipleChoice Then
+                If oQuestion.TPQuestionType = TTQuestionType.SingleResponse Then
                     Dim oQuestionMC As MultiChoiceQuestion = oQuestion
                     ' True/False questions with no bullet style get letters, so their answers have
                     ' a bullet to show.
                     If oQuestionMC.TrueFalse = True Then
-                        If oQuestionMC.BulletStyle = TTBulletStyle.None Then
-                            oQuestionMC.BulletStyle = TTBulletStyle.Letters
+                        If oQuestionMC.BulletStyle = TTBulletStyle.NUMERIC Then
+                            oQuestionMC.BulletStyle = TTBulletStyle.ALPHA_UPPER
                         End If
                     End If
                 End If

@@ -9,7 +9,7 @@ Partial Class frmMainSelfPaced
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmMainSelfPaced))
         Dim DataGridViewCellStyle1 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
-        Me.mnuMain = New TorleVia.TPMenuStrip(Me.components)
+        Me.mnuMain = New CYVIRO.TPMenuStrip(Me.components)
         Me.mnuSession = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuContinuePriorSession = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuResetAnsKeySession = New System.Windows.Forms.ToolStripMenuItem()

@@ -45,7 +45,6 @@ Partial Public Class frmMainSelfPaced
     Private ilComplete As System.Windows.Forms.ImageList
     Private ilInvalid As System.Windows.Forms.ImageList
 
-    Private Declare Function HideCaret Lib "user32" (ByVal hWnd As IntPtr) As Boolean
 
     ''' <summary>
     ''' Returns False only when the user cancels or a save is cancelled. Callers must then stop. A
@@ -55,7 +54,7 @@ Partial Public Class frmMainSelfPaced
     Public Function CheckUnsavedData() As Boolean
         If Not m_oSession Is Nothing Then
             If m_oSession.IsDirty = True Then
-                If m_oSession.HasRecordableData = True OrElse m_oSession.ResponderCount > 0 Then
+                If m_oSession.HasResponses = True OrElse m_oSession.ResponderCount > 0 Then
                     If g_oSettings.AutoSaveSessions = True Then
                         'auto save
                         If m_oSession.FileName = "" Then
@@ -275,7 +274,7 @@ Partial Public Class frmMainSelfPaced
         m_oSession = test
         messagingBridge.SetSession(m_oSession)
 
-        m_oSession.SessionType = (TTSessionType.TurningPoll)
+        m_oSession.SessionType = (TTSessionType.TorleVia)
 
         m_oSession.WorkingDirectory = Turning.Repository.Repository.ActiveSessionPath
 

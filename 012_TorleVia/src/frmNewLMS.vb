@@ -163,7 +163,7 @@ Friend Class frmNewLMS
             Case LMS.API.LMSStep.Login,
                     LMS.API.LMSStep.SelectLMS
                 DisplayLMSSelection()
-            Case LMS.API.LMSStep.SelectTask
+            Case LMS.API.LMSStep.SelectLMSTask
                 DisplaySelectTask()
             Case LMS.API.LMSStep.ExportTest
                 DisplayExportPreview()

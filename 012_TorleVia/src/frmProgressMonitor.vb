@@ -483,7 +483,7 @@ Public Class frmProgressMonitor
 
         'Disable flags
         bInitializingIndividualGrid = False
-        If m_oSession.HasRecordableData Then
+        If m_oSession.HasResponses Then
             UpdateOverallGrid()
         End If
     End Sub
@@ -916,7 +916,7 @@ Public Class frmProgressMonitor
                     ' A participant whose submit status is None is taken off the grid. Every other
                     ' update, including one with no participant, goes through AddParticipantInfo,
                     ' which ignores rows it cannot place.
-                    If oProgress.Participant IsNot Nothing AndAlso oProgress.Participant.TestSubmitStatus = TTSubmitStatus.None Then
+                    If oProgress.Participant IsNot Nothing AndAlso oProgress.Participant.TestSubmitStatus = TTSubmitStatus.NoSubmit Then
                         'TTG-1592 we need to remove this user from the grid because we got the command to remove them!
                         RemoveParticipantFromGrid(oProgress.Participant)
                     Else
@@ -1147,7 +1147,7 @@ Public Class frmProgressMonitor
                 Dim varRespQuestion As ITTMultiChoiceQuestion = Nothing  'TP-1273 For Participation Scoring in Individual Visual Data
 
                 If oResponse IsNot Nothing Then  'TP-1273 For Participation Scoring in Individual Visual Data
-                    If oResponse.Question IsNot Nothing AndAlso ((CType(oResponse.Question.BaseQuestionType, TTQuestionType) = TTQuestionType.MultipleChoice) Or (CType(oResponse.Question.BaseQuestionType, TTQuestionType) = TTQuestionType.TrueFalse)) Then
+                    If oResponse.Question IsNot Nothing AndAlso ((CType(oResponse.Question.BaseQuestionType, TTQuestionType) = TTQuestionType.SingleResponse) Or (CType(oResponse.Question.BaseQuestionType, TTQuestionType) = TTQuestionType.SingleResponse)) Then
                         varRespQuestion = oResponse.Question
                     End If
 
@@ -1167,7 +1167,7 @@ Public Class frmProgressMonitor
                         If oResponse.Response = "" Then
                             Me.IndividualData.Rows(iRow).Item(iQuestionIndex + 10) = "-"
                         Else
-                            If oResponse.State = TTValueType.True Then
+                            If oResponse.State = TTValueType.Correct Then
                                 Me.IndividualData.Rows(iRow).Item(iQuestionIndex + 10) = ChrW(&H2713) 'CheckMark
                             ElseIf oResponse.State = TTValueType.NoValue Then
                                 Me.IndividualData.Rows(iRow).Item(iQuestionIndex + 10) = ChrW(&H2298)
@@ -1244,12 +1244,12 @@ Public Class frmProgressMonitor
     ''' </summary>
     Private Function GetReceivedStatus(ByVal oParticipant As TTParticipant) As Integer
         Select Case oParticipant.TestSubmitStatus
-            Case TTSubmitStatus.Completed
+            Case TTSubmitStatus.SubmitValid
                 Return 1
-            Case TTSubmitStatus.Invalid
+            Case TTSubmitStatus.SubmitInvalid
                 Return 2
-            Case TTSubmitStatus.LoggedIn
-                If ResponseDevices.PollingState = AnswerKeys.Polarity.PollingOpened Then
+            Case TTSubmitStatus.InProgress
+                If ResponseDevices.PollingState = TTPollingState.PollingOpen Then
                     Return 3
                 Else
                     Return 4
@@ -1274,7 +1274,7 @@ Public Class frmProgressMonitor
         Dim InTestImageArray() As Byte = Nothing
 
         Select Case oParticipant.TestSubmitStatus
-            Case TTSubmitStatus.Completed
+            Case TTSubmitStatus.SubmitValid
 
                 oImage = ilComplete.Images(1)
                 If CompleteImageArray Is Nothing Then
@@ -1287,7 +1287,7 @@ Public Class frmProgressMonitor
                     dRow.Cells(1).ToolTipText = My.Resources.Localization.TestReceived
                 End If
 
-            Case TTSubmitStatus.Invalid
+            Case TTSubmitStatus.SubmitInvalid
                 oImage = ilComplete.Images(2)
                 If CompleteImageArray Is Nothing Then
                     oStream = New System.IO.MemoryStream
@@ -1295,8 +1295,8 @@ Public Class frmProgressMonitor
                     CompleteImageArray = oStream.ToArray()
                 End If
                 returnImageArray = CompleteImageArray
-            Case TTSubmitStatus.LoggedIn
-                If ResponseDevices.PollingState = AnswerKeys.Polarity.PollingOpened Then
+            Case TTSubmitStatus.InProgress
+                If ResponseDevices.PollingState = TTPollingState.PollingOpen Then
                     oImage = ilComplete.Images(3)
                     If ElipsisImageArray Is Nothing Then
                         oStream = New System.IO.MemoryStream
@@ -1337,12 +1337,12 @@ Public Class frmProgressMonitor
     ''' </summary>
     Private Function GetStatusTooltip(ByVal oParticipant As TTParticipant, Optional ByVal Index As Integer = 0) As String
         Select Case oParticipant.TestSubmitStatus
-            Case TTSubmitStatus.Completed
+            Case TTSubmitStatus.SubmitValid
                 Return My.Resources.Localization.TestReceived
-            Case TTSubmitStatus.Invalid
+            Case TTSubmitStatus.SubmitInvalid
                 Return ""
-            Case TTSubmitStatus.LoggedIn
-                If ResponseDevices.PollingState = AnswerKeys.Polarity.PollingOpened Then
+            Case TTSubmitStatus.InProgress
+                If ResponseDevices.PollingState = TTPollingState.PollingOpen Then
                     Return My.Resources.Localization.LoggedIn
                 Else
                     Return My.Resources.Localization.InProgress
@@ -1378,7 +1378,7 @@ Public Class frmProgressMonitor
 
     Private Sub UpdateParticipantInfo(ByVal oParticipant As TTParticipant)
         'remove a participant that is not valid yet
-        If oParticipant.TestSubmitStatus = TTSubmitStatus.None Then
+        If oParticipant.TestSubmitStatus = TTSubmitStatus.NoSubmit Then
             RemoveParticipantFromGrid(oParticipant)
         Else
             AddParticipantInfo(oParticipant)

@@ -1027,7 +1027,7 @@ Friend Class ucAcuityImport
     ''' positions are set, with generic labels rather than question text.
     ''' </summary>
     Public Function CreateAnswerKey(ByVal oTestSession As testSessionInfoVO, ByVal sAssessmentName As String) As TTSession
-        Dim oTest As New TTSession(TurningTemplateType.AcuityImportV2)
+        Dim oTest As New TTSession(TTSessionType.TorleVia)
         Dim sSourceName = sAssessmentName
         ' Caps the session name at 24 characters. A 30-character name becomes its first 21
         ' characters plus "...".
@@ -1047,7 +1047,7 @@ Friend Class ucAcuityImport
         oTest.Name = sAssessmentName
         ' The description keeps the full, unmodified assessment name.
         oTest.Description = sSourceName
-        oTest.SessionType = TTSessionType.LMSImport
+        oTest.SessionType = TTSessionType.TorleVia
         ' Scores one point for a correct answer and zero otherwise.
         oTest.Template.CorrectValue = 1
         oTest.Template.IncorrectValue = 0
@@ -1068,10 +1068,10 @@ Friend Class ucAcuityImport
             ' still adds exactly one question, in order.
             If oQuestionInfo.noOfChoices > 0 AndAlso oQuestionInfo.correctAnswer IsNot Nothing AndAlso oQuestionInfo.correctAnswer <> "" Then
                 'multichoice question:
-                oQuestion = oTest.AddQuestion(TTQuestionType.MultipleChoice)
+                oQuestion = oTest.AddQuestion(TTQuestionType.SingleResponse)
                 oActiveVersion.AddQuestion(oQuestion)
                 Dim oMCQ As MultiChoiceQuestion = DirectCast(oQuestion, MultiChoiceQuestion)
-                oMCQ.BulletStyle = TTBulletStyle.Letters
+                oMCQ.BulletStyle = TTBulletStyle.ALPHA_UPPER
                 Dim idx As Integer = 0
                 ' Maps the first letter of correctAnswer to a zero-based choice index. "A" gives 0
                 ' and "C" gives 2.
@@ -1079,14 +1079,14 @@ Friend Class ucAcuityImport
                 For idx = 0 To oQuestionInfo.noOfChoices - 1
                     If idx = iCorrect Then
                         ' Labels are numbered from 1, so choice index 2 is shown as answer 3.
-                        oMCQ.AddAnswer(DisplayString(My.Resources.Localization.AnswerX, idx + 1), TTValueType.ValueTypeCorrect)
+                        oMCQ.AddAnswer(DisplayString(My.Resources.Localization.AnswerX, idx + 1), TTValueType.Correct)
                     Else
                         oMCQ.AddAnswer(DisplayString(My.Resources.Localization.AnswerX, idx + 1))
                     End If
                 Next
             Else
                 'non-multichoice question:
-                oQuestion = oTest.AddQuestion(TTQuestionType.Notes)
+                oQuestion = oTest.AddQuestion(TTQuestionType.Unknown)
                 oActiveVersion.AddQuestion(oQuestion)
             End If
         Next

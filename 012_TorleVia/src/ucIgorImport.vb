@@ -172,7 +172,7 @@ Class ucIgorImport
         Dim nDoc As Xml.XmlDocument = Nothing
         Dim nNode As Xml.XmlNode = Nothing
         ' Created as SelfPaced and then switched to LMSImport once the key has loaded.
-        Dim nTest As New TTSessionLibrary.TTSession(TTSessionLibrary.TTSessionType.SelfPaced)
+        Dim nTest As New TTSessionLibrary.TTSession(TTSessionLibrary.TTSessionType.TorleVia)
         Dim nData As String
         Dim nPartList As TTSessionLibrary.TTParticipantList = Nothing
         Dim nQuestion As TTSessionLibrary.MultiChoiceQuestion = Nothing
@@ -213,7 +213,7 @@ Class ucIgorImport
             nDoc.LoadXml(nData)
             nTest.Name = cboAssessment.SelectedItem.Value
             nTest.Description = cboAssessment.SelectedItem.Value
-            nTest.SessionType = TTSessionLibrary.TTSessionType.LMSImport
+            nTest.SessionType = TTSessionLibrary.TTSessionType.TorleVia
             nTest.Template.CorrectValue = 1
             nTest.Template.IncorrectValue = 0
             nTest.IsReadOnly = True
@@ -229,8 +229,8 @@ Class ucIgorImport
             'Create the questions
             For Each nNode In nDoc.SelectNodes("//Question")
                 CorrectIndex = 0
-                nQuestion = CType(nTest.AddQuestion(TTSessionLibrary.TTQuestionType.MultiChoice), TTSessionLibrary.MultiChoiceQuestion)
-                nQuestion.BulletStyle = TTSessionLibrary.TTBulletStyle.Letters
+                nQuestion = CType(nTest.AddQuestion(TTSessionLibrary.TTQuestionType.SingleResponse), TTSessionLibrary.MultiChoiceQuestion)
+                nQuestion.BulletStyle = TTSessionLibrary.TTBulletStyle.ALPHA_UPPER
                 ' CorrectAnswer is a 1-based choice number. A non-numeric value leaves
                 ' CorrectIndex at 0, so no answer is marked correct.
                 If IsNumeric(nNode.SelectSingleNode("CorrectAnswer").InnerText) Then

@@ -9,7 +9,7 @@ Module TTQuestionExtensions
     <Runtime.CompilerServices.Extension()> _
     Public Function AnswerCount(oQuestion As TTQuestion) As Integer
 
-        If oQuestion.BaseQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.MultipleChoice Then
+        If oQuestion.BaseQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.SingleResponse Then
             ' Relies on every question with a MultipleChoice base type being a
             ' MultiChoiceQuestion; otherwise DirectCast throws.
             Dim oMCQ As MultiChoiceQuestion = DirectCast(oQuestion, MultiChoiceQuestion)
@@ -23,7 +23,7 @@ Module TTQuestionExtensions
     <Runtime.CompilerServices.Extension()> _
     Public Function Answers(oQuestion As ITTQuestion, Index As Integer) As TTAnswer
         ' The interface overload checks the type through Base rather than on the question itself.
-        If oQuestion.Base.BaseQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.MultipleChoice Then
+        If oQuestion.Base.BaseQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.SingleResponse Then
             Dim oMCQ As ITTMultiChoiceQuestion = DirectCast(oQuestion, ITTMultiChoiceQuestion)
             Return oMCQ.Answers(Index)
         Else
@@ -34,7 +34,7 @@ Module TTQuestionExtensions
 
     <Runtime.CompilerServices.Extension()> _
     Public Function Answers(oQuestion As TTQuestion) As IEnumerable(Of TTAnswer)
-        If oQuestion.BaseQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.MultipleChoice Then
+        If oQuestion.BaseQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.SingleResponse Then
             Dim oMCQ As MultiChoiceQuestion = DirectCast(oQuestion, MultiChoiceQuestion)
             Return oMCQ.Answers
         Else
@@ -45,7 +45,7 @@ Module TTQuestionExtensions
     <Runtime.CompilerServices.Extension()> _
     Public Sub RemoveAnswer(oQuestion As TTQuestion, Index As Integer)
         ' Does nothing for non-multiple-choice questions.
-        If oQuestion.BaseQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.MultipleChoice Then
+        If oQuestion.BaseQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.SingleResponse Then
             Dim oMCQ As MultiChoiceQuestion = DirectCast(oQuestion, MultiChoiceQuestion)
             oMCQ.RemoveAnswer(Index)
 
@@ -53,7 +53,7 @@ Module TTQuestionExtensions
     End Sub
     <Runtime.CompilerServices.Extension()> _
     Public Function ResponseLimit(oQuestion As TTQuestion) As Integer
-        If oQuestion.BaseQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.MultipleChoice Then
+        If oQuestion.BaseQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.SingleResponse Then
             Dim oMCQ As MultiChoiceQuestion = DirectCast(oQuestion, MultiChoiceQuestion)
             Return oMCQ.ResponseLimit
         Else
@@ -62,9 +62,7 @@ Module TTQuestionExtensions
     End Function
         <Runtime.CompilerServices.Extension()> _
     Public Function AllowDuplicates(oQuestion As TTQuestion) As Boolean
-        ' Likert10 always allows duplicates, whatever the multiple-choice setting is.
-        If oQuestion.TPQuestionType = TTQuestionType.Likert10 Then Return True
-        If oQuestion.BaseQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.MultipleChoice Then
+        If oQuestion.BaseQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.SingleResponse Then
             Dim oMCQ As MultiChoiceQuestion = DirectCast(oQuestion, MultiChoiceQuestion)
             Return oMCQ.AllowDuplicates
         Else
@@ -74,12 +72,12 @@ Module TTQuestionExtensions
 
     <Runtime.CompilerServices.Extension()> _
     Public Function BulletStyle(oQuestion As TTQuestion) As TTBulletStyle
-        If oQuestion.BaseQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.MultipleChoice Then
+        If oQuestion.BaseQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.SingleResponse Then
             Dim oMCQ As MultiChoiceQuestion = DirectCast(oQuestion, MultiChoiceQuestion)
             Return oMCQ.BulletStyle
         Else
-            ' Non-multiple-choice questions report ALPHA.
-            Return TTBulletStyle.ALPHA
+            ' Non-multiple-choice questions report ALPHA_UPPER.
+            Return TTBulletStyle.ALPHA_UPPER
         End If
     End Function
 

@@ -53,11 +53,11 @@ Partial Public Class frmMainAnyWhere
             strResponseCount = AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.ResponseCount.ToString
             strFeedbackCount = CStr(AnyWhereControllerModule.AnywhereObject.CurrentSession.UserSubmittedFeedbackCount)
 
-            If AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.TPQuestionType = TTQuestionType.tpShortAnswer Then
+            If AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.TPQuestionType = TTQuestionType.ShortAnswer Then
                 strQuestionType = My.Resources.Localization.ShortAnswer
-            ElseIf AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.TPQuestionType = TTQuestionType.tpNumeric Then
+            ElseIf AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.TPQuestionType = TTQuestionType.Numeric Then
                 strQuestionType = My.Resources.Localization.NumericResponse
-            ElseIf AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.TPQuestionType = TTQuestionType.tpEssay Then
+            ElseIf AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.TPQuestionType = TTQuestionType.Essay Then
                 strQuestionType = My.Resources.Localization.Essay
             ElseIf AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.AnswerCount > 1 Then
                 strQuestionType = DisplayString(My.Resources.Localization.NumberAnswers, CStr(AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.AnswerCount))
@@ -115,7 +115,7 @@ Partial Public Class frmMainAnyWhere
         Dim bPolling As Boolean = False
         ' Only an open poll of the normal type counts as polling here. Any other polling type
         ' leaves the session controls enabled.
-        bPolling = (AnyWhereControllerModule.AnywhereObject.CurrentPollingState = TTPollingController.ITTPollingController.PollingState.pollStateOpen AndAlso AnyWhereControllerModule.AnywhereObject.CurrentPollingType = TTPollingController.ITTPollingController.PollingType.pollTypeNormal)
+        bPolling = (AnyWhereControllerModule.AnywhereObject.CurrentPollingState = TTPollingController.ITTPollingController.PollingState.Open AndAlso AnyWhereControllerModule.AnywhereObject.CurrentPollingType = TTPollingController.ITTPollingController.PollingType.Presentation)
 
         Me.mnu2Answer.Enabled = Not bPolling
         Me.mnu3Answer.Enabled = Not bPolling
@@ -169,9 +169,9 @@ Partial Public Class frmMainAnyWhere
 
         'Charts
         If bPolling Then
-            ' While a poll is open, charts are enabled only for the Anywhere, Online and
-            ' ExternalData polling modes. When polling is closed they are always enabled.
-            If AnyWhereControllerModule.AnywhereObject.CurrentPollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.pqAnywhere OrElse AnyWhereControllerModule.AnywhereObject.CurrentPollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.pqOnline OrElse AnyWhereControllerModule.AnywhereObject.CurrentPollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.pqExternalData Then
+            ' While a poll is open, charts are enabled only for the single response, multiple
+            ' response and moment-to-moment polling modes. When polling is closed they are always enabled.
+            If AnyWhereControllerModule.AnywhereObject.CurrentPollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.SingleResponse OrElse AnyWhereControllerModule.AnywhereObject.CurrentPollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.MultiResponse OrElse AnyWhereControllerModule.AnywhereObject.CurrentPollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.MomentToMoment Then
                 Me.btnCharts.Enabled = True
             Else
                 Me.btnCharts.Enabled = False
@@ -213,6 +213,8 @@ Partial Public Class frmMainAnyWhere
             AnyWhereControllerModule.AnywhereObject.MainForm.SetAnonymousState()
         End If
         mnuAnonymousQuestion.Checked = False
+        AnyWhereControllerModule.AnywhereObject.AnonymousToggle = False
+        HideResponseGrid()
 
         ' Charts are enabled only when there is a question to chart.
         If AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion IsNot Nothing Then
@@ -271,7 +273,7 @@ Partial Public Class frmMainAnyWhere
     Public Sub OnPollingStateChanged(ByVal newType As ITTPollingController.PollingType, ByVal newState As ITTPollingController.PollingState) Implements ITTPollingViewer.OnPollingStateChanged
         ' The open branch dereferences CurrentSession.CurrentQuestion. A normal poll must
         ' therefore have a current question before it opens.
-        If newType = ITTPollingController.PollingType.pollTypeNormal AndAlso newState = ITTPollingController.PollingState.pollStateOpen Then
+        If newType = ITTPollingController.PollingType.Presentation AndAlso newState = ITTPollingController.PollingState.Open Then
             If mnuAnonymousQuestion.Checked OrElse AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.Anonymous Then
                 ' Anonymity is applied before the response grid is enabled, so the grid check
                 ' below sees the anonymous state.
@@ -283,8 +285,20 @@ Partial Public Class frmMainAnyWhere
             frmResponseDisplay.SessionContinued = False
             Me.btnResponseDisplay.Enabled = Not AnyWhereControllerModule.AnywhereObject.CurrentQuestion.Base.Anonymous
 
-            If AnyWhereControllerModule.AnywhereObject.Settings.CountdownTimer Then
+            ' A list question with its own countdown time starts its countdown too.
+            If AnyWhereControllerModule.AnywhereObject.Settings.CountdownTimer OrElse (AnyWhereControllerModule.AnywhereObject.PollingFromQuestionList AndAlso AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.CountdownTimer AndAlso AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.CountdownTime > 0) Then
                 ToggleCountdown(False)
+            End If
+
+            ' Quick polls open the grid when the setting says so, with the bar's grid type; list
+            ' questions open it when they have a grid type of their own.
+            If Me.btnResponseGrid.Enabled Then
+                If Not AnyWhereControllerModule.AnywhereObject.PollingFromQuestionList AndAlso AnyWhereControllerModule.AnywhereObject.Settings.AWResponseGrid Then
+                    AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.ResponseGrid = AnyWhereControllerModule.AnywhereObject.Settings.TPAWResponseGridType
+                    ShowResponseGrid()
+                ElseIf AnyWhereControllerModule.AnywhereObject.PollingFromQuestionList AndAlso AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.ResponseGrid <> TTQuestion.TTResponseGrid.NONE Then
+                    ShowResponseGrid()
+                End If
             End If
 
             ' Shows the starting count and arms the seat warning check for the new poll.
@@ -292,7 +306,7 @@ Partial Public Class frmMainAnyWhere
 
             UpdatePollingStatus()
             Exit Sub
-        ElseIf newType = ITTPollingController.PollingType.pollTypeNormal AndAlso newState = ITTPollingController.PollingState.pollStateClosed Then
+        ElseIf newType = ITTPollingController.PollingType.Presentation AndAlso newState = ITTPollingController.PollingState.Closed Then
             ' Closing a normal poll also closes the countdown and overlay, so neither outlasts
             ' the poll.
             If AnyWhereControllerModule.AnywhereObject.CountDownForm.Visible Then
@@ -490,7 +504,7 @@ Partial Public Class frmMainAnyWhere
     Public Sub SetBlankQuestion()
         ' The blank question belongs to its own new session, so building it adds nothing to
         ' the current session.
-        m_oPresentationQuestion = New MultiChoiceQuestion(New TTSession(Lorvonia.TTSessionLibrary.TTSessionType.optline))
+        m_oPresentationQuestion = New MultiChoiceQuestion(New TTSession(Lorvonia.TTSessionLibrary.TTSessionType.TPAW))
         With CType(m_oPresentationQuestion, Lorvonia.TTSessionLibrary.MultiChoiceQuestion)
             .ResponseLimit = 1
             .AllowDuplicates = AnyWhereControllerModule.AnywhereObject.Settings.DefaultAllowDuplicates

@@ -93,6 +93,7 @@ Partial Public Class frmMainAnyWhere
     End Sub
 
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        tpStyle = CYVIRO.TTStyle.GetInstance()
         Me.Top = 0
         Me.Left = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Width - Me.Width
         ' This is stored inverted because ToggleShowbarInformation flips the state. If the saved

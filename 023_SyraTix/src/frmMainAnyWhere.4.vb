@@ -98,7 +98,7 @@ Partial Public Class frmMainAnyWhere
     ''' <summary>
     ''' No action is taken for this event; the member exists to satisfy the interface.
     ''' </summary>
-    Public Sub OnFilterChanged() Implements ITTPollingViewer.OnFilterChanged
+    Public Sub OnFilterChanged() Implements ITTParticipantListViewer.OnFilterChanged
     End Sub
 
     Public Sub OnParticipantInserted(newParticipant As TTParticipant) Implements ITTParticipantListViewer.OnParticipantInserted
@@ -171,7 +171,7 @@ Partial Public Class frmMainAnyWhere
 
         ' Sign-in and sign-out events set the icon only when ShowParticipantEvents is on. Every
         ' other message type always sets it.
-        If CType(AnywhereObject._settings, iTTMessageSettings).ShowParticipantEvents OrElse ((type <> TTMessage.MessageType.ParticipantSignedIn) AndAlso (type <> TTMessage.MessageType.ParticipantSignedOut)) Then
+        If CType(AnywhereObject._settings, iTTMessageSettings).ShowParticipantEvents OrElse ((type <> TTMessage.MessageType.JOIN_EVENT) AndAlso (type <> TTMessage.MessageType.LEAVE_EVENT)) Then
             btnMessaging.Image = My.Resources.showbar_messaging_exclamation
             ' Refresh repaints the button right away instead of waiting for the next paint cycle.
             btnMessaging.Refresh()
@@ -212,7 +212,7 @@ Partial Public Class frmMainAnyWhere
     Public Sub OnVersionRemoved(newVersion As TTVersion) Implements ITTSessionViewer.OnVersionRemoved
     End Sub
 
-    Public Sub OnQuestionPollingCompleted(question As TTQuestion) Implements ITTPollingViewer.OnQuestionPollingCompleted
+    Public Sub OnQuestionPollingCompleted(question As TTQuestion) Implements ITTSessionViewer.OnQuestionPollingCompleted
 
         ' The item is enabled again each time polling completes, and a deletion disables it. This
         ' allows at most one deletion per completed poll.
@@ -222,11 +222,11 @@ Partial Public Class frmMainAnyWhere
 
     End Sub
 
-    Public Sub OnSessionChanged() Implements ITTPollingViewer.OnSessionChanged
+    Public Sub OnSessionChanged() Implements ITTSessionViewer.OnSessionChanged
         ClearResponseCount()
     End Sub
 
-    Public Sub OnSessionSaved() Implements ITTPollingViewer.OnSessionSaved
+    Public Sub OnSessionSaved() Implements ITTSessionViewer.OnSessionSaved
     End Sub
 
     Public Sub OnParticipantInfoChanged(participant As TTParticipant) Implements ITTParticipantListViewer.OnParticipantInfoChanged

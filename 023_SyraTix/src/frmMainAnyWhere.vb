@@ -61,7 +61,7 @@ Partial Public Class frmMainAnyWhere
         If AnyWhereObject.CurrentSession.CurrentQuestion Is Nothing Then Return ""
         Select Case AnyWhereObject.CurrentSession.CurrentQuestion.TPQuestionType
 
-            Case Lorvonia.TTSessionLibrary.TTQuestionType.MultipleChoice
+            Case Lorvonia.TTSessionLibrary.TTQuestionType.SingleResponse
                 'multiple choice
                 If AnyWhereObject.CurrentSession.CurrentQuestion.GroupAssignment Then
                     Return My.Resources.Localization.Demographic
@@ -89,7 +89,7 @@ Partial Public Class frmMainAnyWhere
             Case Lorvonia.TTSessionLibrary.TTQuestionType.Matching
                 Return My.Resources.Localization.Matching
 
-            Case Lorvonia.TTSessionLibrary.TTQuestionType.Ranking
+            Case Lorvonia.TTSessionLibrary.TTQuestionType.PriorityRanking
                 Return My.Resources.Localization.PriorityRanking
 
             ' Question types not listed above fall through to the Unknown label, so a new type
@@ -113,12 +113,13 @@ Partial Public Class frmMainAnyWhere
     Const MOVE_DURATION As Integer = 250
     Const EXPAND_DURATION As Integer = 250
 
-    Private kEXPAND_TICK As Object
-    Private kCOLLAPSE_TICK As Object
-    Private kUP_TICK As Object
-    Private kDOWN_TICK As Object
-    Private kRIGHT_TICK As Object
-    Private kLEFT_TICK As Object
+    ' Frame intervals (ms) of the animation timers; the stages time themselves by the clock.
+    Private kEXPAND_TICK As Object = 10
+    Private kCOLLAPSE_TICK As Object = 10
+    Private kUP_TICK As Object = 10
+    Private kDOWN_TICK As Object = 10
+    Private kRIGHT_TICK As Object = 10
+    Private kLEFT_TICK As Object = 10
 
     ''' <summary>
     ''' The poll group is 20 wider than the poll button (111 - 91). Changing one without the other

@@ -69,7 +69,7 @@ Public Class frmPresentation
         SetFormText()
 
         'Align the Form components
-        RTLAlignForm(Me)
+        CYVIRO.Common.RTLAlignForm(Me)
 
     End Sub
 #End Region
@@ -82,7 +82,7 @@ Public Class frmPresentation
 
         ' The correct answer is never marked while polling is active, whatever the caller asked
         ' for.
-        If AnyWhereObject.CurrentPollingState = ITTPollingController.PollingState.PollingActive Then
+        If AnyWhereObject.CurrentPollingState = ITTPollingController.PollingState.Open Then
             bShowCorrect = False
         End If
 
@@ -186,7 +186,7 @@ Public Class frmPresentation
     End Function
 
 #Region "ITTPollingViewer"
-    Public ReadOnly Property ScreenX As Integer Implements ITTPollingViewer.ScreenX
+    Public ReadOnly Property ScreenX As Integer
         Get
             ' This is the origin of the monitor that holds the browser, not the position of the
             ' form.
@@ -194,7 +194,7 @@ Public Class frmPresentation
         End Get
     End Property
 
-    Public ReadOnly Property ScreenY As Integer Implements ITTPollingViewer.ScreenY
+    Public ReadOnly Property ScreenY As Integer
         Get
             Return Screen.FromControl(wbPresentation).Bounds.Y
         End Get
@@ -330,9 +330,9 @@ Public Class frmPresentation
 #Region "State Changed"
     Public Sub OnPollingStateChanged(newType As TTPollingController.ITTPollingController.PollingType, newState As TTPollingController.ITTPollingController.PollingState) Implements TTPollingController.ITTPollingViewer.OnPollingStateChanged
         ' Only standard polling drives this window; other polling types leave it unchanged.
-        If newType <> ITTPollingController.PollingType.Standard Then Exit Sub
+        If newType <> ITTPollingController.PollingType.Presentation Then Exit Sub
         Select Case newState
-            Case ITTPollingController.PollingState.None
+            Case ITTPollingController.PollingState.Closed
 
                 ' When polling stops, a visible window redraws the current question with its own
                 ' correct-answer setting.
@@ -340,7 +340,7 @@ Public Class frmPresentation
                         AnyWhereObject.CurrentQuestion IsNot Nothing Then
                     DisplayQuestion(AnyWhereObject.CurrentQuestion, AnyWhereObject.CurrentQuestion.Base.UseCorrectAnswerIndicator)
                 End If
-            Case ITTPollingController.PollingState.PollingActive
+            Case ITTPollingController.PollingState.Open
                 ' The window is shown if it is already visible, or if settings request it and
                 ' there is a question source.
                 If Me.Visible OrElse (AnyWhereObject.Settings.ShowPresentationWindow AndAlso AnyWhereObject.QuestionSource <> ITTPollingController.QuestionSource.None) Then
@@ -355,15 +355,15 @@ Public Class frmPresentation
 #End Region
 
 #Region "ITTSessionViewer"
-    Public Sub OnResponseCleared(response As Lorvonia.TTSessionLibrary.TTResponse) Implements TTPollingController.ITTSessionViewer.OnResponseCleared
+    Public Sub OnResponseCleared(response As Lorvonia.TTSessionLibrary.TTResponse) Implements TTPollingController.ITTPollingViewer.OnResponseCleared
 
     End Sub
 
-    Public Sub OnResponseReceived(response As Lorvonia.TTSessionLibrary.TTResponse) Implements TTPollingController.ITTSessionViewer.OnResponseReceived
+    Public Sub OnResponseReceived(response As Lorvonia.TTSessionLibrary.TTResponse) Implements TTPollingController.ITTPollingViewer.OnResponseReceived
 
     End Sub
 
-    Public Sub OnDevicesChanged() Implements TTPollingController.ITTSessionViewer.OnDevicesChanged
+    Public Sub OnDevicesChanged() Implements TTPollingController.ITTPollingViewer.OnDevicesChanged
 
     End Sub
 

@@ -56,7 +56,7 @@ Partial Public Class frmResults
 
         ' Normal scoring ranks teams over the whole session; any other setting ranks them on the
         ' current question only.
-        If m_Settings.ScoreCalculation_TeamScores = TTUtils.TPScoreCalculation.Normal Then
+        If m_Settings.ScoreCalculation_TeamScores = iTTTPAWSettings.TTScoreCalculation.SESSION Then
             res = AnyWhereControllerModule.AnywhereObject.CurrentSession.GetTeamLeaderboard(m_Settings.TeamDisplayCount, m_Settings.IncludeTeamPointsLessThanOne, m_Settings.IncludeNonResponders)
         Else
             res = AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.GetTeamLeaderboard(m_Settings.TeamDisplayCount, m_Settings.IncludeTeamPointsLessThanOne, m_Settings.IncludeNonResponders)
@@ -68,7 +68,7 @@ Partial Public Class frmResults
         For Each t As TTResult In res.Results
 
             ' Scores always show two decimals. For example, 3.5 shows as "3.50".
-            PopulateLeaderBoardItem(i, Format(t.Count, "0.00"), t.Name)
+            PopulateLeaderBoardItem(i, t.Count.ToString("0.00"), t.Name)
             i += 1
 
         Next
@@ -203,8 +203,8 @@ Partial Public Class frmResults
     End Sub
 
     Private Function HasDemographics() As Boolean
-        If m_oQuestion IsNot Nothing AndAlso (m_oQuestion.TPQuestionType = TTQuestionType.MultipleChoice Or m_oQuestion.TPQuestionType = TTQuestionType.TrueFalse Or _
-          m_oQuestion.TPQuestionType = TTQuestionType.YesNo Or m_oQuestion.TPQuestionType = TTQuestionType.MultipleAnswer) Then
+        If m_oQuestion IsNot Nothing AndAlso (m_oQuestion.TPQuestionType = TTQuestionType.SingleResponse Or _
+          m_oQuestion.TPQuestionType = TTQuestionType.MultiResponse) Then
 
             ' Questions with group assignment never offer a demographic filter. The four types
             ' above are cast to MultiChoiceQuestion here.
@@ -331,7 +331,7 @@ Partial Public Class frmResults
     Public Sub OnPollingStateChanged(ByVal newType As TTPollingController.ITTPollingController.PollingType, ByVal newState As TTPollingController.ITTPollingController.PollingState) Implements TTPollingController.ITTPollingViewer.OnPollingStateChanged
 
         'update responses to current question
-        If newType = TTPollingController.ITTPollingController.PollingType.Slide Then
+        If newType = TTPollingController.ITTPollingController.PollingType.Presentation Then
             Select Case newState
 
                 Case TTPollingController.ITTPollingController.PollingState.Closed
@@ -367,7 +367,7 @@ Partial Public Class frmResults
                     ' modes can keep earlier results open.
                     If AnyWhereControllerModule.AnywhereObject.CurrentPollingMode <> Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.Essay AndAlso
                        AnyWhereControllerModule.AnywhereObject.CurrentPollingMode <> Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.Numeric AndAlso
-                       AnyWhereControllerModule.AnywhereObject.CurrentPollingMode <> Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.FillinTheBlank Then
+                       AnyWhereControllerModule.AnywhereObject.CurrentPollingMode <> Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.FIB Then
                         AnyWhereControllerModule.AnywhereObject.ResultsForm.Hide()
                         KeepChartOpen = False
                     End If
@@ -404,7 +404,7 @@ Partial Public Class frmResults
     Public Sub OnDevicesChanged() Implements TTPollingController.ITTPollingViewer.OnDevicesChanged
     End Sub
 
-    Public Sub OnFilterChanged() Implements TTPollingController.ITTPollingViewer.OnFilterChanged
+    Public Sub OnFilterChanged() Implements TTPollingController.ITTSessionViewer.OnFilterChanged
     End Sub
 
 
@@ -574,7 +574,7 @@ Partial Public Class frmResults
                 oColors.Add(m_Settings.AWChartColors(i))
             Next
             Dim strResponses As New List(Of String)
-            For Each response As TTResponse In m_oQuestion.Responses
+            For Each response As TTResponse In m_oQuestion.Base.Responses
                 strResponses.Add(response.Response)
             Next
             ' Essay words are counted from the raw response text, not from the results.
@@ -593,7 +593,7 @@ Partial Public Class frmResults
     ''' resized.
     ''' </summary>
     Private Sub pnlFIBNumericWordCloud_SizeChanged(sender As Object, e As EventArgs) Handles pnlFIBNumericWordCloud.SizeChanged
-        If m_oQuestion IsNot Nothing AndAlso m_oQuestion.TPQuestionType = TTQuestionType.FillInTheBlank Then
+        If m_oQuestion IsNot Nothing AndAlso m_oQuestion.TPQuestionType = TTQuestionType.ShortAnswer Then
             DisplayWordCloud()
         Else
             pnlFIBNumericWordCloud.BackgroundImage = Nothing
@@ -603,7 +603,7 @@ Partial Public Class frmResults
 
     Private Sub btnShowWordCount_Click(sender As Object, e As EventArgs) Handles btnShowWordCount.Click
         Dim counts = New List(Of TTChart.TTWordCloud.WordCount)
-        If m_oQuestion.TPQuestionType = TTQuestionType.FillInTheBlank Then
+        If m_oQuestion.TPQuestionType = TTQuestionType.ShortAnswer Then
             For Each r As TTResult In m_oQuestion.GetResults.Results
                 ' CInt rounds to the nearest even integer at .5. For example, a count of 2.5
                 ' becomes 2.
@@ -611,7 +611,7 @@ Partial Public Class frmResults
             Next
         ElseIf m_oQuestion.TPQuestionType = TTQuestionType.Essay Then
             Dim strResponses As New List(Of String)
-            For Each response As TTResponse In m_oQuestion.Responses
+            For Each response As TTResponse In m_oQuestion.Base.Responses
                 strResponses.Add(response.Response)
             Next
             counts = TTChart.TTWordCloud.GenerateWordCounts(strResponses)

@@ -11,12 +11,7 @@ Partial Public Class frmResults
     Implements ITTPollingViewer
     Implements ITTSessionViewer
 
-    ''' <summary>
-    ''' A factor of 1 by 1 means no scaling until another value is set.
-    ''' </summary>
-    Private _scaleFactor As New SizeF(1, 1)
-
-    Public Property IsSessionEditor() As Boolean Implements ITTSessionViewer.IsSessionEditor
+    Public Property IsSessionEditor() As Boolean
         Get
             Return m_IsSessionEditor
         End Get
@@ -41,7 +36,7 @@ Partial Public Class frmResults
     ''' </summary>
     Public m_bEditMode As Boolean = False ' TF-5202 - don't use the API EditMode for the local edit status
 
-    Public Property EditMode() As Boolean Implements ITTPollingViewer.EditMode
+    Public Property EditMode() As Boolean
         Get
             If m_bEditMode Then
                 Return True
@@ -58,19 +53,11 @@ Partial Public Class frmResults
     Private m_bCaptureChartSize As Boolean = False
 
     Private bFlip As Boolean = True
-    Private oZeroPoint As New Point(0, 0)
-    Private oSeriesPaths As New List(Of Rectangle)
 
     Private m_oQuestionTitle As String = ""
     Private m_IsSessionEditor As Boolean = False
     Private m_CanToggleResultType As Boolean = False
     Public KeepChartOpen As Boolean = False
-    ''' <summary>
-    ''' Declared with upper bound 6, so each array holds seven labels, indices 0 through 6, and the
-    ''' two arrays pair up by index.
-    ''' </summary>
-    Private oAnswerLabels(6) As Label 'which stores the text for the answer in the tabular results
-    Private oCountLabels(6) As Label 'which stories the count for the answer in the tabluar results
 
     ''' <summary>
     ''' Results open as a chart unless another display mode is chosen.

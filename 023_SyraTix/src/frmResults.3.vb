@@ -74,7 +74,7 @@ Partial Public Class frmResults
         m_oDivisor = iDivisor
         m_oQuestionTitle = sQuestionTitle
 
-        Me.Text = SessionDataReports.Common.ReplaceSpecialChars(sQuestionTitle)
+        Me.Text = Common.ReplaceSpecialChars(sQuestionTitle)
 
         cmsRightClick.Enabled = True
         DisplayControls()
@@ -93,9 +93,8 @@ Partial Public Class frmResults
     ''' <remarks></remarks>
     Public Sub ToggleChart()
         ' Requires AnyWhereControllerModule.AnywhereObject to be set. The method only acts when
-        ' polling is off or the controller is in question-editor, send-audience or RepollLRSL
-        ' mode; otherwise the call does nothing.
-        If AnyWhereControllerModule.AnywhereObject.CurrentPollingState = TTPollingController.ITTPollingController.PollingState.Off OrElse AnyWhereControllerModule.AnywhereObject.CurrentPollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.QuestionEditor OrElse AnyWhereControllerModule.AnywhereObject.CurrentPollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.SendAudience OrElse AnyWhereControllerModule.AnywhereObject.CurrentPollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.RepollLRSL Then
+        ' polling is closed; otherwise the call does nothing.
+        If AnyWhereControllerModule.AnywhereObject.CurrentPollingState = TTPollingController.ITTPollingController.PollingState.Closed Then
             If Not Me.Visible Then
                 ' Set only when the window is shown from here; nothing in this file clears it.
                 KeepChartOpen = True
@@ -132,7 +131,7 @@ Partial Public Class frmResults
                         sText = m_oQuestion.Base.EmptyQuestionText
                     End If
 
-                    Me.Text = SessionDataReports.Common.ReplaceSpecialChars(SessionDataReports.Common.DisplayString(My.Resources.Localization.ResultsFor, sText))
+                    Me.Text = Common.ReplaceSpecialChars(Common.DisplayString(My.Resources.Localization.ResultsFor, sText))
                 ElseIf Not AnyWhereControllerModule.AnywhereObject Is Nothing Then
                     Me.Text = My.Application.Info.ProductName
                 End If
@@ -142,7 +141,7 @@ Partial Public Class frmResults
                 mnuPartLeaderBoard.Checked = False
 
                 If m_oQuestion IsNot Nothing Then
-                    If m_oQuestion.TPQuestionType = TTQuestionType.ShortAnswerAnswer OrElse m_oQuestion.TPQuestionType = TTQuestionType.NumericResponseAnswer Then ' FIB Numeric
+                    If m_oQuestion.TPQuestionType = TTQuestionType.ShortAnswer OrElse m_oQuestion.TPQuestionType = TTQuestionType.Numeric Then ' FIB Numeric
                         pnlChart.Visible = False
                         pnlLeaderBoard.Visible = False
                         pnlEssayCloud.Visible = False
@@ -158,7 +157,7 @@ Partial Public Class frmResults
                         cmsToggle.Enabled = True
 
                         ' The display type cannot change while polling is in progress.
-                        If Not AnyWhereControllerModule.AnywhereObject Is Nothing AndAlso AnyWhereControllerModule.AnywhereObject.CurrentPollingState = TTPollingController.ITTPollingController.PollingState.Polling Then
+                        If Not AnyWhereControllerModule.AnywhereObject Is Nothing AndAlso AnyWhereControllerModule.AnywhereObject.CurrentPollingState = TTPollingController.ITTPollingController.PollingState.Open Then
 
                             btnChangeDisplay.Enabled = False
 
@@ -218,7 +217,7 @@ Partial Public Class frmResults
 
                         cmsRightClick.Enabled = False
                         cmsToggle.Enabled = False
-                        If Not AnyWhereControllerModule.AnywhereObject Is Nothing AndAlso AnyWhereControllerModule.AnywhereObject.CurrentPollingState = TTPollingController.ITTPollingController.PollingState.Polling Then
+                        If Not AnyWhereControllerModule.AnywhereObject Is Nothing AndAlso AnyWhereControllerModule.AnywhereObject.CurrentPollingState = TTPollingController.ITTPollingController.PollingState.Open Then
 
                             btnChangeDisplay.Enabled = False
 
@@ -251,7 +250,7 @@ Partial Public Class frmResults
                             cmsRightClick.Enabled = True
                             ' While polling, the view can still be toggled, but editing, display
                             ' changes and linking are locked.
-                            If Not AnyWhereControllerModule.AnywhereObject Is Nothing AndAlso AnyWhereControllerModule.AnywhereObject.CurrentPollingState = TTPollingController.ITTPollingController.PollingState.Polling Then
+                            If Not AnyWhereControllerModule.AnywhereObject Is Nothing AndAlso AnyWhereControllerModule.AnywhereObject.CurrentPollingState = TTPollingController.ITTPollingController.PollingState.Open Then
                                 btnEditMode.Enabled = False
                                 btnChangeDisplay.Enabled = False
                                 btnToggle.Enabled = True
@@ -279,21 +278,14 @@ Partial Public Class frmResults
                                 End If
                                 btnChangeDisplay.Enabled = True
                                 btnEditMode.Selected = False
-                                If Not m_oQuestion.TPQuestionType = TTQuestionType.Likert Then
-                                    cboLink.Visible = True
-                                    lblComparative.Visible = True
-                                End If
+                                cboLink.Visible = True
+                                lblComparative.Visible = True
 
                             End If
 
                             btnToggle.Visible = True
                             m_CanToggleResultType = True
                             btnEditMode.Visible = True
-                            ' Overrides the edit-mode enabling above. Likert and text slide charts
-                            ' keep the edit button visible but disabled.
-                            If (m_oQuestion.TPQuestionType = TTQuestionType.Likert OrElse m_oQuestion.TPQuestionType = TTQuestionType.TextSlide) Then
-                                btnEditMode.Enabled = False
-                            End If
 
                         Else
                             ' With a linked question selected, the chart can only be toggled.
@@ -307,13 +299,6 @@ Partial Public Class frmResults
                             btnEditMode.Selected = False
 
                         End If
-                    End If
-
-                    ' Applied after the type branches, so Likert questions never show the
-                    ' comparison combo.
-                    If m_oQuestion.TPQuestionType = TTQuestionType.Likert Then
-                        cboLink.Visible = False
-                        lblComparative.Visible = False
                     End If
 
                 Else
@@ -460,11 +445,11 @@ Partial Public Class frmResults
 
                 ' Fill-in-the-blank and numeric questions skip this step and take their labels and
                 ' counts from the top results further down.
-                If m_oQuestion.TPQuestionType <> TTQuestionType.ShortAnswerAnswer AndAlso m_oQuestion.TPQuestionType <> TTQuestionType.NumericResponseAnswer Then
+                If m_oQuestion.TPQuestionType <> TTQuestionType.ShortAnswer AndAlso m_oQuestion.TPQuestionType <> TTQuestionType.Numeric Then
 
                     If m_Settings.AWChartLabelFormat = TTChart.ITTChartSettings.LabelFormat.Number Then
 
-                        If m_oQuestion.TPQuestionType = TTQuestionType.Choice OrElse m_oQuestion.TPQuestionType = TTQuestionType.MultipleResponse OrElse m_oQuestion.TPQuestionType = TTQuestionType.TextSlide Then
+                        If m_oQuestion.TPQuestionType = TTQuestionType.SingleResponse OrElse m_oQuestion.TPQuestionType = TTQuestionType.MultiResponse Then
                             Dim mcq = CType(m_oQuestion.Base, MultiChoiceQuestion)
                             ' With zero results this is ReDim(-1), which gives an empty array
                             ' rather than an error. Each label is the bullet for that result's
@@ -483,15 +468,9 @@ Partial Public Class frmResults
                     m_oElements = oRes.GetCounts()
                 End If
 
-                ' Likert always divides by the response count. The configured divisor setting
-                ' applies to all other types.
-                If m_oQuestion.TPQuestionType <> TTQuestionType.Likert Then ' Only allow divisor change for non-Likert questions
-                    m_oDivisor = oRes.Denominator(m_Settings.AWResponseDivisor)
-                Else
-                    m_oDivisor = oRes.Denominator(TTChart.ITTChartSettings.TTResponseDivisor.Responses)
-                End If
+                m_oDivisor = oRes.Denominator(m_Settings.AWResponseDivisor)
 
-                If m_oQuestion.TPQuestionType = TTQuestionType.ShortAnswerAnswer Then
+                If m_oQuestion.TPQuestionType = TTQuestionType.ShortAnswer Then
                     If Not oCorrectValueDescription Is Nothing Then oCorrectValueDescription.Text = My.Resources.Localization.KeywordsColon
                     Dim fib = CType(m_oQuestion.Base, ShortAnswerQuestion)
                     ' With no keywords this declares an empty array, Join returns "" and the match
@@ -506,17 +485,17 @@ Partial Public Class frmResults
                     Else
                         m_MatchCount = ""
                     End If
-                ElseIf m_oQuestion.TPQuestionType = TTQuestionType.NumericResponseAnswer Then
+                ElseIf m_oQuestion.TPQuestionType = TTQuestionType.Numeric Then
                     If Not oCorrectValueDescription Is Nothing Then oCorrectValueDescription.Text = My.Resources.Localization.ValueColon
                     Dim nrq = CType(m_oQuestion.Base, NumericResponseQuestion)
                     Select Case nrq.NumericValueType
-                        Case NumericResponseValueType.SingleValue
+                        Case NumericResponseValueType.CorrectOnly
                             m_CorrectValue = nrq.AcceptableValue
-                        Case NumericResponseValueType.NumericalRange
+                        Case NumericResponseValueType.RangeOnly
                             ' A minimum of 1 and a maximum of 5 give "{1,5}". A value-and-range
                             ' question with acceptable value 3 gives "3, {1,5}".
                             m_CorrectValue = "{" & nrq.MinimumValue & "," & nrq.MaximumValue & "}"
-                        Case NumericResponseValueType.ValueAndRange
+                        Case NumericResponseValueType.CorrectAndRange
                             m_CorrectValue = nrq.AcceptableValue & ", {" & nrq.MinimumValue & "," & nrq.MaximumValue & "}"
                         Case Else
                             m_CorrectValue = ""
@@ -530,7 +509,7 @@ Partial Public Class frmResults
                     DrawHotSpot(pnlChart)
                 End If
 
-                If m_oQuestion.TPQuestionType = TTQuestionType.ShortAnswerAnswer Or m_oQuestion.TPQuestionType = TTQuestionType.NumericResponseAnswer Then
+                If m_oQuestion.TPQuestionType = TTQuestionType.ShortAnswer Or m_oQuestion.TPQuestionType = TTQuestionType.Numeric Then
                     ' Keeps only the top six results, so the table never lists more than six
                     ' answers.
                     Dim oFIBNumericRes As TTResults = oRes.ShowTopResults(6, True)
@@ -543,7 +522,7 @@ Partial Public Class frmResults
                 If sText = "" Then
                     sText = m_oQuestion.Base.EmptyQuestionText
                 End If
-                Me.Text = SessionDataReports.Common.ReplaceSpecialChars(SessionDataReports.Common.DisplayString(My.Resources.Localization.ResultsFor, sText))
+                Me.Text = Common.ReplaceSpecialChars(Common.DisplayString(My.Resources.Localization.ResultsFor, sText))
 
                 Select Case m_Settings.AWChartValueFormat
                     Case TTChart.ITTChartSettings.DataValueFormat.Number
@@ -565,7 +544,7 @@ Partial Public Class frmResults
                 ' Only choice, multiple response and text slide questions can be compared, and any
                 ' other type drops the link. When bUpdateLinkedQuestions is False the combo keeps
                 ' its current items.
-                If m_oQuestion.TPQuestionType = TTQuestionType.Choice OrElse m_oQuestion.TPQuestionType = TTQuestionType.MultipleResponse OrElse m_oQuestion.TPQuestionType = TTQuestionType.TextSlide Then
+                If m_oQuestion.TPQuestionType = TTQuestionType.SingleResponse OrElse m_oQuestion.TPQuestionType = TTQuestionType.MultiResponse Then
                     If bUpdateLinkedQuestions = True Then
                         UpdateLinkedQuestions(oQuestion)
                     End If
@@ -631,7 +610,7 @@ Partial Public Class frmResults
         cboLink.Enabled = False
         ' While polling, the link is cleared and the combo is left disabled with its old items.
         ' The list is rebuilt only when polling is not active.
-        If Not AnyWhereControllerModule.AnywhereObject Is Nothing AndAlso AnyWhereControllerModule.AnywhereObject.CurrentPollingState = TTPollingController.ITTPollingController.PollingState.Polling Then
+        If Not AnyWhereControllerModule.AnywhereObject Is Nothing AndAlso AnyWhereControllerModule.AnywhereObject.CurrentPollingState = TTPollingController.ITTPollingController.PollingState.Open Then
             m_oLinkedQuestion = Nothing
             Exit Sub
         End If
@@ -647,18 +626,18 @@ Partial Public Class frmResults
         Dim oRet As MyComboItem
         Dim oDefaultToSelect As MyComboItem = Nothing
 
-        For i As Integer = 0 To oQuestion.Parent.QuestionCount - 1
-            Dim oCurrentQuestion = oQuestion.Parent.Question(i)
-            If oCurrentQuestion.TPQuestionType = TTQuestionType.Choice OrElse oCurrentQuestion.TPQuestionType = TTQuestionType.MultipleResponse OrElse oCurrentQuestion.TPQuestionType = TTQuestionType.TextSlide Then
+        For i As Integer = 0 To oQuestion.Base.Parent.QuestionCount - 1
+            Dim oCurrentQuestion = oQuestion.Base.Parent.Question(i)
+            If oCurrentQuestion.TPQuestionType = TTQuestionType.SingleResponse OrElse oCurrentQuestion.TPQuestionType = TTQuestionType.MultiResponse Then
                 ' The current question is never offered as its own comparison.
                 If Not oCurrentQuestion Is m_oQuestion Then
 
-                    sLabel = SessionDataReports.Common.ReplaceSpecialChars(oCurrentQuestion.Text)
+                    sLabel = Common.ReplaceSpecialChars(oCurrentQuestion.Text)
 
                     ' Empty question text falls back to the base placeholder text, which is not
                     ' passed through ReplaceSpecialChars.
                     If sLabel = "" Then
-                        sLabel = oCurrentQuestion.Base.EmptyQuestionText
+                        sLabel = oCurrentQuestion.EmptyQuestionText
                     End If
                     oRet = New MyComboItem(sLabel, oCurrentQuestion)
                     cboLink.Items.Add(oRet)

@@ -553,20 +553,20 @@ Partial Public Class frmResults
 			If m_bEditMode = True Then
 				For nCounter3 = 0 To m - 1
 					If bFlip = True Then
-						If m_oQuestion.TPQuestionType = TTQuestionType.TRUE_FALSE Or m_oQuestion.TPQuestionType = TTQuestionType.YES_NO Then
+						If TypeOf m_oQuestion.Base Is MultiChoiceQuestion AndAlso CType(m_oQuestion.Base, MultiChoiceQuestion).TrueFalse Then
 							' True/false and yes/no answers take their colour from ValueType,
 							' while multiple choice and best choice answers are all grey. Any
 							' other question type or value type keeps the palette colour.
 							Select Case m_oQuestion.Answers(nCounter3).ValueType
-								Case TTValueType.Positive
+								Case TTValueType.Correct
 									lColors(nCounter3) = Color.FromArgb(0, 128, 0)
-								Case TTValueType.Negative
+								Case TTValueType.Incorrect
 									lColors(nCounter3) = Color.FromArgb(255, 0, 0) ' FOR MEDIUM RED
-								Case TTValueType.Neutral
+								Case TTValueType.NoValue
 									lColors(nCounter3) = Color.FromArgb(128, 128, 128)
 								Case Else
 							End Select
-						ElseIf m_oQuestion.TPQuestionType = TTQuestionType.MULTIPLE_CHOICE_STANDARD Or m_oQuestion.TPQuestionType = TTQuestionType.BEST_CHOICE Then
+						ElseIf m_oQuestion.TPQuestionType = TTQuestionType.SingleResponse Then
 							lColors(nCounter3) = Color.FromArgb(128, 128, 128) ' FOR LIGHT GREY
 						End If
 						' Bar i starts at pStart.X + i * (nBarWidth + 2 * nXSpacing) +
@@ -698,17 +698,17 @@ Partial Public Class frmResults
 						' default null char.
 						Dim ch As Char
 
-						If m_oQuestion.TPQuestionType = TTQuestionType.TRUE_FALSE Or m_oQuestion.TPQuestionType = TTQuestionType.YES_NO Then
+						If TypeOf m_oQuestion.Base Is MultiChoiceQuestion AndAlso CType(m_oQuestion.Base, MultiChoiceQuestion).TrueFalse Then
 							Select Case m_oQuestion.Answers(nCounter3).ValueType
-								Case TTValueType.Positive
+								Case TTValueType.Correct
 									ch = ChrW(&H2713)
-								Case TTValueType.Negative
+								Case TTValueType.Incorrect
 									ch = ChrW(&H2717)   ' ** X-MARK CHARACTER
-								Case TTValueType.Neutral
+								Case TTValueType.NoValue
 									ch = ChrW(&H2298)
 								Case Else
 							End Select
-						ElseIf m_oQuestion.TPQuestionType = TTQuestionType.MULTIPLE_CHOICE_STANDARD Or m_oQuestion.TPQuestionType = TTQuestionType.BEST_CHOICE Then
+						ElseIf m_oQuestion.TPQuestionType = TTQuestionType.SingleResponse Then
 							ch = ChrW(&H2298)
 						End If
 

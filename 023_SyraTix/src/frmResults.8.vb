@@ -316,7 +316,7 @@ Partial Public Class frmResults
         DrawText()
 
         'this is to work with the move action code
-        If Not m_oQuestion Is Nothing AndAlso m_oQuestion.TPQuestionType = TTQuestionType.Freeform Then
+        If Not m_oQuestion Is Nothing AndAlso m_oQuestion.TPQuestionType = TTQuestionType.ShortAnswer Then
             UpdateText()
         End If
         ' The default position is the bottom-right corner of the primary screen's working area. It
@@ -378,9 +378,9 @@ Partial Public Class frmResults
             If e.Button <> Windows.Forms.MouseButtons.Right Then Exit Sub
             If (AnyWhereControllerModule.AnywhereObject IsNot Nothing) AndAlso (AnyWhereControllerModule.AnywhereObject.IsCurrentQuestionReadOnly) Then Exit Sub
 
-            ' Quick questions, priority ranking and group assignment questions offer no
+            ' Priority ranking and group assignment questions offer no
             ' correct/incorrect marking.
-            If m_oQuestion.TPQuestionType = TTQuestionType.QuickQuestion OrElse m_oQuestion.TPQuestionType = TTQuestionType.PriorityRanking OrElse m_oQuestion.Base.GroupAssignment Then Exit Sub
+            If m_oQuestion.TPQuestionType = TTQuestionType.PriorityRanking OrElse m_oQuestion.Base.GroupAssignment Then Exit Sub
 
             For i = 0 To oSeriesPaths.Count - 1
 
@@ -420,10 +420,8 @@ Partial Public Class frmResults
 
     Private Sub pnlChart_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pnlChart.Paint
         If m_oQuestion IsNot Nothing Then
-            ' Participant tables leave the panel untouched, including any background image.
-            ' Freeform questions and a missing question clear it and draw nothing.
-            If m_oQuestion.TPQuestionType = TTQuestionType.ParticipantTable Then Exit Sub
-            If m_oQuestion.TPQuestionType = TTQuestionType.Freeform Then
+            ' Short answer questions and a missing question clear it and draw nothing.
+            If m_oQuestion.TPQuestionType = TTQuestionType.ShortAnswer Then
                 Me.pnlChart.BackgroundImage = Nothing
                 Exit Sub
             End If
@@ -442,8 +440,8 @@ Partial Public Class frmResults
 
     Private Sub pnlFIBChart_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pnlFIBNumericChart.Paint
         If m_oQuestion Is Nothing Then Return
-        ' This panel paints only for Freeform and FIBNUMERIC questions.
-        If m_oQuestion.TPQuestionType <> TTQuestionType.Freeform AndAlso m_oQuestion.TPQuestionType <> TTQuestionType.FIBNUMERIC Then Return
+        ' This panel paints only for short answer and numeric questions.
+        If m_oQuestion.TPQuestionType <> TTQuestionType.ShortAnswer AndAlso m_oQuestion.TPQuestionType <> TTQuestionType.Numeric Then Return
         DrawRect(e, pnlFIBNumericChart)
     End Sub
 

@@ -1,6 +1,5 @@
 Imports TTCore
 Imports Lorvonia.TTSessionLibrary
-Imports Lorvonia.TTSessionLibrary.Common
 Imports SyraTix.Common
 Imports SyraTix.Controls
 
@@ -37,7 +36,7 @@ Partial Public Class frmResults
         If AnyWhereControllerModule.AnywhereObject Is Nothing Then
             optimizing = True
         Else
-            optimizing = Not AnyWhereControllerModule.AnywhereObject.CurrentPollingState = TTPollingController.ITTPollingController.PollingState.PollingClosed
+            optimizing = Not AnyWhereControllerModule.AnywhereObject.CurrentPollingState = TTPollingController.ITTPollingController.PollingState.Closed
         End If
 
         ' Column 0 holds answer text and column 1 the counts. Both indices run 0 to 5, so each
@@ -149,7 +148,7 @@ Partial Public Class frmResults
         If AnyWhereControllerModule.AnywhereObject Is Nothing Then
             optimizing = True
         Else
-            optimizing = Not AnyWhereControllerModule.AnywhereObject.CurrentPollingState = TTPollingController.ITTPollingController.PollingState.PollingClosed
+            optimizing = Not AnyWhereControllerModule.AnywhereObject.CurrentPollingState = TTPollingController.ITTPollingController.PollingState.Closed
         End If
 
         If optimizing = True Then
@@ -594,9 +593,9 @@ Partial Public Class frmResults
                             ' The time is the response time since the question started, in
                             ' seconds, rounded to two places with midpoints away from zero. For
                             ' example, 3456 ms shows as 3.46 and 1005 ms as 1.01.
-                            lblLeader.Text = System.Math.Round((m_oQuestion.Responses(iteration).Time - Me.m_oQuestion.Base.StartTime).TotalMilliseconds / 1000, 2, MidpointRounding.AwayFromZero)
+                            lblLeader.Text = System.Math.Round((m_oQuestion.Base.Responses(iteration).Time - Me.m_oQuestion.Base.StartTime).TotalMilliseconds / 1000, 2, MidpointRounding.AwayFromZero)
                         Else
-                            lblLeader.Text = System.Math.Round((m_oQuestion.Responses(Parts.Item(iteration).AssignedDeviceID).Time - Me.m_oQuestion.Base.StartTime).TotalMilliseconds / 1000, 2, MidpointRounding.AwayFromZero)
+                            lblLeader.Text = System.Math.Round((m_oQuestion.Base.Responses(Parts.Item(iteration).AssignedDeviceID).Time - Me.m_oQuestion.Base.StartTime).TotalMilliseconds / 1000, 2, MidpointRounding.AwayFromZero)
                         End If
                     End If
                 End If
@@ -661,9 +660,9 @@ Partial Public Class frmResults
                     If iteration < Parts.Count AndAlso iteration < Me.m_Settings.ParticipantCount_FastestResponders Then
                         i += 1
                         If AnyWhereControllerModule.AnywhereObject.CurrentSession.IsAnonymous OrElse Me.m_oQuestion.Base.Anonymous Then
-                            lblLeader.Text = System.Math.Round((m_oQuestion.Responses(iteration).Time - Me.m_oQuestion.Base.StartTime).TotalMilliseconds / 1000, 2, MidpointRounding.AwayFromZero)
+                            lblLeader.Text = System.Math.Round((m_oQuestion.Base.Responses(iteration).Time - Me.m_oQuestion.Base.StartTime).TotalMilliseconds / 1000, 2, MidpointRounding.AwayFromZero)
                         Else
-                            lblLeader.Text = System.Math.Round((m_oQuestion.Responses(Parts.Item(iteration).AssignedDeviceID).Time - Me.m_oQuestion.Base.StartTime).TotalMilliseconds / 1000, 2, MidpointRounding.AwayFromZero)
+                            lblLeader.Text = System.Math.Round((m_oQuestion.Base.Responses(Parts.Item(iteration).AssignedDeviceID).Time - Me.m_oQuestion.Base.StartTime).TotalMilliseconds / 1000, 2, MidpointRounding.AwayFromZero)
                         End If
                     End If
                 End If

@@ -99,8 +99,6 @@ Partial Public Class frmResults
     Private Const kMaxLeaderboardTableItems As Integer = 20
 #End Region
 
-    Private Const ANYWHERE_CHART_HELP_LINK As String = "http://help.example/Help8/PC/#TP8/Polling/AP/AbouttheChartWindow.htm"
-
     ''' <summary>
     ''' Being Shared, one instance is held by every frmResults in the process and outlives any
     ''' single window, so state changed by one form is seen by the next one opened.

@@ -111,7 +111,7 @@ Namespace Animation
             propDelta = propStartValue - propEndValue
         End Sub
 
-        Private Sub animate(ByVal sender, ByVal e As EventArgs)
+        Private Sub animate(ByVal sender As Object, ByVal e As EventArgs)
             If paused Then Exit Sub
             ' Progress comes from elapsed clock time, not tick count, so a late tick skips ahead
             ' instead of slowing the animation. A duration of zero or less jumps to the end value

@@ -141,7 +141,7 @@ Friend Module TTVersionExtends
         Next
         _questionLookups.Add(version.Code, idIndex)
     End Sub
-    Public Function FindQuestionIndexById(ByVal version As TTVersion, ByVal id As Guid) As Integer
+    <Extension()> Public Function FindQuestionIndexById(ByVal version As TTVersion, ByVal id As Guid) As Integer
         ' Returns -1 both when the version was never built and when the GUID is not in it.
         If _questionLookups.ContainsKey(version.Code) Then
             Dim idIndex = _questionLookups(version.Code)

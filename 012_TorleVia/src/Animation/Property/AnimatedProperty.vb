@@ -18,7 +18,7 @@ Namespace Animation.Property
 
         End Sub
 
-        Public Sub New(ByVal newTargetObject, ByVal newPropertyName As String)
+        Public Sub New(ByVal newTargetObject As Object, ByVal newPropertyName As String)
             propertyName = newPropertyName
             targetObject = newTargetObject
         End Sub

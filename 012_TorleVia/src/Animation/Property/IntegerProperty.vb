@@ -9,7 +9,7 @@ Namespace Animation.Property
         Public Overrides Sub setValue(ByVal newValue)
             ' CInt rounds to the nearest whole number with ties to even, so 12.5 becomes 12.
             Dim param = CInt(newValue)
-            Dim x() = {param}
+            Dim x() As Object = {param}
             setMethod.Invoke(targetObject, x) 'invoke
         End Sub
 

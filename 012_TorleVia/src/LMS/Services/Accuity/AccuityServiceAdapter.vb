@@ -178,19 +178,19 @@ Namespace LMS.Services.Accuity
                     ' they're not.
                     For i As Integer = 0 To aAnswers.Length - 1
                         Dim oQ As ITTQuestion = oVersion.Questions(i)
-                        If oQ.TPQuestionType = TTQuestionType.MultipleChoice _
+                        If oQ.TPQuestionType = TTQuestionType.SingleResponse _
                         Then
-                            If oQ.Responses(oStudent.AssignedDeviceID) IsNot Nothing AndAlso oQ.Responses(oStudent.AssignedDeviceID).Response <> "" Then
+                            If oQ.Base.Responses(oStudent.AssignedDeviceID) IsNot Nothing AndAlso oQ.Base.Responses(oStudent.AssignedDeviceID).Response <> "" Then
 
-                                If oQ.TPQuestionType = TTQuestionType.MultipleChoice Then
-                                    Dim aStudentAnswers As String() = oQ.Responses(oStudent.AssignedDeviceID).Answers(False, False, True, True)
+                                If oQ.TPQuestionType = TTQuestionType.SingleResponse Then
+                                    Dim aStudentAnswers As String() = oQ.Base.Responses(oStudent.AssignedDeviceID).Answers(False, False, True, True)
                                     If (aStudentAnswers.Length = 1) Then
                                         aAnswers(i) = aStudentAnswers(0)
                                     Else
                                         aAnswers(i) = "-"
                                     End If
                                 Else
-                                    aAnswers(i) = oQ.Responses(oStudent.AssignedDeviceID).Response
+                                    aAnswers(i) = oQ.Base.Responses(oStudent.AssignedDeviceID).Response
                                 End If
                             Else
                                 aAnswers(i) = "-"

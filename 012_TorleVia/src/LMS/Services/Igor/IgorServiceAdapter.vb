@@ -171,7 +171,7 @@ Namespace LMS.Services.Igor
 					xParticipant.Attributes("id").Value = participant.Userinfo
 					' now start adding the responses
 					For i As Integer = 0 To ControlModule.m_oSession.QuestionCount - 1
-						If ControlModule.m_oSession.Question(i).TPQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.MC Then
+						If ControlModule.m_oSession.Question(i).TPQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.SingleResponse Then
 							oResponse = ControlModule.m_oSession.Question(i).Responses(participant.AssignedDeviceID)
 							If oResponse IsNot Nothing AndAlso oResponse.Invalid = False Then
 								xResponse = xParticipant.AppendChild(xExportDoc.CreateElement("Question"))
@@ -256,7 +256,7 @@ Namespace LMS.Services.Igor
 
 		Public Overrides Function IsValidSession(oSession As Lorvonia.TTSessionLibrary.TTSession) As Boolean
 			If oSession Is Nothing Then Return False
-            Return False
+            Return oSession.QuestionListSource("lmsname") = Name
         End Function
     End Class
 End Namespace
