@@ -26,6 +26,7 @@ Module Common
     Private Const SW_RESTORE As Integer = 9
     Friend Const EXPERT_PDF_LICENSE As String = "YOUR_EXPERT_PDF_LICENSE_KEY"
     Friend g_frmMainNew As frmMain
+    Friend g_oSettings As TCSettings
     Friend g_bRestoreTPReg As Boolean = False
     Friend g_sTPReg As String
     Friend g_oSession As TTSession
@@ -45,8 +46,7 @@ Module Common
     ''' chosen, or when a POWERPNT process is already running.
     ''' </summary>
     Public Function LaunchPPT(Optional ByVal sQuestionList As String = Nothing, Optional ByVal oCourseInfo As TTCourseInfo = Nothing) As Boolean
-        Dim RegGetAddPath As New VallaNor.RegisterAddIn                        'Get Path To add-in
-        Dim sPPTPath As String = RegGetAddPath.PPTPath
+        Dim sPPTPath As String = VallaNor.RegisterAddIn.GetPPTPath("")
         ' This is set before any early return, so the show bar holds the question list and course
         ' info even when the launch is refused.
         TPShowBar.SetInformation(sQuestionList, oCourseInfo)
@@ -120,7 +120,7 @@ Module Common
                 MsgBoxStyle.OkOnly, "DraleZa")
             Return False
         End If
-        RegGetAddPath.AddLoadBehavior()
+        VallaNor.RegisterAddIn.EnableLoadBehavior()
         g_oPPTProcess = New System.Diagnostics.Process
         g_oPPTProcess.StartInfo.FileName = sPPTPath
         If (Not sQuestionList Is Nothing) AndAlso (sQuestionList.Length > 0) Then
@@ -380,7 +380,13 @@ Module Common
                 FinalName = TTInputBox.ShowForm(Application.ProductName, My.Resources.Localization.DraleZaOpenTemplate, DisplayString(My.Resources.Localization.DefaultPListName, Now.ToShortDateString.Replace("/", "-") & " " & Now.ToShortTimeString.Replace(":", "-")), , , , My.Resources.Localization.CreateList)
                 If FinalName <> "" Then
                     g_frmMainNew.ShowDataManagerTab(False)
-                    g_frmMainNew.ShowParticipantEditor(sFile, FinalName)
+                    ' The template is read as a participant list, named, and opened in the editor as a new course.
+                    Dim oTemplate As New TTParticipantList()
+                    Using reader As XmlReader = XmlReader.Create(sFile)
+                        oTemplate.Load(reader)
+                    End Using
+                    oTemplate.Name = FinalName
+                    g_frmMainNew.ShowParticipantEditor(Repository.CreateCourse(oTemplate, False), Nothing)
                 End If
             End If
         ElseIf sFile.ToUpper.EndsWith(".TPS") Then 'standards library
@@ -1042,6 +1048,11 @@ checkScheme:
         End If
 
     End Sub
+
+    ''' <summary>The true/false questions of a list or version (the 50-question limit counts these).</summary>
+    Public Function TrueFalseCount(ByVal oList As ITTQuestionList) As Integer
+        Return oList.Questions.Count(Function(q) TypeOf q.Base Is MultiChoiceQuestion AndAlso DirectCast(q.Base, MultiChoiceQuestion).TrueFalse)
+    End Function
 
     Public Function HTMLEncode(ByVal text As String) As String
         Return HttpUtility.HtmlEncode(text)

@@ -110,13 +110,13 @@ Partial Public Class CourseView
 
         'Fix for 11638
         If oCourse.IsSpecialCourse AndAlso oCourse Is Repository.Anonymous Then
-            Dim retval As System.Windows.Forms.DialogResult = CYVIRO.TTMsgBox.ShowForm(Localization.MoveToAnonymousWarning, MsgBoxStyle.YesNo, Localization.MoveToAnonymous, Nothing, "OK")
+            Dim retval As System.Windows.Forms.DialogResult = CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.MoveToAnonymousWarning, MsgBoxStyle.YesNo, My.Resources.Localization.MoveToAnonymous, Nothing, "OK")
             ' Answering No cancels the move before any data changes.
             If retval = System.Windows.Forms.DialogResult.No Then Return
         End If
 
         If oSInfo.Session Is Nothing Then
-            CYVIRO.TTMsgBox.ShowForm(Localization.SessionNotLocated, MsgBoxStyle.OkOnly, "DraleZa", Nothing, "OK")
+            CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.SessionNotLocated, MsgBoxStyle.OkOnly, "DraleZa", Nothing, "OK")
             Return
         End If
 
@@ -183,6 +183,17 @@ Partial Public Class CourseView
         ' Start point used by PreviewMouseMove to measure the drag distance.
         pStartPoint = e.GetPosition(trvCourses)
 
+    End Sub
+
+    ''' <summary>Releasing the button on the selected item selects it again (its course or session is shown anew).</summary>
+    Private Sub trvCourses_PreviewMouseLeftButtonUp(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
+        Dim treeviewitem1 As TreeViewItem = FindAchestor(Of TreeViewItem)(DirectCast(e.OriginalSource, DependencyObject))
+        If treeviewitem1 Is Nothing OrElse Not treeviewitem1.IsSelected Then Return
+        If TypeOf treeviewitem1.DataContext Is TTSessionInfo Then
+            RaiseEvent SessionSelected(DirectCast(treeviewitem1.DataContext, TTSessionInfo))
+        ElseIf TypeOf treeviewitem1.DataContext Is TTCourseInfo Then
+            RaiseEvent CourseSelected(DirectCast(treeviewitem1.DataContext, TTCourseInfo))
+        End If
     End Sub
 
     Private Sub trvCourses_PreviewMouseMove(sender as Object, e as System.Windows.Input.MouseEventArgs) Handles trvCourses.PreviewMouseMove

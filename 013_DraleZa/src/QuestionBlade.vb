@@ -81,7 +81,7 @@ Public Class QuestionBlade
     ''' </summary>
     Public Property Keywords() As String
         Get
-            If _question.Base.BaseQuestionType = eQuestionType.ShortAnswer Then
+            If _question.Base.BaseQuestionType = TTQuestionType.ShortAnswer Then
                 Dim q As ShortAnswerQuestion = _question.Base
                 Dim key(q.KeywordCount - 1) As String
                 For k As Integer = 0 To q.KeywordCount - 1
@@ -92,17 +92,17 @@ Public Class QuestionBlade
             Return ""
         End Get
         Set(ByVal value As String)
-            If _question.Base.BaseQuestionType = eQuestionType.ShortAnswer Then
+            If _question.Base.BaseQuestionType = TTQuestionType.ShortAnswer Then
                 Dim q As ShortAnswerQuestion = _question.Base
                 ' The first keywords added to a question with none switch keyword scoring to
                 ' Point.
                 If q.KeywordCount = 0 And value <> "" Then
-                    q.ScoringInfo.KeywordValueType = eValueType.Point
+                    q.ScoringInfo.KeywordValueType = TTValueType.Correct
                 End If
                 ' An empty string still passes one empty entry, since Split returns a single empty
                 ' element for "".
                 q.SetKeywords(Split(value, ";"))
-                q.QuestionListParent.MakeDirty()
+                q.Parent.MakeDirty()
                 NotifyPropertyChanged("Keywords")
             End If
 
@@ -128,19 +128,19 @@ Public Class QuestionBlade
     ''' </summary>
     Public Property IsTrue() As Boolean
         Get
-            If _question.Base.BaseQuestionType <> eQuestionType.MultipleChoice Then
+            If _question.Base.BaseQuestionType <> TTQuestionType.SingleResponse Then
                 Return False
             End If
-            Dim q As ITTMultiChoiceQuestion = _question
-            Return q.Answers(0).ValueType = eValueType.Point
+            Dim q As Object = _question
+            Return q.Answers(0).ValueType = TTValueType.Correct
         End Get
         Set(ByVal value As Boolean)
             If value = True Then
-                Dim q As ITTMultiChoiceQuestion = _question
+                Dim q As Object = _question
                 ' The other answer gets Negative_Point so it scores as wrong.
-                q.Answers(0).ValueType = eValueType.Point
-                q.Answers(1).ValueType = eValueType.Negative_Point
-                q.Base.QuestionListParent.MakeDirty()
+                q.Answers(0).ValueType = TTValueType.Correct
+                q.Answers(1).ValueType = TTValueType.Incorrect
+                q.Base.Parent.MakeDirty()
                 ' All three are raised because they derive from the same two answers.
                 NotifyPropertyChanged("IsTrue")
                 NotifyPropertyChanged("IsFalse")
@@ -151,18 +151,18 @@ Public Class QuestionBlade
 
     Public Property IsFalse() As Boolean
         Get
-            If _question.Base.BaseQuestionType <> eQuestionType.MultipleChoice Then
+            If _question.Base.BaseQuestionType <> TTQuestionType.SingleResponse Then
                 Return False
             End If
-            Dim q As ITTMultiChoiceQuestion = _question
-            Return q.Answers(1).ValueType = eValueType.Point
+            Dim q As Object = _question
+            Return q.Answers(1).ValueType = TTValueType.Correct
         End Get
         Set(ByVal value As Boolean)
             If value = True Then
-                Dim q As ITTMultiChoiceQuestion = _question
-                q.Answers(1).ValueType = eValueType.Point
-                q.Answers(0).ValueType = eValueType.Negative_Point
-                q.Base.QuestionListParent.MakeDirty()
+                Dim q As Object = _question
+                q.Answers(1).ValueType = TTValueType.Correct
+                q.Answers(0).ValueType = TTValueType.Incorrect
+                q.Base.Parent.MakeDirty()
                 NotifyPropertyChanged("IsTrue")
                 NotifyPropertyChanged("IsFalse")
                 NotifyPropertyChanged("IsNeither")
@@ -172,20 +172,20 @@ Public Class QuestionBlade
 
     Public Property IsNeither() As Boolean
         Get
-            If _question.Base.BaseQuestionType <> eQuestionType.MultipleChoice Then
+            If _question.Base.BaseQuestionType <> TTQuestionType.SingleResponse Then
                 Return False
             End If
-            Dim q As ITTMultiChoiceQuestion = _question
+            Dim q As Object = _question
             ' Neither means no Point on either answer, which includes a question where both are
             ' Negative_Point.
-            Return Not (q.Answers(1).ValueType = eValueType.Point Or q.Answers(0).ValueType = eValueType.Point)
+            Return Not (q.Answers(1).ValueType = TTValueType.Correct Or q.Answers(0).ValueType = TTValueType.Correct)
         End Get
         Set(ByVal value As Boolean)
             If value = True Then
-                Dim q As ITTMultiChoiceQuestion = _question
-                q.Answers(1).ValueType = eValueType.None
-                q.Answers(0).ValueType = eValueType.None
-                q.Base.QuestionListParent.MakeDirty()
+                Dim q As Object = _question
+                q.Answers(1).ValueType = TTValueType.NoValue
+                q.Answers(0).ValueType = TTValueType.NoValue
+                q.Base.Parent.MakeDirty()
                 NotifyPropertyChanged("IsTrue")
                 NotifyPropertyChanged("IsFalse")
                 NotifyPropertyChanged("IsNeither")
@@ -235,7 +235,7 @@ Public Class QuestionBlade
 
     Public Property ResponseLimit As Integer
         Get
-            If _question.Base.BaseQuestionType = eQuestionType.MultipleChoice Then
+            If _question.Base.BaseQuestionType = TTQuestionType.SingleResponse Then
                 Dim q As MultiChoiceQuestion = _question.Base
                 ' The shown value is the stored limit minus 2, and the setter adds 2 back.
                 ' Example: a stored 3 shows as 1.
@@ -250,7 +250,7 @@ Public Class QuestionBlade
             ' The dirty mark and the notification happen only on a real change.
             If value <> q.ResponseLimit Then
                 q.ResponseLimit = value
-                q.QuestionListParent.MakeDirty()
+                q.Parent.MakeDirty()
                 NotifyPropertyChanged("ResponseLimit")
             End If
         End Set
@@ -258,7 +258,7 @@ Public Class QuestionBlade
 
     Public Property MatchCount As Integer
         Get
-            If _question.Base.TPQuestionType = eQuestionType.Matching Then
+            If _question.Base.TPQuestionType = TTQuestionType.Matching Then
                 Dim q As MatchingQuestion = _question.Base
                 Return q.MatchCount - 2
             End If
@@ -271,7 +271,7 @@ Public Class QuestionBlade
             value = value + 2
             Dim q As MatchingQuestion = _question.Base
             q.ResponseLimit = value
-            q.QuestionListParent.MakeDirty()
+            q.Parent.MakeDirty()
             ' Writing CorrectText back re-points every match; matches beyond the list get the
             ' first answer.
             Me.CorrectText = Me.CorrectText
@@ -281,10 +281,10 @@ Public Class QuestionBlade
 
     Public Property ResponseCount As Integer
         Get
-            If _question.Base.BaseQuestionType = eQuestionType.MultipleChoice Then
-                Dim q As ITTMultiChoiceQuestion = _question
+            If _question.Base.BaseQuestionType = TTQuestionType.SingleResponse Then
+                Dim q As Object = _question
                 ' The raw limit, without the offset ResponseLimit applies.
-                Return q.MCBase.ResponseLimit
+                Return q.MultichoiceBase.ResponseLimit
             End If
             Return 0
         End Get
@@ -297,8 +297,8 @@ Public Class QuestionBlade
             ' The shown count is the answer count minus 1, and the setter adds 1 back. Example: 4
             ' answers show as 3. The getter returns 0 for other types; the setter assumes multiple
             ' choice.
-            If _question.Base.BaseQuestionType = eQuestionType.MultipleChoice Then
-                Dim q As ITTMultiChoiceQuestion = _question
+            If _question.Base.BaseQuestionType = TTQuestionType.SingleResponse Then
+                Dim q As Object = _question
                 Return q.AnswerCount - 1
             End If
             Return 0
@@ -310,20 +310,20 @@ Public Class QuestionBlade
             _ingoreQuestionPropertyChange = True
             value = value + 1
 
-            Dim q As ITTMultiChoiceQuestion = _question
+            Dim q As Object = _question
             If q.AnswerCount < value Then
                 Dim baseQuestion As MultiChoiceQuestion = _question.Base
                 ' New answers are marked Negative_Point once the question has a correct answer, so
                 ' they count as wrong. Without one they stay None, unscored.
                 While baseQuestion.AnswerCount < value
                     If baseQuestion.HasCorrectAnswer() Then
-                        baseQuestion.AddAnswer(MultiChoiceQuestion.EmptyAnswerText, eValueType.Negative_Point)
+                        baseQuestion.AddAnswer(MultiChoiceQuestion.EmptyAnswerText, TTValueType.Incorrect)
                     Else
-                        baseQuestion.AddAnswer(MultiChoiceQuestion.EmptyAnswerText, eValueType.None)
+                        baseQuestion.AddAnswer(MultiChoiceQuestion.EmptyAnswerText, TTValueType.NoValue)
                     End If
 
                 End While
-                baseQuestion.QuestionListParent.MakeDirty()
+                baseQuestion.Parent.MakeDirty()
                 NotifyPropertyChanged("AnswerCount")
                 NotifyPropertyChanged("CorrectText")
                 NotifyPropertyChanged("CorrectTextColor")
@@ -340,10 +340,10 @@ Public Class QuestionBlade
                 ' Negative_Point marks are not left behind with no correct answer.
                 If hadCorrectAnswer And Not baseQuestion.HasCorrectAnswer() Then
                     For a As Integer = 0 To baseQuestion.AnswerCount - 1
-                        baseQuestion.Answers(a).ValueType = eValueType.None
+                        baseQuestion.Answers(a).ValueType = TTValueType.NoValue
                     Next
                 End If
-                baseQuestion.QuestionListParent.MakeDirty()
+                baseQuestion.Parent.MakeDirty()
                 NotifyPropertyChanged("AnswerCount")
                 NotifyPropertyChanged("CorrectText")
                 NotifyPropertyChanged("CorrectTextColor")
@@ -375,11 +375,11 @@ Public Class QuestionBlade
 
     Public Property MaxValue() As String
         Get
-            If _question.Base.BaseQuestionType = eQuestionType.NumericResponse Then
+            If _question.Base.BaseQuestionType = TTQuestionType.Numeric Then
                 Dim q As NumericResponseQuestion = _question.Base
                 ' Minimum and maximum exist only in Range and Demographic; AcceptableValue exists
                 ' only in Numeric and Range.
-                If q.NumericValueType = NumericResponseValueType.Demographic OrElse q.NumericValueType = NumericResponseValueType.Range Then
+                If q.NumericValueType = NumericResponseValueType.RangeOnly OrElse q.NumericValueType = NumericResponseValueType.CorrectAndRange Then
                     Return q.MaximumValue
                 End If
                 Return ""
@@ -397,10 +397,10 @@ Public Class QuestionBlade
             ' Emptying the maximum drops the range: Range falls back to Numeric and Demographic
             ' falls back to Correct. Stored values are not cleared.
             If value = "" Then
-                If q.NumericValueType = NumericResponseValueType.Range Then
-                    q.NumericValueType = NumericResponseValueType.Numeric
-                ElseIf q.NumericValueType = NumericResponseValueType.Demographic Then
-                    q.NumericValueType = NumericResponseValueType.Correct
+                If q.NumericValueType = NumericResponseValueType.CorrectAndRange Then
+                    q.NumericValueType = NumericResponseValueType.CorrectOnly
+                ElseIf q.NumericValueType = NumericResponseValueType.RangeOnly Then
+                    q.NumericValueType = NumericResponseValueType.None
                 End If
             ElseIf IsNumeric(value) Then
                 ' Exceptions from the question's setters are discarded; any steps done before one
@@ -408,13 +408,13 @@ Public Class QuestionBlade
                 Try
                     ' From Numeric, the new range starts at the acceptable value: acceptable 5 and
                     ' a typed max of 9 give Range 5 to 9.
-                    If q.NumericValueType = NumericResponseValueType.Numeric Then
-                        q.NumericValueType = NumericResponseValueType.Range
+                    If q.NumericValueType = NumericResponseValueType.CorrectOnly Then
+                        q.NumericValueType = NumericResponseValueType.CorrectAndRange
                         q.MaximumValue = value
                         q.MinimumValue = q.AcceptableValue
-                    ElseIf q.NumericValueType = NumericResponseValueType.Correct Then
-                        q.NumericValueType = NumericResponseValueType.Demographic
-                        q.ScoringInfo.KeywordValueType = eValueType.Point
+                    ElseIf q.NumericValueType = NumericResponseValueType.None Then
+                        q.NumericValueType = NumericResponseValueType.RangeOnly
+                        q.ScoringInfo.KeywordValueType = TTValueType.Correct
                         q.MinimumValue = value
                         q.MaximumValue = value
                     End If
@@ -428,7 +428,7 @@ Public Class QuestionBlade
             ' All three values are notified even on non-numeric input, since one edit can switch
             ' the type and show or hide the others, and a rejected value must be redrawn from the
             ' question.
-            q.QuestionListParent.MakeDirty()
+            q.Parent.MakeDirty()
             NotifyPropertyChanged("AccValue")
             NotifyPropertyChanged("MaxValue")
             NotifyPropertyChanged("MinValue")
@@ -437,9 +437,9 @@ Public Class QuestionBlade
 
     Public Property MinValue() As String
         Get
-            If _question.Base.BaseQuestionType = eQuestionType.NumericResponse Then
+            If _question.Base.BaseQuestionType = TTQuestionType.Numeric Then
                 Dim q As NumericResponseQuestion = _question.Base
-                If q.NumericValueType = NumericResponseValueType.Demographic OrElse q.NumericValueType = NumericResponseValueType.Range Then
+                If q.NumericValueType = NumericResponseValueType.RangeOnly OrElse q.NumericValueType = NumericResponseValueType.CorrectAndRange Then
                     Return q.MinimumValue
                 End If
                 Return ""
@@ -452,31 +452,31 @@ Public Class QuestionBlade
                 value = "0"
             End If
             If value = "" Then
-                If q.NumericValueType = NumericResponseValueType.Range Then
-                    q.NumericValueType = NumericResponseValueType.Numeric
-                ElseIf q.NumericValueType = NumericResponseValueType.Demographic Then
-                    q.NumericValueType = NumericResponseValueType.Correct
+                If q.NumericValueType = NumericResponseValueType.CorrectAndRange Then
+                    q.NumericValueType = NumericResponseValueType.CorrectOnly
+                ElseIf q.NumericValueType = NumericResponseValueType.RangeOnly Then
+                    q.NumericValueType = NumericResponseValueType.None
                 End If
             ElseIf IsNumeric(value) Then
                 Try
                     ' Mirror of MaxValue: from Numeric, the range runs from the typed minimum to
                     ' the acceptable value.
-                    If q.NumericValueType = NumericResponseValueType.Numeric Then
-                        q.NumericValueType = NumericResponseValueType.Range
+                    If q.NumericValueType = NumericResponseValueType.CorrectOnly Then
+                        q.NumericValueType = NumericResponseValueType.CorrectAndRange
                         q.MinimumValue = value
                         q.MaximumValue = q.AcceptableValue
-                    ElseIf q.NumericValueType = NumericResponseValueType.Correct Then
+                    ElseIf q.NumericValueType = NumericResponseValueType.None Then
                         q.MinimumValue = value
                         q.MaximumValue = value
-                        q.NumericValueType = NumericResponseValueType.Demographic
-                        q.ScoringInfo.KeywordValueType = eValueType.Point
+                        q.NumericValueType = NumericResponseValueType.RangeOnly
+                        q.ScoringInfo.KeywordValueType = TTValueType.Correct
                     End If
                     q.MinimumValue = value
                 Catch ex As Exception
 
                 End Try
             End If
-            q.QuestionListParent.MakeDirty()
+            q.Parent.MakeDirty()
             NotifyPropertyChanged("AccValue")
             NotifyPropertyChanged("MaxValue")
             NotifyPropertyChanged("MinValue")
@@ -486,9 +486,9 @@ Public Class QuestionBlade
 
     Public Property AccValue() As String
         Get
-            If _question.Base.BaseQuestionType = eQuestionType.NumericResponse Then
+            If _question.Base.BaseQuestionType = TTQuestionType.Numeric Then
                 Dim q As NumericResponseQuestion = _question.Base
-                If q.NumericValueType = NumericResponseValueType.Numeric OrElse q.NumericValueType = NumericResponseValueType.Range Then
+                If q.NumericValueType = NumericResponseValueType.CorrectOnly OrElse q.NumericValueType = NumericResponseValueType.CorrectAndRange Then
                     Return q.AcceptableValue
                 End If
                 Return ""
@@ -503,27 +503,27 @@ Public Class QuestionBlade
 
             ' Emptying the acceptable value turns Range into Demographic and Numeric into Correct.
             If value = "" Then
-                If q.NumericValueType = NumericResponseValueType.Range Then
-                    q.NumericValueType = NumericResponseValueType.Demographic
-                ElseIf q.NumericValueType = NumericResponseValueType.Numeric Then
-                    q.NumericValueType = NumericResponseValueType.Correct
+                If q.NumericValueType = NumericResponseValueType.CorrectAndRange Then
+                    q.NumericValueType = NumericResponseValueType.RangeOnly
+                ElseIf q.NumericValueType = NumericResponseValueType.CorrectOnly Then
+                    q.NumericValueType = NumericResponseValueType.None
                 End If
             ElseIf IsNumeric(value) Then
                 Try
                     ' Adding an acceptable value turns Demographic into Range, and Correct into
                     ' Numeric with keyword scoring set to Point.
-                    If q.NumericValueType = NumericResponseValueType.Demographic Then
-                        q.NumericValueType = NumericResponseValueType.Range
-                    ElseIf q.NumericValueType = NumericResponseValueType.Correct Then
-                        q.NumericValueType = NumericResponseValueType.Numeric
-                        q.ScoringInfo.KeywordValueType = eValueType.Point
+                    If q.NumericValueType = NumericResponseValueType.RangeOnly Then
+                        q.NumericValueType = NumericResponseValueType.CorrectAndRange
+                    ElseIf q.NumericValueType = NumericResponseValueType.None Then
+                        q.NumericValueType = NumericResponseValueType.CorrectOnly
+                        q.ScoringInfo.KeywordValueType = TTValueType.Correct
                     End If
                     q.AcceptableValue = value
                 Catch ex As Exception
 
                 End Try
             End If
-            q.QuestionListParent.MakeDirty()
+            q.Parent.MakeDirty()
             NotifyPropertyChanged("AccValue")
             NotifyPropertyChanged("MaxValue")
             NotifyPropertyChanged("MinValue")
@@ -536,7 +536,7 @@ Public Class QuestionBlade
     Private Function GetMultiChoiceCorrectText() As String
 
         Dim correctanswers As String = ""
-        Dim mc As ITTMultiChoiceQuestion = _question
+        Dim mc As Object = _question
         Dim q As MultiChoiceQuestion = _question.Base
         For A As Integer = 0 To mc.AnswerCount - 1
             If mc.Answers(A).IsCorrect Then
@@ -559,7 +559,7 @@ Public Class QuestionBlade
     Private Sub SetMultiChoiceCorrectText(ByVal value As String)
 
         Dim correct As String = ""
-        Dim mc As ITTMultiChoiceQuestion = _question
+        Dim mc As Object = _question
         Dim q As MultiChoiceQuestion = _question.Base
         value = Trim(value)
         ' The gray placeholder comes back through the binding when the box is left unedited, so it
@@ -602,7 +602,7 @@ Public Class QuestionBlade
             Next
             If hadCorrectAnswer Then
                 For A As Integer = 0 To mc.AnswerCount - 1
-                    mc.Answers(A).ValueType = eValueType.None
+                    mc.Answers(A).ValueType = TTValueType.NoValue
                 Next
             End If
         Else
@@ -612,9 +612,9 @@ Public Class QuestionBlade
                     ' An entry counts only if it equals an answer's bullet text exactly. Named
                     ' answers get Point and all others get Negative_Point.
                     If Array.IndexOf(correctAnswers, q.GetBullet(A)) > -1 Then
-                        mc.Answers(A).ValueType = eValueType.Point
+                        mc.Answers(A).ValueType = TTValueType.Correct
                     Else
-                        mc.Answers(A).ValueType = eValueType.Negative_Point
+                        mc.Answers(A).ValueType = TTValueType.Incorrect
                     End If
                 End If
             Next
@@ -640,7 +640,7 @@ Public Class QuestionBlade
     ''' </summary>
     Public Function GetMatchingCorrectText() As String
         Dim correctText As String = ""
-        Dim mc As ITTMultiChoiceQuestion = _question
+        Dim mc As Object = _question
         Dim q As MatchingQuestion = _question.Base
         For A As Integer = 0 To q.MatchCount - 1
             If correctText <> "" Then
@@ -666,7 +666,7 @@ Public Class QuestionBlade
     ''' Parses a list of bullets and points each match at the answer it names.
     ''' </summary>
     Public Sub SetMatchingCorrectText(ByVal value As String)
-        Dim mc As ITTMultiChoiceQuestion = _question
+        Dim mc As Object = _question
         Dim q As MatchingQuestion = _question.Base
         Dim correct As String = ""
         value = Trim(value)
@@ -717,7 +717,7 @@ Public Class QuestionBlade
     ''' order, with duplicates kept. Example: 4 answers with letter bullets turn entries A, F, C
     ''' into A, C.
     ''' </summary>
-    Private Sub UpdateCorrectAnswers(ByRef correctAnswers As String(), ByVal bulletStyle As eBulletStyle, ByVal answerCount As Integer)
+    Private Sub UpdateCorrectAnswers(ByRef correctAnswers As String(), ByVal bulletStyle As TTBulletStyle, ByVal answerCount As Integer)
 
         Dim validAnswers As New ArrayList
         For Index As Integer = 0 To correctAnswers.Length - 1
@@ -726,9 +726,9 @@ Public Class QuestionBlade
             ' With ABCBullets, entries are read as 1-based numbers, so a typed 0 stands for 10,
             ' the tenth answer (index 9). With NumericBullets, entries are 0-based, so a typed 10
             ' stands for 0, the first answer.
-            If (newAnswer = "0") And bulletStyle = eBulletStyle.ABCBullets Then
+            If (newAnswer = "0") And bulletStyle = TTBulletStyle.ALPHA_UPPER Then
                 newAnswer = "10"
-            ElseIf newAnswer = "10" And bulletStyle = eBulletStyle.NumericBullets Then
+            ElseIf newAnswer = "10" And bulletStyle = TTBulletStyle.NUMERIC Then
                 newAnswer = "0"
             End If
             Dim newAnswerIndex As Integer = GetAnswerIndex(newAnswer, bulletStyle)
@@ -744,18 +744,18 @@ Public Class QuestionBlade
     ''' unknown. Letters A to J map to 0 to 9 in either case because of ToUpper, and other letters
     ''' give -1. For the numeric styles the entry must parse as an integer, or CInt throws.
     ''' </summary>
-    Private Function GetAnswerIndex(ByVal matchIndex As String, ByVal bulletStyle As eBulletStyle) As Integer
+    Private Function GetAnswerIndex(ByVal matchIndex As String, ByVal bulletStyle As TTBulletStyle) As Integer
         If matchIndex = "" Then
             Return -1
         End If
         matchIndex = matchIndex.ToUpper
         Dim foundIndex As Integer = -1
         Select Case bulletStyle
-            Case eBulletStyle.NumericBullets
+            Case TTBulletStyle.NUMERIC
                 foundIndex = CInt(matchIndex)
-            Case eBulletStyle.ABCBullets
+            Case TTBulletStyle.ALPHA_UPPER
                 foundIndex = CInt(matchIndex) - 1
-            Case eBulletStyle.ABCLowerBullets, eBulletStyle.ABCUpperBullets
+            Case TTBulletStyle.ALPHA_LOWER, TTBulletStyle.ALPHA_UPPER
 
                 Select Case matchIndex
                     Case "A"
@@ -786,42 +786,42 @@ Public Class QuestionBlade
     Public Property CorrectText() As String
         Get
             Select Case _question.TPQuestionType
-                Case eQuestionType.MultipleChoice, eQuestionType.TrueFalse
-                    Dim correctText As String = GetMultiChoiceCorrectText()
+                Case TTQuestionType.SingleResponse
+                    Dim sCorrectText As String = GetMultiChoiceCorrectText()
                     ' While the box has focus, an empty text stays empty so the placeholder does
                     ' not land in the box being edited. This getter also updates
                     ' _currentCorrectText and the text color.
-                    If correctText = "" AndAlso Not HasCorrectFocus Then
-                        correctText = Localization.CorrectAnswers
+                    If sCorrectText = "" AndAlso Not HasCorrectFocus Then
+                        sCorrectText = Localization.CorrectAnswers
                         Me.SetCorrectTextGray()
                     Else
                         Me.SetCorrectTextBlack()
                     End If
-                    Return correctText
-                Case eQuestionType.ShortAnswer
+                    Return sCorrectText
+                Case TTQuestionType.ShortAnswer
                     Return GetShortAnswerCorrectText()
-                Case eQuestionType.Matching
+                Case TTQuestionType.Matching
                     Return GetMatchingCorrectText()
             End Select
             Return ""
         End Get
         Set(ByVal value As String)
             Select Case _question.TPQuestionType
-                Case eQuestionType.MultipleChoice, eQuestionType.TrueFalse
+                Case TTQuestionType.SingleResponse
                     SetMultiChoiceCorrectText(value)
-                    _question.Base.QuestionListParent.MakeDirty()
+                    _question.Base.Parent.MakeDirty()
                     NotifyPropertyChanged("CorrectText")
                     NotifyPropertyChanged("CorrectTextColor")
-                Case eQuestionType.ShortAnswer
+                Case TTQuestionType.ShortAnswer
                     ' Same split as the Keywords setter, but it does not switch keyword scoring to
                     ' Point and it raises CorrectText instead of Keywords.
                     Dim st As ShortAnswerQuestion = _question
                     st.SetKeywords(Split(value, ";"))
-                    _question.Base.QuestionListParent.MakeDirty()
+                    _question.Base.Parent.MakeDirty()
                     NotifyPropertyChanged("CorrectText")
-                Case eQuestionType.Matching
+                Case TTQuestionType.Matching
                     SetMatchingCorrectText(value)
-                    _question.Base.QuestionListParent.MakeDirty()
+                    _question.Base.Parent.MakeDirty()
                     NotifyPropertyChanged("CorrectText")
             End Select
         End Set
@@ -833,7 +833,7 @@ Public Class QuestionBlade
     ''' </summary>
     Public ReadOnly Property CorrectTextColor() As String
         Get
-            If _question.TPQuestionType = eQuestionType.MultipleChoice OrElse _question.TPQuestionType = eQuestionType.TrueFalse Then
+            If _question.TPQuestionType = TTQuestionType.SingleResponse Then
                 Return _correctTextColor
             End If
             Return "Black"
@@ -906,7 +906,7 @@ Public Class QuestionBlade
     Public Property QuestionType() As QuestionBladeType
         Get
             Select Case _question.Base.TPQuestionType
-                Case eQuestionType.MultipleChoice, eQuestionType.TrueFalse
+                Case TTQuestionType.SingleResponse
                     ' Group assignment is checked before TrueFalse because both variants share
                     ' this question type. Unknown types are reported as MULTIPLE_CHOICE.
                     If _question.Base.GroupAssignment Then
@@ -917,17 +917,17 @@ Public Class QuestionBlade
                         Return QuestionBladeType.TRUE_FALSE
                     End If
                     Return QuestionBladeType.MULTIPLE_CHOICE
-                Case eQuestionType.ShortAnswer
+                Case TTQuestionType.ShortAnswer
                     Return QuestionBladeType.SHORT_ANSWER
-                Case eQuestionType.Moment2Moment
+                Case TTQuestionType.M2M
                     Return QuestionBladeType.MOMENT2_MOMENT
-                Case eQuestionType.Matching
+                Case TTQuestionType.Matching
                     Return QuestionBladeType.MATCHING
-                Case eQuestionType.NumericResponse
+                Case TTQuestionType.Numeric
                     Return QuestionBladeType.NUMERIC_RESPONSE
-                Case eQuestionType.Essay
+                Case TTQuestionType.Essay
                     Return QuestionBladeType.ESSAY
-                Case eQuestionType.PriorityRanking
+                Case TTQuestionType.PriorityRanking
                     Return QuestionBladeType.PRIORITY_RANKING
             End Select
             Return QuestionBladeType.MULTIPLE_CHOICE
@@ -936,7 +936,7 @@ Public Class QuestionBlade
             ' Changing the type replaces the wrapped question; see ChangeQuestionType.
             If value <> Me.QuestionType Then
                 ChangeQuestionType(value)
-                _question.Base.QuestionListParent.MakeDirty()
+                _question.Base.Parent.MakeDirty()
                 NotifyPropertyChanged("QuestionType")
             End If
         End Set
@@ -963,7 +963,7 @@ Public Class QuestionBlade
                     dAnswer.SetPoints(oldAnswer.Points)
                 End If
             Else
-                dAnswer = dest.AddAnswer(oldAnswer.Text, eValueType.None)
+                dAnswer = dest.AddAnswer(oldAnswer.Text, TTValueType.NoValue)
             End If
             dAnswer.HTML = oldAnswer.HTML
             For Each file As String In oldAnswer.Files
@@ -983,48 +983,48 @@ Public Class QuestionBlade
         Dim mcq As MultiChoiceQuestion = Nothing
 
         Dim baseMCQ As MultiChoiceQuestion = Nothing
-        If Not baseQuestion Is Nothing AndAlso baseQuestion.BaseQuestionType = eQuestionType.MultipleChoice Then
+        If Not baseQuestion Is Nothing AndAlso baseQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
             baseMCQ = CType(baseQuestion, MultiChoiceQuestion)
         End If
         Select Case bladeType
             Case QuestionBladeType.MULTIPLE_CHOICE
-                ' Multiple choice, group assignment and True/False are all created as TrueFalse
+                ' Multiple choice, group assignment and True/False are all created as single-response
                 ' questions and told apart by the GroupAssignment and TrueFalse flags.
-                question = session.AddQuestion(eQuestionType.TrueFalse)
+                question = session.AddQuestion(TTQuestionType.SingleResponse)
                 mcq = question
                 mcq.GroupAssignment = False
                 mcq.TrueFalse = False
                 mcq.ResponseLimit = 1
             Case QuestionBladeType.SHORT_ANSWER
-                question = session.AddQuestion(eQuestionType.ShortAnswer)
+                question = session.AddQuestion(TTQuestionType.ShortAnswer)
             Case QuestionBladeType.NUMERIC_RESPONSE
-                question = session.AddQuestion(eQuestionType.NumericResponse)
+                question = session.AddQuestion(TTQuestionType.Numeric)
             Case QuestionBladeType.ESSAY
-                question = session.AddQuestion(eQuestionType.Essay)
+                question = session.AddQuestion(TTQuestionType.Essay)
             Case QuestionBladeType.MOMENT2_MOMENT
-                question = session.AddQuestion(eQuestionType.Moment2Moment)
+                question = session.AddQuestion(TTQuestionType.M2M)
             Case QuestionBladeType.MATCHING
-                question = session.AddQuestion(eQuestionType.Matching)
+                question = session.AddQuestion(TTQuestionType.Matching)
                 mcq = question
                 mcq.ResponseLimit = 2
                 mcq.AllowDuplicates = True
             Case QuestionBladeType.PRIORITY_RANKING
-                question = session.AddQuestion(eQuestionType.PriorityRanking)
+                question = session.AddQuestion(TTQuestionType.PriorityRanking)
                 mcq = question
                 mcq.ResponseLimit = 3
             Case QuestionBladeType.GROUP_ASSIGNMENT
-                question = session.AddQuestion(eQuestionType.TrueFalse)
+                question = session.AddQuestion(TTQuestionType.SingleResponse)
                 mcq = question
                 question.GroupAssignment = True
                 mcq.ResponseLimit = 1
                 mcq.AllowDuplicates = False
             Case QuestionBladeType.TRUE_FALSE
-                question = session.AddQuestion(eQuestionType.TrueFalse)
+                question = session.AddQuestion(TTQuestionType.SingleResponse)
                 mcq = question
                 mcq.TrueFalse = True
                 mcq.ClearAnswers()
-                mcq.AddAnswer(Localization.TrueText, eValueType.None)
-                mcq.AddAnswer(Localization.FalseText, eValueType.None)
+                mcq.AddAnswer(Localization.TrueText, TTValueType.NoValue)
+                mcq.AddAnswer(Localization.FalseText, TTValueType.NoValue)
                 mcq.ResponseLimit = 1
                 mcq.AllowDuplicates = False
             Case Else
@@ -1051,10 +1051,10 @@ Public Class QuestionBlade
                     ' True/False keeps its own two answers and copies none from the base.
                     If Not mcq.TrueFalse Then
                         CopyAnswers(baseMCQ, mcq)
-                        If mcq.TPQuestionType <> eQuestionType.TrueFalse Then
+                        If Not mcq.TrueFalse Then
                             If mcq.GroupAssignment Then
                                 mcq.ResponseLimit = 1
-                            ElseIf mcq.TPQuestionType = eQuestionType.PriorityRanking Then
+                            ElseIf mcq.TPQuestionType = TTQuestionType.PriorityRanking Then
                                 mcq.ResponseLimit = baseMCQ.ResponseLimit
                                 ' A priority ranking limit below 2 is raised to 3, and for other
                                 ' types to 2. Example: a base limit of 1 gives 3 for ranking and 2
@@ -1068,7 +1068,7 @@ Public Class QuestionBlade
                                     mcq.ResponseLimit = 2
                                 End If
                             End If
-                            If mcq.TPQuestionType = eQuestionType.Matching Then
+                            If mcq.TPQuestionType = TTQuestionType.Matching Then
                                 mcq.AllOrNothingScoring = baseMCQ.AllOrNothingScoring
                             End If
                         End If
@@ -1088,7 +1088,7 @@ Public Class QuestionBlade
                         totalChoices = 4
                     End If
                     For choice As Integer = 1 To totalChoices
-                        mcq.AddAnswer(Localization.DefaultAnswerText, eValueType.None)
+                        mcq.AddAnswer(Localization.DefaultAnswerText, TTValueType.NoValue)
                     Next
                 End If
             End If
@@ -1164,12 +1164,12 @@ Public Class QuestionBlade
             index = version.IndexOf(oldQuestion)
             If index > -1 Then
                 Dim oldMcVersion As TTVersionedMultiChoiceQuestion = Nothing
-                If version.Questions(index).Base.BaseQuestionType = eQuestionType.MultipleChoice Then
+                If version.Questions(index).Base.BaseQuestionType = TTQuestionType.SingleResponse Then
                     oldMcVersion = version.Questions(index)
                 End If
                 version.AddQuestion(newQuestion)
                 version.MoveQuestion(version.QuestionCount - 1, index)
-                If version.Questions(index).Base.BaseQuestionType = eQuestionType.MultipleChoice Then
+                If version.Questions(index).Base.BaseQuestionType = TTQuestionType.SingleResponse Then
                     'we need to map answers from versions now 
                     Dim newMcVersion As TTVersionedMultiChoiceQuestion = version.Questions(index)
                     ' Answer maps are carried over only between multiple-choice entries and never
@@ -1181,7 +1181,7 @@ Public Class QuestionBlade
                 End If
                 ' If _question's parent is this version, the row switches to that version's entry
                 ' at the same index instead of the session question.
-                If version Is _question.Parent Then
+                If version Is CObj(_question).Parent Then
                     _question = version.Questions(index)
                 End If
             End If
@@ -1193,11 +1193,11 @@ Public Class QuestionBlade
         ' Reading CorrectText and writing it back reapplies the correct-answer bullets to the new
         ' question's answers and refreshes _currentCorrectText and the text color. The gray
         ' placeholder read back is treated as empty by the setter.
-        If newQuestion.BaseQuestionType = eQuestionType.MultipleChoice Or newQuestion.BaseQuestionType = eQuestionType.TrueFalse Then
+        If newQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
             Me.CorrectText = Me.CorrectText
         End If
 
-        _question.Base.QuestionListParent.MakeDirty()
+        _question.Base.Parent.MakeDirty()
         NotifyPropertyChanged("AnswerCount")
         NotifyPropertyChanged("CorrectText")
         NotifyPropertyChanged("CorrectTextColor")
@@ -1228,10 +1228,10 @@ Public Class QuestionBlade
                 NotifyPropertyChanged("CorrectText")
                 NotifyPropertyChanged("AnswerCount")
             Case "ResponseLimit"
-                If _question.TPQuestionType = eQuestionType.Matching Then
+                If _question.TPQuestionType = TTQuestionType.Matching Then
                     NotifyPropertyChanged("CorrectText")
                     NotifyPropertyChanged("MatchCount")
-                ElseIf _question.TPQuestionType = eQuestionType.PriorityRanking Then
+                ElseIf _question.TPQuestionType = TTQuestionType.PriorityRanking Then
                     NotifyPropertyChanged("ResponseLimit")
                 End If
             Case "Keywords"

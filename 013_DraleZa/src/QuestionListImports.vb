@@ -102,7 +102,7 @@ Module QuestionListImports
         ' With no Java runtime registry key, the user is offered the Java download instead of an
         ' error.
         If IsNothing(skey) Then
-            Call frmJavaDownload.Display()
+            Call CYVIRO.frmJavaDownload.Display(Common.DisplayString(My.Resources.Localization.JavaFileNotLocated, "Java"))
             Return Nothing
         ElseIf Not File.Exists(JavaParser) Then
             CYVIRO.TTMsgBox.ShowForm(Common.DisplayString(My.Resources.Localization.JavaFileNotLocated, "Java"), MsgBoxStyle.OkOnly, My.Resources.Localization.QuestionListImport, Nothing, "OK")

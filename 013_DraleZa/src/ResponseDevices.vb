@@ -112,11 +112,11 @@ Module ResponseDevices
         m_oResponseSource.WorkNeedsUpdated = True
     End Sub
 
-    Private Sub m_oResponseSource_ConnectionRequest(ByVal Source As String, ByVal DeviceID As String, ByVal FirstName As String, ByVal LastName As String, ByVal UserInfo As String, ByVal IsLicensed As Boolean) Handles m_oResponseSource.ConnectionRequest
+    Private Sub m_oResponseSource_ConnectionRequest(ByVal Source As String, ByVal DeviceID As String, ByVal FirstName As String, ByVal LastName As String, ByVal UserInfo As String, ByVal Email As String) Handles m_oResponseSource.NewUserData
         Analytics.ResponseWareConnections = m_oResponseSource.RWWTotalConnections
     End Sub
 
-    Private Sub m_oResponseSource_ErrorMessage(ErrorCode As TTResponseSourceCodes, Data As String) Handles m_oResponseSource.ErrorMessage
+    Private Sub m_oResponseSource_ErrorMessage(ErrorCode As TTResponseSourceCodes, Data As String, ByRef response As String) Handles m_oResponseSource.ErrorMessage
         ' Codes not listed, and ERROR_RWW data other than "RWHOSTDISCONNECT", are ignored.
         Select Case ErrorCode
             Case TTResponseSourceCodes.ERROR_RWW

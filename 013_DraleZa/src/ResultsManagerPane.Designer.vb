@@ -431,7 +431,7 @@ Partial Class ResultsManagerPane
         '
         Me.txtSessionAttendance.AllowDecimal = True
         resources.ApplyResources(Me.txtSessionAttendance, "txtSessionAttendance")
-        Me.txtSessionAttendance.BlankAction = CYVIRO.TTNumericBox.RevertType.CurrentValue
+        Me.txtSessionAttendance.BlankAction = CYVIRO.TTNumericBox.RevertType.OnFocusValue
         Me.txtSessionAttendance.ForeColor = System.Drawing.Color.Black
         Me.txtSessionAttendance.Maximum = 2500000.0R
         Me.txtSessionAttendance.Minimum = -2500000.0R
@@ -466,7 +466,7 @@ Partial Class ResultsManagerPane
         Me.txtMaxPoints.AllowDecimal = True
         Me.txtMaxPoints.AllowNoValue = True
         resources.ApplyResources(Me.txtMaxPoints, "txtMaxPoints")
-        Me.txtMaxPoints.BlankAction = CYVIRO.TTNumericBox.RevertType.CurrentValue
+        Me.txtMaxPoints.BlankAction = CYVIRO.TTNumericBox.RevertType.OnFocusValue
         Me.txtMaxPoints.ForeColor = System.Drawing.Color.Black
         Me.txtMaxPoints.Maximum = 1000000.0R
         Me.txtMaxPoints.Minimum = -1000000.0R

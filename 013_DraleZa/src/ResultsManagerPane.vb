@@ -151,12 +151,12 @@ Friend Class ResultsManagerPane
         ' _Meta must already be assigned above.
         Me.chkExcluded.Checked = _Meta.IsExcluded
         Me.txtMaxPoints.Text = _Meta.Points
-        Me.txtSessionAttendance.Text = _Meta.AttendancePoints
+        Me.txtSessionAttendance.Text = _Meta.ParticipationPoints
         ' The stored fraction is shown as a percentage, for example 0.8 is shown as 80.
-        Me.txtSessionThreshold.Text = _Meta.AttendanceThreshold * 100
+        Me.txtSessionThreshold.Text = _Meta.ParticipationThreshold * 100
         ' Manual sessions get the edit and delete buttons. All other sessions get the
         ' make-permanent button instead.
-        If oMeta.SessionType = Lorvonia.TTSessionLibrary.PublicEnums.TTSessionType.TTManual Then
+        If oMeta.SessionType = Lorvonia.TTSessionLibrary.TTSessionType.Manual Then
             pnlMakePermanent.Visible = False
             pnlManualSessionButtons.Visible = True
         Else
@@ -275,7 +275,7 @@ Friend Class ResultsManagerPane
         For Each ogradeentry In oGradeEntries
             If Not ogradeentry.Parent.IsExcluded Then
                 If ogradeentry.HasScore Then SessionsAnswered += 1
-                If ogradeentry.Parent.SessionType = Lorvonia.TTSessionLibrary.PublicEnums.TTSessionType.TTManual Then
+                If ogradeentry.Parent.SessionType = Lorvonia.TTSessionLibrary.TTSessionType.Manual Then
                     ' Manual and non-manual points are summed separately but only shown combined.
                     ' For example, manual 8 of 10 plus session 12 of 20 shows as 20 of 30.
                     itotalpointscored += ogradeentry.Score
@@ -284,8 +284,8 @@ Friend Class ResultsManagerPane
                     tmptotalpointscored += ogradeentry.Score
                     tmptotalpointspossible += ogradeentry.Parent.Points
                 End If
-                iattendancescored += ogradeentry.AttendancePoints
-                iattendancepossible += ogradeentry.Parent.AttendancePoints
+                iattendancescored += ogradeentry.ParticipationPoints
+                iattendancepossible += ogradeentry.Parent.ParticipationPoints
             End If
 
         Next
@@ -367,16 +367,16 @@ Friend Class ResultsManagerPane
 
         For Each ogradeentry In _ResultsManager._Course.GradeEntries(oPart)
             If Not ogradeentry.Parent.IsExcluded Then
-                If ogradeentry.HasScore AndAlso Not (ogradeentry.Parent.SessionType = Lorvonia.TTSessionLibrary.PublicEnums.TTSessionType.TTManual) Then SessionsAnswered += 1
-                If ogradeentry.Parent.SessionType = Lorvonia.TTSessionLibrary.PublicEnums.TTSessionType.TTManual Then
+                If ogradeentry.HasScore AndAlso Not (ogradeentry.Parent.SessionType = Lorvonia.TTSessionLibrary.TTSessionType.Manual) Then SessionsAnswered += 1
+                If ogradeentry.Parent.SessionType = Lorvonia.TTSessionLibrary.TTSessionType.Manual Then
                     itotalpointscored += ogradeentry.Score
                     itotalpointspossible += ogradeentry.Parent.Points
                 Else
                     tmptotalpointscored += ogradeentry.Score
                     tmptotalpointspossible += ogradeentry.Parent.Points
                 End If
-                iattendancescored += ogradeentry.AttendancePoints
-                iattendancepossible += ogradeentry.Parent.AttendancePoints
+                iattendancescored += ogradeentry.ParticipationPoints
+                iattendancepossible += ogradeentry.Parent.ParticipationPoints
             End If
         Next
 
@@ -532,14 +532,14 @@ Friend Class ResultsManagerPane
     End Sub
     Private Sub txtSessionAttendance_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles txtSessionAttendance.LostFocus
         If _Meta IsNot Nothing Then
-            _Meta.AttendancePoints = CDbl(txtSessionAttendance.Text)
+            _Meta.ParticipationPoints = CDbl(txtSessionAttendance.Text)
             _ResultsManager.UpdateSession(_Meta, True)
         End If
     End Sub
     Private Sub txtSessionThreshold_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles txtSessionThreshold.LostFocus
         If _Meta IsNot Nothing Then
             ' The percentage becomes a fraction, for example 80 becomes 0.8.
-            _Meta.AttendanceThreshold = CDbl(txtSessionThreshold.Text) / 100
+            _Meta.ParticipationThreshold = CDbl(txtSessionThreshold.Text) / 100
             _ResultsManager.UpdateSession(_Meta, False)
         End If
     End Sub
@@ -923,7 +923,7 @@ Friend Class ResultsManagerPane
             Case DialogResult.OK
                 oPart = _ResultsManager._Course.MasterList.AddParticipant
                 ' Each participant created here gets a new GUID as its ID.
-                oPart.ID = Lorvonia.TTSessionLibrary.PublicMethods.ShowGUID(System.Guid.NewGuid)
+                oPart.ID = Lorvonia.TT.Utilities.PublicMethods.ShowGUID(System.Guid.NewGuid)
                 oPart.Userinfo = oPopup.UserId
                 oPart.FirstName = oPopup.FirstName
                 oPart.LastName = oPopup.LastName
@@ -942,15 +942,15 @@ Friend Class ResultsManagerPane
         Dim dAttendance As Double = 0
 
         dPoints = _Meta.Points
-        dAttendance = _Meta.AttendancePoints
+        dAttendance = _Meta.ParticipationPoints
 
         Select Case oForm.Display(False, _Meta.Name, _Meta.Description, dPoints, dAttendance, _Meta.DateCreated)
             Case DialogResult.OK
                 ' The session is updated only when points or attendance differ from the stored
                 ' values.
-                If dPoints <> _Meta.Points OrElse dAttendance <> _Meta.AttendancePoints Then
+                If dPoints <> _Meta.Points OrElse dAttendance <> _Meta.ParticipationPoints Then
                     _Meta.OverrideMaxPoints(dPoints)
-                    _Meta.AttendancePoints = dAttendance
+                    _Meta.ParticipationPoints = dAttendance
                     _ResultsManager.UpdateSession(_Meta, True)
                 End If
                 If _ResultsManager.oRMGrid.SelectedColumns.Count > 0 Then

@@ -511,7 +511,7 @@ Partial Class TTConnectionSettings
         'txtRemotePollPort
         '
         resources.ApplyResources(Me.txtRemotePollPort, "txtRemotePollPort")
-        Me.txtRemotePollPort.BlankAction = CYVIRO.TTNumericBox.RevertType.No_Prompt
+        Me.txtRemotePollPort.BlankAction = CYVIRO.TTNumericBox.RevertType.LastValidValue
         Me.txtRemotePollPort.ForeColor = System.Drawing.Color.Black
         Me.txtRemotePollPort.Maximum = 65535
         Me.txtRemotePollPort.Minimum = 1025
@@ -550,7 +550,7 @@ Partial Class TTConnectionSettings
         'txtPresenterWarePort
         '
         resources.ApplyResources(Me.txtPresenterWarePort, "txtPresenterWarePort")
-        Me.txtPresenterWarePort.BlankAction = CYVIRO.TTNumericBox.RevertType.No_Prompt
+        Me.txtPresenterWarePort.BlankAction = CYVIRO.TTNumericBox.RevertType.LastValidValue
         Me.txtPresenterWarePort.ForeColor = System.Drawing.Color.Black
         Me.txtPresenterWarePort.Maximum = 65535
         Me.txtPresenterWarePort.Minimum = 1025
@@ -715,7 +715,7 @@ Partial Class TTConnectionSettings
         'txtRemotePollMonitorPort
         '
         resources.ApplyResources(Me.txtRemotePollMonitorPort, "txtRemotePollMonitorPort")
-        Me.txtRemotePollMonitorPort.BlankAction = CYVIRO.TTNumericBox.RevertType.No_Prompt
+        Me.txtRemotePollMonitorPort.BlankAction = CYVIRO.TTNumericBox.RevertType.LastValidValue
         Me.txtRemotePollMonitorPort.ForeColor = System.Drawing.Color.Black
         Me.txtRemotePollMonitorPort.Maximum = 65535
         Me.txtRemotePollMonitorPort.Minimum = 1025

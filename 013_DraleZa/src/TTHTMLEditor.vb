@@ -37,6 +37,7 @@ Public Class TTHTMLEditor
     Private Const IMAGES_DIRECTORY_NAME As String = "images"
     Private Const INET_E_DEFAULT_ACTION As Long = &H800C0011
     Private Const S_OK As Long = &H0
+    Private Const E_NOTIMPL As Integer = &H80004001
 
     Property IsSessionEditor() As Boolean
         Get
@@ -195,11 +196,10 @@ Public Class TTHTMLEditor
 
     Private Sub WriteQuestion()
         AddQuestion()
-        If _question.TPQuestionType = eQuestionType.ChooseAll _
-        OrElse _question.TPQuestionType = eQuestionType.MultipleChoice _
-        OrElse _question.TPQuestionType = eQuestionType.TrueFalse _
-        OrElse _question.TPQuestionType = eQuestionType.Matching Then AddAnswerChoices(CType(_question, ITTMultiChoiceQuestion))
-        If _question.TPQuestionType = eQuestionType.Matching Then AddMatches(CType(_question, ITTMultiChoiceQuestion))
+        If _question.TPQuestionType = TTQuestionType.MultiResponse _
+        OrElse _question.TPQuestionType = TTQuestionType.SingleResponse _
+        OrElse _question.TPQuestionType = TTQuestionType.Matching Then AddAnswerChoices(CType(_question, ITTMultiChoiceQuestion))
+        If _question.TPQuestionType = TTQuestionType.Matching Then AddMatches(CType(_question, ITTMultiChoiceQuestion))
         oBrowser.Invalidate()
     End Sub
 
@@ -218,7 +218,7 @@ Public Class TTHTMLEditor
         oBrowser.Document.InvokeScript("myLoadQuestion", newQuestionArgs)
     End Sub
 
-    Private Sub AddAnswerChoices(ByVal question As ITTMultiChoiceQuestion)
+    Private Sub AddAnswerChoices(ByVal question As Object)
         ' True/false questions load no answers and no add template. SaveQuestionChanges likewise
         ' skips them.
         Dim multipleChoice As MultiChoiceQuestion = CType(question.Base, MultiChoiceQuestion)
@@ -235,7 +235,7 @@ Public Class TTHTMLEditor
 
         ' Alphabetical style lowers the last editable index by one.
         Dim highestResponse As Integer = multipleChoice.HighestResponse
-        If multipleChoice.BulletStyle = eBulletStyle.Alphabetical Then
+        If multipleChoice.BulletStyle = TTBulletStyle.ALPHA_UPPER OrElse multipleChoice.BulletStyle = TTBulletStyle.ALPHA_LOWER Then
             highestResponse -= 1
         End If
 
@@ -253,7 +253,7 @@ Public Class TTHTMLEditor
 
             'unless this answer is part of the original question, or part of the original min-max values
             ' , don't let the user edit it
-            If Me._isSessionEditor AndAlso question.Parent.BaseSession.HasVersions OrElse i <= highestResponse Then
+            If Me._isSessionEditor AndAlso DirectCast(question.Parent, ITTQuestionList).BaseSession.HasVersions OrElse i <= highestResponse Then
                 disableEditing = False
             Else
                 disableEditing = True
@@ -264,13 +264,13 @@ Public Class TTHTMLEditor
             oBrowser.Document.InvokeScript("myLoadAnswer", answerArgs)
         Next
 
-        If Not Me._isSessionEditor OrElse Not question.Parent.BaseSession.HasVersions Then
+        If Not Me._isSessionEditor OrElse Not DirectCast(question.Parent, ITTQuestionList).BaseSession.HasVersions Then
             oBrowser.Document.InvokeScript("myAddAnswerTemplate")
         End If
 
     End Sub
 
-    Private Sub AddMatches(ByVal question As ITTMultiChoiceQuestion)
+    Private Sub AddMatches(ByVal question As Object)
 
         Dim matching As MatchingQuestion = CType(question.Base, MatchingQuestion)
 
@@ -308,28 +308,27 @@ Public Class TTHTMLEditor
     ''' Matches take a style other than the answers. Numerical or Alphabetical answers give Roman
     ''' matches; DisplayOnly, Roman or any other style gives Numerical.
     ''' </summary>
-    Private Function GetMatchBulletStyle() As eBulletStyle
-        Dim matchBulletStyle As eBulletStyle = eBulletStyle.Numerical
+    Private Function GetMatchBulletStyle() As TTBulletStyle
+        Dim matchBulletStyle As TTBulletStyle = TTBulletStyle.NUMERIC
 
         Dim matching As MatchingQuestion = CType(_question.Base, MatchingQuestion)
-        If matching.BulletStyle = eBulletStyle.DisplayOnly OrElse matching.BulletStyle = eBulletStyle.RomanNumeral Then
-            matchBulletStyle = eBulletStyle.Numerical
-        ElseIf matching.BulletStyle = eBulletStyle.Numerical OrElse matching.BulletStyle = eBulletStyle.Alphabetical Then
-            matchBulletStyle = eBulletStyle.RomanNumeral
+        If matching.BulletStyle = TTBulletStyle.NUMERIC_ZERO OrElse matching.BulletStyle = TTBulletStyle.ROMAN_UPPER Then
+            matchBulletStyle = TTBulletStyle.NUMERIC
+        ElseIf matching.BulletStyle = TTBulletStyle.NUMERIC OrElse matching.BulletStyle = TTBulletStyle.ALPHA_UPPER Then
+            matchBulletStyle = TTBulletStyle.ROMAN_UPPER
         End If
         Return matchBulletStyle
     End Function
 
     Public Sub UpdateBulletStyle()
 
-        If _question.TPQuestionType = eQuestionType.ChooseAll _
-        OrElse _question.TPQuestionType = eQuestionType.MultipleChoice _
-        OrElse _question.TPQuestionType = eQuestionType.TrueFalse _
-        OrElse _question.TPQuestionType = eQuestionType.Matching Then
+        If _question.TPQuestionType = TTQuestionType.MultiResponse _
+        OrElse _question.TPQuestionType = TTQuestionType.SingleResponse _
+        OrElse _question.TPQuestionType = TTQuestionType.Matching Then
             oBrowser.Document.InvokeScript("setBulletStyle", New Object() {CType(_question.Base, MultiChoiceQuestion).BulletStyle})
         End If
 
-        If _question.TPQuestionType = eQuestionType.Matching Then
+        If _question.TPQuestionType = TTQuestionType.Matching Then
             oBrowser.Document.InvokeScript("setMatchBulletStyle", New Object() {GetMatchBulletStyle()})
         End If
 
@@ -343,9 +342,9 @@ Public Class TTHTMLEditor
 
         Dim multipleChoice As MultiChoiceQuestion = CType(_question.Base, MultiChoiceQuestion)
 
-        Dim answerValueType As eValueType = eValueType.Equal
+        Dim answerValueType As TTValueType = TTValueType.Correct
         If multipleChoice.HasCorrectAnswer(-1) Then
-            answerValueType = eValueType.None
+            answerValueType = TTValueType.NoValue
         End If
 
         Dim newAnswer As TTAnswer = multipleChoice.AddAnswer(My.Resources.Localization.DefaultAnswerText, answerValueType)
@@ -372,7 +371,7 @@ Public Class TTHTMLEditor
     End Sub
 
     Private Sub MoveAnswer(ByVal answerId As String, ByVal newIndex As Integer)
-        Dim question As ITTMultiChoiceQuestion = CType(_question, ITTMultiChoiceQuestion)
+        Dim question As Object = CType(_question, ITTMultiChoiceQuestion)
         For i As Integer = 0 To question.AnswerCount - 1
             If (question.Answers(i).ID.ToString() = answerId) Then
                 question.MoveAnswer(i, newIndex)
@@ -420,7 +419,7 @@ Public Class TTHTMLEditor
             If openFileDialog.ShowDialog = DialogResult.OK Then
                 Dim sUserSelectedImagePath As String = openFileDialog.FileName
                 Dim sDirectoryPath As String = System.IO.Path.Combine( _
-                                                    _question.Parent.BaseSession.WorkingDirectory, _
+                                                    DirectCast(CObj(_question).Parent, ITTQuestionList).BaseSession.WorkingDirectory, _
                                                     IMAGES_DIRECTORY_NAME)
                 If Not System.IO.Directory.Exists(sDirectoryPath) Then
                     System.IO.Directory.CreateDirectory(sDirectoryPath)
@@ -459,7 +458,7 @@ Public Class TTHTMLEditor
     End Sub
 
     Private Function ConvertImagePathsToRelative(ByVal html As String) As String
-        Dim f As New Uri(System.IO.Path.Combine(_question.Parent.BaseSession.WorkingDirectory, "images\"))
+        Dim f As New Uri(System.IO.Path.Combine(DirectCast(CObj(_question).Parent, ITTQuestionList).BaseSession.WorkingDirectory, "images\"))
 
         html = html.Replace(f.AbsolutePath.Replace("/", "\"), "images/")
         html = html.Replace(f.LocalPath, "images/")
@@ -510,7 +509,7 @@ Public Class TTHTMLEditor
 
                 'Generate filename to use for form resource file
                 Dim directoryPath As String = System.IO.Path.Combine( _
-                                                        _question.Parent.BaseSession.WorkingDirectory, _
+                                                        DirectCast(CObj(_question).Parent, ITTQuestionList).BaseSession.WorkingDirectory, _
                                                         IMAGES_DIRECTORY_NAME)
                 If Not System.IO.Directory.Exists(directoryPath) Then
                     System.IO.Directory.CreateDirectory(directoryPath)
@@ -616,17 +615,16 @@ Public Class TTHTMLEditor
             modified = True
         End If
 
-        If _question.TPQuestionType = eQuestionType.MultipleChoice _
-        OrElse _question.TPQuestionType = eQuestionType.ChooseAll _
-        OrElse _question.TPQuestionType = eQuestionType.TrueFalse _
-        OrElse _question.TPQuestionType = eQuestionType.Matching Then
+        If _question.TPQuestionType = TTQuestionType.SingleResponse _
+        OrElse _question.TPQuestionType = TTQuestionType.MultiResponse _
+        OrElse _question.TPQuestionType = TTQuestionType.Matching Then
             If CType(_question.Base, MultiChoiceQuestion).TrueFalse = False Then
                 If UpdateAnswers() Then
                     modified = True
                 End If
             End If
 
-            If _question.TPQuestionType = eQuestionType.Matching Then
+            If _question.TPQuestionType = TTQuestionType.Matching Then
                 If UpdateMatches() Then
                     modified = True
                 End If
@@ -663,7 +661,7 @@ Public Class TTHTMLEditor
     Private Function UpdateAnswers() As Boolean
         Dim updated As Boolean = False
         Dim sAnswerHtml As String
-        Dim question As ITTMultiChoiceQuestion = CType(_question, ITTMultiChoiceQuestion)
+        Dim question As Object = CType(_question, ITTMultiChoiceQuestion)
         Dim answer As TTAnswer = Nothing
         For i As Integer = 0 To question.AnswerCount - 1
             ' Page index i must match model index i, which holds because answers were loaded in

@@ -236,7 +236,7 @@ Friend Class TTQuestionListWizard
             'check if they created a large list, if so, display a warning message 
             'TP regions has set question threshold to 50 for False/True
             'if the list has more than 50 true false questions show the threshold message
-            If _questionList.QuestionCount > 250 OrElse _questionList.QuestionCount(eQuestionType.TrueFalse) > 50 Then
+            If _questionList.QuestionCount > 250 OrElse Common.TrueFalseCount(_questionList) > 50 Then
                 TTMsgBox.ShowForm(My.Resources.Localization.QuestionListSizeMessage, MsgBoxStyle.OkOnly, "DraleZa", Nothing, "OK")
             End If
 
@@ -277,7 +277,7 @@ Friend Class TTQuestionListWizard
 
     Private Sub CreateQuestionList()
         'Create a new session of the proper type
-        _questionList = New TTSession(TTSessionType.tt_eTPQXST_NEW)
+        _questionList = New TTSession(TTSessionType.QuestionList)
         _questionList.WorkingDirectory = Repository.WorkingQuestionListPath
         _questionList.FileName = Trim(tbName.Text) & QUESTION_LIST_EXTENSION
         _questionList.Path = _questionListDirectory
@@ -307,34 +307,34 @@ Friend Class TTQuestionListWizard
         ' ApplyTemplateToForm. With no selection (-1), the template keeps its own default type.
         Select Case cboQuestionType.SelectedIndex
             Case 0 'multiple choice
-                template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.TPRQT_MULTIPLE_CHOICE
+                template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.MultipleChoice
             Case 1 'true/false
-                template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.TPRQT_TRUEFALSE
+                template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.TrueFalse
             Case 2 'agree/disagree
-                template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.TPRQT_AGREEDISAGREE
+                template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.MultipleChoice
             Case 3 'yes/no
-                template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.TPRQT_YESNO
+                template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.MultipleChoice
             Case 4 'likert
-                template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.TPRQT_LIKERT_SCALE
+                template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.MultipleChoice
             Case 5 'custom likert
-                template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.TPRQT_CUSTOMLIKERT
+                template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.MultipleChoice
             Case 6 'Numeric question
-                template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.TPRQT_NUMERIC
+                template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.NumericResponse
             Case 7 'AlphaNumeric question
-                template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.TPRQT_ALPHANUMERIC
+                template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.ShortAnswer
         End Select
         template.NumberOfChoices = CInt(cboNumAnswers.SelectedItem)
 
         ' Indexes follow the order of items added in InitializeBulletFormatMenu.
         Select Case cboBulletFormat.SelectedIndex
             Case 0 'A,B,C
-                template.BulletStyle = eBulletStyle.TPBS_CAPITALIZED_ALPHABETICAL
+                template.BulletStyle = TTBulletStyle.ALPHA_UPPER
             Case 1 'a,b,c
-                template.BulletStyle = eBulletStyle.TPBS_SMALL_ALPHABETICAL
+                template.BulletStyle = TTBulletStyle.ALPHA_LOWER
             Case 2 '1,2,3
-                template.BulletStyle = eBulletStyle.TPBS_SMALL_NUMERICAL
+                template.BulletStyle = TTBulletStyle.NUMERIC
             Case 3 '0,1,2
-                template.BulletStyle = eBulletStyle.TPBS_SMALL_NUMERICAL2
+                template.BulletStyle = TTBulletStyle.NUMERIC_ZERO
         End Select
 
         template.QuestionFont = CStr(cboQuestionFont.SelectedItem)
@@ -348,15 +348,15 @@ Friend Class TTQuestionListWizard
 
         ' When the grid checkbox is cleared, it overrides whatever the dropdown shows.
         If Not chkShowResponseGrid.Checked Then
-            template.ResponseGrid = TTQuestion.eResponseGrid.TPRSG_NO_RESPONSEGRID
+            template.ResponseGrid = TTQuestion.TTResponseGrid.NONE
         Else
             Select Case cboResponseGrid.SelectedIndex
                 Case 0 'Only Grid
-                    template.ResponseGrid = TTQuestion.eResponseGrid.TPRSG_COLORS_WITH_RESULTS
+                    template.ResponseGrid = TTQuestion.TTResponseGrid.TABLE
                 Case 1 'Only Responded Colors
-                    template.ResponseGrid = TTQuestion.eResponseGrid.TPRSG_COLORS_ONLY
+                    template.ResponseGrid = TTQuestion.TTResponseGrid.RESPONSE
                 Case 2 'Only Non-Responed Colors
-                    template.ResponseGrid = TTQuestion.eResponseGrid.TPRSG_COLORS_ALT_ONLY
+                    template.ResponseGrid = TTQuestion.TTResponseGrid.NONRESPONSE
             End Select
         End If
 
@@ -369,21 +369,21 @@ Friend Class TTQuestionListWizard
         tbNumQuestions.Text = template.NumberOfQuestions
 
         Select Case template.QuestionType
-            Case TTQuestionListTemplate.TTExternalQuestionType.TPRQT_MULTIPLE_CHOICE
+            Case TTQuestionListTemplate.TTExternalQuestionType.MultipleChoice
                 cboQuestionType.SelectedIndex = 0 'multiple choice
-            Case TTQuestionListTemplate.TTExternalQuestionType.TPRQT_TRUEFALSE
+            Case TTQuestionListTemplate.TTExternalQuestionType.TrueFalse
                 cboQuestionType.SelectedIndex = 1 'true/false
-            Case TTQuestionListTemplate.TTExternalQuestionType.TPRQT_AGREEDISAGREE
+            Case TTQuestionListTemplate.TTExternalQuestionType.MultipleChoice
                 cboQuestionType.SelectedIndex = 2 'agree/disagree
-            Case TTQuestionListTemplate.TTExternalQuestionType.TPRQT_YESNO
+            Case TTQuestionListTemplate.TTExternalQuestionType.MultipleChoice
                 cboQuestionType.SelectedIndex = 3 'yes/no
-            Case TTQuestionListTemplate.TTExternalQuestionType.TPRQT_LIKERT_SCALE
+            Case TTQuestionListTemplate.TTExternalQuestionType.MultipleChoice
                 cboQuestionType.SelectedIndex = 4 'likert
-            Case TTQuestionListTemplate.TTExternalQuestionType.TPRQT_CUSTOMLIKERT
+            Case TTQuestionListTemplate.TTExternalQuestionType.MultipleChoice
                 cboQuestionType.SelectedIndex = 5 'likert custom index
-            Case TTQuestionListTemplate.TTExternalQuestionType.TPRQT_NUMERIC
+            Case TTQuestionListTemplate.TTExternalQuestionType.NumericResponse
                 cboQuestionType.SelectedIndex = 6 'numeric custom index
-            Case TTQuestionListTemplate.TTExternalQuestionType.TPRQT_ALPHANUMERIC
+            Case TTQuestionListTemplate.TTExternalQuestionType.ShortAnswer
                 cboQuestionType.SelectedIndex = 7 'alphanumeric custom index
         End Select
 
@@ -392,13 +392,13 @@ Friend Class TTQuestionListWizard
         cboNumAnswers.SelectedItem = template.NumberOfChoices
 
         Select Case template.BulletStyle
-            Case eBulletStyle.TPBS_CAPITALIZED_ALPHABETICAL
+            Case TTBulletStyle.ALPHA_UPPER
                 cboBulletFormat.SelectedIndex = 0 'A,B,C
-            Case eBulletStyle.TPBS_SMALL_ALPHABETICAL
+            Case TTBulletStyle.ALPHA_LOWER
                 cboBulletFormat.SelectedIndex = 1 'a,b,c
-            Case eBulletStyle.TPBS_SMALL_NUMERICAL
+            Case TTBulletStyle.NUMERIC
                 cboBulletFormat.SelectedIndex = 2 '1,2,3
-            Case eBulletStyle.TPBS_SMALL_NUMERICAL2
+            Case TTBulletStyle.NUMERIC_ZERO
                 cboBulletFormat.SelectedIndex = 3 '0,1,2
         End Select
 
@@ -413,7 +413,7 @@ Friend Class TTQuestionListWizard
         chkUseCountdownTimers.Checked = template.CountdownTimer
         tbCountdownSeconds.Text = template.CountdownTime
 
-        If template.ResponseGrid = TTQuestion.eResponseGrid.TPRSG_NO_RESPONSEGRID Then
+        If template.ResponseGrid = TTQuestion.TTResponseGrid.NONE Then
             chkShowResponseGrid.Checked = False
             ' The dropdown is reset so that re-checking the box starts from the first grid option.
             cboResponseGrid.SelectedIndex = 0 ' default
@@ -421,11 +421,11 @@ Friend Class TTQuestionListWizard
             chkShowResponseGrid.Checked = True
 
             Select Case template.ResponseGrid
-                Case TTQuestion.eResponseGrid.TPRSG_COLORS_WITH_RESULTS
+                Case TTQuestion.TTResponseGrid.TABLE
                     cboResponseGrid.SelectedIndex = 0 'default 
-                Case TTQuestion.eResponseGrid.TPRSG_COLORS_ONLY
+                Case TTQuestion.TTResponseGrid.RESPONSE
                     cboResponseGrid.SelectedIndex = 1
-                Case TTQuestion.eResponseGrid.TPRSG_COLORS_ALT_ONLY
+                Case TTQuestion.TTResponseGrid.NONRESPONSE
                     cboResponseGrid.SelectedIndex = 2
             End Select
         End If

@@ -86,11 +86,11 @@ Partial Friend Class TTTPSettings
 
         'Chart settings
         Select Case settings.ChartColorType
-            Case iTTTPSettings.TPChartColorType.PowerPointScheme
+            Case TCSettings.TPChartColorType.POWERPOINT_SCHEME
                 cboChartColors.SelectedIndex = 0
-            Case iTTTPSettings.TPChartColorType.UserDefinedScheme
+            Case TCSettings.TPChartColorType.DEFINED
                 cboChartColors.SelectedIndex = 1
-            Case iTTTPSettings.TPChartColorType.CorrectColor
+            Case TCSettings.TPChartColorType.CORRECT_INCORRECT
                 cboChartColors.SelectedIndex = 2
         End Select
 
@@ -171,13 +171,13 @@ Partial Friend Class TTTPSettings
         'Responses tab
 
         Select Case settings.DefaultBulletStyle
-            Case Lorvonia.TTSessionLibrary.eBulletStyle.eBlackCircle
+            Case Lorvonia.TTSessionLibrary.TTBulletStyle.ALPHA_UPPER
                 cboBulletFormat.SelectedIndex = 0
-            Case Lorvonia.TTSessionLibrary.eBulletStyle.eBlackSquare
+            Case Lorvonia.TTSessionLibrary.TTBulletStyle.ALPHA_LOWER
                 cboBulletFormat.SelectedIndex = 1
-            Case Lorvonia.TTSessionLibrary.eBulletStyle.eNone
+            Case Lorvonia.TTSessionLibrary.TTBulletStyle.NUMERIC
                 cboBulletFormat.SelectedIndex = 2
-            Case Lorvonia.TTSessionLibrary.eBulletStyle.eWhiteCircle
+            Case Lorvonia.TTSessionLibrary.TTBulletStyle.NUMERIC_ZERO
                 cboBulletFormat.SelectedIndex = 3
         End Select
 
@@ -187,15 +187,15 @@ Partial Friend Class TTTPSettings
         chkAutomaticallyOpenPolling.Checked = settings.AutoOpenPolling
 
         Select Case settings.CountdownTimer
-            Case eTimerOption.eNone
+            Case PPTAddInShowbar.iTTTPSettings.TPCountdownType.NONE
                 cboCountdownTimer.SelectedIndex = 0
-            Case eTimerOption.eTimer
+            Case PPTAddInShowbar.iTTTPSettings.TPCountdownType.SQUARE
                 cboCountdownTimer.SelectedIndex = 1
-            Case eTimerOption.eCountdown_1
+            Case PPTAddInShowbar.iTTTPSettings.TPCountdownType.LETTER
                 cboCountdownTimer.SelectedIndex = 2
-            Case eTimerOption.eCountdown_2
+            Case PPTAddInShowbar.iTTTPSettings.TPCountdownType.CLOCK
                 cboCountdownTimer.SelectedIndex = 3
-            Case eTimerOption.eCountdown_3
+            Case PPTAddInShowbar.iTTTPSettings.TPCountdownType.GEMSTONE
                 cboCountdownTimer.SelectedIndex = 4
         End Select
 
@@ -215,11 +215,11 @@ Partial Friend Class TTTPSettings
         chkResponseGrid.Checked = settings.TPResponseGrid
 
         Select Case settings.TPResponseGridType
-            Case Lorvonia.TTSessionLibrary.TTQuestion.eResponseGrid.LikeAnswers
+            Case Lorvonia.TTSessionLibrary.TTQuestion.TTResponseGrid.TABLE
                 cboResponseGridType.SelectedIndex = 0
-            Case Lorvonia.TTSessionLibrary.TTQuestion.eResponseGrid.Rotate
+            Case Lorvonia.TTSessionLibrary.TTQuestion.TTResponseGrid.RESPONSE
                 cboResponseGridType.SelectedIndex = 1
-            Case Lorvonia.TTSessionLibrary.TTQuestion.eResponseGrid.Off
+            Case Lorvonia.TTSessionLibrary.TTQuestion.TTResponseGrid.NONRESPONSE
                 cboResponseGridType.SelectedIndex = 2
         End Select
 
@@ -262,13 +262,13 @@ Partial Friend Class TTTPSettings
         Select Case settings.PromptType
             Case iTTTPSettings.PromptTypes.None
                 cboPrompt.SelectedIndex = 0
-            Case iTTTPSettings.PromptTypes.DefaultMessage
+            Case iTTTPSettings.PromptTypes.Bevel
                 cboPrompt.SelectedIndex = 1
-            Case iTTTPSettings.PromptTypes.Sound
+            Case iTTTPSettings.PromptTypes.Explosion
                 cboPrompt.SelectedIndex = 2
-            Case iTTTPSettings.PromptTypes.SoundAndDefaultMessage
+            Case iTTTPSettings.PromptTypes.Speech
                 cboPrompt.SelectedIndex = 3
-            Case iTTTPSettings.PromptTypes.CustomMessage
+            Case iTTTPSettings.PromptTypes.Marquis
                 cboPrompt.SelectedIndex = 4
         End Select
 
@@ -278,11 +278,11 @@ Partial Friend Class TTTPSettings
 
         ' Fastest responders scores
         Select Case settings.ParticipantInfo_FastestResponders
-            Case iTTTPSettings.TTParticipantInfo.None
+            Case Lorvonia.TTSessionLibrary.TTParticipantDisplay.NAME
                 cboParticipantInfo.SelectedIndex = 0
-            Case iTTTPSettings.TTParticipantInfo.Individuals
+            Case Lorvonia.TTSessionLibrary.TTParticipantDisplay.DEVICE_ID
                 cboParticipantInfo.SelectedIndex = 1
-            Case iTTTPSettings.TTParticipantInfo.Teams
+            Case Lorvonia.TTSessionLibrary.TTParticipantDisplay.USER_ID
                 cboParticipantInfo.SelectedIndex = 2
         End Select
 
@@ -291,11 +291,11 @@ Partial Friend Class TTTPSettings
 
         ' Participant scores
         Select Case settings.ParticipantInfo_ParticipantScores
-            Case iTTTPSettings.TTParticipantInfo.None
+            Case Lorvonia.TTSessionLibrary.TTParticipantDisplay.NAME
                 cboParticipantInfo_ParticipantScores.SelectedIndex = 0
-            Case iTTTPSettings.TTParticipantInfo.Individuals
+            Case Lorvonia.TTSessionLibrary.TTParticipantDisplay.DEVICE_ID
                 cboParticipantInfo_ParticipantScores.SelectedIndex = 1
-            Case iTTTPSettings.TTParticipantInfo.Teams
+            Case Lorvonia.TTSessionLibrary.TTParticipantDisplay.USER_ID
                 cboParticipantInfo_ParticipantScores.SelectedIndex = 2
         End Select
 
@@ -306,9 +306,9 @@ Partial Friend Class TTTPSettings
         Select Case settings.ScoreCalculation_ParticipantScores
             ' Average is index 0 and Sum is index 1, for both participant and team score
             ' calculation.
-            Case iTTTPSettings.TTScoreCalculation.Average
+            Case Lorvonia.TTSessionLibrary.TTScoreCalculation.SESSION
                 cboScoreCalculation_ParticipantScores.SelectedIndex = 0
-            Case iTTTPSettings.TTScoreCalculation.Sum
+            Case Lorvonia.TTSessionLibrary.TTScoreCalculation.LAST_QUESTION
                 cboScoreCalculation_ParticipantScores.SelectedIndex = 1
         End Select
 
@@ -320,9 +320,9 @@ Partial Friend Class TTTPSettings
 
         ' Team scores calculation
         Select Case settings.ScoreCalculation_TeamScores
-            Case iTTTPSettings.TTScoreCalculation.Average
+            Case Lorvonia.TTSessionLibrary.TTScoreCalculation.SESSION
                 cboScoreCalculation_TeamScores.SelectedIndex = 0
-            Case iTTTPSettings.TTScoreCalculation.Sum
+            Case Lorvonia.TTSessionLibrary.TTScoreCalculation.LAST_QUESTION
                 cboScoreCalculation_TeamScores.SelectedIndex = 1
         End Select
 

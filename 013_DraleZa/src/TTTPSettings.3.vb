@@ -306,13 +306,13 @@ Partial Class TTTPSettings
     Private Sub cboBulletFormat_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboBulletFormat.SelectedIndexChanged
         Select Case cboBulletFormat.SelectedIndex
             Case 0
-                g_oSettings.DefaultBulletStyle = eBulletStyle.AlphaUpper
+                g_oSettings.DefaultBulletStyle = TTBulletStyle.ALPHA_UPPER
             Case 1
-                g_oSettings.DefaultBulletStyle = eBulletStyle.AlphaLower
+                g_oSettings.DefaultBulletStyle = TTBulletStyle.ALPHA_LOWER
             Case 2
-                g_oSettings.DefaultBulletStyle = eBulletStyle.Numeric
+                g_oSettings.DefaultBulletStyle = TTBulletStyle.NUMERIC
             Case 3
-                g_oSettings.DefaultBulletStyle = eBulletStyle.Numeric0
+                g_oSettings.DefaultBulletStyle = TTBulletStyle.NUMERIC_ZERO
         End Select
     End Sub
     Private Sub chkResponseGrid_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkResponseGrid.CheckedChanged
@@ -321,11 +321,11 @@ Partial Class TTTPSettings
     Private Sub cboChartColors_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboChartColors.SelectedIndexChanged
         Select Case cboChartColors.SelectedIndex
             Case 0
-                g_oSettings.ChartColorType = PPTAddInShowbar.iTTTPSettings.TPChartColorType.sm_Default
+                g_oSettings.ChartColorType = TCSettings.TPChartColorType.POWERPOINT_SCHEME
             Case 1
-                g_oSettings.ChartColorType = PPTAddInShowbar.iTTTPSettings.TPChartColorType.sm_Rainbow
+                g_oSettings.ChartColorType = TCSettings.TPChartColorType.DEFINED
             Case 2
-                g_oSettings.ChartColorType = PPTAddInShowbar.iTTTPSettings.TPChartColorType.sm_UserDefined
+                g_oSettings.ChartColorType = TCSettings.TPChartColorType.CORRECT_INCORRECT
         End Select
     End Sub
     Private Sub chkShowResults_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkShowResults.CheckedChanged
@@ -348,11 +348,11 @@ Partial Class TTTPSettings
     Private Sub cboResponseGridType_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboResponseGridType.SelectedIndexChanged
         Select Case cboResponseGridType.SelectedIndex
             Case 0
-                g_oSettings.TPResponseGridType = Lorvonia.TTSessionLibrary.TTQuestion.eResponseGrid.Table
+                g_oSettings.TPResponseGridType = Lorvonia.TTSessionLibrary.TTQuestion.TTResponseGrid.TABLE
             Case 1
-                g_oSettings.TPResponseGridType = Lorvonia.TTSessionLibrary.TTQuestion.eResponseGrid.CorrectResponse
+                g_oSettings.TPResponseGridType = Lorvonia.TTSessionLibrary.TTQuestion.TTResponseGrid.RESPONSE
             Case 2
-                g_oSettings.TPResponseGridType = Lorvonia.TTSessionLibrary.TTQuestion.eResponseGrid.IncorrectResponse
+                g_oSettings.TPResponseGridType = Lorvonia.TTSessionLibrary.TTQuestion.TTResponseGrid.NONRESPONSE
         End Select
     End Sub
     Private Sub cboResponseGridText_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboResponseGridText.SelectedIndexChanged
@@ -478,11 +478,11 @@ Partial Class TTTPSettings
     Private Sub cboParticipantInfo_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboParticipantInfo.SelectedIndexChanged
         Select Case cboParticipantInfo.SelectedIndex
             Case 0
-                g_oSettings.ParticipantInfo_FastestResponders = PPTAddInShowbar.iTTTPSettings.TTParticipantInfo.ParticipantName
+                g_oSettings.ParticipantInfo_FastestResponders = Lorvonia.TTSessionLibrary.TTParticipantDisplay.NAME
             Case 1
-                g_oSettings.ParticipantInfo_FastestResponders = PPTAddInShowbar.iTTTPSettings.TTParticipantInfo.DeviceId
+                g_oSettings.ParticipantInfo_FastestResponders = Lorvonia.TTSessionLibrary.TTParticipantDisplay.DEVICE_ID
             Case 2
-                g_oSettings.ParticipantInfo_FastestResponders = PPTAddInShowbar.iTTTPSettings.TTParticipantInfo.UserId
+                g_oSettings.ParticipantInfo_FastestResponders = Lorvonia.TTSessionLibrary.TTParticipantDisplay.USER_ID
         End Select
     End Sub
     Private Sub cboParticipantCount_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboParticipantCount.SelectedIndexChanged
@@ -492,11 +492,11 @@ Partial Class TTTPSettings
     Private Sub cboParticipantInfo_ParticipantScores_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboParticipantInfo_ParticipantScores.SelectedIndexChanged
         Select Case cboParticipantInfo_ParticipantScores.SelectedIndex
             Case 0
-                g_oSettings.ParticipantInfo_ParticipantScores = PPTAddInShowbar.iTTTPSettings.TTParticipantInfo.ParticipantName
+                g_oSettings.ParticipantInfo_ParticipantScores = Lorvonia.TTSessionLibrary.TTParticipantDisplay.NAME
             Case 1
-                g_oSettings.ParticipantInfo_ParticipantScores = PPTAddInShowbar.iTTTPSettings.TTParticipantInfo.DeviceId
+                g_oSettings.ParticipantInfo_ParticipantScores = Lorvonia.TTSessionLibrary.TTParticipantDisplay.DEVICE_ID
             Case 2
-                g_oSettings.ParticipantInfo_ParticipantScores = PPTAddInShowbar.iTTTPSettings.TTParticipantInfo.UserId
+                g_oSettings.ParticipantInfo_ParticipantScores = Lorvonia.TTSessionLibrary.TTParticipantDisplay.USER_ID
         End Select
     End Sub
     Private Sub cboParticipantCount_ParticipantScores_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboParticipantCount_ParticipantScores.SelectedIndexChanged
@@ -505,9 +505,9 @@ Partial Class TTTPSettings
     Private Sub cboScoreCalculation_ParticipantScores_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboScoreCalculation_ParticipantScores.SelectedIndexChanged
         Select Case cboScoreCalculation_ParticipantScores.SelectedIndex
             Case 0
-                g_oSettings.ScoreCalculation_ParticipantScores = PPTAddInShowbar.iTTTPSettings.TTScoreCalculation.Cumulative
+                g_oSettings.ScoreCalculation_ParticipantScores = Lorvonia.TTSessionLibrary.TTScoreCalculation.SESSION
             Case 1
-                g_oSettings.ScoreCalculation_ParticipantScores = PPTAddInShowbar.iTTTPSettings.TTScoreCalculation.SingleScore
+                g_oSettings.ScoreCalculation_ParticipantScores = Lorvonia.TTSessionLibrary.TTScoreCalculation.LAST_QUESTION
         End Select
     End Sub
     Private Sub cboTeamDisplayCount_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboTeamDisplayCount.SelectedIndexChanged
@@ -519,9 +519,9 @@ Partial Class TTTPSettings
     Private Sub cboScoreCalculation_TeamScores_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboScoreCalculation_TeamScores.SelectedIndexChanged
         Select Case cboScoreCalculation_TeamScores.SelectedIndex
             Case 0
-                g_oSettings.ScoreCalculation_TeamScores = PPTAddInShowbar.iTTTPSettings.TTScoreCalculation.Cumulative
+                g_oSettings.ScoreCalculation_TeamScores = Lorvonia.TTSessionLibrary.TTScoreCalculation.SESSION
             Case 1
-                g_oSettings.ScoreCalculation_TeamScores = PPTAddInShowbar.iTTTPSettings.TTScoreCalculation.SingleScore
+                g_oSettings.ScoreCalculation_TeamScores = Lorvonia.TTSessionLibrary.TTScoreCalculation.LAST_QUESTION
         End Select
     End Sub
     Private Sub cboCountdownTimer_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboCountdownTimer.SelectedIndexChanged
@@ -529,13 +529,13 @@ Partial Class TTTPSettings
             Case 0
                 g_oSettings.CountdownTimer = PPTAddInShowbar.iTTTPSettings.TPCountdownType.None
             Case 1
-                g_oSettings.CountdownTimer = PPTAddInShowbar.iTTTPSettings.TPCountdownType.SquareCountdown
+                g_oSettings.CountdownTimer = PPTAddInShowbar.iTTTPSettings.TPCountdownType.SQUARE
             Case 2
-                g_oSettings.CountdownTimer = PPTAddInShowbar.iTTTPSettings.TPCountdownType.LetterCountdown
+                g_oSettings.CountdownTimer = PPTAddInShowbar.iTTTPSettings.TPCountdownType.LETTER
             Case 3
-                g_oSettings.CountdownTimer = PPTAddInShowbar.iTTTPSettings.TPCountdownType.ClockCountdown
+                g_oSettings.CountdownTimer = PPTAddInShowbar.iTTTPSettings.TPCountdownType.CLOCK
             Case 4
-                g_oSettings.CountdownTimer = PPTAddInShowbar.iTTTPSettings.TPCountdownType.GemstoneCountdown
+                g_oSettings.CountdownTimer = PPTAddInShowbar.iTTTPSettings.TPCountdownType.GEMSTONE
         End Select
     End Sub
     Private Sub gbxQuestions_Enter(ByVal sender As Object, ByVal e As EventArgs) Handles gbxQuestions.Enter

@@ -64,7 +64,7 @@ Public Class frmExportSessionByScheme
 
     Private Sub GetExportSchemes()
         Dim schemeList As New TTSchemeList
-        schemeList.LoadSchemes(TTSchemeList.eSchemeLoadType.Export)
+        schemeList.LoadSchemes(TTSchemeList.eSchemeLoadType.ExportsOnly)
 
         cboExportScheme.Items.Clear()
 
@@ -242,7 +242,7 @@ Public Class frmExportSessionByScheme
             column = headerColumns.Item(num)
             If column.Type = TTSchemeColumn.eColumnType.Join Then
                 _exportString.Append(column.Value)
-            ElseIf column.Type = TTSchemeColumn.eColumnType.QuestionResponse Then
+            ElseIf column.Type = TTSchemeColumn.eColumnType.QuestionResponses Then
                 AddQuestionResponseHeaders(column.Value)
                 ' A QuestionResponse column adds the delimiter after itself unless it is the last
                 ' column, even when the next column is a Join. With zero questions it writes
@@ -260,7 +260,7 @@ Public Class frmExportSessionByScheme
                     nextIsJoin = (headerColumns.Item(num + 1).Type = TTSchemeColumn.eColumnType.Join)
                 End If
                 Select Case column.Type
-                    Case TTSchemeColumn.eColumnType.Header
+                    Case TTSchemeColumn.eColumnType.ConstantString
                         columnValue = column.Value
                     Case TTSchemeColumn.eColumnType.SessionName
                         columnValue = _sessionMetaData.Name
@@ -378,7 +378,7 @@ Public Class frmExportSessionByScheme
             column = columns.Item(num)
             If column.Type = TTSchemeColumn.eColumnType.Join Then
                 row.Append(column.Value)
-            ElseIf column.Type = TTSchemeColumn.eColumnType.QuestionResponse Then
+            ElseIf column.Type = TTSchemeColumn.eColumnType.QuestionResponses Then
                 HandleQuestionResponseColumns(gradeEntry, row)
                 If Not String.IsNullOrEmpty(_selectedScheme.Delimiter) AndAlso num < columns.Count - 1 Then
                     row.Append(_selectedScheme.Delimiter)
@@ -394,30 +394,30 @@ Public Class frmExportSessionByScheme
                 End If
 
                 Select Case column.Type
-                    Case TTSchemeColumn.eColumnType.BuiltIn
+                    Case TTSchemeColumn.eColumnType.BuiltInParticipantField
                         If Not GetBuiltInParticipantField(column, gradeEntry, lColVal) Then
                             Return ""
                         End If
-                    Case TTSchemeColumn.eColumnType.Header
+                    Case TTSchemeColumn.eColumnType.ConstantString
                         lColVal = column.Value
-                    Case TTSchemeColumn.eColumnType.CustomHeader
+                    Case TTSchemeColumn.eColumnType.CustomParticipantField
                         If Not HandleCustomParticipantField(column, gradeEntry, lColVal) Then
                             Return ""
                         End If
-                    Case TTSchemeColumn.eColumnType.Score
+                    Case TTSchemeColumn.eColumnType.TotalPointsEarned
                         ' Format drops trailing zeros and uses the current culture's decimal
                         ' separator, so 7.5 becomes "7.5" and 7 becomes "7". IsQualifierNeeded
                         ' checks the formatted text, so an optional qualifier is added when that
                         ' separator equals the delimiter.
                         lColVal = Format(responseTotal, DOUBLE_FORMAT_FOUR_DECIMALS)
-                    Case TTSchemeColumn.eColumnType.ScorePercentage
+                    Case TTSchemeColumn.eColumnType.Percentage_PointsEarned_MaxPoints
                         lColVal = Format(percentageCorrect * 100, DOUBLE_FORMAT_TWO_DECIMALS)
                         If column.Value = "%" Then
                             lColVal += "%"
                         End If
-                    Case TTSchemeColumn.eColumnType.PerformanceRating
+                    Case TTSchemeColumn.eColumnType.PerformanceScaleValue
                         lColVal = _course.GetPerformance(percentageCorrect * 100)
-                    Case TTSchemeColumn.eColumnType.PointsPossible
+                    Case TTSchemeColumn.eColumnType.TotalPointsPossible
                         lColVal = Format(_sessionMetaData.TotalPoints, DOUBLE_FORMAT_FOUR_DECIMALS)
                 End Select
 
@@ -697,15 +697,15 @@ Public Class frmExportSessionByScheme
         ' matching order, comma-delimited: First Name, Last Name, ID, then Q1 to Qn. Row codes 3,
         ' 4 and 5 are first name, last name and Userinfo.
         _selectedScheme.Delimiter = ","
-        _selectedScheme.AddHeaderColumn(TTSchemeColumn.eColumnType.Header, "First Name")
-        _selectedScheme.AddHeaderColumn(TTSchemeColumn.eColumnType.Header, "Last Name")
-        _selectedScheme.AddHeaderColumn(TTSchemeColumn.eColumnType.Header, "ID")
-        _selectedScheme.AddHeaderColumn(TTSchemeColumn.eColumnType.QuestionResponse, "Q[TTIndex]")
+        _selectedScheme.AddHeaderColumn(TTSchemeColumn.eColumnType.ConstantString, "First Name")
+        _selectedScheme.AddHeaderColumn(TTSchemeColumn.eColumnType.ConstantString, "Last Name")
+        _selectedScheme.AddHeaderColumn(TTSchemeColumn.eColumnType.ConstantString, "ID")
+        _selectedScheme.AddHeaderColumn(TTSchemeColumn.eColumnType.QuestionResponses, "Q[TTIndex]")
 
-        _selectedScheme.AddColumn(TTSchemeColumn.eColumnType.BuiltIn, CStr(3)) 'First Name
-        _selectedScheme.AddColumn(TTSchemeColumn.eColumnType.BuiltIn, CStr(4)) 'Last Name
-        _selectedScheme.AddColumn(TTSchemeColumn.eColumnType.BuiltIn, CStr(5)) 'Identifier
-        _selectedScheme.AddColumn(TTSchemeColumn.eColumnType.QuestionResponse, "") 'All question responses
+        _selectedScheme.AddColumn(TTSchemeColumn.eColumnType.BuiltInParticipantField, CStr(3)) 'First Name
+        _selectedScheme.AddColumn(TTSchemeColumn.eColumnType.BuiltInParticipantField, CStr(4)) 'Last Name
+        _selectedScheme.AddColumn(TTSchemeColumn.eColumnType.BuiltInParticipantField, CStr(5)) 'Identifier
+        _selectedScheme.AddColumn(TTSchemeColumn.eColumnType.QuestionResponses, "") 'All question responses
 
         'NOTE: then need to have a session object
         If _selectedScheme.RequiresSession Then

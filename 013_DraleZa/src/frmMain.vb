@@ -41,7 +41,7 @@ Public Class frmMain
         Next
 
         ' Do all the initialization
-        Initialize()
+        Common.Initialize()
 
         ' Associate file extensions
         AssociateFileExtensions()
@@ -112,10 +112,14 @@ Public Class frmMain
 
         g_oPipeServer = New Turning.TTNamedPipe.TTPipeServer(g_frmMainNew)
 
-        ' show the views
-        ShowCourseView()
-        ShowQuestionListView()
-        ShowPollingManager()
+        ' show the views; a view whose WPF control cannot be loaded (as under Mono) leaves its tab page empty
+        For Each showView As Action In New Action() {AddressOf ShowCourseView, AddressOf ShowQuestionListView, AddressOf ShowPollingManager}
+            Try
+                showView()
+            Catch ex As Exception
+                TTLog.LogMessage("frmMainNew_Load: " & ex.Message, ex.StackTrace)
+            End Try
+        Next
 
         ' The designer leaves SelectedIndex at 0, so this selects an already selected tab and
         ' raises no SelectedIndexChanged. The polling tab image is already the active one from the
@@ -403,7 +407,7 @@ Public Class frmMain
 
     End Sub
 
-    Friend Sub ShowStandardsView(ByRef qList As Turning.TTStandardLibrary.TTStandardList, ByRef questionList As Lorvonia.TTSessionLibrary.ITTQuestionList, Optional ByVal isSessionEditor As Boolean = False)
+    Friend Sub ShowStandardsView(ByRef qList As ITTQuestionListForm, ByRef questionList As Lorvonia.TTSessionLibrary.ITTQuestionList, Optional ByVal isSessionEditor As Boolean = False)
         Dim _frmStandards As frmStandards = New frmStandards
         Dim oProgressBar As frmProgress = frmProgress.GetForm
         Dim lngTaskNumber As Integer = oProgressBar.StartProgress(My.Resources.Localization.LoadingStandards, False, False)
@@ -555,21 +559,13 @@ Public Class frmMain
 
         If tcMain.SelectedTab.Name = "tpContentManager" Then
             If _questionListView IsNot Nothing AndAlso Object.ReferenceEquals(_currentChildForm, _questionListView) Then
-                ' The selection is read before Update and put back after, since Update refreshes
-                ' the listing.
-                Dim selItem As SelectionInfo = DirectCast(_questionListView.oTTDirectoryListing.SelectedItem, SelectionInfo)
-                _questionListView.oTTDirectoryListing.Update()
-                _questionListView.oTTDirectoryListing.SetSelectedItem(selItem)
+                RefreshContentListing()
             End If
         ElseIf tcMain.SelectedTab.Name = "tpPollingManager" Then
             If _pollingManager IsNot Nothing Then
                 ' The polling listing is refreshed only while the question list folder exists.
                 If IO.Directory.Exists(Repository.QuestionListDirectory) Then
-
-                    Dim SelectedItem As SelectionInfo = DirectCast(_pollingManager.oTtDirectoryListing.SelectedItem, SelectionInfo)
-                    _pollingManager.oTtDirectoryListing.Update()
-                    _pollingManager.oTtDirectoryListing.SetSelectedItem(SelectedItem)
-                    _pollingManager.PopulateCourses()
+                    RefreshPollingListing()
                 End If
             End If
         ElseIf tcMain.SelectedTab.Name = "tpDataManager" Then
@@ -577,6 +573,23 @@ Public Class frmMain
                 _courseViewer.Sync()
             End If
         End If
+    End Sub
+
+    ' The two listings are WPF controls; they are refreshed in methods of their own, so the tab change works where
+    ' WPF cannot load (Mono) and those views were never made.
+    Private Sub RefreshContentListing()
+        ' The selection is read before Update and put back after, since Update refreshes
+        ' the listing.
+        Dim selItem As SelectionInfo = DirectCast(_questionListView.oTTDirectoryListing.SelectedItem, SelectionInfo)
+        _questionListView.oTTDirectoryListing.Update()
+        _questionListView.oTTDirectoryListing.SetSelectedItem(selItem)
+    End Sub
+
+    Private Sub RefreshPollingListing()
+        Dim SelectedItem As SelectionInfo = DirectCast(_pollingManager.oTtDirectoryListing.SelectedItem, SelectionInfo)
+        _pollingManager.oTtDirectoryListing.Update()
+        _pollingManager.oTtDirectoryListing.SetSelectedItem(SelectedItem)
+        _pollingManager.PopulateCourses()
     End Sub
 #End Region
 
@@ -626,7 +639,7 @@ Public Class frmMain
             End If
         Next
 
-        Terminate()
+        Common.Terminate()
     End Sub
 
 #Region "TRANSITIONS"

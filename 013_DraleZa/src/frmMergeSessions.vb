@@ -407,10 +407,10 @@ Friend Class frmMergeSessions
             ' responses to land on the new responder.
             For Each r As Lorvonia.TTSessionLibrary.TTResponder In ses.Responders
                 If newSession.Responder(r.DeviceID) Is Nothing Then
-                    newSession.AddResponder(r.DeviceID, r.FirstName, r.LastName, r.UserID)
+                    newSession.AddResponder(r.DeviceID, r.FirstName, r.LastName, r.UserID, r.Email)
                 Else
                     r.DeviceID = FindFreeDeviceID(newSession, r.DeviceID)
-                    newSession.AddResponder(r.DeviceID, r.FirstName, r.LastName, r.UserID)
+                    newSession.AddResponder(r.DeviceID, r.FirstName, r.LastName, r.UserID, r.Email)
                 End If
             Next
 
@@ -429,7 +429,7 @@ Friend Class frmMergeSessions
         For Each questionList In orderedSessions
             Dim psl As List(Of List(Of TTQuestion)) = New List(Of List(Of TTQuestion))
             Dim qnCount As Integer = 0
-            Dim qnParent As TTPlugin = Nothing
+            Dim qnParent As TTSession = Nothing
 
             ' The group is split into runs of consecutive questions with the same parent, and
             ' qnCount is the longest run. Example: A1 and A2 under one parent, then B1 under
@@ -560,7 +560,7 @@ Friend Class frmMergeSessions
                     If newResponder IsNot Nothing Then
                         If p.Responder IsNot Nothing AndAlso p.Responder.ResponseCount > 0 Then
                             p.Responder.DeviceID = FindFreeDeviceID(newSession, p.Responder.DeviceID)
-                            newResponder = newSession.AddResponder(p.Responder.DeviceID, p.Responder.FirstName, p.Responder.LastName, p.Responder.UserID)
+                            newResponder = newSession.AddResponder(p.Responder.DeviceID, p.Responder.FirstName, p.Responder.LastName, p.Responder.UserID, p.Responder.Email)
                         Else
                             'they are already mapped to a device, but got some other responses (like teacher sheet, raw/edited, etc?)
                         End If
@@ -572,7 +572,7 @@ Friend Class frmMergeSessions
                             If excludeResponders.ContainsKey(p.Responder.DeviceID) Then
                                 p.Responder.DeviceID = FindFreeDeviceID(newSession, p.Responder.DeviceID)
                             End If
-                            newResponder = newSession.AddResponder(p.Responder.DeviceID, p.Responder.FirstName, p.Responder.LastName, p.Responder.UserID)
+                            newResponder = newSession.AddResponder(p.Responder.DeviceID, p.Responder.FirstName, p.Responder.LastName, p.Responder.UserID, p.Responder.Email)
                             ' This reuses a participant added earlier with this ID, for example
                             ' from a session where they gave no responses.
                             participant2 = newSession.ParticipantList.FindParticipantByID(p.ID)
@@ -596,9 +596,9 @@ Friend Class frmMergeSessions
                     ' device, with duplicates suffixed.
                     If p.Responder IsNot Nothing AndAlso excludeResponders.ContainsKey(p.Responder.DeviceID) Then
                         p.Responder.DeviceID = FindFreeDeviceID(newSession, p.Responder.DeviceID)
-                        newResponder = newSession.AddResponder(p.Responder.DeviceID, p.Responder.FirstName, p.Responder.LastName, p.Responder.UserID)
+                        newResponder = newSession.AddResponder(p.Responder.DeviceID, p.Responder.FirstName, p.Responder.LastName, p.Responder.UserID, p.Responder.Email)
                     Else
-                        newResponder = newSession.AddResponder(p.Responder.DeviceID, p.Responder.FirstName, p.Responder.LastName, p.Responder.UserID)
+                        newResponder = newSession.AddResponder(p.Responder.DeviceID, p.Responder.FirstName, p.Responder.LastName, p.Responder.UserID, p.Responder.Email)
                         excludeResponders.Add(newResponder.DeviceID, newResponder)
                     End If
                 End If
@@ -608,7 +608,7 @@ Friend Class frmMergeSessions
         For Each questionList In orderedSessions
             Dim psl As List(Of List(Of TTQuestion)) = New List(Of List(Of TTQuestion))
             Dim qnCount As Integer = 0
-            Dim qnParent As TTPlugin = Nothing
+            Dim qnParent As TTSession = Nothing
 
             For Each qn As TTQuestion In questionList
                 If qn.Parent IsNot qnParent Then

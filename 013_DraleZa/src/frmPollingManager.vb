@@ -38,9 +38,12 @@ Public Class frmPollingManager
     End Sub
 
     Public Event CloseMe() Implements iTTPhoenixChild.CloseMe
-    Public Event ShowAltForm(ByVal sender As iTTPhoenixChild, ByVal frmAlt As System.Windows.Forms.Form) Implements iTTPhoenixChild.ShowAltForm
-    Public Event ShowSubForm(ByVal sender As iTTPhoenixChild, ByVal frmSub As CYVIRO.TTPhoenixBaseForm, ByVal InSub As Boolean) Implements iTTPhoenixChild.ShowSubForm
-    Public Event StatusChange(ByVal sender As iTTPhoenixChild) Implements iTTPhoenixChild.StatusChange
+    Public ReadOnly Property HasHelpLink As Boolean Implements CYVIRO.iTTPhoenixChild.HasHelpLink
+    Public ReadOnly Property HelpLink As String Implements CYVIRO.iTTPhoenixChild.HelpLink
+    Public ReadOnly Property HelpLinkText As String Implements CYVIRO.iTTPhoenixChild.HelpLinkText
+    Public Event ShowAltForm(ByVal oNewForm As CYVIRO.iTTPhoenixChild) Implements iTTPhoenixChild.ShowAltForm
+    Public Event ShowSubForm(ByVal oNewForm As CYVIRO.iTTPhoenixChild) Implements iTTPhoenixChild.ShowSubForm
+    Public Event StatusChange(ByVal StateType As CYVIRO.iTTPhoenixChild.eTTStateType, ByVal StateText As String) Implements iTTPhoenixChild.StatusChange
 
     ''' <summary>
     ''' This screen never vetoes closing.
@@ -55,11 +58,10 @@ Public Class frmPollingManager
     Private Sub frmPollingManager_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Minimum width of the launch pad pane. The Resize handler compares against this value.
         mainVerticalSplitter.Panel2MinSize = 702
-        Dim oAddIn As New VallaNor.RegisterAddIn()
         ' The PowerPoint tile is disabled when PowerPoint is missing or the pipe server is
         ' disabled. If both are true, the PowerPoint tooltip wins.
-        If Not oAddIn.IsPPTInstalled OrElse g_oPipeServer.IsDisabled Then
-            If Not oAddIn.IsPPTInstalled Then
+        If Not VallaNor.RegisterAddIn.IsPPTInstalled("") OrElse g_oPipeServer.IsDisabled Then
+            If Not VallaNor.RegisterAddIn.IsPPTInstalled("") Then
                 ToolTip1.SetToolTip(pbDisabledHelpButton, My.Resources.Localization.PowerPointRequired)
                 ToolTip1.SetToolTip(lblDisabledHelp, My.Resources.Localization.PowerPointRequired)
             ElseIf g_oPipeServer.IsDisabled Then
@@ -165,8 +167,7 @@ Public Class frmPollingManager
                     Return
                 End If
 
-                Dim oAddIn As New VallaNor.RegisterAddIn()
-                oAddIn.RegisterTP()
+                VallaNor.RegisterAddIn.RegisterTP()
 
                 ' The main form stays hidden after a successful launch and is shown again only
                 ' when LaunchPPT returns False. Only the success path starts the 5 second guard.
@@ -292,7 +293,7 @@ Public Class frmPollingManager
                     Return False
                 End If
 
-                If session.Version(i).QuestionCount(eQuestionType.AnonymousSurveyRating) > 50 Then
+                If Common.TrueFalseCount(session.Version(i)) > 50 Then
                     Return False
                 End If
             Next
@@ -302,7 +303,7 @@ Public Class frmPollingManager
                 Return False
             End If
 
-            If session.QuestionCount(eQuestionType.AnonymousSurveyRating) > 50 Then
+            If Common.TrueFalseCount(session) > 50 Then
                 Return False
             End If
 
@@ -514,7 +515,7 @@ Public Class frmPollingManager
 
     Private Sub btnNewPList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If Not g_frmMainNew Is Nothing AndAlso Not g_frmMainNew.IsDisposed AndAlso Not EditingParticipantList() Then
-            g_frmMainNew.ShowDataManagerTab(True, Nothing)
+            g_frmMainNew.ShowDataManagerTab(True)
         End If
     End Sub
 
@@ -610,7 +611,7 @@ Public Class frmPollingManager
         End If
     End Sub
 
-    Public Sub ShowingAgain()
+    Public Sub ShowingAgain() Implements CYVIRO.iTTPhoenixChild.ShowingAgain
         PopulateCourses()
     End Sub
 
@@ -726,8 +727,8 @@ Public Class frmPollingManager
         oFont.Dispose()
     End Sub
 
-    Public Sub DisplayHelp()
-        TTUserControls.frmHelp.DisplayHelp(TTUserControls.frmHelp.eHelpType.PollingManager)
+    Public Sub DisplayHelp() Implements CYVIRO.iTTPhoenixChild.DisplayHelp
+        TTUserControls.frmHelp.DisplayHelp(TTUserControls.frmHelp.eHelpType.Polling)
     End Sub
 
     ''' <summary>

@@ -41,9 +41,12 @@ Partial Public Class frmQuestionListEditor
     Dim _course As TTCourse = Nothing
 
     Public Event CloseMe() Implements iTTPhoenixChild.CloseMe
-    Public Event ShowAltForm() Implements iTTPhoenixChild.ShowAltForm
-    Public Event ShowSubForm() Implements iTTPhoenixChild.ShowSubForm
-    Public Event StatusChange(ByVal stateChange As CYVIRO.iTTPhoenixChild.eTTStateType, ByVal FileName As String) Implements iTTPhoenixChild.StatusChange
+    Public ReadOnly Property HasHelpLink As Boolean Implements CYVIRO.iTTPhoenixChild.HasHelpLink
+    Public ReadOnly Property HelpLink As String Implements CYVIRO.iTTPhoenixChild.HelpLink
+    Public ReadOnly Property HelpLinkText As String Implements CYVIRO.iTTPhoenixChild.HelpLinkText
+    Public Event ShowAltForm(ByVal oNewForm As CYVIRO.iTTPhoenixChild) Implements iTTPhoenixChild.ShowAltForm
+    Public Event ShowSubForm(ByVal oNewForm As CYVIRO.iTTPhoenixChild) Implements iTTPhoenixChild.ShowSubForm
+    Public Event StatusChange(ByVal StateType As CYVIRO.iTTPhoenixChild.eTTStateType, ByVal StateText As String) Implements iTTPhoenixChild.StatusChange
 
     Private _versionList As BindingList(Of ITTQuestionList) = New BindingList(Of ITTQuestionList)
 
@@ -95,7 +98,7 @@ Partial Public Class frmQuestionListEditor
 
         UpdateVersions()
         Me.Focus()
-        RaiseEvent StatusChange(CYVIRO.iTTPhoenixChild.eTTStateType.eTTName, _questionList.Name)
+        RaiseEvent StatusChange(CYVIRO.iTTPhoenixChild.eTTStateType.Saved, _questionList.Name)
 
         If oQList.oQList.Items.Count > 0 Then
             oQList.oQList.Items(0).Selected = True
@@ -184,7 +187,7 @@ Partial Public Class frmQuestionListEditor
     ''' reflects it. The prompt appears only for a dirty list with questions. False is returned only
     ''' when Yes is chosen and some version is empty; every other answer closes without saving.
     ''' </summary>
-    Public Function RequestClose() As Boolean
+    Public Function RequestClose() As Boolean Implements CYVIRO.iTTPhoenixChild.RequestClose
         If Not IsNothing(_frmCharts) AndAlso Not _frmCharts.IsDisposed Then
             _frmCharts.Close()
         End If
@@ -194,7 +197,7 @@ Partial Public Class frmQuestionListEditor
 
         oEditor.SaveQuestionChanges() 'Save any changes that we haven't saved yet in the editor
 
-        If _questionList IsNot Nothing AndAlso _questionList.IsDirty AndAlso _questionList.QuestionCount > 0 Then
+        If _questionList IsNot Nothing AndAlso _questionList.IsDirty AndAlso _questionList.Questions.Count() > 0 Then
             Select Case TTMsgBox.ShowForm( _
                 My.Resources.Localization.SaveBeforeClosing, _
                 MsgBoxStyle.YesNo, _
@@ -230,7 +233,7 @@ Partial Public Class frmQuestionListEditor
     End Sub
 
     Private Sub DetermineSave()
-        If _questionList.QuestionCount = 0 Then
+        If _questionList.Questions.Count() = 0 Then
             btnSaveClose.Enabled = False
         Else
             btnSaveClose.Enabled = True
@@ -249,7 +252,7 @@ Partial Public Class frmQuestionListEditor
     ''' Reports eTTDirty on every SaveState, whatever NeedSaved holds.
     ''' </summary>
     Private Sub oSession_SaveState(ByVal NeedSaved As Boolean) Handles _questionList.SaveState
-        RaiseEvent StatusChange(CYVIRO.iTTPhoenixChild.eTTStateType.eTTDirty, _questionList.Name)
+        RaiseEvent StatusChange(CYVIRO.iTTPhoenixChild.eTTStateType.Unsaved, _questionList.Name)
     End Sub
 
     Private Sub Exit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -319,7 +322,7 @@ Partial Public Class frmQuestionListEditor
     ''' </summary>
     Private Function Save() As Boolean
         oEditor.SaveQuestionChanges()    'Save any changes that we haven't saved yet in the editor
-        If _questionList.QuestionCount > 0 Then
+        If _questionList.Questions.Count() > 0 Then
             If Not VersionHaveQuestions() Then
                 Return False
             End If
@@ -408,8 +411,8 @@ Partial Public Class frmQuestionListEditor
             Exit Sub
         End If
 
-        Dim oldQuestionCount As Integer = _activeQList.QuestionCount
-        Dim oldEssayCount As Integer = _activeQList.QuestionCount(eQuestionType.ESSAY)
+        Dim oldQuestionCount As Integer = _activeQList.Questions.Count()
+        Dim oldEssayCount As Integer = _activeQList.QuestionCount(TTQuestionType.Essay)
 
         _questionList.MakeDirty()
         blade.Selected = True
@@ -425,7 +428,7 @@ Partial Public Class frmQuestionListEditor
     ''' 2; only 2 items remain, so the new last item (slot 1) is selected instead.
     ''' </summary>
     Private Sub oQList_DeleteBlade(ByVal blade As QuestionBlade)
-        If _isSessionEditor AndAlso _activeQList.BaseSession.SessionType = eSessionType.eDynamic Then
+        If _isSessionEditor AndAlso _activeQList.BaseSession.SessionType = TTSessionType.TPAW Then
             Exit Sub
         End If
 
@@ -462,7 +465,7 @@ Partial Public Class frmQuestionListEditor
             ToggleCharts(False)
             ucQuestionSettings.Focus()
         Else
-            ucQuestionSettings.SetQuestion(newSelectBlade.Question)
+            ucQuestionSettings.SetQuestion(newSelectBlade.Question, _activeQList.BaseSession.Narratives)
         End If
     End Sub
 
@@ -479,8 +482,8 @@ Partial Public Class frmQuestionListEditor
             Exit Sub
         End If
         Dim newIndex As Integer = 0
-        Dim oldQuestionCount As Integer = _activeQList.QuestionCount
-        Dim oldEssayCount As Integer = _activeQList.QuestionCount(eQuestionType.ESSAY)
+        Dim oldQuestionCount As Integer = _activeQList.Questions.Count()
+        Dim oldEssayCount As Integer = _activeQList.QuestionCount(TTQuestionType.Essay)
 
         Dim newQuestion As TTQuestion = _questionList.CopyQuestion(source.Question.Base)
         ' When pasting into a version, the copy is added to the active version and moved there;
@@ -494,7 +497,7 @@ Partial Public Class frmQuestionListEditor
             newIndex += 1
             setVersion.MoveQuestion(setVersion.QuestionCount - 1, newIndex)
 
-            If newVersionedQ.Base.BaseQuestionType = eQuestionType.MULTICHOICE Then
+            If newVersionedQ.Base.BaseQuestionType = TTQuestionType.SingleResponse Then
                 Dim sourceQuestion As TTVersionedMultiChoiceQuestion = CType(setVersion.Questions(setVersion.IndexOf(source.Question.Base)), TTVersionedMultiChoiceQuestion)
                 Dim destinationQuestion As TTVersionedMultiChoiceQuestion = CType(newVersionedQ, TTVersionedMultiChoiceQuestion)
                 destinationQuestion.MapAnswers(sourceQuestion.AnswerMap)
@@ -502,7 +505,7 @@ Partial Public Class frmQuestionListEditor
         Else
             newIndex = _questionList.IndexOf(destination.Question)
             newIndex += 1
-            _questionList.MoveQuestion(_questionList.QuestionCount - 1, newIndex)
+            _questionList.MoveQuestion(_questionList.Questions.Count() - 1, newIndex)
         End If
         ' The view is reloaded before newIndex is selected, so the index refers to the rebuilt
         ' list.
@@ -526,7 +529,7 @@ Partial Public Class frmQuestionListEditor
         oEditor.SetQuestion(_currentBlade.Question)
 
         If _settingsQuestion IsNot _currentBlade Then
-            ucQuestionSettings.SetQuestion(_currentBlade.Question)
+            ucQuestionSettings.SetQuestion(_currentBlade.Question, _activeQList.BaseSession.Narratives)
             _settingsQuestion = _currentBlade
 
         End If
@@ -586,11 +589,11 @@ Partial Public Class frmQuestionListEditor
         If pnlEditor.Visible Then
             Dim parentSession As TTSession
             Dim parentVersion As TTVersion
-            If oBlade.Question.Parent.QuestionListType = eQuestionListType.eVersion Then
-                parentVersion = oBlade.Question.Parent
+            If CObj(oBlade.Question).Parent.QuestionListType = ITTQuestionList.TTQuestionListType.Version Then
+                parentVersion = CObj(oBlade.Question).Parent
             Else
                 parentVersion = Nothing
-                parentSession = oBlade.Question.Parent
+                parentSession = CObj(oBlade.Question).Parent
             End If
 
             ' If the editor already shows this blade, the method returns here, so the settings and
@@ -613,7 +616,7 @@ Partial Public Class frmQuestionListEditor
             _settingsQuestion = Nothing
         Else
             If _settingsQuestion IsNot oBlade Then
-                ucQuestionSettings.SetQuestion(oBlade.Question)
+                ucQuestionSettings.SetQuestion(oBlade.Question, _activeQList.BaseSession.Narratives)
                 _settingsQuestion = oBlade
             End If
         End If
@@ -660,7 +663,7 @@ Partial Public Class frmQuestionListEditor
         End If
 
         If e.PropertyName = "QuestionType" Then
-            ucQuestionSettings.SetQuestion(_currentBlade.Question)
+            ucQuestionSettings.SetQuestion(_currentBlade.Question, _activeQList.BaseSession.Narratives)
         Else
             ucQuestionSettings.BladePropertyChanged(e.PropertyName)
         End If
@@ -709,7 +712,7 @@ Partial Public Class frmQuestionListEditor
     ''' disabled state set in Load.
     ''' </summary>
     Private Sub mnuQuestion_Opening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles mnuQuestion.Opening
-        If Not Me.pnlEditor.Visible AndAlso (Not _isSessionEditor OrElse _activeQList.BaseSession.SessionType <> eSessionType.eDynamic) Then
+        If Not Me.pnlEditor.Visible AndAlso (Not _isSessionEditor OrElse _activeQList.BaseSession.SessionType <> TTSessionType.TPAW) Then
             'If the editor is open and no question has been selected then Removal was always enabled. 
             'The next check will enable if a question is selected and the editor is closed
             mnuQuestionDelete.Enabled = oQList.HasCurrent
@@ -743,8 +746,8 @@ Partial Public Class frmQuestionListEditor
             Exit Sub
         End If
 
-        Dim oldQuestionCount As Integer = _activeQList.QuestionCount
-        Dim oldEssayCount As Integer = _activeQList.QuestionCount(eQuestionType.ESSAY)
+        Dim oldQuestionCount As Integer = _activeQList.Questions.Count()
+        Dim oldEssayCount As Integer = _activeQList.QuestionCount(TTQuestionType.Essay)
         _questionList.MakeDirty()
 
         oQList.InsertQuestion()
@@ -804,7 +807,7 @@ Partial Public Class frmQuestionListEditor
     ''' it.
     ''' </summary>
     Private Sub mnuVersionsEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuVersionsEdit.Click
-        If _activeQList.QuestionListType = eQuestionListType.eVersion Then
+        If _activeQList.QuestionListType = ITTQuestionList.TTQuestionListType.Version Then
             Dim oldIndex As Integer = cboVersion.SelectedIndex
             Dim currentVersion As TTVersion = _questionList.Version(cboVersion.SelectedItem.Code)
             Dim origCount As Integer
@@ -814,7 +817,7 @@ Partial Public Class frmQuestionListEditor
                 origEssayCount = 0
             Else
                 origCount = currentVersion.QuestionCount
-                origEssayCount = currentVersion.QuestionCount(eQuestionType.ESSAY)
+                origEssayCount = currentVersion.QuestionCount(TTQuestionType.Essay)
             End If
 
             If frmVersionEdit.Display(_questionList, cboVersion.SelectedItem.Code) = System.Windows.Forms.DialogResult.OK Then
@@ -833,7 +836,7 @@ Partial Public Class frmQuestionListEditor
     ''' </summary>
     Private Sub mnuVersionsDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuVersionsDelete.Click
 
-        If _activeQList.QuestionListType = eQuestionListType.eVersion Then
+        If _activeQList.QuestionListType = ITTQuestionList.TTQuestionListType.Version Then
             Dim version As TTVersion
             If _activeQList.BaseSession.VersionCount = 1 OrElse Not HasUniqueQuestions(_activeQList) Then
                 Select Case TTMsgBox.ShowForm(My.Resources.Localization.DeleteVersionConfirmation, MsgBoxStyle.OkCancel, _
@@ -849,7 +852,7 @@ Partial Public Class frmQuestionListEditor
 
                         ucQuestionSettings.Clear()
                         If Not IsNothing(_currentBlade) Then
-                            ucQuestionSettings.SetQuestion(_currentBlade.Question)
+                            ucQuestionSettings.SetQuestion(_currentBlade.Question, _activeQList.BaseSession.Narratives)
                         End If
 
                     Case Windows.Forms.DialogResult.Cancel
@@ -872,7 +875,7 @@ Partial Public Class frmQuestionListEditor
 
                         ucQuestionSettings.Clear()
                         If Not IsNothing(_currentBlade) Then
-                            ucQuestionSettings.SetQuestion(_currentBlade.Question)
+                            ucQuestionSettings.SetQuestion(_currentBlade.Question, _activeQList.BaseSession.Narratives)
                         End If
                     Case Windows.Forms.DialogResult.No
                         version = _activeQList
@@ -885,7 +888,7 @@ Partial Public Class frmQuestionListEditor
 
                         ucQuestionSettings.Clear()
                         If Not IsNothing(_currentBlade) Then
-                            ucQuestionSettings.SetQuestion(_currentBlade.Question)
+                            ucQuestionSettings.SetQuestion(_currentBlade.Question, _activeQList.BaseSession.Narratives)
                         End If
 
                 End Select
@@ -927,7 +930,7 @@ Partial Public Class frmQuestionListEditor
             mnuVersionsDelete.Enabled = False
             mnuVersionsEdit.Enabled = False
 
-            If selectedItem.QuestionListType = eQuestionListType.eVersion Then
+            If selectedItem.QuestionListType = ITTQuestionList.TTQuestionListType.Version Then
                 mnuVersionsDelete.Enabled = True
                 mnuVersionsEdit.Enabled = True
             End If
@@ -950,8 +953,8 @@ Partial Public Class frmQuestionListEditor
                             "OK")
             Exit Sub
         End If
-        Dim iOldQuestionCount As Integer = _questionList.QuestionCount
-        Dim iOldEssayCount As Integer = _questionList.QuestionCount(eQuestionType.ESSAY)
+        Dim iOldQuestionCount As Integer = _questionList.Questions.Count()
+        Dim iOldEssayCount As Integer = _questionList.QuestionCount(TTQuestionType.Essay)
         Dim iOldListCount As New List(Of Integer)
         Dim iOldEssayList As New List(Of Integer)
 
@@ -959,8 +962,7 @@ Partial Public Class frmQuestionListEditor
         selectQuestions.lbxQuestions.Items.Clear()
 
         For question As Integer = 0 To session.QuestionCount - 1
-            If session.Question(question).TPQuestionType <> eQuestionType.INSTRUCTION AndAlso _
-                session.Question(question).TPQuestionType <> eQuestionType.OBJECT Then
+            If session.Question(question).TPQuestionType <> TTQuestionType.Unknown Then
                 Dim lvItem As New ListviewObject
                 lvItem.DisplayText = session.Question(question).Text
                 lvItem.Index = question
@@ -979,7 +981,7 @@ Partial Public Class frmQuestionListEditor
                 Dim version As TTVersion
                 For Each version In _questionList.Versions
                     iOldListCount.Add(version.QuestionCount)
-                    iOldEssayList.Add(version.QuestionCount(eQuestionType.ESSAY))
+                    iOldEssayList.Add(version.QuestionCount(TTQuestionType.Essay))
                 Next
             End If
             For i As Integer = 0 To selectQuestions.lbxQuestions.Items.Count - 1
@@ -1040,7 +1042,7 @@ Partial Public Class frmQuestionListEditor
 
         If _currentBlade.QuestionType = QuestionBladeType.MATCHING Then
             'Matching blades can change their number of answers based on the question
-            ucQuestionSettings.SetQuestion(_currentBlade.Question)
+            ucQuestionSettings.SetQuestion(_currentBlade.Question, _activeQList.BaseSession.Narratives)
         End If
     End Sub
 
@@ -1049,7 +1051,7 @@ Partial Public Class frmQuestionListEditor
             _questionList.MakeDirty()
         End If
 
-        ucQuestionSettings.SetQuestion(_currentBlade.Question)
+        ucQuestionSettings.SetQuestion(_currentBlade.Question, _activeQList.BaseSession.Narratives)
     End Sub
 
 
@@ -1060,10 +1062,10 @@ Partial Public Class frmQuestionListEditor
     ''' are crossed. Nothing is undone; False just tells the caller a warning was shown.
     ''' </summary>
     Private Function CheckQuestionListSize(ByVal oldQuestionCount As Integer, ByVal oldEssayCount As Integer, ByVal questionList As ITTQuestionList) As Boolean
-        If Not questionList.IsMasterList AndAlso oldQuestionCount <= 250 AndAlso questionList.QuestionCount > 250 Then
+        If Not questionList.IsMasterList AndAlso oldQuestionCount <= 250 AndAlso questionList.Questions.Count() > 250 Then
             DisplayQuestionListSizeMsg()
             Return False
-        ElseIf Not questionList.IsMasterList AndAlso oldEssayCount <= 50 AndAlso questionList.QuestionCount(eQuestionType.ESSAY) > 50 Then
+        ElseIf Not questionList.IsMasterList AndAlso oldEssayCount <= 50 AndAlso questionList.QuestionCount(TTQuestionType.Essay) > 50 Then
             DisplayQuestionListSizeMsg()
             Return False
         End If
@@ -1153,7 +1155,7 @@ Partial Public Class frmQuestionListEditor
             btnVersions.Visible = False
             mnuQuestionAdd.Enabled = False
             mnuQuestionDuplicate.Enabled = False
-            mnuQuestionDelete.Enabled = Not _activeQList.BaseSession.SessionType = eSessionType.eDynamic
+            mnuQuestionDelete.Enabled = Not _activeQList.BaseSession.SessionType = TTSessionType.TPAW
             mnuImport.Enabled = False
             btnSave.Visible = False
             btnPrint.Visible = False
@@ -1343,7 +1345,7 @@ Partial Public Class frmQuestionListEditor
         CloseQuestion()
     End Sub
 
-    Public Sub DisplayHelp()
+    Public Sub DisplayHelp() Implements CYVIRO.iTTPhoenixChild.DisplayHelp
         If Me._isSessionEditor Then
             TTUserControls.frmHelp.DisplayHelp(TTUserControls.frmHelp.eHelpType.SessionEditor)
         Else

@@ -27,7 +27,7 @@ Partial Class frmQuestionListView
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
         Me.pnlLeft = New System.Windows.Forms.Panel()
         Me.ElementHost1 = New System.Windows.Forms.Integration.ElementHost()
-        Me.oTTDirectoryListing = New DraleZa.ucTTDirectoryListing()
+        Me.oTTDirectoryListing = New DraleZa.TTDirectoryListing()
         Me.pnlTop = New System.Windows.Forms.Panel()
         Me.btnFolder = New CYVIRO.TTButton()
         Me.cmnuFolder = New System.Windows.Forms.ContextMenuStrip(Me.components)
@@ -676,7 +676,7 @@ Partial Class frmQuestionListView
     Friend WithEvents gbxTips As CYVIRO.TTGroupBox
     Friend WithEvents pnlTop As System.Windows.Forms.Panel
     Friend WithEvents ElementHost1 As System.Windows.Forms.Integration.ElementHost
-    Friend oTTDirectoryListing As ucTTDirectoryListing
+    Friend oTTDirectoryListing As TTDirectoryListing
     Friend WithEvents btnFolder As CYVIRO.TTButton
     Friend WithEvents btnQuestionList As CYVIRO.TTButton
     Friend WithEvents cmnuQuestionList As System.Windows.Forms.ContextMenuStrip

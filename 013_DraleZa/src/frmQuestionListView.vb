@@ -42,8 +42,11 @@ Public Class frmQuestionListView
 #End Region
 
     Public Event CloseMe() Implements CYVIRO.iTTPhoenixChild.CloseMe 'Tells the main MDI form to close this child (and ask if you want to continue)
-    Public Event ShowAltForm(ByVal Form As Form) Implements CYVIRO.iTTPhoenixChild.ShowAltForm 'Shows a form on top of this form (can't be closed until the other form is closed)
-    Public Event ShowSubForm(ByVal Form As Form) Implements CYVIRO.iTTPhoenixChild.ShowSubForm 'Shows as form that is linked to this form.  When this form is selected/moved the sub form is too.
+    Public ReadOnly Property HasHelpLink As Boolean Implements CYVIRO.iTTPhoenixChild.HasHelpLink
+    Public ReadOnly Property HelpLink As String Implements CYVIRO.iTTPhoenixChild.HelpLink
+    Public ReadOnly Property HelpLinkText As String Implements CYVIRO.iTTPhoenixChild.HelpLinkText
+    Public Event ShowAltForm(ByVal oNewForm As CYVIRO.iTTPhoenixChild) Implements CYVIRO.iTTPhoenixChild.ShowAltForm 'Shows a form on top of this form (can't be closed until the other form is closed)
+    Public Event ShowSubForm(ByVal oNewForm As CYVIRO.iTTPhoenixChild) Implements CYVIRO.iTTPhoenixChild.ShowSubForm 'Shows as form that is linked to this form.  When this form is selected/moved the sub form is too.
     Private Const SHARE_TIP_URL As String = "http://community.example/home/question_tips.cfm"
     Public Sub New()
         InitializeComponent()
@@ -85,9 +88,8 @@ Public Class frmQuestionListView
         ' Starts at the saved tip number and writes back the wrapped value.
         LoadQuestionTip(Common.g_oSettings.QuestionTipNumber, True)
 
-        Dim oRegisterTP As New VallaNor.RegisterAddIn
         ' A new presentation is offered only with IsPPTInstalled and an enabled pipe server.
-        If oRegisterTP.IsPPTInstalled = False OrElse Common.g_oPipeServer.IsDisabled Then
+        If VallaNor.RegisterAddIn.IsPPTInstalled("") = False OrElse Common.g_oPipeServer.IsDisabled Then
             mnuNewPPT.Visible = False
         Else
             mnuNewPPT.Visible = True
@@ -466,8 +468,7 @@ Public Class frmQuestionListView
         ' Any launch within 5 seconds of the last successful one is ignored.
         If (Now - s_lastLaunch).TotalSeconds < 5 Then Exit Sub 'don't want to launch it twice.
         If Common.g_frmMainNew.IsTabContentOpen(True, True) Then Exit Sub
-        Dim oRegisterTP As New VallaNor.RegisterAddIn
-        oRegisterTP.RegisterTP()
+        VallaNor.RegisterAddIn.RegisterTP()
         ' The main form is hidden before launching and is shown again only if the launch fails.
         ' s_lastLaunch is stamped only on success, so a failed launch can be retried at once.
         Common.g_frmMainNew.Hide()
@@ -525,7 +526,6 @@ Public Class frmQuestionListView
     End Sub
 
     Private Sub PopulatePPTFileOverview(ByRef fileName As String)
-        Dim oRegisterTP As New VallaNor.RegisterAddIn
 
         pnlFileNotFound.Visible = False   'hide file not found from refresh
         ' The question list overview panel is reused for presentations. The question preview,
@@ -540,7 +540,7 @@ Public Class frmQuestionListView
         gbxQuestionListOverview.Text = My.Resources.Localization.PresentationOverview
         ' Editing needs IsPPTInstalled and an enabled pipe server, the same test that hides
         ' mnuNewPPT in Load.
-        If oRegisterTP.IsPPTInstalled AndAlso Common.g_oPipeServer.IsDisabled = False Then
+        If VallaNor.RegisterAddIn.IsPPTInstalled("") AndAlso Common.g_oPipeServer.IsDisabled = False Then
             btnEditContent.Text = My.Resources.Localization.EditPresentation
             btnEditContent.Enabled = True
             btnEditContent.Visible = True
@@ -644,7 +644,7 @@ Public Class frmQuestionListView
     Public Sub StateChange(ByVal state As CYVIRO.iTTPhoenixChild.eTTStateType) Implements CYVIRO.iTTPhoenixChild.StateChange
     End Sub
 
-    Public Event StatusChange() Implements CYVIRO.iTTPhoenixChild.StatusChange
+    Public Event StatusChange(ByVal StateType As CYVIRO.iTTPhoenixChild.eTTStateType, ByVal StateText As String) Implements CYVIRO.iTTPhoenixChild.StatusChange
 
     ''' <summary>
     ''' Is called when form requests to be closed (exit)
@@ -858,7 +858,7 @@ Public Class frmQuestionListView
         End If
     End Sub
 
-    Public Sub ShowingAgain()
+    Public Sub ShowingAgain() Implements CYVIRO.iTTPhoenixChild.ShowingAgain
         oTTDirectoryListing.Update()
         ' With no new list pending, the previous selection is restored.
         If IsNothing(Common.g_NewQuestionList) Then
@@ -902,8 +902,7 @@ Public Class frmQuestionListView
             mnuEdit.Enabled = False
         ElseIf CType(oTTDirectoryListing.SelectedItem, SelectionInfo).IsPPTFile Then
             mnuDeleteQList.Enabled = True
-            Dim oVallaNor As New VallaNor.RegisterAddIn
-            If oVallaNor.IsPPTInstalled AndAlso Common.g_oPipeServer.IsDisabled = False Then
+            If VallaNor.RegisterAddIn.IsPPTInstalled("") AndAlso Common.g_oPipeServer.IsDisabled = False Then
                 mnuEdit.Enabled = True
                 ' btnEditContent follows the same PPT test as the menu item.
                 btnEditContent.Enabled = True
@@ -946,8 +945,8 @@ Public Class frmQuestionListView
         LoadQuestionTip(_currentQuestionTipNumber + 1)
     End Sub
 
-    Public Sub DisplayHelp()
-        TTUserControls.frmHelp.DisplayHelp(TTUserControls.frmHelp.eHelpType.Reporting)
+    Public Sub DisplayHelp() Implements CYVIRO.iTTPhoenixChild.DisplayHelp
+        TTUserControls.frmHelp.DisplayHelp(TTUserControls.frmHelp.eHelpType.Content)
     End Sub
 
     Private Sub frmQuestionListView_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize

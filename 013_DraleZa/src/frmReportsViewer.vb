@@ -25,9 +25,12 @@ Public Class frmReportsViewer
 #Region "iTTPhoenixChild"
     'Handles form events
     Event CloseMe() Implements CYVIRO.iTTPhoenixChild.CloseMe
-    Event ShowAltForm(ByVal frmAltFormObject As System.Windows.Forms.Form) Implements CYVIRO.iTTPhoenixChild.ShowAltForm
-    Event ShowSubForm(ByVal sToolStripMenuCommand As String) Implements CYVIRO.iTTPhoenixChild.ShowSubForm
-    Event StatusChange() Implements CYVIRO.iTTPhoenixChild.StatusChange
+    Public ReadOnly Property HasHelpLink As Boolean Implements CYVIRO.iTTPhoenixChild.HasHelpLink
+    Public ReadOnly Property HelpLink As String Implements CYVIRO.iTTPhoenixChild.HelpLink
+    Public ReadOnly Property HelpLinkText As String Implements CYVIRO.iTTPhoenixChild.HelpLinkText
+    Event ShowAltForm(ByVal oNewForm As CYVIRO.iTTPhoenixChild) Implements CYVIRO.iTTPhoenixChild.ShowAltForm
+    Event ShowSubForm(ByVal oNewForm As CYVIRO.iTTPhoenixChild) Implements CYVIRO.iTTPhoenixChild.ShowSubForm
+    Event StatusChange(ByVal StateType As CYVIRO.iTTPhoenixChild.eTTStateType, ByVal StateText As String) Implements CYVIRO.iTTPhoenixChild.StatusChange
 
     'Requests to close form.  Return TRUE/FALSE.
     Function RequestClose() As Boolean Implements CYVIRO.iTTPhoenixChild.RequestClose
@@ -50,7 +53,7 @@ Public Class frmReportsViewer
 
     Sub DisplayHelp() Implements CYVIRO.iTTPhoenixChild.DisplayHelp
         ' Opens the help topic for reports.
-        TTUserControls.frmHelp.DisplayHelp(TTUserControls.frmHelp.eHelpType.REPORTS)
+        TTUserControls.frmHelp.DisplayHelp(TTUserControls.frmHelp.eHelpType.Reports)
     End Sub
 
 #End Region

@@ -45,9 +45,12 @@ Friend Class frmResultsManager
     Private oSelectedSession As Lorvonia.TTSessionLibrary.TTSessionMetaData = Nothing
 
     Public Event CloseMe() Implements CYVIRO.iTTPhoenixChild.CloseMe
-    Public Event ShowAltForm(ByVal Form As Form) Implements CYVIRO.iTTPhoenixChild.ShowAltForm
-    Public Event ShowSubForm(ByVal Form As Form) Implements CYVIRO.iTTPhoenixChild.ShowSubForm
-    Public Event StatusChange(ByVal State As CYVIRO.iTTPhoenixChild.eTTStateType) Implements CYVIRO.iTTPhoenixChild.StatusChange
+    Public ReadOnly Property HasHelpLink As Boolean Implements CYVIRO.iTTPhoenixChild.HasHelpLink
+    Public ReadOnly Property HelpLink As String Implements CYVIRO.iTTPhoenixChild.HelpLink
+    Public ReadOnly Property HelpLinkText As String Implements CYVIRO.iTTPhoenixChild.HelpLinkText
+    Public Event ShowAltForm(ByVal oNewForm As CYVIRO.iTTPhoenixChild) Implements CYVIRO.iTTPhoenixChild.ShowAltForm
+    Public Event ShowSubForm(ByVal oNewForm As CYVIRO.iTTPhoenixChild) Implements CYVIRO.iTTPhoenixChild.ShowSubForm
+    Public Event StatusChange(ByVal StateType As CYVIRO.iTTPhoenixChild.eTTStateType, ByVal StateText As String) Implements CYVIRO.iTTPhoenixChild.StatusChange
 
     Public Sub UpdateColumnsShown()
         oRMGrid.Columns(COL_ATTENDANCE).Visible = oRMPane.chkAttendance.Checked
@@ -151,7 +154,7 @@ Friend Class frmResultsManager
 
         lblDateCreated.Text = Common.DisplayString(My.Resources.Localization.DateCreatedX, oMeta.DateCreated.ToShortDateString)
         lblMaxPoints.Text = Common.DisplayString(My.Resources.Localization.MaxiumumPointsX, oMeta.TotalPoints)
-        If oMeta.SessionType = Lorvonia.TTSessionLibrary.eSessionType.Manual Then
+        If oMeta.SessionType = Lorvonia.TTSessionLibrary.TTSessionType.Manual Then
             lblMainCount.Visible = False
         Else
             lblMainCount.Visible = True
@@ -254,8 +257,8 @@ Friend Class frmResultsManager
                         oRow.Cells(SESSION_COL_PREFIX & index).ValueType = NOVALUE.GetType
                         oRow.Cells(SESSION_COL_PREFIX & index).Value = NOVALUE
                     End If
-                    If oGradeEntry.IsAttendanceOverriden Then
-                        oRow.Cells(ATTENDANCE_COL_PREFIX & index).Value = oGradeEntry.AttendancePoints
+                    If oGradeEntry.IsParticipationOverriden Then
+                        oRow.Cells(ATTENDANCE_COL_PREFIX & index).Value = oGradeEntry.ParticipationPoints
                     Else
                         oRow.Cells(ATTENDANCE_COL_PREFIX & index).Value = 0
                     End If
@@ -265,7 +268,7 @@ Friend Class frmResultsManager
                     oRow.Cells(ATTENDANCE_COL_PREFIX & index).Value = NOVALUE
                 Else
                     oRow.Cells(SESSION_COL_PREFIX & index).Value = oGradeEntry.Score
-                    oRow.Cells(ATTENDANCE_COL_PREFIX & index).Value = oGradeEntry.AttendancePoints
+                    oRow.Cells(ATTENDANCE_COL_PREFIX & index).Value = oGradeEntry.ParticipationPoints
                 End If
             End If
 
@@ -331,20 +334,20 @@ Friend Class frmResultsManager
                         oRow.Cells(SESSION_COL_PREFIX & index).ValueType = NOVALUE.GetType
                         oRow.Cells(SESSION_COL_PREFIX & index).Value = NOVALUE
                     End If
-                    oRow.Cells(ATTENDANCE_COL_PREFIX & index).Value = oGradeEntry.AttendancePoints
+                    oRow.Cells(ATTENDANCE_COL_PREFIX & index).Value = oGradeEntry.ParticipationPoints
                 ElseIf oGradeEntry.ParticipantID = "" Then 'This is a placeholder grade entry for the participant being added to this session
                     oRow.Cells(SESSION_COL_PREFIX & index).Value = oGradeEntry.Score
                     oRow.Cells(ATTENDANCE_COL_PREFIX & index).ValueType = NOVALUE.GetType
                     oRow.Cells(ATTENDANCE_COL_PREFIX & index).Value = NOVALUE
                 Else
                     oRow.Cells(SESSION_COL_PREFIX & index).Value = oGradeEntry.Score
-                    oRow.Cells(ATTENDANCE_COL_PREFIX & index).Value = oGradeEntry.AttendancePoints
+                    oRow.Cells(ATTENDANCE_COL_PREFIX & index).Value = oGradeEntry.ParticipationPoints
                 End If
                 ' Excluded sessions still show their cells but add nothing to performance or
                 ' attendance totals.
                 If Not session.IsExcluded Then
                     total += oGradeEntry.Score
-                    attendance += oGradeEntry.AttendancePoints
+                    attendance += oGradeEntry.ParticipationPoints
                 End If
             End If
         Next
@@ -404,7 +407,11 @@ Friend Class frmResultsManager
     ''' Section header rows have no Tag and must not be passed here.
     ''' </summary>
     Public Sub UpdateParticipantTotals(ByVal oRow As DataGridViewRow)
-        If oRow Is Nothing Then Return
+        ' Writing the total cells raises CellValueChanged, which comes back here; Mono raises it even
+        ' for an unchanged value, so the nested call is skipped.
+        Static bWriting As Boolean = False
+        If oRow Is Nothing OrElse bWriting Then Return
+        bWriting = True
         Dim oGradeEntry As Lorvonia.TTSessionLibrary.TTGradeEntry
         Dim oParticipant As Lorvonia.TTSessionLibrary.TTParticipant
         Dim total As Double = 0
@@ -420,7 +427,7 @@ Friend Class frmResultsManager
             If oGradeEntry Is Nothing = False Then
                 If Not session.IsExcluded Then
                     total += oGradeEntry.Score
-                    attendance += oGradeEntry.AttendancePoints
+                    attendance += oGradeEntry.ParticipationPoints
                 End If
             End If
         Next
@@ -448,7 +455,7 @@ Friend Class frmResultsManager
         End If
         oRow.Cells(COL_INDEX).Value = _Course.GetPerformance(Percent)
         oRow.Cells(COL_PERCENT).Value = FormatNumber(Percent, 2) & "%"
-
+        bWriting = False
     End Sub
 
     ''' <summary>
@@ -827,10 +834,10 @@ Friend Class frmResultsManager
                 If oCell.OwningColumn.Name.StartsWith(ATTENDANCE_COL_PREFIX) Then
                     ' Overridden values get a 10-pixel triangle in the top-left corner. Manual
                     ' sessions never get the marker.
-                    If ge IsNot Nothing AndAlso (ge.IsAttendanceOverriden And Not (oSession.SessionType = Lorvonia.TTSessionLibrary.eSessionType.Manual)) Then
+                    If ge IsNot Nothing AndAlso (ge.IsParticipationOverriden And Not (oSession.SessionType = Lorvonia.TTSessionLibrary.TTSessionType.Manual)) Then
                         Overriden = True
                     End If
-                ElseIf ge IsNot Nothing AndAlso (ge.IsOverriden And Not (oSession.SessionType = Lorvonia.TTSessionLibrary.eSessionType.Manual)) Then
+                ElseIf ge IsNot Nothing AndAlso (ge.IsOverriden And Not (oSession.SessionType = Lorvonia.TTSessionLibrary.TTSessionType.Manual)) Then
                     Overriden = True
                 End If
                 If Overriden Then
@@ -890,16 +897,16 @@ Friend Class frmResultsManager
                     ' An empty untyped attendance cell clears the attendance override and shows
                     ' the computed points again.
                     If oCell.ValueType.Name = "Object" AndAlso CStr(oCell.Value) = "" Then
-                            ge.UnsetOverrideAttendancePoints()
-                            oCell.Value = ge.AttendancePoints
+                            ge.UnsetOverrideParticipationPoints()
+                            oCell.Value = ge.ParticipationPoints
                     End If
                     ' A numeric value that differs from the entry becomes an attendance override.
                     ' The cell then shows what the entry reports, not what was typed.
                     If oCell.ValueType Is 0.0.GetType OrElse oCell.ValueType.Name = "Object" Then
                         Dim value As Double = CDbl(oCell.Value)
-                        If value <> ge.AttendancePoints Then
-                            ge.OverrideAttendancePoints(value)
-                            oCell.Value = ge.AttendancePoints
+                        If value <> ge.ParticipationPoints Then
+                            ge.OverrideParticipationPoints(value)
+                            oCell.Value = ge.ParticipationPoints
                         End If
                         UpdateParticipantTotals(oCell.OwningRow)
                         ' Exits here so the reset below only runs when the value could not be
@@ -917,7 +924,7 @@ Friend Class frmResultsManager
                         oCell.Value = NOVALUE
                     End If
                 Else
-                    oCell.Value = ge.AttendancePoints
+                    oCell.Value = ge.ParticipationPoints
                 End If
                 UpdateParticipantTotals(oCell.OwningRow)
             Else
@@ -1112,8 +1119,8 @@ Friend Class frmResultsManager
                         End If
                     End If
                     If oRow.Cells(oAttendanceColumn.Index).Value.GetType.Name = "Double" Then
-                        If oGradeEntry.AttendancePoints <> oRow.Cells(oAttendanceColumn.Index).Value Then
-                            oRow.Cells(oAttendanceColumn.Index).Value = oGradeEntry.AttendancePoints
+                        If oGradeEntry.ParticipationPoints <> oRow.Cells(oAttendanceColumn.Index).Value Then
+                            oRow.Cells(oAttendanceColumn.Index).Value = oGradeEntry.ParticipationPoints
                             bUpdateTotals = True
                         End If
                     End If
@@ -1216,13 +1223,13 @@ Friend Class frmResultsManager
     ''' </summary>
     Private Sub btnIntegration_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnIntegration.Click
         Save()
-        Dim oLMS As New ELLEREN.frmLMS("Sync", _Course, g_oSettings)
+        Dim oLMS As New ELLEREN.frmLMS(ELLEREN.frmLMS.LMSActionType.AllActions, _Course, g_oSettings)
         oLMS.ShowDialog(Me)
         ShowCourse(_Course)
     End Sub
 
     Private Sub SessionToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SessionToolStripMenuItem.Click
-        Dim frm As New TTReports.frmExportSessionByScheme()
+        Dim frm As New frmExportSessionByScheme()
         frm.Course = _Course
         ' oSelectedSession is set here only when the menu item is enabled; cmnuData_Opening
         ' disables it when no session is selected.
@@ -1286,7 +1293,7 @@ Friend Class frmResultsManager
         End If
     End Sub
 
-    Public Sub DisplayHelp()
+    Public Sub DisplayHelp() Implements CYVIRO.iTTPhoenixChild.DisplayHelp
         TTUserControls.frmHelp.DisplayHelp(TTUserControls.frmHelp.eHelpType.ResultsManager)
     End Sub
 
@@ -1307,14 +1314,14 @@ Friend Class frmResultsManager
                 ' participant. One is created when none exists for that device, so the device's
                 ' data is kept.
                 If Not String.IsNullOrEmpty(gradeEntry.AssignedDevice) Then
-                    unassignedge = DirectCast(gradeEntry.Parent, Lorvonia.TTSessionLibrary.TTParticipant).UnassignDevice(gradeEntry)
+                    unassignedge = gradeEntry.Parent.UnassignDevice(gradeEntry)
                     newppt = _Course.Unassigned.Participants(gradeEntry.AssignedDevice)
                     If newppt Is Nothing Then
                         newppt = _Course.Unassigned.AddParticipant()
                         newppt.AssignDeviceID(unassignedge.AssignedDevice)
                     End If
                 End If
-                DirectCast(gradeEntry.Parent, Lorvonia.TTSessionLibrary.TTParticipant).RemoveGradeEntry(gradeEntry)
+                gradeEntry.Parent.RemoveGradeEntry(gradeEntry)
             Next
             ppt.Remove()
         End While

@@ -15,9 +15,12 @@ Public Class frmStandards
 #Region "PhoenixChild Members"
 
     Public Event CloseMe() Implements iTTPhoenixChild.CloseMe
-    Public Event ShowAltForm(ByVal obj As System.Windows.Forms.Form) Implements iTTPhoenixChild.ShowAltForm
-    Public Event ShowSubForm(ByVal obj As System.Windows.Forms.Form) Implements iTTPhoenixChild.ShowSubForm
-    Public Event StatusChange(ByVal strStatusMessage As String) Implements iTTPhoenixChild.StatusChange
+    Public ReadOnly Property HasHelpLink As Boolean Implements CYVIRO.iTTPhoenixChild.HasHelpLink
+    Public ReadOnly Property HelpLink As String Implements CYVIRO.iTTPhoenixChild.HelpLink
+    Public ReadOnly Property HelpLinkText As String Implements CYVIRO.iTTPhoenixChild.HelpLinkText
+    Public Event ShowAltForm(ByVal oNewForm As CYVIRO.iTTPhoenixChild) Implements iTTPhoenixChild.ShowAltForm
+    Public Event ShowSubForm(ByVal oNewForm As CYVIRO.iTTPhoenixChild) Implements iTTPhoenixChild.ShowSubForm
+    Public Event StatusChange(ByVal StateType As CYVIRO.iTTPhoenixChild.eTTStateType, ByVal StateText As String) Implements iTTPhoenixChild.StatusChange
 
 #End Region
 
@@ -56,7 +59,7 @@ Public Class frmStandards
         g_oSettings.LoadFormLocation(Me)
         ' Without a session the list stays empty and nothing can be selected.
         If _questionListSession IsNot Nothing Then
-            Dim nCount As Integer = _questionListSession.QuestionCount
+            Dim nCount As Integer = _questionListSession.Questions.Count()
             Dim strText As String
             Dim lvItem As ListViewItem
             Dim ttQ As TTQuestion
@@ -113,7 +116,7 @@ Public Class frmStandards
     Private Sub TTStandard_SaveClicked()
         'handle display for editing a question from question bank.
         'this should be the only question in the bank
-        If _questionList.QuestionCount > 0 Then
+        If _questionList.Questions.Count() > 0 Then
             ' The list is shown again only when it has questions. The form disposes itself before
             ' it raises CloseMe.
             _qList.ShowQuestionList(_questionList, False)
@@ -127,7 +130,7 @@ Public Class frmStandards
         lstvQuestions.BeginUpdate()
         For Each idx As Integer In lstvQuestions.SelectedIndices
             ' Selected rows past the session's question count are skipped.
-            If _questionListSession.QuestionCount > idx Then
+            If _questionListSession.Questions.Count() > idx Then
                 lstvQuestions.Items(idx).ImageIndex = 0
             End If
         Next
@@ -138,7 +141,7 @@ Public Class frmStandards
         'all Standards for a question were removed, so reset the indicators
         lstvQuestions.BeginUpdate()
         For Each idx As Integer In lstvQuestions.SelectedIndices
-            If _questionListSession.QuestionCount > idx Then
+            If _questionListSession.Questions.Count() > idx Then
                 Dim q As TTQuestion = _questionListSession.Question(idx)
                 ' Only rows whose question GUID is in noStandards lose the icon. Other selected
                 ' rows keep theirs.
@@ -183,6 +186,6 @@ Public Class frmStandards
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub DisplayHelp() Implements iTTPhoenixChild.DisplayHelp
-        Call frmHelp.DisplayHelp(frmHelp.eHelpType.QuestionListAssignStandards)
+        Call frmHelp.DisplayHelp(frmHelp.eHelpType.Standards)
     End Sub
 End Class

@@ -87,17 +87,17 @@ Public Class frmUpdateQuestionListPreferences
                 cboQuestionType.SelectedIndex = 0
             Case TTQuestionListTemplate.TTExternalQuestionType.TrueFalse
                 cboQuestionType.SelectedIndex = 1
-            Case TTQuestionListTemplate.TTExternalQuestionType.NumericChoice
+            Case TTQuestionListTemplate.TTExternalQuestionType.NumericResponse
                 cboQuestionType.SelectedIndex = 2
-            Case TTQuestionListTemplate.TTExternalQuestionType.Ranking
+            Case TTQuestionListTemplate.TTExternalQuestionType.PriorityRanking
                 cboQuestionType.SelectedIndex = 3
             Case TTQuestionListTemplate.TTExternalQuestionType.Essay
                 cboQuestionType.SelectedIndex = 4
             Case TTQuestionListTemplate.TTExternalQuestionType.Matching
                 cboQuestionType.SelectedIndex = 5
-            Case TTQuestionListTemplate.TTExternalQuestionType.YesNo
+            Case TTQuestionListTemplate.TTExternalQuestionType.MultipleChoice
                 cboQuestionType.SelectedIndex = 6
-            Case TTQuestionListTemplate.TTExternalQuestionType.Fill_In_Blank
+            Case TTQuestionListTemplate.TTExternalQuestionType.ShortAnswer
                 cboQuestionType.SelectedIndex = 7
         End Select
 
@@ -106,13 +106,13 @@ Public Class frmUpdateQuestionListPreferences
         Me.cboAnswers.SelectedItem = template.NumberOfChoices.ToString
 
         Select Case template.BulletStyle
-            Case eBulletStyle.LettersWithParen
+            Case TTBulletStyle.ALPHA_UPPER
                 Me.cboBulletFormat.SelectedIndex = 0
-            Case eBulletStyle.LettersWithPeriod
+            Case TTBulletStyle.ALPHA_LOWER
                 Me.cboBulletFormat.SelectedIndex = 1
-            Case eBulletStyle.NumbersWithParen
+            Case TTBulletStyle.NUMERIC
                 Me.cboBulletFormat.SelectedIndex = 2
-            Case eBulletStyle.NumbersWithPeriod
+            Case TTBulletStyle.NUMERIC_ZERO
                 Me.cboBulletFormat.SelectedIndex = 3
         End Select
 
@@ -135,17 +135,17 @@ Public Class frmUpdateQuestionListPreferences
 
         ' With no grid, position 0 is still selected so that re-ticking the box shows a valid
         ' position.
-        If template.ResponseGrid = TTQuestion.eResponseGrid.noResponseGrid Then
+        If template.ResponseGrid = TTQuestion.TTResponseGrid.NONE Then
             Me.chkShowResponseGrid.Checked = False
             Me.cboResponseGrid.SelectedIndex = 0
         Else
             Me.chkShowResponseGrid.Checked = True
             Select Case template.ResponseGrid
-                Case TTQuestion.eResponseGrid.topLeft
+                Case TTQuestion.TTResponseGrid.TABLE
                     Me.cboResponseGrid.SelectedIndex = 0
-                Case TTQuestion.eResponseGrid.topRight
+                Case TTQuestion.TTResponseGrid.RESPONSE
                     Me.cboResponseGrid.SelectedIndex = 1
-                Case TTQuestion.eResponseGrid.bottomRight
+                Case TTQuestion.TTResponseGrid.NONRESPONSE
                     Me.cboResponseGrid.SelectedIndex = 2
             End Select
         End If
@@ -193,22 +193,22 @@ Public Class frmUpdateQuestionListPreferences
         Select Case Me.cboQuestionType.SelectedIndex
             Case 0 : template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.MultipleChoice
             Case 1 : template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.TrueFalse
-            Case 2 : template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.NumericChoice
-            Case 3 : template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.Ranking
+            Case 2 : template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.NumericResponse
+            Case 3 : template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.PriorityRanking
             Case 4 : template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.Essay
             Case 5 : template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.Matching
-            Case 6 : template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.YesNo
-            Case 7 : template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.Fill_In_Blank
+            Case 6 : template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.MultipleChoice
+            Case 7 : template.QuestionType = TTQuestionListTemplate.TTExternalQuestionType.ShortAnswer
         End Select
 
         ' The selected item is text, converted to the property's type on assignment.
         template.NumberOfChoices = Me.cboAnswers.SelectedItem
 
         Select Case Me.cboBulletFormat.SelectedIndex
-            Case 0 : template.BulletStyle = eBulletStyle.LettersWithParen
-            Case 1 : template.BulletStyle = eBulletStyle.LettersWithPeriod
-            Case 2 : template.BulletStyle = eBulletStyle.NumbersWithParen
-            Case 3 : template.BulletStyle = eBulletStyle.NumbersWithPeriod
+            Case 0 : template.BulletStyle = TTBulletStyle.ALPHA_UPPER
+            Case 1 : template.BulletStyle = TTBulletStyle.ALPHA_LOWER
+            Case 2 : template.BulletStyle = TTBulletStyle.NUMERIC
+            Case 3 : template.BulletStyle = TTBulletStyle.NUMERIC_ZERO
         End Select
 
         template.CorrectValue = Me.txtCorrectPointVal.Value
@@ -225,14 +225,14 @@ Public Class frmUpdateQuestionListPreferences
         template.CorrectAnswerIndicator = Me.chkUseCorrectAnswerIndicators.Checked
 
         If Not Me.chkShowResponseGrid.Checked Then
-            template.ResponseGrid = TTQuestion.eResponseGrid.noResponseGrid
+            template.ResponseGrid = TTQuestion.TTResponseGrid.NONE
         Else
             ' Indexes 0 to 2 follow the cboResponseGrid resource order. An unselected combo leaves
             ' ResponseGrid unchanged.
             Select Case Me.cboResponseGrid.SelectedIndex
-                Case 0 : template.ResponseGrid = TTQuestion.eResponseGrid.topLeft
-                Case 1 : template.ResponseGrid = TTQuestion.eResponseGrid.topRight
-                Case 2 : template.ResponseGrid = TTQuestion.eResponseGrid.bottomRight
+                Case 0 : template.ResponseGrid = TTQuestion.TTResponseGrid.TABLE
+                Case 1 : template.ResponseGrid = TTQuestion.TTResponseGrid.RESPONSE
+                Case 2 : template.ResponseGrid = TTQuestion.TTResponseGrid.NONRESPONSE
             End Select
         End If
 
@@ -254,7 +254,7 @@ Public Class frmUpdateQuestionListPreferences
             With question
                 ' Only multiple choice questions carry a bullet style. The cast below relies on
                 ' this type check: a question of that type must be a MultiChoiceQuestion.
-                If .BaseQuestionType = eQuestionType.MultipleChoice Then
+                If .BaseQuestionType = TTQuestionType.SingleResponse Then
                     Dim multiChoice As MultiChoiceQuestion = question
                     multiChoice.BulletStyle = template.BulletStyle
                 End If
@@ -339,7 +339,7 @@ Public Class frmUpdateQuestionListPreferences
             With question
                 ' Same rule as for bullets: only multiple choice questions get the indicator, and
                 ' the cast depends on the type check.
-                If .BaseQuestionType = eQuestionType.MultipleChoice Then
+                If .BaseQuestionType = TTQuestionType.SingleResponse Then
                     Dim multiChoice As MultiChoiceQuestion = question
                     multiChoice.UseCorrectAnswerIndicator = template.CorrectAnswerIndicator
                 End If

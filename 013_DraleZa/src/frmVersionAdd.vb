@@ -227,7 +227,7 @@ Public Class frmVersionAdd
 
         ' Above 250 questions, or above 50 poll questions, the user is warned, but the version is
         ' kept.
-        If (version.QuestionCount > 250 OrElse version.QuestionCount(eQuestionType.Poll) > 50) Then
+        If (version.QuestionCount > 250 OrElse Common.TrueFalseCount(version) > 50) Then
             CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.QuestionListSizeMessage, MsgBoxStyle.OkOnly, "DraleZa", Nothing, "OK")
         End If
 

@@ -205,12 +205,13 @@ Public Class Connect
                 'Pipe messages will be ignored if they come too early. Wait for pipe connection
                 Dim dStartTime As DateTime = Now
                 TTLog.LogMessage(TTLog.LogEventType.ActionEvent, "Waiting for DraleZa", Nothing)
-                ' This polls every 200 ms for up to 10 seconds, about 50 checks, and blocks
-                ' PowerPoint's UI thread while it waits. ServerFound is not set in this
-                ' method. If it is still False after 10 seconds, the whole block below is
-                ' skipped, including the dropdown timer.
+                ' This polls every 200 ms for up to 10 seconds, about 50 checks. ServerFound is
+                ' set by the pipe's ServerConnected event, which DoEvents lets run here. If it is
+                ' still False after 10 seconds, the whole block below is skipped, including the
+                ' dropdown timer.
                 While ServerFound = False AndAlso Now.Subtract(dStartTime).TotalSeconds < 10
                     Thread.Sleep(200)
+                    System.Windows.Forms.Application.DoEvents()
                 End While
 
                 ' The steps below run in order: settings, course info, the license warning,
@@ -850,7 +851,7 @@ Public Class Connect
 
     ' Polling Menu Item
     Public Sub controlResponseCounter(ByVal control As IRibbonControl)
-        TPSlideObjects.InsertResponseCounters(TPResponseCounter.TpResponseCounterType.Responses, Nothing)
+        TPSlideObjects.InsertResponseCounters(TPResponseCounter.TpResponseCounterType.OVAL, Nothing)
     End Sub
     Public Sub controlMean(ByVal control As IRibbonControl)
         TPSlideObjects.InsertStats(TPStats.TpStatsType.Mean, Nothing)
@@ -862,16 +863,16 @@ Public Class Connect
         TPSlideObjects.InsertStats(TPStats.TpStatsType.Variance, Nothing)
     End Sub
     Public Sub controlStandardDeviation(ByVal control As IRibbonControl)
-        TPSlideObjects.InsertStats(TPStats.TpStatsType.Std_deviation, Nothing)
+        TPSlideObjects.InsertStats(TPStats.TpStatsType.STANDARD_DEVIATION, Nothing)
     End Sub
     Public Sub controlTable(ByVal control As IRibbonControl)
-        TPSlideObjects.InsertGrid(TPPollingSlide.TpGridType.Combined, Nothing)
+        TPSlideObjects.InsertGrid(TPPollingSlide.TpGridType.RESPONSE_TABLE, Nothing)
     End Sub
     Public Sub controlResponse(ByVal control As IRibbonControl)
-        TPSlideObjects.InsertGrid(TPPollingSlide.TpGridType.Responses, Nothing)
+        TPSlideObjects.InsertGrid(TPPollingSlide.TpGridType.RESPONSE_GRID, Nothing)
     End Sub
     Public Sub controlNonresponse(ByVal control As IRibbonControl)
-        TPSlideObjects.InsertGrid(TPPollingSlide.TpGridType.Nonresponses, Nothing)
+        TPSlideObjects.InsertGrid(TPPollingSlide.TpGridType.NON_RESPONSE_GRID, Nothing)
     End Sub
     Public Sub controlBevel(ByVal control As IRibbonControl)
         TPSlideObjects.InsertPrompt(TPPrompts.TpPromptType.Bevel, Nothing)
@@ -883,7 +884,7 @@ Public Class Connect
         TPSlideObjects.InsertPrompt(TPPrompts.TpPromptType.Speech, Nothing)
     End Sub
     Public Sub controlMarquis(ByVal control As IRibbonControl)
-        TPSlideObjects.InsertPrompt(TPPrompts.TpPromptType.Marquee, Nothing)
+        TPSlideObjects.InsertPrompt(TPPrompts.TpPromptType.MARQUIS, Nothing)
     End Sub
 
     Public Sub controlSquare(ByVal control As IRibbonControl)
@@ -962,7 +963,7 @@ Public Class Connect
         TPSlideObjects.InsertCorrectAnswerIndicator(TPCorrectAnswerIndicator.TpCorrectAnswerIndicatorType.Arrow, Nothing)
     End Sub
     Public Sub controlBlinkingRectangle(ByVal control As IRibbonControl)
-        TPSlideObjects.InsertCorrectAnswerIndicator(TPCorrectAnswerIndicator.TpCorrectAnswerIndicatorType.BlinkingRectangle, Nothing)
+        TPSlideObjects.InsertCorrectAnswerIndicator(TPCorrectAnswerIndicator.TpCorrectAnswerIndicatorType.BLINKING_RECTANGLE, Nothing)
     End Sub
     Public Sub controlCustom(ByVal control As IRibbonControl)
         TPSlideObjects.InsertCorrectAnswerIndicator(TPCorrectAnswerIndicator.TpCorrectAnswerIndicatorType.Custom, Nothing)

@@ -3,6 +3,7 @@ Imports System.Runtime.InteropServices
 Imports Lorvonia.TTSessionLibrary
 Imports TTUserControls
 Imports Turning.TTNamedPipe
+Imports TTMessage = Turning.TTNamedPipe.TTMessage
 Imports System.Timers
 Imports System.Xml
 
@@ -266,7 +267,7 @@ Partial Public Module ControlModule
 
         Dim lasttime As DateTime = Now()
 
-        g_oSession = New TTSession(TTSessionType.LocalSession)
+        g_oSession = New TTSession(TTSessionType.DraleZa)
         oPLists = New List(Of String)
         oPListFiles = New List(Of String)
         oPLists.Add("Auto")
@@ -1641,7 +1642,7 @@ Partial Public Module ControlModule
             _presentation = presentation
             _slides = slides
         End Sub
-        Public Sub Cancel()
+        Public Sub Cancel() Implements CYVIRO.frmProgress.ProgressCallback.Cancel
             _cancel = True
         End Sub
 

@@ -13,7 +13,7 @@ Imports Office = Microsoft.Office.Core
 Public Class HotSpotImage
     Implements iTPSlideObject
 
-    Public ReadOnly Property SlideObjectType As iTPSlideObject.TpSlideObjectType
+    Public ReadOnly Property SlideObjectType As iTPSlideObject.TpSlideObjectType Implements iTPSlideObject.SlideObjectType
         Get
             Return iTPSlideObject.TpSlideObjectType.HOTSPOT_IMAGE
         End Get
@@ -137,7 +137,7 @@ Public Class HotSpotImage
 
             iimg = HotSpotQuestion.CompressImage(Bitmap.FromFile(tmpPath))
         Catch e As Exception
-            iimg = New Bitmap(groupShape.Width, groupShape.Height)
+            iimg = New Bitmap(CInt(groupShape.Width), CInt(groupShape.Height))
         End Try
 
         Dim strImage As String
@@ -183,11 +183,11 @@ Public Class HotSpotImage
             For Each result As TTResult In results.Results
                 If (ControlModule.IsPollingClosed) Then
 
-                    If result.ValueType = TTValueType.ttVtCorrect Then
+                    If result.ValueType = TTValueType.Correct Then
                         For Each pt As PointResponse In result.PointResponses
                             generator.correctPoints.Add(pt.InnerPoint)
                         Next
-                    ElseIf result.ValueType = TTValueType.ttVtIncorrect Then
+                    ElseIf result.ValueType = TTValueType.Incorrect Then
                         For Each pt As PointResponse In result.PointResponses
                             generator.incorrectPoints.Add(pt.InnerPoint)
                         Next

@@ -10,4 +10,5 @@ Public Interface ITPResultSlide
     ReadOnly Property Question As TTQuestion
     ReadOnly Property DefaultPosition As RectangleF
     ReadOnly Property Bullets As String()
+    ReadOnly Property PowerPointSlide As Slide
 End Interface

@@ -86,7 +86,7 @@ Public Class PPTAddinTaskPane
             ' The question comes from _PollingSlide, which ShowTPSlide or
             ' DetermineConvertVisibilty set earlier; the argument only decides whether this step
             ' runs.
-            questionSettingsPane.TtQuestionSettings.SetQuestion(_PollingSlide.Question)
+            questionSettingsPane.TtQuestionSettings.SetQuestion(_PollingSlide.Question, _PollingSlide.Question.Parent.Narratives)
             picConditionalBranching.Visible = _PollingSlide.HasBranching
             pnlConvert.Visible = DetermineConvertVisibilty()
         End If
@@ -107,7 +107,7 @@ Public Class PPTAddinTaskPane
 
         If Not oPollingSlide Is Nothing Then
             questionSettingsPane.TtQuestionSettings.Show()
-            questionSettingsPane.TtQuestionSettings.SetQuestion(_PollingSlide.Question)
+            questionSettingsPane.TtQuestionSettings.SetQuestion(_PollingSlide.Question, _PollingSlide.Question.Parent.Narratives)
             picConditionalBranching.Visible = _PollingSlide.HasBranching
             pnlConvert.Visible = DetermineConvertVisibilty()
         End If
@@ -151,7 +151,7 @@ Public Class PPTAddinTaskPane
 
                 If _PollingSlide IsNot Nothing Then
                     ShowSlideSettings = True
-                    questionSettingsPane.TtQuestionSettings.SetQuestion(_PollingSlide.Question)
+                    questionSettingsPane.TtQuestionSettings.SetQuestion(_PollingSlide.Question, _PollingSlide.Question.Parent.Narratives)
                     picConditionalBranching.Visible = _PollingSlide.HasBranching
                     ShowConvertButton = DetermineConvertVisibilty()
                 End If
@@ -175,7 +175,7 @@ Public Class PPTAddinTaskPane
             End If
 
             'Do we have a countdown timer?
-            Dim tpTimer As TPSlideObjects = oSlide.GetSlideObject(iTPSlideObject.TpSlideObjectType.COUNTDOWN_TIMER)
+            Dim tpTimer As List(Of iTPSlideObject) = oSlide.GetSlideObject(iTPSlideObject.TpSlideObjectType.COUNTDOWN_TIMER)
             ' Countdown settings are bound only when exactly one timer exists; zero or several
             ' pass Nothing.
             If tpTimer.Count = 1 Then
@@ -241,7 +241,7 @@ Public Class PPTAddinTaskPane
                 If g_oCurrentEditTPSlide.PowerPointSlide.Tags.Item("IsReadOnly").ToUpper = "TRUE" Then
                     Return False
                 ElseIf _PollingSlide.SlideType = ITPSlide.TPSlideType.MultiChoiceSlide AndAlso _PollingSlide.Question.GroupAssignment = False Then
-                    If _PollingSlide.Question.TPQuestionType = TTQuestionType.MultipleChoice Then
+                    If _PollingSlide.Question.TPQuestionType = TTQuestionType.SingleResponse Then
                         Return True
                     Else
                         Return False
@@ -280,7 +280,7 @@ Public Class PPTAddinTaskPane
             oQuestion.ScoringInfo.SpeedScoring = False
 
             For Each answer As TTAnswer In oQuestion.Answers
-                answer.ValueType = TTValueType.NaN
+                answer.ValueType = TTValueType.NoValue
             Next
             Dim oSlide As PowerPoint.Slide
             _PollingSlide.SetQuestion(oQuestion)
@@ -327,9 +327,9 @@ Public Class PPTAddinTaskPane
         pnlConvert.Visible = DetermineConvertVisibilty()
         ' Wager questions are reloaded into the control so options that depend on the response
         ' limit are shown or hidden.
-        If _PollingSlide.Question.TPQuestionType = TTQuestionType.Wager Then
+        If TypeOf _PollingSlide Is TPWagerSlide Then
 
-            TtQuestionSettings.SetQuestion(_PollingSlide.Question)
+            TtQuestionSettings.SetQuestion(_PollingSlide.Question, _PollingSlide.Question.Parent.Narratives)
         End If
         'We may need to hide or show options
     End Sub

@@ -4,6 +4,7 @@ Imports System.IO
 Imports Microsoft.Office
 Imports Microsoft.Office.Interop
 Imports Turning.TTNamedPipe
+Imports TTMessage = Turning.TTNamedPipe.TTMessage
 Imports Turning.TTNamedPipe.Messages
 Imports Lorvonia.TTSessionLibrary
 Imports PPTAddin.ParticpantListUtilities
@@ -253,7 +254,7 @@ Module PowerPointInterface
         ' Progress is shown only for the local load and write-back, not while the dialog is open.
         iProgressID = oProgress.StartProgress(My.Resources.Localization.UpdatingStandards, False, False, False)
 
-        oLocalSession = New TTSession(TTSessionType.tpPowerPoint, True)
+        oLocalSession = New TTSession(TTSessionType.DraleZa)
         oLocalSession.Load(oStream, Nothing)
 
         SaveStandards(oSession, oLocalSession)
@@ -276,7 +277,7 @@ Module PowerPointInterface
             Return Nothing
         End If
 
-        oSession = New TTSession(TTSessionType.tpPowerPoint * -1000)
+        oSession = New TTSession(TTSessionType.DraleZa * -1000)
         oPresentation = PPApp.ActivePresentation
 
         oSession.Name = oPresentation.Name

@@ -66,7 +66,7 @@ Public Module SlideShotManager
     ''' shows the question before polling.
     ''' </summary>
     Private Sub GenerateSlideImage(id As String, source As PowerPoint.Slide)
-        Dim strSlideShot As String = m_OptionalPresentationPath & "\" & id & ".gif"
+        Dim strSlideShot As String = IO.Path.Combine(m_OptionalPresentationPath, id & ".gif")
         ' The slide width and height in points are passed as the pixel size, so a 960 by 540 slide
         ' exports at 960 by 540 pixels.
         Dim scalingFactorX As Single = source.Parent.PageSetup.SlideWidth
@@ -168,7 +168,7 @@ Public Module SlideShotManager
         Dim slideShowHwnd As IntPtr = PPApp.SlideShowWindows(1).HWND
         Dim scalingFactorX As Single = PPApp.ActivePresentation.PageSetup.SlideWidth
         Dim scalingFactorY As Single = PPApp.ActivePresentation.PageSetup.SlideHeight
-        Dim strSlideShot As String = m_OptionalPresentationPath & "\" & id & ".jpg"
+        Dim strSlideShot As String = IO.Path.Combine(m_OptionalPresentationPath, id & ".jpg")
         Dim capturedImage As Image
         If (fromScreenshot) Then
             Dim capture As ScreenshotCapture.ScreenshotCapture

@@ -55,7 +55,7 @@ Public MustInherit Class TPChartSlide
     ' Must Override
     Public Overrides ReadOnly Property ChartProvider() As ITPSlide.TPChartProvider
         Get
-            Return TPChartProvider.Basic
+            Return ITPSlide.TPChartProvider.Basic
         End Get
     End Property
 

@@ -37,8 +37,8 @@ Friend Class TPComparativeLinkSlide
         MyBase.SaveSlide()
         ' Tags.Add replaces a tag that already exists, so saving again overwrites the earlier
         ' values. The enum is stored as its number, which LoadSlide converts back.
-        _slide.Tags.Add("PrimaryGUID", TTSessionLibrary.PublicMethods.ShowGUID(_Primary))
-        _slide.Tags.Add("SecondaryGUID", TTSessionLibrary.PublicMethods.ShowGUID(_Secondary))
+        _slide.Tags.Add("PrimaryGUID", PublicMethods.ShowGUID(_Primary))
+        _slide.Tags.Add("SecondaryGUID", PublicMethods.ShowGUID(_Secondary))
         _slide.Tags.Add("NumberFormat", CStr(_NumberFormat))
     End Sub
 
@@ -125,8 +125,8 @@ Friend Class TPComparativeLinkSlide
     ''' </summary>
     Private Function GetLiveData() As String
         Dim oQueryMsg As TTMessage = g_oPipeClient.CreateMessage(Turning.TTNamedPipe.Messages.ClientMessages.msgGetComparisonData)
-        oQueryMsg.Value("PrimaryGUID") = TTSessionLibrary.PublicMethods.ShowGUID(_Primary)
-        oQueryMsg.Value("SecondaryGUID") = TTSessionLibrary.PublicMethods.ShowGUID(_Secondary)
+        oQueryMsg.Value("PrimaryGUID") = PublicMethods.ShowGUID(_Primary)
+        oQueryMsg.Value("SecondaryGUID") = PublicMethods.ShowGUID(_Secondary)
         oQueryMsg.Value("NumberFormat") = CStr(_NumberFormat)
         Dim oDataMsg As TTMessage = g_oPipeClient.GetData(oQueryMsg, 2000)
 

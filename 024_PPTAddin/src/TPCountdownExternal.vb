@@ -50,7 +50,7 @@ Public Class TPCountdownExternal
         groupShape = slide.PowerPointSlide.Shapes.Range(New String() {"CountdownText", "CountdownShape"}).Group
         groupShape.Name = "TPCountdown"
         groupShape.Visible = Microsoft.Office.Core.MsoTriState.msoFalse
-        groupShape.Tags.Add("Type", CStr(iTPSlideObject.TpSlideObjectType.COUNTDOWN))
+        groupShape.Tags.Add("Type", CStr(TpCountdownType.FLEXIBLE))
         groupShape.Tags.Add("TPCountdownSeconds", CStr(ControlModule.g_oSettings.DefaultCountdownTime))
         groupShape.Tags.Add("TPCountdownSound", ControlModule.g_oSettings.CountdownSound)
         ' Keeps a 10-point margin from the bottom-right corner. For example, slide height 540 and

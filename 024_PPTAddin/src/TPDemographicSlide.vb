@@ -67,7 +67,7 @@ Friend Class TPDemographicSlide
             oNode.InnerText = _Name
             oParent.AppendChild(oNode)
             oNode = oXML.CreateElement("slideguid")
-            oNode.InnerText = TTSessionLibrary.PublicMethods.ShowGUID(SlideGUID)
+            oNode.InnerText = PublicMethods.ShowGUID(SlideGUID)
             oParent.AppendChild(oNode)
             oNode = oXML.CreateElement("groups")
             ' Groups are joined with "[:]", so a group containing "[:]" comes back as two
@@ -120,7 +120,7 @@ Friend Class TPDemographicSlide
 
     Public Overrides Sub SaveSlide()
         MyBase.SaveSlide()
-        _slide.Tags.Add("SourceGUID", TTSessionLibrary.PublicMethods.ShowGUID(_Source))
+        _slide.Tags.Add("SourceGUID", PublicMethods.ShowGUID(_Source))
         _slide.Tags.Add("DemoData", _Demo.Save)
         _slide.Tags.Add("NumberFormat", CStr(_NumberFormat))
     End Sub
@@ -177,9 +177,9 @@ Friend Class TPDemographicSlide
         If _Demo.SlideGUID = Guid.Empty Then
             oQueryMsg.Value("DemoHeader") = _Demo.Name
         Else
-            oQueryMsg.Value("DemoSlideGUID") = TTSessionLibrary.PublicMethods.ShowGUID(_Demo.SlideGUID)
+            oQueryMsg.Value("DemoSlideGUID") = PublicMethods.ShowGUID(_Demo.SlideGUID)
         End If
-        oQueryMsg.Value("QuestionGUID") = TTSessionLibrary.PublicMethods.ShowGUID(_Source)
+        oQueryMsg.Value("QuestionGUID") = PublicMethods.ShowGUID(_Source)
         oQueryMsg.Value("NumberFormat") = CStr(_NumberFormat)
 
         ' Returns "" when the service gives no reply. ShowResults draws that as is, and

@@ -69,7 +69,7 @@ Public Class TPFastestResponderSlide
 
     Public Overrides Sub Convert2008Slide(ByRef slide As PowerPoint.Slide)
         _slide = slide
-        slide.Tags.Add("Type", TPSlides.TpSlideType.FastestResponder)
+        slide.Tags.Add("Type", ITPSlide.TPSlideType.FastestResponderSlide)
         ' Walks backwards because Delete shifts the indexes of later shapes; a forward loop would
         ' skip shapes and run past the end.
         For counter = slide.Shapes.Count To 1 Step -1

@@ -8,7 +8,7 @@ Imports Resources = PPTAddin.My.Resources
 Imports TTNamedPipe = Turning.TTNamedPipe
 Imports Lorvonia.TTSessionLibrary
 Imports System.Collections.Generic
-Imports PPTAddin.ITPSlide
+Imports TPSlideType = PPTAddin.ITPSlide.TPSlideType
 Imports Microsoft.Office.Interop.PowerPoint
 Imports PPTAddin.Utils
 Imports System.Windows.Forms
@@ -433,8 +433,8 @@ Public MustInherit Class TPGraph
                         End Select
 
                     Next
-                Case TTQuestionType.MultipleChoice, TTQuestionType.TrueFalse,
-                    TTQuestionType.YesNo
+                Case TTQuestionType.SingleResponse, TTQuestionType.SingleResponse,
+                    TTQuestionType.SingleResponse
                     mcQuestion = CType(question, Lorvonia.TTSessionLibrary.MultiChoiceQuestion)
                     ' With zero answers the loop body never runs. In BULLETS mode lblValues must
                     ' cover every answer.
@@ -459,7 +459,7 @@ Public MustInherit Class TPGraph
             System.Windows.Forms.Application.DoEvents()
             ' Free-response charts are never coloured, and the AutoFormatChart tag rule is the
             ' same as in ShowResults.
-            If question.TPQuestionType <> TTQuestionType.Free_Response _
+            If question.TPQuestionType <> TTQuestionType.ShortAnswer _
                AndAlso Not slide Is Nothing AndAlso slide.Tags("AutoFormatChart").ToUpper() <> "FALSE" Then
                 SetChartColors(question, chartShape, chartGraph, ChartType, 0)
                 SetLabelColors(chartShape, chartGraph, ChartType)
@@ -549,8 +549,8 @@ Public MustInherit Class TPGraph
                     End Select
 
                 Next
-            Case TTQuestionType.MultipleChoice, TTQuestionType.TrueFalse,
-                TTQuestionType.YesNo
+            Case TTQuestionType.SingleResponse, TTQuestionType.SingleResponse,
+                TTQuestionType.SingleResponse
                 mcQuestion = CType(question, Lorvonia.TTSessionLibrary.MultiChoiceQuestion)
                 For iCnt = 0 To mcQuestion.AnswerCount - 1
                     If lblFormat = TTTPSettings.LabelFormat.BULLETS Then
@@ -574,7 +574,7 @@ Public MustInherit Class TPGraph
         End Select
         System.Windows.Forms.Application.DoEvents()
 
-        If question.TPQuestionType <> TTQuestionType.Free_Response _
+        If question.TPQuestionType <> TTQuestionType.ShortAnswer _
                AndAlso Not slide Is Nothing AndAlso slide.Tags("AutoFormatChart").ToUpper() <> "FALSE" Then
 
             SetChartColors(question, chartShape, chartGraph, ChartType, 0)
@@ -615,7 +615,7 @@ Public MustInherit Class TPGraph
             ' value, because it is read back with CType.
             If chartShape.Tags("LabelFormat") = "" Then
                 Select Case g_oSettings.TPChartLabelFormat
-                    Case TTTPSettings.LabelFormat.NAMES
+                    Case TTTPSettings.LabelFormat.TEXT
                         chartShape.Tags.Add("LabelFormat", "0")
                     Case TTTPSettings.LabelFormat.BULLETS
                         chartShape.Tags.Add("LabelFormat", "1")
@@ -693,7 +693,7 @@ Public MustInherit Class TPGraph
                                 chartGraph.SeriesCollection(serCount).Points(ansIndex).Fill.Visible = False
                                 chartGraph.SeriesCollection(serCount).Points(ansIndex).Fill.ForeColor.SchemeColor = -4142
                                 chartGraph.SeriesCollection(serCount).Points(ansIndex).Fill.ForeColor.SchemeColor = 3
-                            ElseIf results.Results(ansIndex - 1).ValueType = TTValueType.NoResponse Then
+                            ElseIf results.Results(ansIndex - 1).ValueType = TTValueType.NoValue Then
                                 chartGraph.SeriesCollection(serCount).Points(ansIndex).Fill.Visible = False
                                 chartGraph.SeriesCollection(serCount).Points(ansIndex).Fill.ForeColor.SchemeColor = -4142
                                 chartGraph.SeriesCollection(serCount).Points(ansIndex).Fill.ForeColor.SchemeColor = 48
@@ -724,7 +724,7 @@ Public MustInherit Class TPGraph
                                 chartGraph.SeriesCollection(serCount).Points(ansIndex).Fill.Visible = False
                                 chartGraph.SeriesCollection(serCount).Points(ansIndex).Fill.ForeColor.SchemeColor = -4105
                                 chartGraph.SeriesCollection(serCount).Points(ansIndex).Explosion = 0
-                            ElseIf results.Results(ansIndex - 1).ValueType = TTValueType.NoResponse Then
+                            ElseIf results.Results(ansIndex - 1).ValueType = TTValueType.NoValue Then
                                 chartGraph.SeriesCollection(serCount).Points(ansIndex).Fill.Visible = False
                                 chartGraph.SeriesCollection(serCount).Points(ansIndex).Fill.ForeColor.SchemeColor = -4105
                                 chartGraph.SeriesCollection(serCount).Points(ansIndex).Explosion = 0
@@ -884,7 +884,7 @@ Public MustInherit Class TPGraph
 
                 Next
             ElseIf colorType = TTTPSettings.TPChartColorType.CORRECT_INCORRECT Then
-                If question.TPQuestionType = TTQuestionType.MultipleChoice OrElse question.TPQuestionType = TTQuestionType.TrueFalse Then
+                If question.TPQuestionType = TTQuestionType.SingleResponse OrElse question.TPQuestionType = TTQuestionType.SingleResponse Then
                     mcQuestion = CType(question, Lorvonia.TTSessionLibrary.MultiChoiceQuestion)
                     ' Correct/incorrect colouring runs only for MultipleChoice and TrueFalse, and
                     ' only when the answer count equals the point count. That guard keeps

@@ -11,7 +11,7 @@ Imports Lorvonia.TTSessionLibrary
 ''' </summary>
 Public Class TPHotSpotSlide
     Inherits TPPollingSlide
-    Public Shared HOTSPOT_TEST_IMAGE As String = ControlModule.m_OptionalPresentationPath & "\hotspot.jpg"
+    Public Shared HOTSPOT_TEST_IMAGE As String = IO.Path.Combine(ControlModule.m_OptionalPresentationPath, "hotspot.jpg")
     Public Enum HotSpotValidationError
         None = 0
         TooLarge = 1
@@ -149,7 +149,7 @@ Public Class TPHotSpotSlide
                 Dim area As New RectangleF((shp.Left - hotSpotPlaceHolder.Left) / hotSpotPlaceHolder.Width, (shp.Top - hotSpotPlaceHolder.Top) / hotSpotPlaceHolder.Height, shp.Width / hotSpotPlaceHolder.Width, shp.Height / hotSpotPlaceHolder.Height)
                 If oHotSpotQuestion.Areas.Count = 0 Then
                     oHotSpotQuestion.Areas.Add(New HotSpotGroup)
-                    oHotSpotQuestion.Areas(0).ValueType = TTValueType.Numeric
+                    oHotSpotQuestion.Areas(0).ValueType = TTValueType.Correct
                     oHotSpotQuestion.Areas(0).Value = _question.ScoringInfo.Correct
                 End If
                 oHotSpotQuestion.Areas(0).Shapes.Add(New HotSpotRectangle(area))

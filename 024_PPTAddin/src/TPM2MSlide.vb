@@ -3,6 +3,7 @@ Imports Microsoft.Office.Interop.PowerPoint
 Imports Turning
 Imports Lorvonia.TTSessionLibrary
 Imports Turning.TTNamedPipe
+Imports TTMessage = Turning.TTNamedPipe.TTMessage
 Imports System.Text
 Imports Turning.TTNamedPipe.Messages
 

@@ -26,7 +26,7 @@ Public Class TPRankingDataSlide
     Public Overrides Sub Convert2008Slide(ByRef oSlide As PowerPoint.Slide)
 
         Dim TTSession As New Lorvonia.TTSessionLibrary.TTSession(CType(-500, Lorvonia.TTSessionLibrary.TTSessionType))
-        _question = TTSession.AddQuestion(Lorvonia.TTSessionLibrary.TTQuestionType.MultiChoice)
+        _question = TTSession.AddQuestion(Lorvonia.TTSessionLibrary.TTQuestionType.SingleResponse)
         Dim MCQuestion As Lorvonia.TTSessionLibrary.MultiChoiceQuestion = _question
         _slide = oSlide
 
@@ -95,7 +95,7 @@ Public Class TPRankingDataSlide
             End If
             ' AXISLETTER is stored 1-based and passed 0-based, so a tag of "2" gives 1. A
             ' non-numeric tag throws.
-            rankQuestion = New Lorvonia.TTSessionLibrary.TTRankingQuestionInfo(Lorvonia.TTSessionLibrary.PublicMethods.ShowGUID(MCQuestion.GUID), CInt(oSlide.Tags("AXISLETTER")) - 1, rankItem)
+            rankQuestion = New Lorvonia.TTSessionLibrary.TTRankingQuestionInfo(PublicMethods.ShowGUID(MCQuestion.GUID), CInt(oSlide.Tags("AXISLETTER")) - 1, rankItem)
         Else
             Dim rankItem As Lorvonia.TTSessionLibrary.TTRankingItem
             If TPRankingChartSlide.ConversionItems.ContainsKey(oSlide.Tags("ONEPAIREDTEXT")) Then
@@ -113,7 +113,7 @@ Public Class TPRankingDataSlide
                 TPRankingChartSlide.ConversionItems.Add(oSlide.Tags("TWOPAIREDTEXT"), rankItem2)
                 rankData.Items.Add(rankItem2)
             End If
-            rankQuestion = New Lorvonia.TTSessionLibrary.TTRankingQuestionInfo(Lorvonia.TTSessionLibrary.PublicMethods.ShowGUID(MCQuestion.GUID), CInt(oSlide.Tags("AXISLETTER")) - 1, rankItem, rankItem2)
+            rankQuestion = New Lorvonia.TTSessionLibrary.TTRankingQuestionInfo(PublicMethods.ShowGUID(MCQuestion.GUID), CInt(oSlide.Tags("AXISLETTER")) - 1, rankItem, rankItem2)
         End If
 
         rankData.Questions.Add(rankQuestion)
@@ -121,7 +121,7 @@ Public Class TPRankingDataSlide
         ' it.
         rankData.Scale = MCQuestion.AnswerCount
         If oSlide.Tags("Zerobased") = "True" Then
-            MCQuestion.BulletStyle = Lorvonia.TTSessionLibrary.TTBulletStyle.ZeroBased
+            MCQuestion.BulletStyle = Lorvonia.TTSessionLibrary.TTBulletStyle.NUMERIC_ZERO
         End If
         ' Only the exact value "True" hides results. A missing tag reads as empty and shows them.
         If oSlide.Tags("ReviewOnly") = "True" Then
@@ -256,13 +256,13 @@ Public Class TPTrueFalseSlide
         answerShape.TextFrame.TextRange.ParagraphFormat.Bullet.Type = PowerPoint.PpBulletType.ppBulletNumbered
         ' ZeroBased, Numeric and any other style fall to Case Else and show Arabic numbers.
         Select Case MCQuestion.BulletStyle
-            Case Lorvonia.TTSessionLibrary.TTBulletStyle.LC
+            Case Lorvonia.TTSessionLibrary.TTBulletStyle.ALPHA_LOWER
                 answerShape.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletAlphaLCPeriod
-            Case Lorvonia.TTSessionLibrary.TTBulletStyle.UC
+            Case Lorvonia.TTSessionLibrary.TTBulletStyle.ALPHA_UPPER
                 answerShape.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletAlphaUCPeriod
-            Case Lorvonia.TTSessionLibrary.TTBulletStyle.RomanLC
+            Case Lorvonia.TTSessionLibrary.TTBulletStyle.ROMAN_LOWER
                 answerShape.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletRomanLCPeriod
-            Case Lorvonia.TTSessionLibrary.TTBulletStyle.RomanUC
+            Case Lorvonia.TTSessionLibrary.TTBulletStyle.ROMAN_UPPER
                 answerShape.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletRomanUCPeriod
             Case Else
                 answerShape.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletArabicPeriod
@@ -296,18 +296,18 @@ Public Class TPTrueFalseSlide
             ' parenthesis, maps to the same question style.
             Dim sStyle As String = System.Enum.GetName(answerShape.TextFrame.TextRange.ParagraphFormat.Bullet.Style.GetType, answerShape.TextFrame.TextRange.ParagraphFormat.Bullet.Style)
             If sStyle.Contains("RomanUC") Then
-                MCQuestion.BulletStyle = Lorvonia.TTSessionLibrary.TTBulletStyle.RomanUC
+                MCQuestion.BulletStyle = Lorvonia.TTSessionLibrary.TTBulletStyle.ROMAN_UPPER
                 ' Letter and Roman styles clear the zero-based flag, so a later switch back to
                 ' numbers is treated as Numeric.
                 answerShape.Tags.Add("Zerobased", "False")
             ElseIf sStyle.Contains("RomanLC") Then
-                MCQuestion.BulletStyle = Lorvonia.TTSessionLibrary.TTBulletStyle.RomanLC
+                MCQuestion.BulletStyle = Lorvonia.TTSessionLibrary.TTBulletStyle.ROMAN_LOWER
                 answerShape.Tags.Add("Zerobased", "False")
             ElseIf sStyle.Contains("AlphaUC") Then
-                MCQuestion.BulletStyle = Lorvonia.TTSessionLibrary.TTBulletStyle.UC
+                MCQuestion.BulletStyle = Lorvonia.TTSessionLibrary.TTBulletStyle.ALPHA_UPPER
                 answerShape.Tags.Add("Zerobased", "False")
             ElseIf sStyle.Contains("AlphaLC") Then
-                MCQuestion.BulletStyle = Lorvonia.TTSessionLibrary.TTBulletStyle.LC
+                MCQuestion.BulletStyle = Lorvonia.TTSessionLibrary.TTBulletStyle.ALPHA_LOWER
                 answerShape.Tags.Add("Zerobased", "False")
             Else
                 ' A missing tag reads as empty. Defaulting it to "False" keeps CBool from failing.

@@ -35,7 +35,7 @@ Public Class TPMultichoiceSlide
         Dim paragraphsAddNumber As Integer
         Dim bulletNumber As Integer
 
-        Dim session As New TTSession(TTSessionType.ttLocal)
+        Dim session As New TTSession(TTSessionType.DraleZa)
         ' Set Question Type
         _slide = slide
         
@@ -46,14 +46,14 @@ Public Class TPMultichoiceSlide
             ' One allowed response means single choice. More than one means priority ranking when
             ' PriorityRanking is "True", otherwise multiple response.
             If CInt(slide.Tags("NumResponses")) = 1 Then
-                _question = session.AddQuestion(TTQuestionType.ttMC)
+                _question = session.AddQuestion(TTQuestionType.SingleResponse)
             ElseIf slide.Tags("PriorityRanking") = "True" Then
-                _question = session.AddQuestion(TTQuestionType.ttPriority)
+                _question = session.AddQuestion(TTQuestionType.PriorityRanking)
             Else
-                _question = session.AddQuestion(TTQuestionType.ttMR)
+                _question = session.AddQuestion(TTQuestionType.MultiResponse)
             End If
         Else
-            _question = session.AddQuestion(TTQuestionType.ttMC)
+            _question = session.AddQuestion(TTQuestionType.SingleResponse)
         End If
         Dim question As MultiChoiceQuestion = _question
 
@@ -88,19 +88,19 @@ Public Class TPMultichoiceSlide
             ' missing or unknown tag falls to numeric.
             Select Case answerShape.Tags("BulletType")
                 Case "ppBulletAlphaLCPeriod", "ppBulletAlphaLCParenRight"
-                    question.BulletStyle = TTBulletStyle.ttAlphaLower
+                    question.BulletStyle = TTBulletStyle.ALPHA_LOWER
                     answerShape.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PpNumberedBulletStyle.ppBulletAlphaLCPeriod
                 Case "ppBulletAlphaUCPeriod", "ppBulletAlphaUCParenRight"
-                    question.BulletStyle = TTBulletStyle.ttAlphaUpper
+                    question.BulletStyle = TTBulletStyle.ALPHA_UPPER
                     answerShape.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PpNumberedBulletStyle.ppBulletAlphaUCPeriod
                 Case "ppBulletRomanLCPeriod"
-                    question.BulletStyle = TTBulletStyle.ttRomanLower
+                    question.BulletStyle = TTBulletStyle.ROMAN_LOWER
                     answerShape.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PpNumberedBulletStyle.ppBulletRomanLCPeriod
                 Case "ppBulletRomanUCPeriod"
-                    question.BulletStyle = TTBulletStyle.ttRomanUpper
+                    question.BulletStyle = TTBulletStyle.ROMAN_UPPER
                     answerShape.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PpNumberedBulletStyle.ppBulletRomanUCPeriod
                 Case Else
-                    question.BulletStyle = TTBulletStyle.ttNumeric
+                    question.BulletStyle = TTBulletStyle.NUMERIC
                     answerShape.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PpNumberedBulletStyle.ppBulletArabicPeriod
             End Select
         End If
@@ -109,17 +109,17 @@ Public Class TPMultichoiceSlide
         ' values are read only for a plain multichoice slide.
         If slide.Tags("Demographic") = "True" Then
             If slide.Tags("TeamAssign") = "True" Then
-                slide.Tags.Add("Type", CStr(TP_SLIDE_TEAM_ASSIGNMENT))
+                slide.Tags.Add("Type", CStr(CLng(ITPSlide.TPSlideType.TeamAssignmentSlide)))
                 question.Team = True
             Else
-                slide.Tags.Add("Type", CStr(TP_SLIDE_DEMO_MULTIPLECHOICE))
+                slide.Tags.Add("Type", CStr(CLng(ITPSlide.TPSlideType.GroupAssignmentSlide)))
                 question.GroupAssignment = True
             End If
 
         ElseIf slide.Tags("PriorityRanking") = "True" Then
-            slide.Tags.Add("Type", CStr(TP_SLIDE_PRIORITY_RANK))
+            slide.Tags.Add("Type", CStr(CLng(ITPSlide.TPSlideType.PriorityRankingSlide)))
         Else
-            slide.Tags.Add("Type", CStr(TP_SLIDE_MULTICHOICE))
+            slide.Tags.Add("Type", CStr(CLng(ITPSlide.TPSlideType.MultiChoiceSlide)))
 
 
             If slide.Tags("Values") <> "" Then
@@ -130,9 +130,9 @@ Public Class TPMultichoiceSlide
                     ' INCORRECT (any case) leave the answer's value type unchanged.
                     If count < question.AnswerCount Then
                         If values(count).ToUpper = "CORRECT" Then
-                            question.Answers(count).ValueType = TTValueType.ttCorrect
+                            question.Answers(count).ValueType = TTValueType.Correct
                         ElseIf values(count).ToUpper = "INCORRECT" Then
-                            question.Answers(count).ValueType = TTValueType.ttIncorrect
+                            question.Answers(count).ValueType = TTValueType.Incorrect
                         End If
 
                     End If
@@ -160,7 +160,7 @@ Public Class TPMultichoiceSlide
 
 
         If slide.Tags("Zerobased") = "True" Then
-            question.BulletStyle = TTBulletStyle.ttZeroBased
+            question.BulletStyle = TTBulletStyle.NUMERIC_ZERO
             answerShape.Tags.Add("Zerobased", "True")
             For paragraphsAddNumber = 1 To answerShape.TextFrame.TextRange.Paragraphs(-1, -1).Count
                 ' Character codes start at 48, the ASCII digit '0', so paragraph 1 shows "0",
@@ -241,22 +241,22 @@ Public Class TPMultichoiceSlide
         ' to "True" only for the zero-based style.
         shp.Tags.Add("Zerobased", "False")
         Select Case question.BulletStyle
-            Case TTBulletStyle.ttAlphaLower
+            Case TTBulletStyle.ALPHA_LOWER
                 shp.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PpNumberedBulletStyle.ppBulletAlphaLCPeriod
-            Case TTBulletStyle.ttAlphaUpper
+            Case TTBulletStyle.ALPHA_UPPER
                 shp.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PpNumberedBulletStyle.ppBulletAlphaUCPeriod
-            Case TTBulletStyle.ttRomanLower
+            Case TTBulletStyle.ROMAN_LOWER
                 shp.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PpNumberedBulletStyle.ppBulletRomanLCPeriod
-            Case TTBulletStyle.ttRomanUpper
+            Case TTBulletStyle.ROMAN_UPPER
                 shp.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PpNumberedBulletStyle.ppBulletRomanUCPeriod
-            Case TTBulletStyle.ttZeroBased
+            Case TTBulletStyle.NUMERIC_ZERO
                 shp.Tags.Add("Zerobased", "True")
                 For paragraphsAddNumber As Integer = 1 To shp.TextFrame.TextRange.Paragraphs(-1, -1).Count
                     ' Same numbering as in Convert2008Slide: code 47 + n gives '0' for the first
                     ' paragraph and '9' for the tenth.
                     shp.TextFrame.TextRange.Paragraphs(paragraphsAddNumber, -1).ParagraphFormat.Bullet.Character = 47 + paragraphsAddNumber
                 Next
-            Case Else 'TTBulletStyle.ttNumeric
+            Case Else 'TTBulletStyle.NUMERIC
                 shp.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PpNumberedBulletStyle.ppBulletArabicPeriod
         End Select
 
@@ -268,7 +268,7 @@ Public Class TPMultichoiceSlide
         Get
             ' The order matters: priority is checked before GroupAssignment, and GroupAssignment
             ' before Team.
-            If _question.TPQuestionType = TTQuestionType.ttPriority Then
+            If _question.TPQuestionType = TTQuestionType.PriorityRanking Then
                 Return "Priority Ranking"
             ElseIf _question.GroupAssignment Then
                 Return "Demographic"
@@ -285,7 +285,7 @@ Public Class TPMultichoiceSlide
         Get
             Dim st As ITPSlide.TPSlideType
 
-            If _question.TPQuestionType = TTQuestionType.ttPriority Then
+            If _question.TPQuestionType = TTQuestionType.PriorityRanking Then
                 st = ITPSlide.TPSlideType.PriorityRankingSlide
             ElseIf _question.GroupAssignment Then
                 st = ITPSlide.TPSlideType.GroupAssignmentSlide

@@ -35,7 +35,7 @@ Public MustInherit Class TPNonPollingSlide
         End Set
     End Property
 
-    Public ReadOnly Property PowerPointSlide As Slide
+    Public ReadOnly Property PowerPointSlide As Slide Implements ITPSlide.PowerPointSlide
         Get
             Return _slide
         End Get

@@ -18,11 +18,11 @@ Public Class TPNumericSlide
     End Property
 
 
-    Public Overrides Sub Convert2008Slide(ByRef slide As Interop.PowerPoint.Slide)
-        Dim input As New TTSession(TTSessionType.TTSessionTypeQuestionOnly)
+    Public Overrides Sub Convert2008Slide(ByRef slide As Microsoft.Office.Interop.PowerPoint.Slide)
+        Dim input As New TTSession(TTSessionType.QuestionList)
         _slide = slide
         slide.Tags.Add("Type", "103")
-        _question = input.AddQuestion(TTQuestionType.TTQuestionTypeNumeric)
+        _question = input.AddQuestion(TTQuestionType.Numeric)
 
         Dim nr As NumericResponseQuestion = _question
         nr.ShowResults = True
@@ -33,25 +33,25 @@ Public Class TPNumericSlide
         If slide.Tags.Item("IncorrectPointValue") <> "" Then nr.ScoringInfo.Incorrect = Val(slide.Tags("IncorrectPointValue"))
         If slide.Tags.Item("Values") <> "" Then
             Select Case slide.Tags.Item("Values").ToUpper()
-                Case "CORRECT" : nr.ScoringInfo.KeywordValueType = TTValueType.TTValueTypeCorrect
-                Case "INCORRECT" : nr.ScoringInfo.KeywordValueType = TTValueType.TTValueTypeIncorrect
-                Case "NO VALUE" : nr.ScoringInfo.KeywordValueType = TTValueType.TTValueTypeNone
+                Case "CORRECT" : nr.ScoringInfo.KeywordValueType = TTValueType.Correct
+                Case "INCORRECT" : nr.ScoringInfo.KeywordValueType = TTValueType.Incorrect
+                Case "NO VALUE" : nr.ScoringInfo.KeywordValueType = TTValueType.NoValue
             End Select
         End If
         If slide.Tags.Item("Keywords") <> "" Then
-            nr.NumericValueType = NumericResponseValueType.NumericResponseValueTypeAcceptable
+            nr.NumericValueType = NumericResponseValueType.CorrectAndRange
             nr.AcceptableValue = Val(slide.Tags.Item("Keywords"))
             nr.UseCorrectAnswerIndicator = True
         End If
-        nr.ScoringInfo.KeywordValueType = TTValueType.TTValueTypeCorrect
+        nr.ScoringInfo.KeywordValueType = TTValueType.Correct
 
         If slide.Tags.Item("NRMinimum") <> "" Then
-            If nr.NumericValueType = NumericResponseValueType.NumericResponseValueTypeAcceptable Then
+            If nr.NumericValueType = NumericResponseValueType.CorrectAndRange Then
                 ' Depends on the Keywords block running first: with an acceptable value already
                 ' set, the type becomes minimum plus acceptable instead of minimum alone.
-                nr.NumericValueType = NumericResponseValueType.NumericResponseValueTypeMinimum + NumericResponseValueType.NumericResponseValueTypeAcceptable
+                nr.NumericValueType = NumericResponseValueType.RangeOnly + NumericResponseValueType.CorrectAndRange
             Else
-                nr.NumericValueType = NumericResponseValueType.NumericResponseValueTypeMinimum
+                nr.NumericValueType = NumericResponseValueType.RangeOnly
             End If
             nr.MinimumValue = Val(slide.Tags.Item("NRMinimum"))
         End If
@@ -74,7 +74,7 @@ Public Class TPNumericSlide
         MyBase.Convert2008Slide(slide)
         SaveSlide()
     End Sub
-    Public Overrides Sub PopulateSlide(ByRef slide As Interop.PowerPoint.Slide)
+    Public Overrides Sub PopulateSlide(ByRef slide As Microsoft.Office.Interop.PowerPoint.Slide)
         MyBase.PopulateSlide(slide)
         Dim nr As NumericResponseQuestion = _question
         ' Expects the base call to leave at least two shapes; the second is removed before the

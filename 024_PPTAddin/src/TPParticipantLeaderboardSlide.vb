@@ -3,6 +3,7 @@ Imports Microsoft.Office.Interop
 Imports Microsoft.Office.Interop.PowerPoint
 Imports Turning
 Imports Turning.TTNamedPipe
+Imports TTMessage = Turning.TTNamedPipe.TTMessage
 Imports Turning.TTNamedPipe.Messages
 Imports Lorvonia.TTSessionLibrary
 

@@ -226,15 +226,15 @@ Partial Public MustInherit Class TPPollingSlide
             ' _question must be a MultiChoiceQuestion at this point, because DirectCast throws if
             ' it is not.
             Select Case DirectCast(_question, Lorvonia.TTSessionLibrary.MultiChoiceQuestion).BulletStyle
-                Case Lorvonia.TTSessionLibrary.TTBulletStyle.alpha
+                Case Lorvonia.TTSessionLibrary.TTBulletStyle.ALPHA_LOWER
                     placeHolder.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletAlphaLCPeriod
-                Case Lorvonia.TTSessionLibrary.TTBulletStyle.ALPHAUC
+                Case Lorvonia.TTSessionLibrary.TTBulletStyle.ALPHA_UPPER
                     placeHolder.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletAlphaUCPeriod
-                Case Lorvonia.TTSessionLibrary.TTBulletStyle.ROMANLC
+                Case Lorvonia.TTSessionLibrary.TTBulletStyle.ROMAN_LOWER
                     placeHolder.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletRomanLCPeriod
-                Case Lorvonia.TTSessionLibrary.TTBulletStyle.ROMAN
+                Case Lorvonia.TTSessionLibrary.TTBulletStyle.ROMAN_UPPER
                     placeHolder.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletRomanUCPeriod
-                Case Lorvonia.TTSessionLibrary.TTBulletStyle.ArabicZero
+                Case Lorvonia.TTSessionLibrary.TTBulletStyle.NUMERIC_ZERO
                     placeHolder.Tags.Add("Zerobased", "True")
                     ' Paragraphs(-1, -1) covers the whole text, so count is the number of answer
                     ' lines.
@@ -309,7 +309,7 @@ Partial Public MustInherit Class TPPollingSlide
                 _slideObjects.Add(oCountdownGemstone)
                 result = oCountdownGemstone
 
-            Case TPCountdownTimer.TpCountdownType.EXTERNAL
+            Case TPCountdownTimer.TpCountdownType.FLEXIBLE
                 oCountdownExternal.AddObject(_question, Me)
                 _slideObjects.Add(oCountdownExternal)
                 result = oCountdownExternal
@@ -393,7 +393,7 @@ Partial Public MustInherit Class TPPollingSlide
                 oStat_Median.AddObject(_question, Me)
                 _slideObjects.Add(oStat_Median)
 
-            Case TPStats.TpStatsType.STDEV
+            Case TPStats.TpStatsType.STANDARD_DEVIATION
                 oStat_StandardDeviation.AddObject(_question, Me)
                 _slideObjects.Add(oStat_StandardDeviation)
 
@@ -435,15 +435,15 @@ Partial Public MustInherit Class TPPollingSlide
 
     Public Overridable Sub AddGrid(ByVal iTPSlideType As ITPSlide.TPSlideType, ByVal iTPGridType As TpGridType) Implements ITPSlide.AddGrid
         Select Case iTPGridType
-            Case TpGridType.ResponseGrid
-                _question.ResponseGrid = TTQuestion.TTResponseGrid.ANSWERGRID
-            Case TpGridType.GraphGrid
-                _question.ResponseGrid = TTQuestion.TTResponseGrid.GRAPHIC
+            Case TpGridType.RESPONSE_GRID
+                _question.ResponseGrid = TTQuestion.TTResponseGrid.RESPONSE
+            Case TpGridType.NON_RESPONSE_GRID
+                _question.ResponseGrid = TTQuestion.TTResponseGrid.NONRESPONSE
             Case TpGridType.None
-                ' Any grid type not listed falls to NOTSET.
+                ' The response table is the one grid type not listed.
                 _question.ResponseGrid = TTQuestion.TTResponseGrid.NONE
             Case Else
-                _question.ResponseGrid = TTQuestion.TTResponseGrid.NOTSET
+                _question.ResponseGrid = TTQuestion.TTResponseGrid.TABLE
         End Select
 
         ' The slide is saved on every call, whatever grid type was chosen.
@@ -459,21 +459,21 @@ Partial Public MustInherit Class TPPollingSlide
                 _chart = Nothing
             Case ITPChart.TpChartType.WORDCLOUD
                 _chart = New TPWordCloudChart(Me)
-            Case ITPChart.TpChartType.HORIZONTAL
+            Case ITPChart.TpChartType.VERTICAL
                 _chart = New VariableCustomImageChart(Me, iTPChartType)
-            Case ITPChart.TpChartType.HORIZONTAL_OFFSET
+            Case ITPChart.TpChartType.HORIZONTAL
                 ' For short-answer and numeric slides this returns before the culture switch.
                 ' _chart keeps its previous value and the settings pane is not refreshed.
                 If iTPSlideType = ITPSlide.TPSlideType.ShortAnswerSlide OrElse iTPSlideType = ITPSlide.TPSlideType.NumericSlide Then Return
                 _chart = New HorizontalCustomImageChart(Me)
-            Case ITPChart.TpChartType.VERTICAL_OFFSET
+            Case ITPChart.TpChartType.OFFSET
                 If iTPSlideType = ITPSlide.TPSlideType.ShortAnswerSlide OrElse iTPSlideType = ITPSlide.TPSlideType.NumericSlide Then Return
                 _chart = New OffsetCustomImageChart(Me)
             Case ITPChart.TpChartType.PIE,
-                 ITPChart.TpChartType.STACK_100,
-                 ITPChart.TpChartType.STACK_Bar
+                 ITPChart.TpChartType.DISTRIBUTEDPIE,
+                 ITPChart.TpChartType.DOUGHNUT
                 _chart = New VariableCustomImageChart(Me, iTPChartType)
-            Case ITPChart.TpChartType.RESPONSEPERCENT
+            Case ITPChart.TpChartType.RESPONSESONLY
                 If iTPSlideType = ITPSlide.TPSlideType.ShortAnswerSlide OrElse iTPSlideType = ITPSlide.TPSlideType.NumericSlide Then Return
                 _chart = New TPResponsesOnlyGraph(Me)
             Case ITPChart.TpChartType.M2M

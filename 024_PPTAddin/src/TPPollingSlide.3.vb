@@ -65,7 +65,7 @@ Partial Public MustInherit Class TPPollingSlide
                         ' Label formats other than VALUES and BULLETS write no tag, but are
                         ' still stored in _labelFormat and trigger a refresh.
                         Select Case _labelFormat
-                            Case TTTPSettings.LabelFormat.VALUES
+                            Case TTTPSettings.LabelFormat.TEXT
                                 shape.Tags.Add("LabelFormat", "0")
                             Case TTTPSettings.LabelFormat.BULLETS
                                 shape.Tags.Add("LabelFormat", "1")
@@ -167,15 +167,15 @@ Partial Public MustInherit Class TPPollingSlide
                 Select Case _question.TPQuestionType
                     ' For these question types first-response-only is always forced off,
                     ' whatever the value. Only other types take the value.
-                    Case TTQuestionType.ASK_BOX
+                    Case TTQuestionType.M2M
                         _question.FirstResponseOnly = False
-                    Case TTQuestionType.FIVE_LIKERT_CHOICE
+                    Case TTQuestionType.MultiResponse
                         _question.FirstResponseOnly = False
-                    Case TTQuestionType.MULTI_CHOICE
+                    Case TTQuestionType.Matching
                         _question.FirstResponseOnly = False
-                    Case TTQuestionType.POINTS_POSSIBLE
+                    Case TTQuestionType.PriorityRanking
                         _question.FirstResponseOnly = False
-                    Case TTQuestionType.TOTAL_POINTS
+                    Case TTQuestionType.M2MLegacy
                         _question.FirstResponseOnly = False
 
                     Case Else
@@ -498,11 +498,11 @@ Partial Public MustInherit Class TPPollingSlide
         Dim thisEffect As Microsoft.Office.Interop.PowerPoint.Effect = Nothing
 
         Select Case slideObject.SlideObjectType
-            Case iTPSlideObject.TpSlideObjectType.POINTS_POSSIBLE, iTPSlideObject.TpSlideObjectType.POINTS_POSSIBLE_RESULT
+            Case iTPSlideObject.TpSlideObjectType.CORRECT_ANSWER_INDICATOR, iTPSlideObject.TpSlideObjectType.STATS
                 thisEffect = mainSequence.AddEffect(shape, MsoAnimEffect.msoAnimEffectFly, MsoAnimateByLevel.msoAnimateLevelNone, MsoAnimTriggerType.msoAnimTriggerOnPageClick)
-            Case iTPSlideObject.TpSlideObjectType.ASK_BOX_TEXT, iTPSlideObject.TpSlideObjectType.ASK_BOX_AUDIO, iTPSlideObject.TpSlideObjectType.ASK_BOX_VIDEO
+            Case iTPSlideObject.TpSlideObjectType.PROMPT, iTPSlideObject.TpSlideObjectType.RESPONSE_COUNTER, iTPSlideObject.TpSlideObjectType.PROMPT
                 thisEffect = mainSequence.AddEffect(shape, MsoAnimEffect.msoAnimEffectAppear, MsoAnimateByLevel.msoAnimateLevelNone, MsoAnimTriggerType.msoAnimTriggerOnPageClick)
-            Case iTPSlideObject.TpSlideObjectType.GRID
+            Case iTPSlideObject.TpSlideObjectType.RESPONSE_GRID
                 thisEffect = mainSequence.AddEffect(shape, MsoAnimEffect.msoAnimEffectAppear, MsoAnimateByLevel.msoAnimateLevelNone, MsoAnimTriggerType.msoAnimTriggerOnPageClick)
             Case iTPSlideObject.TpSlideObjectType.HOTSPOT_IMAGE
                 thisEffect = mainSequence.AddEffect(shape, MsoAnimEffect.msoAnimEffectAppear, MsoAnimateByLevel.msoAnimateLevelNone, MsoAnimTriggerType.msoAnimTriggerOnPageClick)
@@ -513,7 +513,7 @@ Partial Public MustInherit Class TPPollingSlide
                 ' animated, not the shape passed in.
                 Dim group As PPT.Shape = GetGroupShape(shape, "TWHotSpotResultShape")
                 thisEffect = mainSequence.AddEffect(group, MsoAnimEffect.msoAnimEffectAppear, MsoAnimateByLevel.msoAnimateLevelNone, MsoAnimTriggerType.msoAnimTriggerOnPageClick)
-            Case iTPSlideObject.TpSlideObjectType.COUNTDOWN_INDICATOR
+            Case iTPSlideObject.TpSlideObjectType.COUNTDOWN_TIMER
                 thisEffect = mainSequence.AddEffect(shape, MsoAnimEffect.msoAnimEffectAppear, MsoAnimateByLevel.msoAnimateLevelNone, MsoAnimTriggerType.msoAnimTriggerOnPageClick)
             ' Other object types get no effect, and nothing is positioned.
             Case Else

@@ -1,4 +1,5 @@
-Imports PPTAddin.iTPSlideObject
+Imports TPSlideType = PPTAddin.ITPSlide.TPSlideType
+Imports TpSlideObjectType = PPTAddin.iTPSlideObject.TpSlideObjectType
 
 Imports Lorvonia.TTSessionLibrary
 Imports Microsoft.Office.Core
@@ -156,13 +157,13 @@ Partial Public MustInherit Class TPPollingSlide
 
         ' Other object types get no effect, and the method does nothing for them.
         Select Case slideObject.SlideObjectType
-            Case TpSlideObjectType.QUESTION
+            Case TpSlideObjectType.PROMPT
                 newEff = mainSequence.AddEffect(shape, PowerPoint.MsoAnimEffect.msoAnimEffectAppear, , PowerPoint.MsoAnimTriggerType.msoAnimTriggerOnPageClick)
-            Case TpSlideObjectType.CHART
+            Case TpSlideObjectType.COUNTDOWN_TIMER
                 newEff = mainSequence.AddEffect(shape, PowerPoint.MsoAnimEffect.msoAnimEffectAppear, , PowerPoint.MsoAnimTriggerType.msoAnimTriggerOnPageClick)
             Case TpSlideObjectType.POLLING
                 newEff = mainSequence.AddEffect(shape, PowerPoint.MsoAnimEffect.msoAnimEffectAppear, , PowerPoint.MsoAnimTriggerType.msoAnimTriggerOnPageClick)
-            Case TpSlideObjectType.KEYWORDS
+            Case TpSlideObjectType.RESPONSE_COUNTER
                 newEff = mainSequence.AddEffect(shape, PowerPoint.MsoAnimEffect.msoAnimEffectAppear, , PowerPoint.MsoAnimTriggerType.msoAnimTriggerOnPageClick)
         End Select
 
@@ -254,7 +255,7 @@ Partial Public MustInherit Class TPPollingSlide
     End Sub
 
     Public Sub SetQuestion(ByVal question As TTQuestion)
-        Dim tempSessionToCopyQuestion As TTSession = New TTSession(TTSessionType.ttSessionTP)
+        Dim tempSessionToCopyQuestion As TTSession = New TTSession(TTSessionType.DraleZa)
         ' This clears the GUID on the caller's question object, before the copy is made.
         question.NarrativeGUID = Guid.Empty
         _question = tempSessionToCopyQuestion.CopyQuestion(question)
@@ -430,19 +431,19 @@ Partial Public MustInherit Class TPPollingSlide
             shapeAnswers.Tags.Add("Zerobased", "False")
 
             Select Case bulletStyle
-                Case TTBulletStyle.ttbAlphaLCPeriod
+                Case TTBulletStyle.ALPHA_LOWER
                     shapeAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletAlphaLCPeriod
                     shapeAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.StartValue = 1
-                Case TTBulletStyle.ttbAlphaUCPeriod
+                Case TTBulletStyle.ALPHA_UPPER
                     shapeAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletAlphaUCPeriod
                     shapeAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.StartValue = 1
-                Case TTBulletStyle.ttbRomanLCPeriod
+                Case TTBulletStyle.ROMAN_LOWER
                     shapeAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletRomanLCPeriod
                     shapeAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.StartValue = 1
-                Case TTBulletStyle.ttbRomanUCPeriod
+                Case TTBulletStyle.ROMAN_UPPER
                     shapeAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletRomanUCPeriod
                     shapeAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.StartValue = 1
-                Case TTBulletStyle.ttbZerobased
+                Case TTBulletStyle.NUMERIC_ZERO
                     shapeAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.Type = PowerPoint.PpBulletType.ppBulletNumbered
                     shapeAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletArabicPeriod
                     shapeAnswers.Tags.Add("Zerobased", "True")

@@ -1,10 +1,11 @@
+Imports Turning.Repository.Repository.TTLog
 Imports System.Text
 Imports PPTAddin.TPSlides
 Imports System.IO
 Imports System.Windows.Forms
 Imports Lorvonia.TTSessionLibrary
 Imports Microsoft.Office.Interop
-Imports PPTAddin.ITPSlide
+Imports TPSlideType = PPTAddin.ITPSlide.TPSlideType
 Imports Turning.TTNamedPipe
 Imports TTImport
 Imports CYVIRO
@@ -426,7 +427,7 @@ Partial Public MustInherit Class TPPollingSlide
 
     Public Overridable Sub HandleFeedback(ByVal deviceID As String, ByVal feedback As String) Implements ITPSlide.HandleFeedback
         ' Unlike HandleResponse, the device ID is passed through LTrimZeros here.
-        g_oSession.AddFeedback(New TTMessage(TTMessage.MessageType.Feedback, feedback, PublicMethods.LTrimZeros(deviceID), ""))
+        g_oSession.AddFeedback(New Lorvonia.TTSessionLibrary.TTMessage(Lorvonia.TTSessionLibrary.TTMessage.MessageType.INDIVIDUAL_TO_PRESENTER, feedback, PublicMethods.LTrimZeros(deviceID), ""))
     End Sub
 
     Public Overridable Sub HandleColorSchemeChanged() Implements ITPSlide.HandleColorSchemeChanged
@@ -532,7 +533,7 @@ Partial Public MustInherit Class TPPollingSlide
     Private Function FixLightenColor(ByVal source As Integer, ByVal percent As Integer) As Integer
         Dim tmpColor As Color
         tmpColor = Color.FromArgb((source Mod 256) * 65536 + (source \ 256 Mod 256) * 256 + source \ 65536)
-        tmpColor = LightenColor(tmpColor, percent)
+        tmpColor = TTStyle.LightenColor(tmpColor, percent)
         Return tmpColor.ToArgb
     End Function
 

@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Text
 Imports Microsoft.Office.Core
 Imports Turning.TTNamedPipe
+Imports TTMessage = Turning.TTNamedPipe.TTMessage
 Imports Lorvonia.TTSessionLibrary
 Imports Lorvonia.TTSessionLibrary.TTQuestion
 Imports Lorvonia.TTSessionLibrary.TTResults
@@ -67,7 +68,7 @@ Partial Public MustInherit Class TPPollingSlide
                 ' Tags hold numbers as text. Only FRACTION_AND_PERCENTAGE reports "False", and any
                 ' other numeric value reports "True". Non-numeric text makes CDbl throw, which
                 ' this method does not catch.
-                If CDbl(shpChart.Tags("NumberFormat")) = TTTPSettings.DataValueFormat.FRACTION_AND_PERCENTAGE Then
+                If CDbl(shpChart.Tags("NumberFormat")) = TTTPSettings.DataValueFormat.ABS_COUNT Then
                     message.Value("ChartDisplaysPercent") = "False"
                 Else
                     message.Value("ChartDisplaysPercent") = "True"
@@ -132,13 +133,13 @@ Partial Public MustInherit Class TPPollingSlide
         Dim gridmessage As TTMessage = Nothing
         ' Only the twelve, eight and five grids send a message. Any other value sends none.
         Select Case _question.ResponseGrid
-            Case TTResponseGrid.QwkResponseGridTwelve
+            Case TTResponseGrid.TABLE
                 gridmessage = ControlModule.g_oPipeClient.CreateMessage(Messages.ClientMessages.ClientMessage_ShowResponseGrid12)
                 ControlModule.g_oPipeClient.SendMessage(gridmessage)
-            Case TTResponseGrid.QwkResponseGridEight
+            Case TTResponseGrid.RESPONSE
                 gridmessage = ControlModule.g_oPipeClient.CreateMessage(Messages.ClientMessages.ClientMessage_ShowResponseGrid8)
                 ControlModule.g_oPipeClient.SendMessage(gridmessage)
-            Case TTResponseGrid.QwkResponseGridFive
+            Case TTResponseGrid.NONRESPONSE
                 gridmessage = ControlModule.g_oPipeClient.CreateMessage(Messages.ClientMessages.ClientMessage_ShowResponseGrid5)
                 ControlModule.g_oPipeClient.SendMessage(gridmessage)
         End Select
@@ -662,7 +663,7 @@ Partial Public MustInherit Class TPPollingSlide
         End If
 
         'TUR-525 New code with screenshots
-        If Not ControlModule.g_oSettings.ResponseWareTextOnly AndAlso CInt(ControlModule.g_oSettings.ResponseWareRender) = TPResponseWare.PowerPointImageRender.PictureSceneresponder Then
+        If Not ControlModule.g_oSettings.ResponseWareTextOnly AndAlso CInt(ControlModule.g_oSettings.ResponseWareRender) = TTTPSettings.ResponseWareRendering.SLIDE_EXPORT Then
             ' The image key joins the question GUID and slide index, so moving the slide changes
             ' the key.
             Dim slideShot = SlideShotManager.SlideShotImage(_question.GUID.ToString & "." & CStr(_slide.SlideIndex), _slide)

@@ -123,31 +123,31 @@ Partial Public MustInherit Class TPPollingSlide
                 ' CInt throws on non-numeric text. Codes not listed add no Type tag.
                 Select Case CInt(oChartShape.Tags.Item("ChartType"))
                     Case 0
-                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.GRID)
+                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.VERTICAL)
                     Case 1
-                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.PIE3D)
+                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.PIE)
                     Case 2
-                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.BAR3D)
+                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.HORIZONTAL)
                     Case 3
-                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.DOUGHNUT3D)
+                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.DOUGHNUT)
                     Case 4
-                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.PYRAMID3D)
+                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.VERTICAL)
                     Case 9
                         oChartShape.Tags.Add("Type", ITPChart.TpChartType.VERTICAL)
                     Case 50
-                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.TPPIE)
+                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.PIE)
                     Case 51
-                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.BARRESPONSES)
+                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.RESPONSESONLY)
                     Case 52
-                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.DASHBOARDPIE)
+                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.PIE)
                     Case 53
-                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.DASHBOARDBAR)
+                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.HORIZONTAL)
                     Case 54
-                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.DASHBOARDDOUGHNUT)
+                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.DOUGHNUT)
                     Case 55
                         oChartShape.Tags.Add("Type", ITPChart.TpChartType.RESPONSESONLY)
                     Case 56
-                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.TPVERTICAL)
+                        oChartShape.Tags.Add("Type", ITPChart.TpChartType.VERTICAL)
                 End Select
             End If
 
@@ -155,20 +155,20 @@ Partial Public MustInherit Class TPPollingSlide
                 ' Formats other than these four add no NumberFormat tag.
                 Select Case oSlide.Tags.Item("ValueFormat")
                     Case "0"
-                        oChartShape.Tags.Add("NumberFormat", TTTPSettings.DataValueFormat.VALUES)
+                        oChartShape.Tags.Add("NumberFormat", TTTPSettings.DataValueFormat.ABS_COUNT)
                     Case "0%"
-                        oChartShape.Tags.Add("NumberFormat", TTTPSettings.DataValueFormat.PERCENTAGE_WHOLE_NUMBER)
+                        oChartShape.Tags.Add("NumberFormat", TTTPSettings.DataValueFormat.PER_0_DEC)
                     Case "0.0%"
-                        oChartShape.Tags.Add("NumberFormat", TTTPSettings.DataValueFormat.PERCENTAGE_1_DECIMAL)
+                        oChartShape.Tags.Add("NumberFormat", TTTPSettings.DataValueFormat.PER_1_DEC)
                     Case "0.00%"
-                        oChartShape.Tags.Add("NumberFormat", TTTPSettings.DataValueFormat.PERCENTAGE_2_DECIMAL)
+                        oChartShape.Tags.Add("NumberFormat", TTTPSettings.DataValueFormat.PER_2_DEC)
                 End Select
             End If
             ' Anything other than "0", including a missing tag, gives percentage labels.
             If oSlide.Tags.Item("ChartLabels") = "0" Then
-                oChartShape.Tags.Add("LabelFormat", TTTPSettings.TpChartLabelFormat.VALUE)
+                oChartShape.Tags.Add("LabelFormat", TTTPSettings.LabelFormat.TEXT)
             Else
-                oChartShape.Tags.Add("LabelFormat", TTTPSettings.TpChartLabelFormat.PERCENTAGE)
+                oChartShape.Tags.Add("LabelFormat", TTTPSettings.LabelFormat.BULLETS)
             End If
 
             If oSlide.Tags.Item("ChartColors") <> "" Then
@@ -361,7 +361,7 @@ Partial Public MustInherit Class TPPollingSlide
                             oSlide.Shapes.Item(i).AnimationSettings.Animate = 0
                             oSlide.Shapes.Item(i).name = "CAI" & CStr(iCorrectIndicators)
                             oSlide.Shapes.Item(i).Tags.Add("IsCAI", "True")
-                            oSlide.Shapes.Item(i).Tags.Add("Type", ITPSlide.TPSlideType.CorrectAnswerIndicatorSlide)
+                            oSlide.Shapes.Item(i).Tags.Add("Type", TPCorrectAnswerIndicator.TpCorrectAnswerIndicatorType.CUSTOM)
                             If iCorrectIndicators > 1 Then
                                 iCustController.AddAnimation(Me, oSlide.Shapes.Item(i), True)
                             Else
@@ -410,7 +410,7 @@ Partial Public MustInherit Class TPPollingSlide
     Private Sub _Question_TTPropertyChanged(propertyName As String) Handles _question.TTPropertyChanged
         ' Changes raised while loading are skipped, so loading neither writes tags nor saves.
         If isLoading Then Exit Sub
-        TTLog.Log(TTLog.LogEventType.ActionEvent, "TPPollingSlide.TTPropertyChanged  [" & propertyName & "] = " & Me._question.TTProperty(propertyName))
+        TTLog.LogMessage(TTLog.LogEventType.ActionEvent, "TPPollingSlide.TTPropertyChanged  [" & propertyName & "] = " & Me._question.TTProperty(propertyName))
 
         Select Case propertyName.ToUpper
             Case "LIVECHARTING"

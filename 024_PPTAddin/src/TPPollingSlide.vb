@@ -132,7 +132,7 @@ Partial Public MustInherit Class TPPollingSlide
     ''' <summary>
     ''' Gets the PowerPoint Slide
     ''' </summary>
-    Public ReadOnly Property PowerPointSlide As PowerPoint.Slide
+    Public ReadOnly Property PowerPointSlide As PowerPoint.Slide Implements ITPSlide.PowerPointSlide, ITPResultSlide.PowerPointSlide
         Get
             Return _slide
         End Get
@@ -389,11 +389,11 @@ Partial Public MustInherit Class TPPollingSlide
             ' again before the old shape is deleted. A grid of any other type is only deleted.
             Dim gridType As TpGridType = CType(shp.Tags("Type"), TpGridType)
             Select Case gridType
-                Case TpGridType.Medium
+                Case TpGridType.RESPONSE_GRID
                     AddGrid(SlideType, gridType)
-                Case TpGridType.Small
+                Case TpGridType.NON_RESPONSE_GRID
                     AddGrid(SlideType, gridType)
-                Case TpGridType.Large
+                Case TpGridType.RESPONSE_TABLE
                     AddGrid(SlideType, gridType)
             End Select
             shp.Delete()
@@ -413,16 +413,16 @@ Partial Public MustInherit Class TPPollingSlide
         For Each slideObject As TPSlideObject In _slideObjects
             Select Case slideObject.SlideObjectType
                 ' Correct answer indicators are left as they are here.
-                Case iTPSlideObject.TpSlideObjectType.CorrectAnswerIndicator
+                Case iTPSlideObject.TpSlideObjectType.CORRECT_ANSWER_INDICATOR
 
-                Case iTPSlideObject.TpSlideObjectType.CountdownTimer
+                Case iTPSlideObject.TpSlideObjectType.COUNTDOWN_TIMER
                     slideObject.ReinsertObject(Common.GetShape(PowerPointSlide, "TPCountdown"), _question, Me)
                 Case iTPSlideObject.TpSlideObjectType.Stats
                     Dim stats As TPStats = DirectCast(slideObject, TPStats)
                     ' Each statistic is looked up by its own shape name, which ends in its
                     ' StatsType.
                     stats.ReinsertObject(Common.GetShape(PowerPointSlide, "TPStat_" & stats.StatsType), _question, Me)
-                Case iTPSlideObject.TpSlideObjectType.ResponseCounter
+                Case iTPSlideObject.TpSlideObjectType.RESPONSE_COUNTER
                     slideObject.ReinsertObject(Common.GetShape(PowerPointSlide, "TPResponseCounter"), _question, Me)
                 Case iTPSlideObject.TpSlideObjectType.Prompt
                     ' Prompts are not reinserted. They only get their appear animation rebuilt.
@@ -493,7 +493,7 @@ Partial Public MustInherit Class TPPollingSlide
                             _slideObjects.Add(New TPStar())
                         Case TPCorrectAnswerIndicator.TpCorrectAnswerIndicatorType.Arrow
                             _slideObjects.Add(New TPArrow())
-                        Case TPCorrectAnswerIndicator.TpCorrectAnswerIndicatorType.BlinkingRectangle
+                        Case TPCorrectAnswerIndicator.TpCorrectAnswerIndicatorType.BLINKING_RECTANGLE
                             _slideObjects.Add(New TPBlinkingRectangle())
                         Case TPCorrectAnswerIndicator.TpCorrectAnswerIndicatorType.Custom
                             _slideObjects.Add(New TPCustom())
@@ -521,7 +521,7 @@ Partial Public MustInherit Class TPPollingSlide
                             _slideObjects.Add(New TPStatsMean())
                         Case TPStats.TpStatsType.Median
                             _slideObjects.Add(New TPStatsMedian())
-                        Case TPStats.TpStatsType.StandardDeviation
+                        Case TPStats.TpStatsType.STANDARD_DEVIATION
                             _slideObjects.Add(New TPStatsStandardDeviation())
                         Case TPStats.TpStatsType.Variance
                             _slideObjects.Add(New TPStatsVariance())

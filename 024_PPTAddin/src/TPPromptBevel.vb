@@ -20,7 +20,7 @@ Public Class TPPromptBevel
         ' Created off-slide at -1000,-1000, then positioned once its size is known.
         promptShape = slide.PowerPointSlide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeBevel, -1000, -1000, 180, 35)
         promptShape.Name = "TPPrompt"
-        promptShape.Tags.Add("Type", CStr(iTPSlideObject.TpSlideObjectType.PROMPT))
+        promptShape.Tags.Add("Type", CStr(TpPromptType.BEVEL))
         promptShape.Fill.Transparency = 0.5
         promptShape.Line.Weight = 2
         ' For example, a 720x540 slide and a 180x35 prompt give Top = 495 and Left = 270.

@@ -5,6 +5,7 @@ Imports Microsoft.Office.Interop
 Imports Microsoft.Office.Interop.Graph
 Imports Microsoft.Office.Interop.PowerPoint
 Imports Turning.TTNamedPipe
+Imports TTMessage = Turning.TTNamedPipe.TTMessage
 Imports Lorvonia.TTSessionLibrary
 Imports CYVIRO
 
@@ -179,14 +180,14 @@ Friend Class TPRankingChartSlide
         Dim i As Integer
 
         oMsgReq = g_oPipeClient.CreateMessage(Messages.ClientMessages.TPMSG_GETRANKINGDATA)
-        oMsgReq("RankingData") = oData.SaveText
+        oMsgReq.Value("RankingData") = oData.SaveText
 
         ' Waits up to 2000 ms. With no response the result is "", so the datasheet is cleared and
         ' nothing is pasted into it.
         oMsgResp = g_oPipeClient.GetData(oMsgReq, 2000)
 
         If Not oMsgResp Is Nothing Then
-            oRankings = TTRankingItem.LoadText(oMsgResp("Results"))
+            oRankings = TTRankingItem.LoadText(oMsgResp.Value("Results"))
 
             If oRankings.Count > 0 Then
                 ' With no Y axis every item sits at Y = 0. With no Z axis every bubble gets the
@@ -362,10 +363,10 @@ Friend Class TPRankingChartSlide
             .DisplayBlanksAs = Graph.XlDisplayBlanksAs.xlInterpolated
 
             .ChartType = Graph.XlChartType.xl3DColumn
-            .Rotation = 50
-            .Elevation = 15
-            .RightAngleAxes = True
-            .GapDepth = 0
+            CObj(oChartGraph).Rotation = 50
+            CObj(oChartGraph).Elevation = 15
+            CObj(oChartGraph).RightAngleAxes = True
+            CObj(oChartGraph).GapDepth = 0
             .Walls.Border.Weight = 1
 
             .HasLegend = True

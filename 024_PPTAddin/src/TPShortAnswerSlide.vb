@@ -39,12 +39,12 @@ Public Class TPShortAnswerSlide
             ' Values other than these three leave the keyword value type unchanged.
             Select Case oSlide.Tags.Item("Values").ToUpper
                 Case "CORRECT"
-                    oQ.ScoringInfo.KeywordValueType = TTSessionLibrary.TTValueType.Percent
+                    oQ.ScoringInfo.KeywordValueType = TTSessionLibrary.TTValueType.Correct
 
                 Case "INCORRECT"
-                    oQ.ScoringInfo.KeywordValueType = TTSessionLibrary.TTValueType.Negative
+                    oQ.ScoringInfo.KeywordValueType = TTSessionLibrary.TTValueType.Incorrect
                 Case "NO VALUE"
-                    oQ.ScoringInfo.KeywordValueType = TTSessionLibrary.TTValueType.Off
+                    oQ.ScoringInfo.KeywordValueType = TTSessionLibrary.TTValueType.NoValue
 
             End Select
 
@@ -65,7 +65,7 @@ Public Class TPShortAnswerSlide
         End If
         oQ.ShowResults = True
         If oSlide.Tags.Item("Values") = "Correct" Then
-            oQ.ScoringInfo.KeywordValueType = TTSessionLibrary.TTValueType.Percent
+            oQ.ScoringInfo.KeywordValueType = TTSessionLibrary.TTValueType.Correct
         End If
         oSlide.Tags.Add("AutoOpenPoll", "True")
         oSlide.Tags.Add("AutoFormatChart", "True")

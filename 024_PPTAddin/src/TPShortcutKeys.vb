@@ -1,5 +1,5 @@
 Imports System.Windows.Forms
-Imports TTKeystrokes
+Imports Turning.Repository.TTKeystrokes
 Imports Turning.TTNamedPipe
 
 ''' <summary>

@@ -3,7 +3,7 @@ Imports System.Drawing.Imaging
 Imports System.Drawing.Text
 Imports System.Drawing.Drawing2D
 Imports System.IO
-Imports PPTAddin.ITPSlide
+Imports TPSlideType = PPTAddin.ITPSlide.TPSlideType
 Imports PowerPoint = Microsoft.Office.Interop.PowerPoint
 Imports Microsoft.Office.Core
 Public MustInherit Class TPSlideObject
@@ -12,6 +12,7 @@ Public MustInherit Class TPSlideObject
     Protected originalShape As ShapeDetails
     Protected oldShapeDetails As ShapeDetails = Nothing
 
+    Public MustOverride ReadOnly Property SlideObjectType As iTPSlideObject.TpSlideObjectType Implements iTPSlideObject.SlideObjectType
     Public MustOverride Sub AddObject(ByVal question As Lorvonia.TTSessionLibrary.TTQuestion, ByRef slide As TPPollingSlide) Implements iTPSlideObject.AddObject
     Public Sub ReinsertObject(ByVal original As PowerPoint.Shape, ByVal question As Lorvonia.TTSessionLibrary.TTQuestion, ByRef slide As TPPollingSlide)
         ' originalShape is set only while AddObject runs, so an override can copy the replaced

@@ -64,13 +64,13 @@ Module TPSlides
         ' These question types always accept more than the first response, whatever the
         ' FirstResponseOnly setting says.
         Select Case oQuestion.TPQuestionType
-            Case TTQuestionType.Wager, TTQuestionType.M2M, TTQuestionType.Matching, TTQuestionType.PriorityRanking, CType(1000, TTQuestionType)
+            Case TTQuestionType.M2M, TTQuestionType.Matching, TTQuestionType.PriorityRanking, CType(1000, TTQuestionType)
                 oQuestion.FirstResponseOnly = False
             Case Else
                 oQuestion.FirstResponseOnly = g_oSettings.AcceptFirstResponseOnly
         End Select
 
-        If oQuestion.BaseQuestionType = TTQuestionType.MultipleChoice Then
+        If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
             Dim oMCQ As MultiChoiceQuestion = oQuestion
             oMCQ.AllOrNothingScoring = g_oSettings.AllOrNothingScoring
             oMCQ.AllowDuplicates = g_oSettings.AllowDuplicates
@@ -105,7 +105,7 @@ Module TPSlides
 
         Dim iCount As Integer
         Dim eChartType As ITPChart.TpChartType = GetDefaultChartType()
-        Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.MultipleChoice)
+        Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.SingleResponse)
 
         QuestionSettings(oQuestion)
 
@@ -120,13 +120,13 @@ Module TPSlides
 
             If sAnswers Is Nothing Then
                 For iCount = 1 To iNumAnswers
-                    oQuestion.AddAnswer(My.Resources.Localization.EnterAnswerText, TTValueType.Unknown)
+                    oQuestion.AddAnswer(My.Resources.Localization.EnterAnswerText, TTValueType.NoValue)
                 Next
             Else
 
                 ' Given answers replace iNumAnswers entirely.
                 For iCount = 0 To sAnswers.Count - 1
-                    oQuestion.AddAnswer(sAnswers(iCount), TTValueType.Unknown)
+                    oQuestion.AddAnswer(sAnswers(iCount), TTValueType.NoValue)
                 Next
             End If
         Else
@@ -143,12 +143,12 @@ Module TPSlides
 
             If sAnswers Is Nothing Then
                 For iCount = 1 To iNumAnswers
-                    oQuestion.AddAnswer(DisplayString(My.Resources.Localization.AnswerX, sBullets(iCount - 1).Substring(0, sBullets(iCount - 1).Length - 1)), TTValueType.Unknown)
+                    oQuestion.AddAnswer(DisplayString(My.Resources.Localization.AnswerX, sBullets(iCount - 1).Substring(0, sBullets(iCount - 1).Length - 1)), TTValueType.NoValue)
                 Next
             Else
 
                 For iCount = 0 To sAnswers.Count - 1
-                    oQuestion.AddAnswer(sAnswers(iCount), TTValueType.Unknown)
+                    oQuestion.AddAnswer(sAnswers(iCount), TTValueType.NoValue)
                 Next
             End If
 
@@ -356,7 +356,7 @@ Module TPSlides
     Public Function InsertNumericResponse(Optional ByVal bFromImport As Boolean = False) As ITPSlide
         Dim eChartType As ITPChart.TpChartType = ITPChart.TpChartType.VERTICAL
 
-        Dim oQuestion As NumericResponseQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.NumericResponse)
+        Dim oQuestion As NumericResponseQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.Numeric)
 
         QuestionSettings(oQuestion)
 
@@ -386,7 +386,7 @@ Module TPSlides
 
         Dim eSlideType As ITPSlide.TPSlideType = ITPSlide.TPSlideType.TrueFalse
         Dim eChartType As ITPChart.TpChartType = GetDefaultChartType()
-        Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.MultipleChoice)
+        Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.SingleResponse)
 
         QuestionSettings(oQuestion)
 
@@ -396,8 +396,8 @@ Module TPSlides
 
         oQuestion.Text = My.Resources.Localization.EnterQuestionText
         oQuestion.TrueFalse = True
-        oQuestion.AddAnswer(My.Resources.Localization.TrueText, TTValueType.Unknown)
-        oQuestion.AddAnswer(My.Resources.Localization.FalseText, TTValueType.Unknown)
+        oQuestion.AddAnswer(My.Resources.Localization.TrueText, TTValueType.NoValue)
+        oQuestion.AddAnswer(My.Resources.Localization.FalseText, TTValueType.NoValue)
 
 
         Return CreateSpecialPollingSlide(oQuestion, eChartType, eSlideType, bFromImport)
@@ -438,7 +438,7 @@ Module TPSlides
         oQuestion.Text = My.Resources.Localization.EnterQuestionText
 
         'Always start with one regardless of number of answers
-        oQuestion.AddAnswer(My.Resources.Localization.EnterAnswerText, TTValueType.Unknown)
+        oQuestion.AddAnswer(My.Resources.Localization.EnterAnswerText, TTValueType.NoValue)
 
         Return CreatePollingSlide(oQuestion, eChartType, bFromImport)
     End Function
@@ -460,7 +460,7 @@ Module TPSlides
         Dim eChartType As ITPChart.TpChartType = GetDefaultChartType()
         Dim iCount As Integer
 
-        Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.MultipleChoice)
+        Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.SingleResponse)
         ' GroupAssignment must be set before QuestionSettings runs. That method zeroes the point
         ' values only when it sees this flag.
         oQuestion.GroupAssignment = True
@@ -476,7 +476,7 @@ Module TPSlides
 
         oQuestion.Text = My.Resources.Localization.EnterQuestionText
         For iCount = 1 To iNumAnswers
-            oQuestion.AddAnswer(My.Resources.Localization.EnterAnswerText, TTValueType.Unknown)
+            oQuestion.AddAnswer(My.Resources.Localization.EnterAnswerText, TTValueType.NoValue)
         Next
 
         Return CreatePollingSlide(oQuestion, eChartType, bFromImport)
@@ -498,16 +498,16 @@ Module TPSlides
 
         Dim eSlideType As ITPSlide.TPSlideType = ITPSlide.TPSlideType.WagerSlide
         Dim eChartType As ITPChart.TpChartType = ITPChart.TpChartType.NONE
-        Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.Wager)
+        Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.SingleResponse)
 
         ' QuestionSettings is not called for wagers. Scoring, countdown and first-response
         ' defaults are not applied, and only the bullet style is taken from the settings.
         oQuestion.Text = My.Resources.Localization.WagerDefaultText
-        oQuestion.AddAnswer(DisplayString(My.Resources.Localization.Number_Percent, CStr(0)), TTValueType.Unknown)
-        oQuestion.AddAnswer(DisplayString(My.Resources.Localization.Number_Percent, CStr(25)), TTValueType.Unknown)
-        oQuestion.AddAnswer(DisplayString(My.Resources.Localization.Number_Percent, CStr(50)), TTValueType.Unknown)
-        oQuestion.AddAnswer(DisplayString(My.Resources.Localization.Number_Percent, CStr(75)), TTValueType.Unknown)
-        oQuestion.AddAnswer(DisplayString(My.Resources.Localization.Number_Percent, CStr(100)), TTValueType.Unknown)
+        oQuestion.AddAnswer(DisplayString(My.Resources.Localization.Number_Percent, CStr(0)), TTValueType.NoValue)
+        oQuestion.AddAnswer(DisplayString(My.Resources.Localization.Number_Percent, CStr(25)), TTValueType.NoValue)
+        oQuestion.AddAnswer(DisplayString(My.Resources.Localization.Number_Percent, CStr(50)), TTValueType.NoValue)
+        oQuestion.AddAnswer(DisplayString(My.Resources.Localization.Number_Percent, CStr(75)), TTValueType.NoValue)
+        oQuestion.AddAnswer(DisplayString(My.Resources.Localization.Number_Percent, CStr(100)), TTValueType.NoValue)
 
         oQuestion.BulletStyle = g_oSettings.DefaultBulletStyle
 
@@ -532,7 +532,7 @@ Module TPSlides
         Dim sTemp As String
 
         Dim eChartType As ITPChart.TpChartType = GetDefaultChartType()
-        Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.MultipleChoice)
+        Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.SingleResponse)
 
         QuestionSettings(oQuestion)
         ' Must follow QuestionSettings, which may set ResponseLimit from the settings.
@@ -571,7 +571,7 @@ Module TPSlides
         Dim sAnswers() As String = Split(sTemp, vbCrLf)
         For iPosition = 1 To sAnswers.Length - 1
             If iPosition = iCorrect Then
-                oQuestion.AddAnswer(sAnswers(iPosition), TTValueType.Value)
+                oQuestion.AddAnswer(sAnswers(iPosition), TTValueType.NoValue)
             Else
                 oQuestion.AddAnswer(sAnswers(iPosition), TTValueType.Incorrect)
             End If
@@ -603,19 +603,19 @@ Module TPSlides
     Public Function InsertLikert(Optional ByVal bFromImport As Boolean = False) As ITPSlide
         Dim eChartType As ITPChart.TpChartType = GetDefaultChartType()
 
-        Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.MultipleChoice)
+        Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.SingleResponse)
 
         QuestionSettings(oQuestion)
         ' Must follow QuestionSettings, which may set ResponseLimit from the settings.
         oQuestion.ResponseLimit = 1
         oQuestion.Text = My.Resources.Localization.LikertQuestion
-        oQuestion.AddAnswer(My.Resources.Localization.LikertStronglyAgree, TTValueType.Unknown)
-        oQuestion.AddAnswer(My.Resources.Localization.LikertAgree, TTValueType.Unknown)
-        oQuestion.AddAnswer(My.Resources.Localization.LikertSomewhatAgree, TTValueType.Unknown)
-        oQuestion.AddAnswer(My.Resources.Localization.LikertNeutral, TTValueType.Unknown)
-        oQuestion.AddAnswer(My.Resources.Localization.LikertSomewhatDisagree, TTValueType.Unknown)
-        oQuestion.AddAnswer(My.Resources.Localization.LikertDisagree, TTValueType.Unknown)
-        oQuestion.AddAnswer(My.Resources.Localization.LikertStronglyDisagree, TTValueType.Unknown)
+        oQuestion.AddAnswer(My.Resources.Localization.LikertStronglyAgree, TTValueType.NoValue)
+        oQuestion.AddAnswer(My.Resources.Localization.LikertAgree, TTValueType.NoValue)
+        oQuestion.AddAnswer(My.Resources.Localization.LikertSomewhatAgree, TTValueType.NoValue)
+        oQuestion.AddAnswer(My.Resources.Localization.LikertNeutral, TTValueType.NoValue)
+        oQuestion.AddAnswer(My.Resources.Localization.LikertSomewhatDisagree, TTValueType.NoValue)
+        oQuestion.AddAnswer(My.Resources.Localization.LikertDisagree, TTValueType.NoValue)
+        oQuestion.AddAnswer(My.Resources.Localization.LikertStronglyDisagree, TTValueType.NoValue)
 
         Return CreatePollingSlide(oQuestion, eChartType, bFromImport)
 
@@ -642,7 +642,7 @@ Module TPSlides
         Dim iCorrect As Integer
         Dim asAnswer(3) As String
 
-        Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.MultipleChoice)
+        Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.SingleResponse)
 
         QuestionSettings(oQuestion)
         ' Must follow QuestionSettings, which may set ResponseLimit from the settings.
@@ -764,7 +764,7 @@ Module TPSlides
             ' start at 1 and line up with iCorrect.
             For iAnswerPosition = 1 To sAnswers.Length - 1
                 If iAnswerPosition = iCorrect Then
-                    oQuestion.AddAnswer(sAnswers(iAnswerPosition), TTValueType.Value)
+                    oQuestion.AddAnswer(sAnswers(iAnswerPosition), TTValueType.NoValue)
                 Else
                     oQuestion.AddAnswer(sAnswers(iAnswerPosition), TTValueType.Incorrect)
                 End If
@@ -913,13 +913,13 @@ Module TPSlides
         Dim oTPDemo As TPDemographicSlide
 
         'added 2015
-        eSlideType = ITPSlide.TPSlideType.DemographicChartSlide
+        eSlideType = ITPSlide.TPSlideType.DemographicComparisonSlide
 
         Dim eChartType As ITPChart.TpChartType = ITPChart.TpChartType.NONE
 
         oSlide = AddSlide(eSlideType, eChartType)
 
-        oSlide.Tags.Add("Type", CLng(ITPSlide.TPSlideType.DemographicChartSlide))
+        oSlide.Tags.Add("Type", CLng(ITPSlide.TPSlideType.DemographicComparisonSlide))
         oTPDemo = New TPDemographicSlide()
         oTPDemo.SetData(oDemo, oSource)
         oTPDemo.InsertSlide(oSlide)
@@ -932,18 +932,18 @@ Module TPSlides
     End Function
 
     Public Function InsertResultSlide(oSource As TPPollingSlide, chartType As ITPChart.TpChartType) As ITPSlide
-        Dim eSlideType As ITPSlide.TPSlideType = ITPSlide.TPSlideType.MultiChoiceResultsSlide
+        Dim eSlideType As ITPSlide.TPSlideType = ITPSlide.TPSlideType.MultiChoiceResultSlide
         Dim oSlide As POWERPOINT.Slide
         Dim oTPResultSlide As TPMultiChoiceResultSlide
 
         'MODIFIED 20120205
-        eSlideType = ITPSlide.TPSlideType.MultiChoiceResultsSlide
+        eSlideType = ITPSlide.TPSlideType.MultiChoiceResultSlide
 
         Dim eChartType As ITPChart.TpChartType = ITPChart.TpChartType.NONE
 
         oSlide = AddSlide(eSlideType, eChartType)
 
-        oSlide.Tags.Add("Type", CLng(ITPSlide.TPSlideType.MultiChoiceResultsSlide))
+        oSlide.Tags.Add("Type", CLng(ITPSlide.TPSlideType.MultiChoiceResultSlide))
         oTPResultSlide = New TPMultiChoiceResultSlide()
         ' The chart type is stored with the result data; the slide itself is added without a
         ' chart.
@@ -962,14 +962,14 @@ Module TPSlides
         Dim oTPComp As TPComparativeLinkSlide
 
         'Modified 1/12/2012
-        eSlideType = ITPSlide.TPSlideType.ComparisonChartSlide
+        eSlideType = ITPSlide.TPSlideType.ComparativeLinkSlide
 
         Dim eChartType As ITPChart.TpChartType = ITPChart.TpChartType.NONE
 
 
         oSlide = AddSlide(eSlideType, eChartType)
 
-        oSlide.Tags.Add("Type", CLng(ITPSlide.TPSlideType.ComparisonChartSlide))
+        oSlide.Tags.Add("Type", CLng(ITPSlide.TPSlideType.ComparativeLinkSlide))
         oTPComp = New TPComparativeLinkSlide()
         oTPComp.SetData(oPrimary, oSecondary)
         oTPComp.InsertSlide(oSlide)
@@ -1155,11 +1155,11 @@ Module TPSlides
                     oTPSlide = New TPParticipantLeaderboardSlide()
                 Case ITPSlide.TPSlideType.RacingSlide
                     oTPSlide = New TPTeamRacingBoard()
-                Case ITPSlide.TPSlideType.DemographicChartSlide
+                Case ITPSlide.TPSlideType.DemographicComparisonSlide
                     oTPSlide = New TPDemographicSlide()
-                Case ITPSlide.TPSlideType.ComparisonChartSlide
+                Case ITPSlide.TPSlideType.ComparativeLinkSlide
                     oTPSlide = New TPComparativeLinkSlide()
-                Case ITPSlide.TPSlideType.MultiChoiceResultsSlide
+                Case ITPSlide.TPSlideType.MultiChoiceResultSlide
                     oTPSlide = New TPMultiChoiceResultSlide()
                 Case ITPSlide.TPSlideType.RankingChartSlide
                     oTPSlide = New TPRankingChartSlide()
@@ -1362,7 +1362,7 @@ Module TPSlides
     Public Function CreatePollingSlide(oQuestion As TTQuestion,
                                        iTPChartType As ITPChart.TpChartType,
                                        Optional ByVal bFromImport As Boolean = False) As TPPollingSlide
-        Dim iTPSlideType As ITPSlide.TPSlideType = ITPSlide.TPSlideType.Unknown
+        Dim iTPSlideType As ITPSlide.TPSlideType = ITPSlide.TPSlideType.PowerPointSlide
         Dim oSlide As POWERPOINT.Slide
         Dim oTPSlide As TPPollingSlide
 
@@ -1371,8 +1371,7 @@ Module TPSlides
         Select Case oQuestion.TPQuestionType
             ' Wager and priority-ranking questions passed here get a plain multi-choice slide.
             ' InsertWager uses CreateSpecialPollingSlide instead to get a wager slide.
-            Case TTQuestionType.MultipleChoice,
-                TTQuestionType.Wager,
+            Case TTQuestionType.SingleResponse,
                 TTQuestionType.PriorityRanking
                 oTPSlide = New TPMultichoiceSlide()
                 iTPSlideType = ITPSlide.TPSlideType.MultiChoiceSlide
@@ -1390,7 +1389,7 @@ Module TPSlides
             Case TTQuestionType.HotSpot
                 oTPSlide = New TPHotSpotSlide()
                 iTPSlideType = ITPSlide.TPSlideType.HotSpot
-            Case TTQuestionType.NumericResponse
+            Case TTQuestionType.Numeric
                 oTPSlide = New TPNumericSlide()
                 iTPSlideType = ITPSlide.TPSlideType.NumericSlide
             Case TTQuestionType.Essay
@@ -1471,11 +1470,11 @@ Module TPSlides
         ' which one.
         If g_oSettings.TPResponseGrid Then
             Select Case g_oSettings.TPResponseGridType
-                Case TTQuestion.TTResponseGrid.NONE
+                Case TTQuestion.TTResponseGrid.NONRESPONSE
                     InsertGrid(TPPollingSlide.TpGridType.NON_RESPONSE_GRID, oSlide)
                 Case TTQuestion.TTResponseGrid.RESPONSE
                     InsertGrid(TPPollingSlide.TpGridType.RESPONSE_GRID, oSlide)
-                Case TTQuestion.TTResponseGrid.RESPONSE_TABLE
+                Case TTQuestion.TTResponseGrid.TABLE
                     InsertGrid(TPPollingSlide.TpGridType.RESPONSE_TABLE, oSlide)
             End Select
         End If
@@ -1613,7 +1612,7 @@ Module TPSlides
             'Set numbering scheme to 1 (one) to override possible user numbered slide
             oText.TextFrame.TextRange.ParagraphFormat.Bullet.StartValue = 1
 
-            Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.MultipleChoice)
+            Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.SingleResponse)
             QuestionSettings(oQuestion)
             ' Converted slides always show results, overriding the ShowResults setting applied by
             ' QuestionSettings.
@@ -1624,7 +1623,7 @@ Module TPSlides
             ' Paragraphs(-1, -1) is the whole text range, so this counts every paragraph. Each
             ' paragraph becomes one answer, in order.
             For iCount2 = 1 To (oText.TextFrame.TextRange.Paragraphs(-1, -1).count)
-                oQuestion.AddAnswer(oText.TextFrame.TextRange.Paragraphs(iCount2, -1).Text.Replace(vbCrLf, " ").Replace(vbCr, " ").Replace(vbLf, " ").Replace(vbVerticalTab, " ").Replace(vbTab, " "), TTValueType.Unknown)
+                oQuestion.AddAnswer(oText.TextFrame.TextRange.Paragraphs(iCount2, -1).Text.Replace(vbCrLf, " ").Replace(vbCr, " ").Replace(vbLf, " ").Replace(vbVerticalTab, " ").Replace(vbTab, " "), TTValueType.NoValue)
             Next
 
             Dim stream As System.IO.MemoryStream = oQuestion.Parent.SaveQuestionList

@@ -1,6 +1,7 @@
 Imports System.Drawing
 Imports TurningControls
 Imports Turning.TTNamedPipe
+Imports TTMessage = Turning.TTNamedPipe.TTMessage
 Imports Turning.TTNamedPipe.Messages
 Imports Lorvonia.TTSessionLibrary
 Imports Microsoft.Office

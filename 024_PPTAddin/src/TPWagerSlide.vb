@@ -1,3 +1,4 @@
+Imports TPSlideType = PPTAddin.ITPSlide.TPSlideType
 Imports Turning
 Imports Lorvonia.TTSessionLibrary
 Imports Microsoft.Office.Interop
@@ -37,11 +38,11 @@ Public Class TPWagerSlide
         Dim oSession As TTSessionLibrary.TTSession
         Dim oNewMultiChoiceQuestion As MultiChoiceQuestion
         Dim oTPAnswers As Microsoft.Office.Interop.PowerPoint.Shape
-        oSession = New Lorvonia.TTSessionLibrary.TTSession(TTSessionLibrary.TTSessionType.ApplicationException)
+        oSession = New Lorvonia.TTSessionLibrary.TTSession(TTSessionLibrary.TTSessionType.Unknown)
 
         _slide = oSlide
         oSlide.Tags.Add("Type", CStr(TPSlideType.WagerSlide))
-        _question = oSession.AddQuestion(TTQuestionType.TTMultipleChoiceQuestion)
+        _question = oSession.AddQuestion(TTQuestionType.SingleResponse)
 
 
         oNewMultiChoiceQuestion = CType(_question, MultiChoiceQuestion)
@@ -49,11 +50,11 @@ Public Class TPWagerSlide
         ' Clearing first leaves the question with exactly the five stake answers, whatever the new
         ' question started with.
         oNewMultiChoiceQuestion.ClearAnswers()
-        oNewMultiChoiceQuestion.AddAnswer("0%", TTValueType.TTValueNone, 0)
-        oNewMultiChoiceQuestion.AddAnswer("25%", TTValueType.TTValueNone, 0)
-        oNewMultiChoiceQuestion.AddAnswer("50%", TTValueType.TTValueNone, 0)
-        oNewMultiChoiceQuestion.AddAnswer("75%", TTValueType.TTValueNone, 0)
-        oNewMultiChoiceQuestion.AddAnswer("100%", TTValueType.TTValueNone, 0)
+        oNewMultiChoiceQuestion.AddAnswer("0%", TTValueType.NoValue, 0)
+        oNewMultiChoiceQuestion.AddAnswer("25%", TTValueType.NoValue, 0)
+        oNewMultiChoiceQuestion.AddAnswer("50%", TTValueType.NoValue, 0)
+        oNewMultiChoiceQuestion.AddAnswer("75%", TTValueType.NoValue, 0)
+        oNewMultiChoiceQuestion.AddAnswer("100%", TTValueType.NoValue, 0)
 
 
         oTPAnswers = GetShape(oSlide, "TPAnswers")
@@ -64,19 +65,19 @@ Public Class TPWagerSlide
             ' Arabic numbers.
             Select Case oTPAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.Style
                 Case PowerPoint.PpNumberedBulletStyle.ppBulletAlphaLCPeriod, PowerPoint.PpNumberedBulletStyle.ppBulletAlphaLCParenRight
-                    oNewMultiChoiceQuestion.BulletStyle = TTBulletStyle.LowerCaseAlpha
+                    oNewMultiChoiceQuestion.BulletStyle = TTBulletStyle.ALPHA_LOWER
                     oTPAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletAlphaLCPeriod
                 Case PowerPoint.PpNumberedBulletStyle.ppBulletAlphaUCPeriod, PowerPoint.PpNumberedBulletStyle.ppBulletAlphaUCParenRight
-                    oNewMultiChoiceQuestion.BulletStyle = TTBulletStyle.UpperCaseAlpha
+                    oNewMultiChoiceQuestion.BulletStyle = TTBulletStyle.ALPHA_UPPER
                     oTPAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletAlphaUCPeriod
                 Case PowerPoint.PpNumberedBulletStyle.ppBulletRomanLCPeriod
-                    oNewMultiChoiceQuestion.BulletStyle = TTBulletStyle.LowerCaseRoman
+                    oNewMultiChoiceQuestion.BulletStyle = TTBulletStyle.ROMAN_LOWER
                     oTPAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletRomanLCPeriod
                 Case PowerPoint.PpNumberedBulletStyle.ppBulletRomanUCPeriod
-                    oNewMultiChoiceQuestion.BulletStyle = TTBulletStyle.UpperCaseRoman
+                    oNewMultiChoiceQuestion.BulletStyle = TTBulletStyle.ROMAN_UPPER
                     oTPAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletRomanUCPeriod
                 Case Else
-                    oNewMultiChoiceQuestion.BulletStyle = TTBulletStyle.ArabicNumbers
+                    oNewMultiChoiceQuestion.BulletStyle = TTBulletStyle.NUMERIC
                     oTPAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletArabicPeriod
             End Select
         End If
@@ -105,11 +106,11 @@ Public Class TPWagerSlide
         oNamedQuestion = CType(_question, MultiChoiceQuestion)
         oNamedQuestion.Text = My.Resources.Localization.WagerDefaultText
         oNamedQuestion.ClearAnswers()
-        oNamedQuestion.AddAnswer("0%", TTValueType.TTValueNone, 0)
-        oNamedQuestion.AddAnswer("25%", TTValueType.TTValueNone, 0)
-        oNamedQuestion.AddAnswer("50%", TTValueType.TTValueNone, 0)
-        oNamedQuestion.AddAnswer("75%", TTValueType.TTValueNone, 0)
-        oNamedQuestion.AddAnswer("100%", TTValueType.TTValueNone, 0)
+        oNamedQuestion.AddAnswer("0%", TTValueType.NoValue, 0)
+        oNamedQuestion.AddAnswer("25%", TTValueType.NoValue, 0)
+        oNamedQuestion.AddAnswer("50%", TTValueType.NoValue, 0)
+        oNamedQuestion.AddAnswer("75%", TTValueType.NoValue, 0)
+        oNamedQuestion.AddAnswer("100%", TTValueType.NoValue, 0)
 
         ' Assumes the slide has at least two shapes and the second one holds the answers. Naming
         ' it "TPAnswers" lets GetShape find it later in UpdateAnswers.
@@ -134,15 +135,15 @@ Public Class TPWagerSlide
         oTPAnswers.Tags.Add("Zerobased", "False")
 
         Select Case (oNamedQuestion.BulletStyle)
-            Case TTBulletStyle.LowerCaseAlpha
+            Case TTBulletStyle.ALPHA_LOWER
                 oTPAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletAlphaLCPeriod
-            Case TTBulletStyle.UpperCaseAlpha
+            Case TTBulletStyle.ALPHA_UPPER
                 oTPAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletAlphaUCPeriod
-            Case TTBulletStyle.LowerCaseRoman
+            Case TTBulletStyle.ROMAN_LOWER
                 oTPAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletRomanLCPeriod
-            Case TTBulletStyle.UpperCaseRoman
+            Case TTBulletStyle.ROMAN_UPPER
                 oTPAnswers.TextFrame.TextRange.ParagraphFormat.Bullet.Style = PowerPoint.PpNumberedBulletStyle.ppBulletRomanUCPeriod
-            Case TTBulletStyle.Custom
+            Case TTBulletStyle.NUMERIC_ZERO
                 ' Each paragraph's bullet gets character &H2F plus its 1-based index. Paragraph 1
                 ' gets &H30 ('0') and paragraph 5 gets &H34 ('4'), so the labels count from zero.
                 oTPAnswers.Tags.Add("Zerobased", "True")
@@ -219,21 +220,21 @@ Public Class TPWagerSlide
             ' These properties are really the same as their equivalent autoformatted versions,
             ' but they may not correspond exactly to their autoshape versions, so we'll pick what is closest
             If TPBulletStyle.Contains("RomanUC") Then
-                oThisQuestion.BulletStyle = TTBulletStyle.UpperCaseRoman
+                oThisQuestion.BulletStyle = TTBulletStyle.ROMAN_UPPER
             ElseIf TPBulletStyle.Contains("RomanLC") Then
-                oThisQuestion.BulletStyle = TTBulletStyle.LowerCaseRoman
+                oThisQuestion.BulletStyle = TTBulletStyle.ROMAN_LOWER
             ElseIf TPBulletStyle.Contains("AlphaUC") Then
-                oThisQuestion.BulletStyle = TTBulletStyle.UpperCaseAlpha
+                oThisQuestion.BulletStyle = TTBulletStyle.ALPHA_UPPER
             ElseIf TPBulletStyle.Contains("AlphaLC") Then
-                oThisQuestion.BulletStyle = TTBulletStyle.LowerCaseAlpha
-            ElseIf oThisQuestion.BulletStyle = TTBulletStyle.Custom Then
-                oThisQuestion.BulletStyle = TTBulletStyle.Custom
+                oThisQuestion.BulletStyle = TTBulletStyle.ALPHA_LOWER
+            ElseIf oThisQuestion.BulletStyle = TTBulletStyle.NUMERIC_ZERO Then
+                oThisQuestion.BulletStyle = TTBulletStyle.NUMERIC_ZERO
                 ' start with some character code unlikely to be the same one Office chooses for follow on custom charcters
                 For iAnswer = 1 To oTPAnswers.TextFrame.TextRange.Paragraphs(-1, -1).Count
                     oTPAnswers.TextFrame.TextRange.Paragraphs(iAnswer, -1).ParagraphFormat.Bullet.Character = (&H2F + iAnswer)
                 Next
             Else ' TPBulletStyle.Contains("ArabicPeriod")
-                oThisQuestion.BulletStyle = TTBulletStyle.ArabicNumbers
+                oThisQuestion.BulletStyle = TTBulletStyle.NUMERIC
             End If
 
         End If

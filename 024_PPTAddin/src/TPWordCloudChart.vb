@@ -176,7 +176,7 @@ Public Class TPWordCloudChart
 		Else
 			Dim oWordCloud As New TTWordCloud(CInt(currentShape.Width * 1.5), CInt(currentShape.Height * 1.5), GetSchemeColors())
 
-			Dim tmpImageFileName As String = m_OptionalPresentationPath & "\wordcloud.png"
+			Dim tmpImageFileName As String = IO.Path.Combine(m_OptionalPresentationPath, "wordcloud.png")
 			oWordCloud.GenerateWordCloudFromResults(results).Save(tmpImageFileName)
 			currentShape.Fill.UserPicture(tmpImageFileName)
 			currentShape.Fill.Visible = Microsoft.Office.Core.MsoTriState.msoTrue

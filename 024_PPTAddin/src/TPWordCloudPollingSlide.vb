@@ -1,3 +1,4 @@
+Imports TPSlideType = PPTAddin.ITPSlide.TPSlideType
 Imports Lorvonia.TTSessionLibrary
 ''' <summary>
 ''' Polling slide that collects short answers for a word cloud chart.
@@ -80,7 +81,7 @@ Friend Class TPWordCloudPollingSlide
                     RepairQuestionShape()
                 End If
                 If hasChartShape = False Then
-                    AddChart(ITPSlide.TPSlideType.WordCloudSlideV2, ITPChart.TpChartType.WORDCLOUD)
+                    AddChart(ITPSlide.TPSlideType.WordCloudSlideV2, ITPChart.TpChartType.WORDCLOUD, False)
                 End If
             End If
         End If

@@ -55,16 +55,16 @@ Public Class TTCompetitionSlideSettings
                 ' InvalidCastException.
                 m_oWagerSlide = oTPSlide
                 AddWagerControls()
-            Case ITPSlide.TPSlideType.LeaderBoardTeamScore
+            Case ITPSlide.TPSlideType.TeamLeaderboardSlide
                 m_oLeaderBoardSlide = oTPSlide
                 AddTeamLeaderboardControls()
-            Case ITPSlide.TPSlideType.LeaderBoardParticipantScore
+            Case ITPSlide.TPSlideType.ParticipantLeaderboardSlide
                 m_oLeaderBoardSlide = oTPSlide
                 AddParticipantLeaderboardControls()
-            Case ITPSlide.TPSlideType.FastestResponder
+            Case ITPSlide.TPSlideType.FastestResponderSlide
                 m_oLeaderBoardSlide = oTPSlide
                 AddFastestResponderControls()
-            Case ITPSlide.TPSlideType.LeaderBoardTeamMVPMultiSelect
+            Case ITPSlide.TPSlideType.TeamMVPSlide
                 m_oLeaderBoardSlide = oTPSlide
                 AddTeamMVPControls()
             Case ITPSlide.TPSlideType.RacingSlide
@@ -352,17 +352,17 @@ Public Class TTCompetitionSlideSettings
     ''' </summary>
     Public Sub ShowBulletStyle(ByVal style As TTBulletStyle)
         Select Case style
-            Case TTBulletStyle.Numbers
+            Case TTBulletStyle.NUMERIC
                 cboBulletStyle.SelectedItem = "1, 2, 3, 4"
-            Case TTBulletStyle.UpperLetters
+            Case TTBulletStyle.ALPHA_UPPER
                 cboBulletStyle.SelectedItem = "A, B, C, D"
-            Case TTBulletStyle.LowerLetters
+            Case TTBulletStyle.ALPHA_LOWER
                 cboBulletStyle.SelectedItem = "a, b, c, d"
-            Case TTBulletStyle.UpperRomanNumerals
+            Case TTBulletStyle.ROMAN_UPPER
                 cboBulletStyle.SelectedItem = "I, II, III, IV"
-            Case TTBulletStyle.LowerRomanNumerals
+            Case TTBulletStyle.ROMAN_LOWER
                 cboBulletStyle.SelectedItem = "i, ii, iii, iv"
-            Case TTBulletStyle.Numbers0
+            Case TTBulletStyle.NUMERIC_ZERO
                 cboBulletStyle.SelectedItem = "0, 1, 2, 3"
             Case Else
                 cboBulletStyle.SelectedItem = "1, 2, 3, 4"
@@ -382,20 +382,20 @@ Public Class TTCompetitionSlideSettings
     Private Sub cboBulletStyle_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboBulletStyle.SelectedIndexChanged
         If Not bUpdating Then
             ' Text that matches no Case saves as UpperLetters.
-            Dim iBulletStyle As TTBulletStyle = TTBulletStyle.UpperLetters
+            Dim iBulletStyle As TTBulletStyle = TTBulletStyle.ALPHA_UPPER
             Select Case cboBulletStyle.Text
                 Case "a, b, c, d"
-                    iBulletStyle = TTBulletStyle.LowerLetters
+                    iBulletStyle = TTBulletStyle.ALPHA_LOWER
                 Case "i, ii, iii, iv"
-                    iBulletStyle = TTBulletStyle.LowerRomanNumerals
+                    iBulletStyle = TTBulletStyle.ROMAN_LOWER
                 Case "1, 2, 3, 4"
-                    iBulletStyle = TTBulletStyle.Numbers
+                    iBulletStyle = TTBulletStyle.NUMERIC
                 Case "A, B, C, D"
-                    iBulletStyle = TTBulletStyle.UpperLetters
+                    iBulletStyle = TTBulletStyle.ALPHA_UPPER
                 Case "I, II, III, IV"
-                    iBulletStyle = TTBulletStyle.UpperRomanNumerals
+                    iBulletStyle = TTBulletStyle.ROMAN_UPPER
                 Case "0, 1, 2, 3"
-                    iBulletStyle = TTBulletStyle.Numbers0
+                    iBulletStyle = TTBulletStyle.NUMERIC_ZERO
             End Select
             SetBulletStyle(iBulletStyle)
         End If

@@ -420,7 +420,7 @@ Public Class TTObjectSettings
                     eLabelFormat = CInt(m_oTPChartShape.Tags("LabelFormat"))
 
                     Select Case eLabelFormat
-                        Case TTTPSettings.LabelFormat.CATEGORIES
+                        Case TTTPSettings.LabelFormat.TEXT
                             cboChartLabels.SelectedIndex = 0
                         Case TTTPSettings.LabelFormat.BULLETS
                             cboChartLabels.SelectedIndex = 1
@@ -479,7 +479,7 @@ Public Class TTObjectSettings
                     ' ReDim TempColorArray(10) gives 11 slots. Indexes 0 to 9 take the settings'
                     ' chart colors and index 10 takes the label color.
                     For iIndex As Integer = 0 To 9
-                        TempColorArray(iIndex) = ControlModule.g_oSettings.Item(iIndex)
+                        TempColorArray(iIndex) = ControlModule.g_oSettings(iIndex)
                     Next iIndex
                     TempColorArray(10) = ControlModule.g_oSettings.DefinedLabelColor
                     ' Saving the defaults as DefinedColors lets
@@ -581,8 +581,8 @@ Public Class TTObjectSettings
                             ' SelectedIndex is compared with LabelFormat values, so the item order
                             ' in cboChartLabels must match the numeric values of CATEGORIES and
                             ' BULLETS.
-                            Case TTTPSettings.LabelFormat.CATEGORIES
-                                oTPSlide.ApplySetting("tpchartlabelformat", CInt(TTTPSettings.LabelFormat.CATEGORIES))
+                            Case TTTPSettings.LabelFormat.TEXT
+                                oTPSlide.ApplySetting("tpchartlabelformat", CInt(TTTPSettings.LabelFormat.TEXT))
                             Case TTTPSettings.LabelFormat.BULLETS
                                 oTPSlide.ApplySetting("tpchartlabelformat", CInt(TTTPSettings.LabelFormat.BULLETS))
                         End Select

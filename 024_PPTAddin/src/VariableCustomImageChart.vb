@@ -196,15 +196,15 @@ Public Class VariableCustomImageChart
     ''' <returns>the chart type from TTChartGenerator</returns>
     Private Function GetChartEngineType(ByVal chartType As ITPChart.TpChartType) As TTChartGenerator.TTChartEngineType
         Select Case chartType
-            Case ITPChart.TpChartType.CustomImageHorizontal
+            Case ITPChart.TpChartType.HORIZONTAL
                 Return TTChartGenerator.TTChartEngineType.TTHorizontalImage
-            Case ITPChart.TpChartType.CustomImageOffset
+            Case ITPChart.TpChartType.OFFSET
                 Return TTChartGenerator.TTChartEngineType.TTOffSetImage
-            Case ITPChart.TpChartType.CustomImageVertical
+            Case ITPChart.TpChartType.VERTICAL
                 Return TTChartGenerator.TTChartEngineType.TTVerticalImage
-            Case ITPChart.TpChartType.CustomImagePie
+            Case ITPChart.TpChartType.PIE
                 Return TTChartGenerator.TTChartEngineType.TTPieImage
-            Case ITPChart.TpChartType.CustomImageStacked
+            Case ITPChart.TpChartType.DISTRIBUTEDPIE
                 Return TTChartGenerator.TTChartEngineType.TTStackedImage
             ' Unmapped chart types draw with the basic engine.
             Case Else
@@ -272,7 +272,7 @@ Public Class VariableCustomImageChart
                 type = TTTPSettings.TPChartColorType.CORRECT_INCORRECT
                 chartGenerator.ForeColor = System.Drawing.Color.FromArgb(FixColor(tpSlide.PowerPointSlide.ColorScheme(PpColorSchemeIndex.ppForeground).RGB))
                 ' Question types other than the four tested here leave the colour list empty.
-                If tpSlide.Question.TPQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.MultipleChoice OrElse tpSlide.Question.TPQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.MultipleChoiceMultipleAnswer Then
+                If tpSlide.Question.TPQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.SingleResponse OrElse tpSlide.Question.TPQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.MultiResponse Then
                     Dim choiceQuestion As Lorvonia.TTSessionLibrary.MultiChoiceQuestion = CType(tpSlide.Question, Lorvonia.TTSessionLibrary.MultiChoiceQuestion)
 
                     ' Adds one colour per answer, in answer order. Graded questions get green for
@@ -289,7 +289,7 @@ Public Class VariableCustomImageChart
                             colors.Add(System.Drawing.Color.Blue)
                         End If
                     Next
-                ElseIf tpSlide.Question.TPQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.OpenEnded OrElse tpSlide.Question.TPQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.Numeric Then
+                ElseIf tpSlide.Question.TPQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.ShortAnswer OrElse tpSlide.Question.TPQuestionType = Lorvonia.TTSessionLibrary.TTQuestionType.Numeric Then
                     For Each result As Lorvonia.TTSessionLibrary.TTResult In results.Results
                         colors.Add(System.Drawing.Color.Blue)
                     Next

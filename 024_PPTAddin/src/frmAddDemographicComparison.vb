@@ -3,6 +3,7 @@ Imports Microsoft.Office.Interop
 
 Imports Lorvonia.TTSessionLibrary
 Imports Turning.TTNamedPipe
+Imports TTMessage = Turning.TTNamedPipe.TTMessage
 
 ''' <summary>
 ''' Dialog that pairs one demographic grouping with one polling question; neither list offers an

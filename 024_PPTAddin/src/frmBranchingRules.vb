@@ -160,8 +160,8 @@ Friend Class frmBranchingRules
                 slide = TPSlides.LoadSlide(nextSlide, False)
                 If slide IsNot Nothing Then
                     Select Case slide.SlideType
-                        Case ITPSlide.TPSlideType.MultipleChoiceSlide, ITPSlide.TPSlideType.TrueFalseSlide, ITPSlide.TPSlideType.InstantPollSlide,
-                             ITPSlide.TPSlideType.IRTSlide
+                        Case ITPSlide.TPSlideType.MultiChoiceSlide, ITPSlide.TPSlideType.TrueFalse, ITPSlide.TPSlideType.RankingDataSlide,
+                             ITPSlide.TPSlideType.GroupAssignmentSlide
                             Try
                                 ' Vertical tabs, tabs and line breaks become spaces so each entry
                                 ' is one line. Slides without a "TPQuestion" shape are skipped by
@@ -256,7 +256,7 @@ Friend Class frmBranchingRules
             slide = TPSlides.LoadSlide(nextSlide, False)
             If slide IsNot Nothing Then
                 Select Case slide.SlideType
-                    Case ITPSlide.TPSlideType.MultipleChoiceSlide, ITPSlide.TPSlideType.TrueFalseSlide, ITPSlide.TPSlideType.InstantPollSlide
+                    Case ITPSlide.TPSlideType.MultiChoiceSlide, ITPSlide.TPSlideType.TrueFalse, ITPSlide.TPSlideType.RankingDataSlide
                         Try
                             ' A slide without a "TPQuestion" shape throws here and is skipped.
                             If nextSlide.SlideIndex <> CInt(Split(cboSlides.SelectedItem.ToString, " ")(0)) Then
@@ -366,7 +366,7 @@ Friend Class frmBranchingRules
                 Dim aSlide As ITPSlide = TPSlides.LoadSlide(nextSlide, False)
                 If aSlide Is Nothing OrElse Not aSlide.IsQuestionSlide Then Exit Sub
                 Dim pSlide As TPPollingSlide = CType(aSlide, TPPollingSlide)
-                If pSlide.Question.BaseQuestionType <> Lorvonia.TTSessionLibrary.TTQuestionType.MultipleChoice Then
+                If pSlide.Question.BaseQuestionType <> Lorvonia.TTSessionLibrary.TTQuestionType.SingleResponse Then
                     Exit Sub
                 End If
                 Dim QMulti As Lorvonia.TTSessionLibrary.MultiChoiceQuestion = CType(pSlide.Question, Lorvonia.TTSessionLibrary.MultiChoiceQuestion)
@@ -1667,10 +1667,10 @@ Friend Class frmBranchingRules
             If nextSlide.SlideIndex = iSlide Then
                 Dim aSlide As ITPSlide = TPSlides.LoadSlide(nextSlide, False)
                 Select Case aSlide.SlideType
-                    Case ITPSlide.TPSlideType.MultipleChoiceSlide, ITPSlide.TPSlideType.IRTSlide, ITPSlide.TPSlideType.GroupAssignmentSlide
+                    Case ITPSlide.TPSlideType.MultiChoiceSlide, ITPSlide.TPSlideType.GroupAssignmentSlide, ITPSlide.TPSlideType.GroupAssignmentSlide
                         Dim answerText As Microsoft.Office.Interop.PowerPoint.TextRange = nextSlide.Shapes.Item("TPAnswers").TextFrame.TextRange.Paragraphs(iAns)
                         Return iAns & " " & answerText.Text.Replace(ChrW(13) & ChrW(10), "")
-                    Case ITPSlide.TPSlideType.TrueFalseSlide, ITPSlide.TPSlideType.InstantPollSlide
+                    Case ITPSlide.TPSlideType.TrueFalse, ITPSlide.TPSlideType.RankingDataSlide
                         If iAns = 0 Then
                             Return My.Resources.Branching.Branch_TotCor
                         End If

@@ -264,7 +264,7 @@ Public Class frmImport
                 tpSlide = Nothing
 
                 Select Case q.TPQuestionType
-                    Case TTQuestionType.MultipleChoice, TTQuestionType.ExtendedAnswer
+                    Case TTQuestionType.SingleResponse, TTQuestionType.Essay
                         Dim multiChoice = DirectCast(q, MultiChoiceQuestion)
                         If multiChoice.TrueFalse Then
                             tpSlide = TPSlides.InsertTrueFalse(True)
@@ -285,7 +285,7 @@ Public Class frmImport
                         End If
                     Case TTQuestionType.ShortAnswer
                         tpSlide = TPSlides.InsertShortAnswer(True)
-                    Case TTQuestionType.NumericResponse
+                    Case TTQuestionType.Numeric
                         tpSlide = TPSlides.InsertNumericResponse(True)
                     Case TTQuestionType.PriorityRanking
                         tpSlide = TPSlides.InsertPriorityRanking(True)
@@ -294,9 +294,9 @@ Public Class frmImport
                         ' end with a warning.
                         tpSlide = Nothing
                         ignoredCount += 1
-                    Case TTQuestionType.RichEssay
+                    Case TTQuestionType.Essay
                         tpSlide = TPSlides.InsertEssay(True)
-                    Case TTQuestionType.Match2Me
+                    Case TTQuestionType.M2M
                         tpSlide = TPSlides.InsertM2M(True)
                     Case TTQuestionType.HotSpot
                         Dim hotSpotQuestion As HotSpotQuestion = CType(q, HotSpotQuestion)
@@ -348,7 +348,7 @@ Public Class frmImport
                     ' question without its markup and file list.
                     q.HTML = ""
                     q.ClearFiles()
-                    If q.BaseQuestionType = TTQuestionType.MultipleChoice Then
+                    If q.BaseQuestionType = TTQuestionType.SingleResponse Then
                         Dim mc As MultiChoiceQuestion = CType(q, MultiChoiceQuestion)
                         shapeNew = Common.GetShape(tpSlide.PowerPointSlide, "TPAnswers")
                         shapeNew.TextFrame.TextRange.Font.Bold = MsoTriState.msoFalse
@@ -422,11 +422,11 @@ Public Class frmImport
                     If Not TPSlides.g_oCurrentEditTPSlide Is Nothing AndAlso tpSlide.PowerPointSlide Is TPSlides.g_oCurrentEditTPSlide.PowerPointSlide Then tpSlide = TPSlides.g_oCurrentEditTPSlide
                     tpSlide.SetQuestion(q)
                     Select Case q.ResponseGrid
-                        Case TTQuestion.TTResponseGrid.ShowNonResponseGrid
+                        Case TTQuestion.TTResponseGrid.NONRESPONSE
                             tpSlide.AddGrid(tpSlide.SlideType, TPPollingSlide.TpGridType.NON_RESPONSE_GRID)
-                        Case TTQuestion.TTResponseGrid.ShowResponseGrid
+                        Case TTQuestion.TTResponseGrid.RESPONSE
                             tpSlide.AddGrid(tpSlide.SlideType, TPPollingSlide.TpGridType.RESPONSE_GRID)
-                        Case TTQuestion.TTResponseGrid.ShowResponseTable
+                        Case TTQuestion.TTResponseGrid.TABLE
                             tpSlide.AddGrid(tpSlide.SlideType, TPPollingSlide.TpGridType.RESPONSE_TABLE)
                     End Select
                     If q.CountdownTimer Then

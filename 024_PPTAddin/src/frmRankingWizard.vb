@@ -390,7 +390,7 @@ Public Class frmRankingWizard
         ' the base slide whenever a new base is created.
         Static iInsert As Integer = 0
 
-        question = CType(New TTSession(TTSessionType.TTRankingData).AddQuestion(TTQuestionType.MultiChoiceQuestion), MultiChoiceQuestion)
+        question = CType(New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.SingleResponse), MultiChoiceQuestion)
 
         TPSlides.QuestionSettings(question)
 
@@ -398,10 +398,10 @@ Public Class frmRankingWizard
         question.ShowResults = chkShowChart.Checked
         question.FirstResponseOnly = chkFirstResponse.Checked
         question.Text = _criteria(iCriteria)
-        question.AddAnswer(_items(iFirst).Name, TTValueType.ttNone)
-        question.AddAnswer(_items(iSecond).Name, TTValueType.ttNone)
+        question.AddAnswer(_items(iFirst).Name, TTValueType.NoValue)
+        question.AddAnswer(_items(iSecond).Name, TTValueType.NoValue)
         If (_noPreference) Then
-            question.AddAnswer(My.Resources.Localization.NoPreference, TTValueType.ttNone)
+            question.AddAnswer(My.Resources.Localization.NoPreference, TTValueType.NoValue)
         End If
 
         ' The first call builds the base slide and copies it to the clipboard. Later calls paste
@@ -434,7 +434,7 @@ Public Class frmRankingWizard
         Dim chartType As ITPChart.TpChartType
         Static iInsert As Integer = 0
 
-        question = CType(New TTSession(TTSessionType.TTRankingData).AddQuestion(TTQuestionType.MultiChoiceQuestion), MultiChoiceQuestion)
+        question = CType(New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.SingleResponse), MultiChoiceQuestion)
 
         TPSlides.QuestionSettings(question)
 
@@ -444,7 +444,7 @@ Public Class frmRankingWizard
         ' The question text is the item name, a line break, an indent and then the criterion.
         question.Text = _items(iItem).Name & vbCrLf & "    " & _criteria(iCriteria)
         For n As Integer = 0 To _scale.Count - 1
-            question.AddAnswer(_scale(n), TTValueType.ttNone)
+            question.AddAnswer(_scale(n), TTValueType.NoValue)
         Next
 
         If (_baseSlide Is Nothing) Then

@@ -104,7 +104,7 @@ Public Class frmTPActivity
             Me.Hide()
         End If
         ' Keep-alives are only sent while the foreground window is this thread's active window.
-        If GetForegroundWindow = GetActiveWindow() Then
+        If Form.ActiveForm IsNot Nothing Then
             g_oPipeClient.SendMessage(g_oPipeClient.CreateMessage(ClientMessages.X_KEEP_ALIVE_MESSAGE))
         End If
     End Sub

@@ -64,6 +64,7 @@ Public Interface ITPSlide
     ''' stored one.
     ''' </summary>
     ReadOnly Property SlideType As TPSlideType
+    ReadOnly Property PowerPointSlide As Slide
     ReadOnly Property Name As String
     ''' <summary>
     ''' Shows the Slide Type - generally masks the 2013 Live Survey and the old Other Types

@@ -36,6 +36,8 @@ Public Interface iTPSlideObject
     End Enum
 
 
+    ReadOnly Property SlideObjectType As TpSlideObjectType
+
     'adds the chart object to a slide
     Sub AddObject(ByVal question As TTQuestion, ByRef slide As TPPollingSlide)
 

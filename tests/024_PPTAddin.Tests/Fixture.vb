@@ -1,0 +1,152 @@
+Imports PP = Microsoft.Office.Interop.PowerPoint
+Imports PowerPointHost
+
+''' <summary>The add-in registered as the main program registers it, the main program's end of the pipe (answering the
+''' add-in's requests on its own UI thread, as the main program does) and the slide program stand-in on another.</summary>
+Public Class AddinFixture
+    Implements IDisposable
+
+    Public Server As TTPipeServer
+    Public Host As HostForm
+    Public ReadOnly Received As New List(Of KeyValuePair(Of ClientMessages, TTMessage))
+    Public ReadOnly Errors As New List(Of Exception)
+    ''' <summary>Extra values a test puts into the reply to a request of that kind.</summary>
+    Public ReadOnly Replies As New Dictionary(Of ClientMessages, Dictionary(Of String, String))
+    Private serverForm As Form
+    Private uiForm As Form
+    Private ReadOnly serverThread, uiThread As Thread
+
+    Public Const SettingsXml As String = "<Settings><DefaultCountdownTime>30</DefaultCountdownTime><CountdownTimer>-1</CountdownTimer>" &
+        "<TPChartType>0</TPChartType><TPChartValueFormat>0</TPChartValueFormat><TPShowResults>True</TPShowResults><AutoOpenPolling>True</AutoOpenPolling>" &
+        "<TPResponseGrid>False</TPResponseGrid><TeamDisplayCount>5</TeamDisplayCount><ParticipantCount_ParticipantScores>5</ParticipantCount_ParticipantScores>" &
+        "<ParticipantCount_FastestResponders>5</ParticipantCount_FastestResponders></Settings>"
+
+    Public Sub New()
+        Globalization.CultureInfo.DefaultThreadCurrentUICulture = New Globalization.CultureInfo("en-US")
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = New Globalization.CultureInfo("en-US")
+        VallaNor.RegisterAddIn.RegisterTP()
+        VallaNor.RegisterAddIn.EnableLoadBehavior()
+        Dim ready As New ManualResetEvent(False)
+        serverThread = New Thread(Sub()
+                                      serverForm = New Form
+                                      Dim h = serverForm.Handle
+                                      Server = New TTPipeServer(serverForm)
+                                      AddHandler Server.ClientConnected, Sub() Server.SendMessage(Server.CreateMessage(ServerMessages.ServerConnected))
+                                      AddHandler Server.ReceivedMessage, AddressOf Answer
+                                      ready.Set()
+                                      Application.Run()
+                                  End Sub)
+        serverThread.Start()
+        ready.WaitOne(10000)
+        ready.Reset()
+        uiThread = New Thread(Sub()
+                                  AddHandler Application.ThreadException, AddressOf OnThreadException
+                                  uiForm = New Form
+                                  Dim h = uiForm.Handle
+                                  Host = New HostForm(New String() {})
+                                  ready.Set()
+                                  Application.Run()
+                              End Sub)
+        uiThread.SetApartmentState(ApartmentState.STA)
+        uiThread.Start()
+        ready.WaitOne(10000)
+        OnUI(Sub() Host.Start())
+    End Sub
+
+    Private Sub OnThreadException(ByVal sender As Object, ByVal e As ThreadExceptionEventArgs)
+        SyncLock Errors
+            Errors.Add(e.Exception)
+        End SyncLock
+    End Sub
+
+    ''' <summary>The main program's side: every request gets a reply with the values a test set for its kind.</summary>
+    Private Sub Answer(ByVal id As ClientMessages, ByVal msg As TTMessage)
+        SyncLock Received
+            Received.Add(New KeyValuePair(Of ClientMessages, TTMessage)(id, msg))
+        End SyncLock
+        If msg.ID = 0 Then Return
+        Dim reply = Server.CreateMessage(ServerMessages.Response, msg.ID)
+        If id = ClientMessages.Settings Then reply.Value("Settings") = SettingsXml
+        If id = ClientMessages.GetCourseAndListInfo Then reply.Value("participantlisttype") = "AUTO"
+        If id = ClientMessages.GetStartingContent Then reply.Value("HasBackupData") = "False"
+        SyncLock Replies
+            If Replies.ContainsKey(id) Then
+                For Each kv In Replies(id)
+                    reply.Value(kv.Key) = kv.Value
+                Next
+            End If
+        End SyncLock
+        Server.SendMessage(reply)
+    End Sub
+
+    Public Sub OnUI(ByVal a As Action)
+        uiForm.Invoke(Sub()
+                          English()
+                          a()
+                      End Sub)
+    End Sub
+
+    Public Function OnUI(Of T)(ByVal f As Func(Of T)) As T
+        Return CType(uiForm.Invoke(Function()
+                                       English()
+                                       Return f()
+                                   End Function), T)
+    End Function
+
+    ''' <summary>The user's slide program runs in English (a call made on its thread carries the caller's culture).</summary>
+    Private Shared Sub English()
+        Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("en-US")
+        Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+    End Sub
+
+    Public ReadOnly Property App As PP.Application
+        Get
+            Return Host.App
+        End Get
+    End Property
+
+    ''' <summary>Messages of that kind the add-in sent since the given count of received messages.</summary>
+    Public Function MessagesOf(ByVal id As ClientMessages) As List(Of TTMessage)
+        SyncLock Received
+            Return Received.Where(Function(kv) kv.Key = id).Select(Function(kv) kv.Value).ToList()
+        End SyncLock
+    End Function
+
+    ''' <summary>Waits (the UI threads go on working) until the condition, checked on the host's thread, holds.</summary>
+    Public Function WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal ms As Integer = 10000) As Boolean
+        Dim clock = Diagnostics.Stopwatch.StartNew()
+        Do
+            If OnUI(condition) Then Return True
+            Thread.Sleep(50)
+        Loop While clock.ElapsedMilliseconds < ms
+        Return False
+    End Function
+
+    ''' <summary>Ends any slide show a test left running, so editing events reach the add-in again.</summary>
+    Public Sub EndShows()
+        OnUI(Sub()
+                 Do While App.SlideShowWindows.Count > 0
+                     App.SlideShowWindows(1).View.Exit()
+                 Loop
+             End Sub)
+    End Sub
+
+    Public Sub Send(ByVal id As ServerMessages, ByVal ParamArray values As String())
+        Dim m = Server.CreateMessage(id)
+        For i = 0 To values.Length - 2 Step 2
+            m.Value(values(i)) = values(i + 1)
+        Next
+        Server.SendMessage(m)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            OnUI(Sub() Host.Close())
+        Catch ex As Exception
+        End Try
+        uiForm.BeginInvoke(New Action(AddressOf Application.ExitThread))
+        serverForm.BeginInvoke(New Action(AddressOf Application.ExitThread))
+        uiThread.Join(5000)
+        serverThread.Join(5000)
+    End Sub
+End Class

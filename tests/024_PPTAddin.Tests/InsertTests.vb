@@ -1,0 +1,90 @@
+Imports PPTAddin
+
+''' <summary>The ribbon's insert menus: each kind of slide and each object placed on a polling slide.</summary>
+<Collection("addin")>
+Public Class InsertTests
+    Private ReadOnly fx As AddinFixture
+
+    Public Sub New(fixture As AddinFixture)
+        fx = fixture
+        Assert.True(fx.WaitFor(Function() ControlModule.ServerFound), "ServerFound")
+        fx.EndShows()
+    End Sub
+
+    <Theory>
+    <InlineData("MultipleChoice", "MultiChoiceSlide", "TPChart")>
+    <InlineData("ShortAnswer", "ShortAnswerSlide", "TPResults")>
+    <InlineData("WordCloud", "WordCloudSlideV2", "TPChart")>
+    <InlineData("NumericResponse", "NumericSlide", "TPResults")>
+    <InlineData("TrueFalse", "TrueFalse", "TPAnswers")>
+    <InlineData("Essay", "EssaySlide", "TPQuestion")>
+    <InlineData("DemographicAssignment", "GroupAssignmentSlide", "TPAnswers")>
+    <InlineData("TeamAssignment", "GroupAssignmentSlide", "TPAnswers")>
+    <InlineData("PriorityRanking", "PriorityRankingSlide", "TPAnswers")>
+    <InlineData("Likert", "MultiChoiceSlide", "TPAnswers")>
+    <InlineData("Wager", "WagerSlide", "TPAnswers")>
+    <InlineData("Analogy", "MultiChoiceSlide", "TPAnswers")>
+    Public Sub RibbonInsertsAPollingSlideOfItsKind(control As String, displayType As String, shape As String)
+        Dim s = Click(fx, control)
+        Dim tp = fx.OnUI(Function() TPSlides.LoadSlide(s, True))
+        Assert.Equal(displayType, tp.DisplaySlideType.ToString())
+        Assert.True(tp.IsPollingSlide)
+        Assert.Contains(shape, ShapeNames(fx, s))
+        Assert.Contains("TPPolling", ShapeNames(fx, s))
+        ' Polling opens when the slide's TPPolling marker appears and closes on its exit.
+        Assert.Equal(2, fx.OnUI(Function() s.TimeLine.MainSequence.Cast(Of Microsoft.Office.Interop.PowerPoint.Effect)().Count(Function(e) e.Shape.Name = "TPPolling")))
+    End Sub
+
+    <Fact>
+    Public Sub HotSpotSlide_HoldsThePictureAndItsResultLayer()
+        Dim png = Path.Combine(Path.GetTempPath(), "hotspot024.png")
+        Using b As New Drawing.Bitmap(300, 200)
+            b.Save(png, Drawing.Imaging.ImageFormat.Png)
+        End Using
+        Dim tp = fx.OnUI(Function() TPSlides.InsertHotSpot(True, png))
+        Assert.Equal(ITPSlide.TPSlideType.HotSpot, tp.SlideType)
+        Dim hotspot = fx.OnUI(Function() Common.GetShape(tp.PowerPointSlide, "TWHotSpotShape"))
+        Assert.NotNull(hotspot)
+        Assert.NotNull(fx.OnUI(Function() Common.GetGroupShape(hotspot, "TWHotSpotResultShape")))
+    End Sub
+
+    <Theory>
+    <InlineData("Square", "TPCountdown")>
+    <InlineData("Clock", "TPCountdown")>
+    <InlineData("Bevel", "TPPrompt")>
+    <InlineData("ResponseCounter", "TPResponseCounter")>
+    <InlineData("Mean", "TPStat_0")>
+    Public Sub ObjectsMenuAddsTheObjectToThePollingSlide(control As String, shape As String)
+        Click(fx, "MultipleChoice")
+        Dim s = Click(fx, control)
+        Assert.Contains(shape, ShapeNames(fx, s))
+        ' The object is part of the slide the next time it is read.
+        Dim tp = fx.OnUI(Function() CType(TPSlides.LoadSlide(s, True), TPPollingSlide))
+        Assert.True(fx.OnUI(Function() tp.PowerPointSlide.Shapes(shape).Tags("Type") <> ""))
+    End Sub
+
+    <Fact>
+    Public Sub ChartMenuReplacesTheChart_AndGridMenuSetsTheQuestionsGrid()
+        Dim s = Click(fx, "MultipleChoice")
+        Click(fx, "Pie")
+        Assert.Equal(CStr(CInt(ITPChart.TpChartType.PIE)), fx.OnUI(Function() s.Shapes("TPChart").Tags("Type")))
+        Assert.Equal(ITPChart.TpChartType.PIE, fx.OnUI(Function() TPSlides.LoadSlide(s, True).ChartType))
+        Click(fx, "Nonresponse")
+        Assert.Equal(Lorvonia.TTSessionLibrary.TTQuestion.TTResponseGrid.NONRESPONSE, fx.OnUI(Function() CType(TPSlides.LoadSlide(s, True), TPPollingSlide).Question.ResponseGrid))
+    End Sub
+
+    <Theory>
+    <InlineData("PartLeaderBoard", "ParticipantLeaderboardSlide")>
+    <InlineData("TeamLeaderBoard", "TeamLeaderboardSlide")>
+    <InlineData("TeamMVPBoard", "TeamMVPSlide")>
+    <InlineData("FastestResponders", "FastestResponderSlide")>
+    Public Sub CompeteMenuInsertsALeaderboardWithItsTable(control As String, slideType As String)
+        Dim s = Click(fx, control)
+        Dim tp = fx.OnUI(Function() TPSlides.LoadSlide(s, True))
+        Assert.Equal(slideType, tp.SlideType.ToString())
+        Assert.True(tp.IsLeaderBoardSlide)
+        Assert.Contains("TPLeaderBoardTitle", ShapeNames(fx, s))
+        ' A header row and one row per score the settings ask for (5).
+        Assert.Equal(6, fx.OnUI(Function() s.Shapes("TPLeaderBoardTable").Table.Rows.Count))
+    End Sub
+End Class
