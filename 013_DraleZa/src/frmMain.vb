@@ -61,7 +61,7 @@ Public Class frmMain
             ' Removed at startup and written again in FormClosing only when AddInAlwaysLoaded is
             ' set, so while the app runs the key is normally absent. The exception from a missing
             ' key is ignored.
-            Registry.CurrentUser.DeleteSubKey("Software\Microsoft\Office\PowerPoint\Addins\_DraleZa5.Connect")
+            Registry.CurrentUser.DeleteSubKey("Software\Microsoft\Office\PowerPoint\Addins\_DraleZa6.Connect")
         Catch ex As Exception
         End Try
 
@@ -612,7 +612,7 @@ Public Class frmMain
         If g_oSettings.AddInAlwaysLoaded Then
             'Force add-in on start in registry
             Try
-                oRegKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Office\PowerPoint\Addins\_DraleZa5.Connect")
+                oRegKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Office\PowerPoint\Addins\_DraleZa6.Connect")
                 oRegKey.SetValue("Description", "DraleZa")
                 oRegKey.SetValue("FriendlyName", "DraleZa")
                 oRegKey.SetValue("LoadBehavior", 3)
@@ -622,7 +622,7 @@ Public Class frmMain
             End Try
         Else
             Try
-                Registry.CurrentUser.DeleteSubKey("Software\Microsoft\Office\PowerPoint\Addins\_DraleZa5.Connect")
+                Registry.CurrentUser.DeleteSubKey("Software\Microsoft\Office\PowerPoint\Addins\_DraleZa6.Connect")
             Catch ex As Exception
 
             End Try
