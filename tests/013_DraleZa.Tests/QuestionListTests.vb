@@ -215,4 +215,31 @@ Public Class QuestionListTests
         Assert.Equal("Shared", oCopy.Question(0).Text)
     End Sub
 
+    <Fact>
+    Public Sub Versions_AddFromTheListsQuestions_SameCodeRefused()
+        Dim oList As New TTSession(TTSessionType.QuestionList)
+        oList.AddQuestion(TTQuestionType.SingleResponse).Text = "One"
+        oList.AddQuestion(TTQuestionType.SingleResponse).Text = "Two"
+        ' The dialog is modal: enter code 2 from the list's questions and click OK; if it stays open, cancel it.
+        Dim onIdle As EventHandler = Sub(sender, e)
+                                         For Each oDialog In Application.OpenForms.OfType(Of frmVersionAdd).Where(Function(f) f.Modal).ToList()
+                                             oDialog.txtCode.Text = "2"
+                                             oDialog.optExistingQuestions.Checked = True
+                                             oDialog.btnOK.PerformClick()
+                                             If oDialog.Visible Then oDialog.btnCancel.PerformClick()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, onIdle
+        Try
+            Assert.Equal(DialogResult.OK, frmVersionAdd.Display(oList))
+            Assert.Equal(DialogResult.Cancel, frmVersionAdd.Display(oList))
+        Finally
+            RemoveHandler Application.Idle, onIdle
+            frmVersionAdd.CloseForm()
+        End Try
+        Assert.Equal(1, oList.VersionCount)
+        Assert.Equal(2, oList.Version(0).QuestionCount)
+        Assert.Contains(_messages, Function(m) m.StartsWith(DraleZa.My.Resources.Localization.VersionExistsWarning))
+    End Sub
+
 End Class
