@@ -321,8 +321,7 @@ Module Common
                         sel.Name = q.PlainFileName
                         sel.ParentDirectory = q.Path
                         g_frmMainNew.ShowContentManagerTab(False)
-                        g_frmMainNew._questionListView.oTTDirectoryListing_Refresh()
-                        g_frmMainNew._questionListView.oTTDirectoryListing.SetSelectedItem(sel)
+                        SelectInContentView(sel)
                     Else
                         g_frmMainNew.ShowContentManagerTab(False)
                     End If
@@ -465,6 +464,12 @@ checkScheme:
         ElseIf sFile.ToUpper.EndsWith(".TPRX") Then 'archive
             g_frmMainNew.IsTabContentOpen(False, True)
         End If
+    End Sub
+
+    ''' <summary>Kept apart from OpenFileHandler: the content view's WPF fields can't load under Mono, which would stop every file type.</summary>
+    Private Sub SelectInContentView(ByVal sel As SelectionInfo)
+        g_frmMainNew._questionListView.oTTDirectoryListing_Refresh()
+        g_frmMainNew._questionListView.oTTDirectoryListing.SetSelectedItem(sel)
     End Sub
 
     'Expected Drag Drop Struct
