@@ -53,7 +53,7 @@ Module Common
         If Not File.Exists(sPPTPath) Then
             TTMsgBox.ShowForm(My.Resources.Localization.CannotFindPowerPointPrompt, _
                             MsgBoxStyle.Exclamation, "DraleZa")
-            Dim ofdPPTPath As New OpenFileDialog
+            Dim ofdPPTPath As New System.Windows.Forms.OpenFileDialog
             ofdPPTPath.Filter = "Microsoft PowerPoint (POWERPNT.EXE)|POWERPNT.EXE"
             ofdPPTPath.InitialDirectory = "C:\Program Files\"
             If (ofdPPTPath.ShowDialog = DialogResult.Cancel) Then
