@@ -9,7 +9,7 @@ Imports TTChart
 Public Class TCSettings
     Implements ITTResponseSourceSettings, ITTChartSettings, TTResponseGrids.iTTGridSettings, TTPollingController.ITTControllerSettings,
         PPTAddInShowbar.iTTTPSettings, SyraTix.iTTTPAWSettings, TTMessaging.iTTMessageSettings, ELLEREN.iELLERENSettings,
-        TTUserControls.iTTUserControlSettings
+        TTUserControls.iTTUserControlSettings, TorleVia.ITTTKSettings
 
     Public Enum ImportAction
         Move = 0
@@ -35,10 +35,12 @@ Public Class TCSettings
     ' The Anywhere interface declares the same two events with its own delegate types; both are raised together.
     Private Event AWShortcutKeyChanged() Implements SyraTix.iTTTPAWSettings.ShortcutKeyChanged
     Private Event AWPW_PropertyChanged(ByVal PropertyName As String, ByVal PropertyValue As String) Implements SyraTix.iTTTPAWSettings.PW_PropertyChanged
+    Private Event TKShortcutKeyChanged() Implements TorleVia.ITTTKSettings.ShortcutKeyChanged
 
     Private Sub OnShortcutKeyChanged()
         RaiseEvent ShortcutKeyChanged()
         RaiseEvent AWShortcutKeyChanged()
+        RaiseEvent TKShortcutKeyChanged()
     End Sub
 
     Private Sub OnPWPropertyChanged(ByVal sName As String, ByVal sValue As String)
@@ -62,7 +64,7 @@ Public Class TCSettings
     Public Property AnalyticsEnabled As Boolean = True
     Public Property ResetSettingsUponClose As Boolean = False
     Public Property AddInAlwaysLoaded As Boolean = False Implements PPTAddInShowbar.iTTTPSettings.AddInAlwaysLoaded
-    Public Property AutoSaveSessions As Boolean = False Implements PPTAddInShowbar.iTTTPSettings.AutoSaveSessions, SyraTix.iTTTPAWSettings.AutoSaveSessions
+    Public Property AutoSaveSessions As Boolean = False Implements PPTAddInShowbar.iTTTPSettings.AutoSaveSessions, SyraTix.iTTTPAWSettings.AutoSaveSessions, TorleVia.ITTTKSettings.AutoSaveSessions
     Public Property BackupSessions As Boolean = True Implements PPTAddInShowbar.iTTTPSettings.BackupSessions, SyraTix.iTTTPAWSettings.BackupSessions
     Public Property BackupSessionPurge As Integer = 30
     Public Property DefaultSaveLocation As String = ""
@@ -309,7 +311,7 @@ Public Class TCSettings
         End Set
     End Property
 
-    Public Property ShortcutKey_PlayPauseCountdownTimer As String Implements PPTAddInShowbar.iTTTPSettings.ShortcutKey_PlayPauseCountdownTimer, SyraTix.iTTTPAWSettings.ShortcutKey_PlayPauseCountdownTimer
+    Public Property ShortcutKey_PlayPauseCountdownTimer As String Implements PPTAddInShowbar.iTTTPSettings.ShortcutKey_PlayPauseCountdownTimer, SyraTix.iTTTPAWSettings.ShortcutKey_PlayPauseCountdownTimer, TorleVia.ITTTKSettings.ShortcutKey_PlayPauseCountdownTimer
         Get
             Return GetShortcut("PlayPauseCountdownTimer")
         End Get
@@ -417,12 +419,25 @@ Public Class TCSettings
 #End Region
 
 #Region "Self-paced polling"
-    Public Property TKEnforceParticipantList As Boolean = False
-    Public Property ShowLoginWindow As Boolean = True
-    Public Property UserIDLogin As Boolean = False
-    Public Property TKHours As Integer = 0
-    Public Property TKMinutes As Integer = 30
-    Public Property CustomTestCompleteMessage As String = ""
+    Public Property TKEnforceParticipantList As Boolean = False Implements TorleVia.ITTTKSettings.TKEnforceParticipantList
+    Public Property ShowLoginWindow As Boolean = True Implements TorleVia.ITTTKSettings.ShowLoginWindow
+    ''' <summary>The self-paced login mode (0 off, 1 required keeping the previous ID, 2 required clearing it).</summary>
+    Public Property TKUserIDLogin As Integer = 0 Implements TorleVia.ITTTKSettings.UserIDLogin
+    ''' <summary>The settings section's checkbox: on keeps a chosen mode (else 1), off is mode 0.</summary>
+    Public Property UserIDLogin As Boolean
+        Get
+            Return TKUserIDLogin <> 0
+        End Get
+        Set(ByVal value As Boolean)
+            If value <> UserIDLogin Then TKUserIDLogin = If(value, 1, 0)
+        End Set
+    End Property
+    Public Property TKTimeLimit As TorleVia.ITTTKSettings.TimeLimit = TorleVia.ITTTKSettings.TimeLimit.NONE Implements TorleVia.ITTTKSettings.TKTimeLimit
+    Public Property TKHours As Integer = 0 Implements TorleVia.ITTTKSettings.TKHours
+    Public Property TKMinutes As Integer = 30 Implements TorleVia.ITTTKSettings.TKMinutes
+    Public Property TestComplete As TorleVia.ITTTKSettings.TestEndMessage = TorleVia.ITTTKSettings.TestEndMessage.NONE Implements TorleVia.ITTTKSettings.TestComplete
+    Public Property CustomTestCompleteMessage As String = "" Implements TorleVia.ITTTKSettings.CustomTestCompleteMessage
+    Public Property PromptDisplayMessage As Boolean = False Implements TorleVia.ITTTKSettings.PromptDisplayMessage
 #End Region
 
 #Region "Messaging, LMS, user controls, results manager"
@@ -492,14 +507,14 @@ Public Class TCSettings
         Return My.Application.Info.DirectoryPath
     End Function
 
-    Public Sub SaveFormLocation(ByVal oForm As Form) Implements PPTAddInShowbar.iTTTPSettings.SaveFormLocation, SyraTix.iTTTPAWSettings.SaveFormLocation,
+    Public Sub SaveFormLocation(ByVal oForm As Form) Implements PPTAddInShowbar.iTTTPSettings.SaveFormLocation, SyraTix.iTTTPAWSettings.SaveFormLocation, TorleVia.ITTTKSettings.SaveFormLocation,
             TTMessaging.iTTMessageSettings.SaveFormLocation, TTUserControls.iTTUserControlSettings.SaveFormLocation
         If oForm.WindowState <> FormWindowState.Normal Then Return
         _formLocations(oForm.Name) = String.Join(";", oForm.Left, oForm.Top, oForm.Width, oForm.Height)
     End Sub
 
     ''' <summary>Puts a form back where it was saved, if that place is still on a screen.</summary>
-    Public Sub LoadFormLocation(ByVal oForm As Form) Implements PPTAddInShowbar.iTTTPSettings.LoadFormLocation, SyraTix.iTTTPAWSettings.LoadFormLocation,
+    Public Sub LoadFormLocation(ByVal oForm As Form) Implements PPTAddInShowbar.iTTTPSettings.LoadFormLocation, SyraTix.iTTTPAWSettings.LoadFormLocation, TorleVia.ITTTKSettings.LoadFormLocation,
             TTMessaging.iTTMessageSettings.LoadFormLocation, TTUserControls.iTTUserControlSettings.LoadFormLocation
         Dim sValue As String = Nothing
         If Not _formLocations.TryGetValue(oForm.Name, sValue) Then Return
@@ -515,7 +530,7 @@ Public Class TCSettings
         RaiseEvent ApplyAll(Setting, Value)
     End Sub
 
-    Public Sub DisplaySettings() Implements PPTAddInShowbar.iTTTPSettings.DisplaySettings, SyraTix.iTTTPAWSettings.DisplaySettings
+    Public Sub DisplaySettings() Implements PPTAddInShowbar.iTTTPSettings.DisplaySettings, SyraTix.iTTTPAWSettings.DisplaySettings, TorleVia.ITTTKSettings.DisplaySettings
         ShowSettings(frmSettings.SettingSection.SOFTWARE)
     End Sub
 
