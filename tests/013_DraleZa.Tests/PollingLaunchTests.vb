@@ -240,3 +240,44 @@ Public Class PollingLaunchTests
         End Try
     End Sub
 End Class
+
+''' <summary>The settings dialog's Anywhere and self-paced sections (set up as DraleZaTests is).</summary>
+Public Class PollingSettingsTests
+    Implements IDisposable
+
+    Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "draleza013s_" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(_dir)
+        Common.g_oSettings = New TCSettings()
+        Common.g_oSettings.SetPath(Path.Combine(_dir, ".settings"))
+        If ResponseDevices.m_oResponseSource Is Nothing Then ResponseDevices.Initialize()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(_dir, True)
+    End Sub
+
+    <Fact>
+    Public Sub SelfPacedAndAnywhereSections_SavedAndReadBack_AsTheirPartsReadThem()
+        Using oDialog As New frmSettings
+            oDialog.Show()
+            oDialog.SelectedSection = frmSettings.SettingSection.SELF_PACED
+            Dim oSelfPaced As Control = oDialog.pnlMain.Controls.OfType(Of TTTKSettings).Single()
+            Dim All As Func(Of Control, IEnumerable(Of Control)) = Nothing
+            All = Function(c) c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(All(x)))
+            All(oSelfPaced).OfType(Of CheckBox).Single(Function(c) c.Text.Contains("user ID")).Checked = True
+            All(oSelfPaced).OfType(Of NumericUpDown).Last().Value = 50
+            oDialog.SelectedSection = frmSettings.SettingSection.ANYWHERE
+            All(oDialog.pnlMain.Controls.OfType(Of TTTPAWSettings).Single()).OfType(Of CheckBox).Single(Function(c) c.Text = "Show balloon tips").Checked = False
+            oDialog.Close()
+        End Using
+        Dim oRead As New TCSettings()
+        oRead.Load(Common.g_oSettings._SettingsPath)
+        Dim oSelfPacedView As TorleVia.ITTTKSettings = oRead
+        Dim oAnywhereView As SyraTix.iTTTPAWSettings = oRead
+        Assert.Equal(1, oSelfPacedView.UserIDLogin)
+        Assert.Equal(50, oSelfPacedView.TKMinutes)
+        Assert.False(oAnywhereView.ShowBalloonTip)
+    End Sub
+End Class
