@@ -143,22 +143,13 @@ Public Class MainWindowFixture
     Public ReadOnly Main As frmMain
     Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "draleza013m_" & Guid.NewGuid().ToString("N"))
 
-    ''' <summary>The receivers' character maps may be built once per process (001); a new response source needs them empty, as in a fresh process.</summary>
-    Private Shared Sub ClearCharacterMaps()
-        For Each oField As FieldInfo In GetType(Lorvonia.TTResponseSources.DeviceLanguage).GetFields(BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public)
-            If TypeOf oField.GetValue(Nothing) Is IDictionary Then CType(oField.GetValue(Nothing), IDictionary).Clear()
-        Next
-    End Sub
-
     Public Sub New()
         Directory.CreateDirectory(Dir)
         Repository.SetRelativePaths()
         Repository.Initialize()
         Common.g_oSettings = New TCSettings()
         Common.g_oSettings.SetPath(Path.Combine(Dir, ".settings"))
-        ClearCharacterMaps()
-        Main = New frmMain()
-        Main.Show()
+        Main = OpenMain()
         FirstTab = Main.tcMain.SelectedTab.Name
     End Sub
 
@@ -172,13 +163,8 @@ Public Class MainWindowFixture
             Application.DoEvents()
         End While
         Main.Dispose()
-        Try
-            ResponseDevices.m_oResponseSource.Dispose()
-        Catch ex As Exception
-        End Try
-        ResponseDevices.m_oResponseSource = Nothing
+        DropResponseSource()
         Common.g_frmMainNew = Nothing
-        ClearCharacterMaps()
         Try
             Directory.Delete(Dir, True)
         Catch

@@ -28,24 +28,9 @@ Public Class PollingLaunchTests
         End Try
     End Sub
 
-    Private Shared Sub DropResponseSource()
-        If ResponseDevices.m_oResponseSource Is Nothing Then Return
-        Try
-            ResponseDevices.Terminate()
-        Catch ex As Exception
-            ' The remote-poll server's monitor window is WPF, which Mono lacks.
-        End Try
-        ResponseDevices.m_oResponseSource = Nothing
-        ' Each source builds 001's device character tables, which take one build per process: emptied for the next source.
-        For Each sTable In {"oXRMaps", "oNXTLookup", "oNXTRussianLookup"}
-            CallByName(GetType(Lorvonia.TTResponseSources.DeviceLanguage).GetField(sTable, BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), "Clear", CallType.Method)
-        Next
-    End Sub
-
     ''' <summary>The main window as the program opens it, on the test's thread; waits for its response source to take the receiver.</summary>
     Private Sub OpenMain()
-        _main = New frmMain()
-        _main.Show()
+        _main = MainWindows.OpenMain()
         Assert.True(PumpUntil(Function() _receiver.Owner IsNot Nothing, 15), "The response source found no receiver")
     End Sub
 

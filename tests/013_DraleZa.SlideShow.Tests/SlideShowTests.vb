@@ -4,7 +4,7 @@ Imports System.Reflection
 Imports Turning.TTNamedPipe
 
 ''' <summary>The main window on its own UI thread, as the program runs it (one per process: it holds the pipe's name).</summary>
-Public Class MainWindowFixture
+Public Class SlideShowFixture
     Implements IDisposable
 
     Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "draleza013pp_" & Guid.NewGuid().ToString("N"))
@@ -17,7 +17,7 @@ Public Class MainWindowFixture
         Repository.SetRelativePaths()
         Repository.Initialize()
         ' Installed as the program installs it: the slide program's App Paths key, the add-in beside DraleZa.exe.
-        Using p = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(MainWindowFixture).Assembly.Location), "POWERPNT.exe"), "/register") With {.UseShellExecute = False})
+        Using p = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(SlideShowFixture).Assembly.Location), "POWERPNT.exe"), "/register") With {.UseShellExecute = False})
             p.WaitForExit(20000)
         End Using
         Dim ready As New ManualResetEvent(False)
@@ -25,15 +25,7 @@ Public Class MainWindowFixture
                              Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("en-US")
                              Common.g_oSettings = New TCSettings()
                              Common.g_oSettings.SetPath(Path.Combine(_dir, ".settings"))
-                             DropResponseSource()
-                             Dim oEarlier As TTPipeServer = Common.g_oPipeServer
-                             Main = New frmMain()
-                             Main.Show()
-                             ' The pipe is one per process: a main window of an earlier test holds it, so this window takes that server over.
-                             If Common.g_oPipeServer.IsDisabled AndAlso oEarlier IsNot Nothing Then
-                                 GetType(TTPipeServer).GetField("_sync", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(oEarlier, Main)
-                                 Common.g_oPipeServer = oEarlier
-                             End If
+                             Main = OpenMain()
                              AddHandler Common.g_oPipeServer.ReceivedMessage, Sub(id, m) Received.Add(id)
                              ready.Set()
                              Application.Run()
@@ -41,20 +33,6 @@ Public Class MainWindowFixture
         _ui.SetApartmentState(ApartmentState.STA)
         _ui.Start()
         ready.WaitOne(30000)
-    End Sub
-
-    ''' <summary>The main window makes its own response source; 001's device character tables take one build per process.</summary>
-    Private Shared Sub DropResponseSource()
-        If ResponseDevices.m_oResponseSource Is Nothing Then Return
-        Try
-            ResponseDevices.Terminate()
-        Catch ex As Exception
-            ' The remote-poll server's monitor window is WPF, which Mono lacks.
-        End Try
-        ResponseDevices.m_oResponseSource = Nothing
-        For Each sTable In {"oXRMaps", "oNXTLookup", "oNXTRussianLookup"}
-            CallByName(GetType(Lorvonia.TTResponseSources.DeviceLanguage).GetField(sTable, BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), "Clear", CallType.Method)
-        Next
     End Sub
 
     Public Function OnUI(Of T)(ByVal f As Func(Of T)) As T
@@ -82,12 +60,12 @@ Public Class MainWindowFixture
 End Class
 
 Public Class SlideShowTests
-    Implements IClassFixture(Of MainWindowFixture), IDisposable
+    Implements IClassFixture(Of SlideShowFixture), IDisposable
 
-    Private ReadOnly fx As MainWindowFixture
+    Private ReadOnly fx As SlideShowFixture
     Private _host As Process
 
-    Public Sub New(ByVal fixture As MainWindowFixture)
+    Public Sub New(ByVal fixture As SlideShowFixture)
         fx = fixture
     End Sub
 

@@ -1,0 +1,36 @@
+' What every test that opens the main window needs: it holds two things that are one per process.
+Imports System.Reflection
+Imports Turning.TTNamedPipe
+
+Friend Module MainWindows
+    Private _pipeServer As TTPipeServer
+
+    ''' <summary>The main window makes its own response source; 001's device character tables take one build per process.</summary>
+    Public Sub DropResponseSource()
+        If ResponseDevices.m_oResponseSource IsNot Nothing Then
+            Try
+                ResponseDevices.Terminate()
+            Catch ex As Exception
+                ' The remote-poll server's monitor window is WPF, which Mono lacks.
+            End Try
+            ResponseDevices.m_oResponseSource = Nothing
+        End If
+        For Each sTable In {"oXRMaps", "oNXTLookup", "oNXTRussianLookup"}
+            CallByName(GetType(Lorvonia.TTResponseSources.DeviceLanguage).GetField(sTable, BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), "Clear", CallType.Method)
+        Next
+    End Sub
+
+    ''' <summary>A main window as the program opens it. The pipe's name is one per process: a later window takes over the first one's server.</summary>
+    Public Function OpenMain() As frmMain
+        DropResponseSource()
+        Dim oMain As New frmMain()
+        oMain.Show()
+        If _pipeServer Is Nothing Then
+            _pipeServer = Common.g_oPipeServer
+        ElseIf Common.g_oPipeServer IsNot _pipeServer Then
+            GetType(TTPipeServer).GetField("_sync", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(_pipeServer, oMain)
+            Common.g_oPipeServer = _pipeServer
+        End If
+        Return oMain
+    End Function
+End Module
