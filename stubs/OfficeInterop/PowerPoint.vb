@@ -5,6 +5,7 @@ Imports Microsoft.Office.Core
 
 ' The stand-in host (POWERPNT.exe) drives the model through the Friend members (show start, rendering, right-click).
 <Assembly: Runtime.CompilerServices.InternalsVisibleTo("POWERPNT")>
+<Assembly: Runtime.CompilerServices.InternalsVisibleTo("024_PPTAddin.Tests")>
 
 Namespace Microsoft.Office.Interop.PowerPoint
 

@@ -69,6 +69,7 @@ Public Class AddinFixture
         If id = ClientMessages.Settings Then reply.Value("Settings") = SettingsXml
         If id = ClientMessages.GetCourseAndListInfo Then reply.Value("participantlisttype") = "AUTO"
         If id = ClientMessages.GetStartingContent Then reply.Value("HasBackupData") = "False"
+        If id = ClientMessages.DLG_ShowResponseWare Then reply.Value("Handle") = "0"
         SyncLock Replies
             If Replies.ContainsKey(id) Then
                 For Each kv In Replies(id)
@@ -85,6 +86,14 @@ Public Class AddinFixture
                           a()
                       End Sub)
     End Sub
+
+    ''' <summary>Starts the action on the host's thread without waiting (for one that opens a dialog).</summary>
+    Public Function BeginOnUI(ByVal a As Action) As IAsyncResult
+        Return uiForm.BeginInvoke(Sub()
+                                      English()
+                                      a()
+                                  End Sub)
+    End Function
 
     Public Function OnUI(Of T)(ByVal f As Func(Of T)) As T
         Return CType(uiForm.Invoke(Function()

@@ -10,6 +10,44 @@ Public Module Helpers
                        End Function)
     End Function
 
+    ''' <summary>Clicks a ribbon control that opens a dialog of that kind, works the dialog on the host's thread, and waits
+    ''' until the click has run to its end.</summary>
+    Public Sub ClickWithDialog(Of T As Form)(ByVal fx As AddinFixture, ByVal id As String, ByVal work As Action(Of T))
+        Dim done = fx.BeginOnUI(Sub() fx.Host.ClickControl(id))
+        Assert.True(fx.WaitFor(Function() Application.OpenForms.OfType(Of T)().Any()), GetType(T).Name & " shown")
+        fx.OnUI(Sub() work(Application.OpenForms.OfType(Of T)().First()))
+        Assert.True(done.AsyncWaitHandle.WaitOne(20000), id & " ended")
+    End Sub
+
+    ''' <summary>A control or other member an object keeps to itself, by name.</summary>
+    Public Function Member(Of T)(ByVal o As Object, ByVal name As String) As T
+        Const all = Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim p = o.GetType().GetProperty(name, all)
+        Return CType(If(p IsNot Nothing, p.GetValue(o), o.GetType().GetField(name, all).GetValue(o)), T)
+    End Function
+
+    ''' <summary>The add-in object the host loaded (for callbacks the ribbon markup doesn't name).</summary>
+    Public Function AddIn(ByVal fx As AddinFixture) As Connect
+        Return Member(Of List(Of Object))(fx.Host, "addIns").OfType(Of Connect)().First()
+    End Function
+
+    ''' <summary>Picks an entry of a ribbon drop-down in the host's menus, as the user does (once the host shows it).</summary>
+    Public Sub Choose(ByVal fx As AddinFixture, ByVal id As String, ByVal index As Integer)
+        Dim found As ToolStripComboBox = Nothing
+        Dim walk As Action(Of ToolStripItemCollection) = Nothing
+        walk = Sub(items)
+                   For Each i As ToolStripItem In items
+                       If TypeOf i Is ToolStripComboBox AndAlso i.Name = id Then found = CType(i, ToolStripComboBox)
+                       If TypeOf i Is ToolStripMenuItem Then walk(CType(i, ToolStripMenuItem).DropDownItems)
+                   Next
+               End Sub
+        Assert.True(fx.WaitFor(Function()
+                                   walk(fx.Host.MainMenuStrip.Items)
+                                   Return found IsNot Nothing AndAlso found.Items.Count > index
+                               End Function), id)
+        fx.OnUI(Sub() found.SelectedIndex = index)
+    End Sub
+
     Public Function ShapeNames(ByVal fx As AddinFixture, ByVal s As PP.Slide) As List(Of String)
         Return fx.OnUI(Function() s.Shapes.Cast(Of PP.Shape)().Select(Function(x) x.Name).ToList())
     End Function

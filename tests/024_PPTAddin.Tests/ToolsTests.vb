@@ -1,0 +1,274 @@
+Imports PPTAddin
+Imports Lorvonia.TTSessionLibrary
+Imports PP = Microsoft.Office.Interop.PowerPoint
+Imports TTMessage = Turning.TTNamedPipe.TTMessage
+
+''' <summary>The ribbon's Tools menu, its Participants, Polling, Sessions and Preferences groups, the right-click demote,
+''' the shortcut keys and moment-to-moment polling.</summary>
+<Collection("addin")>
+Public Class ToolsTests
+    Private ReadOnly fx As AddinFixture
+
+    Public Sub New(fixture As AddinFixture)
+        fx = fixture
+        Assert.True(fx.WaitFor(Function() ControlModule.ServerFound), "ServerFound")
+    End Sub
+
+    Private Function Current() As ITPSlide
+        Return fx.OnUI(Function() TPSlides.LoadSlide(fx.App.ActiveWindow.View.Slide, True))
+    End Function
+
+    Private Function Sent(ByVal id As ClientMessages, ByVal before As Integer) As TTMessage
+        Assert.True(fx.WaitFor(Function() fx.MessagesOf(id).Count > before), "message " & id.ToString())
+        Return fx.MessagesOf(id).Last()
+    End Function
+
+#Region "Tools"
+    <Fact>
+    Public Sub ComparativeLinks_LinksTwoQuestionsOnANewChartSlide()
+        NewPresentation(fx)
+        Click(fx, "MultipleChoice")
+        Click(fx, "TrueFalse")
+        ClickWithDialog(Of frmAddComparativeLink)(fx, "ComparativeLinks", Sub(f)
+                                                                              Member(Of ComboBox)(f, "cboPrimary").SelectedIndex = 0
+                                                                              Member(Of ComboBox)(f, "cboSecondary").SelectedIndex = 0
+                                                                              Member(Of Button)(f, "OK_Button").PerformClick()
+                                                                          End Sub)
+        Dim tp = Current()
+        Assert.Equal(ITPSlide.TPSlideType.ComparativeLinkSlide, tp.SlideType)
+        Assert.Equal(3, fx.OnUI(Function() tp.PowerPointSlide.SlideIndex))
+    End Sub
+
+    <Fact>
+    Public Sub ConditionalBranching_TheDialogKeepsTheSlidesRule()
+        NewPresentation(fx)
+        Dim first = Click(fx, "TrueFalse")
+        Click(fx, "MultipleChoice")
+        Click(fx, "MultipleChoice")
+        fx.OnUI(Sub() first.Tags.Add("Branches", "0,1,1,1,2,3,0,Rule 1;"))
+        ClickWithDialog(Of frmBranchingRules)(fx, "CondtionalBranching", Sub(f)
+                                                                             Member(Of ComboBox)(f, "cboSlides").SelectedIndex = 0
+                                                                             Assert.Equal("Rule 1", Member(Of ListView)(f, "lvCBRules").Items(0).Text)
+                                                                             Member(Of ListView)(f, "lvCBRules").Items(0).Selected = True
+                                                                             Member(Of Control)(f, "bDeleteRule").GetType().GetMethod("PerformClick").Invoke(Member(Of Control)(f, "bDeleteRule"), Nothing)
+                                                                             Member(Of Control)(f, "bOK").GetType().GetMethod("PerformClick").Invoke(Member(Of Control)(f, "bOK"), Nothing)
+                                                                         End Sub)
+        Assert.Equal("", fx.OnUI(Function() first.Tags("Branches")))
+    End Sub
+
+    <Fact>
+    Public Sub ConvertToPicture_GivesTheAnswersPictures()
+        NewPresentation(fx)
+        Dim s = Click(fx, "MultipleChoice")
+        Dim png = Path.Combine(Path.GetTempPath(), "picture024.png")
+        Using b As New Drawing.Bitmap(60, 40)
+            b.Save(png, Drawing.Imaging.ImageFormat.Png)
+        End Using
+        fx.OnUI(Sub()
+                    s.Shapes.AddPicture(png, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, 100, 300)
+                    s.Shapes.AddPicture(png, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, 300, 300)
+                End Sub)
+        Click(fx, "ConvertToPicture")
+        Assert.Equal("True", fx.OnUI(Function() s.Tags("IsPictureSlide")))
+        Assert.Contains("TPPictureChoice2", ShapeNames(fx, s))
+    End Sub
+
+    <Fact>
+    Public Sub ResultSlide_RepeatsAQuestionsResults()
+        NewPresentation(fx)
+        Click(fx, "MultipleChoice")
+        ClickWithDialog(Of frmAddResultSlide)(fx, "ResultSlide", Sub(f)
+                                                                     Member(Of ComboBox)(f, "cboQuestion").SelectedIndex = 0
+                                                                     Member(Of Button)(f, "btnOK").PerformClick()
+                                                                 End Sub)
+        Assert.Equal(ITPSlide.TPSlideType.MultiChoiceResultSlide, Current().SlideType)
+    End Sub
+
+    <Fact>
+    Public Sub DemographicComparison_UsesTheMainProgramsDemographics()
+        NewPresentation(fx)
+        Click(fx, "MultipleChoice")
+        ControlModule.g_oSettings.SuppressDemographicWarning = True
+        fx.Replies(ClientMessages.GetDemographicQuestions) = New Dictionary(Of String, String) From {{"DemographicGroups", "Gender" & vbTab & "Male" & vbTab & "Female"}}
+        ClickWithDialog(Of frmAddDemographicComparison)(fx, "DemoCompare", Sub(f)
+                                                                               Member(Of ComboBox)(f, "cboDemographic").SelectedIndex = 0
+                                                                               Member(Of ComboBox)(f, "cboQuestion").SelectedIndex = 0
+                                                                               Member(Of Button)(f, "OK_Button").PerformClick()
+                                                                           End Sub)
+        Assert.Equal(ITPSlide.TPSlideType.DemographicComparisonSlide, Current().SlideType)
+    End Sub
+
+    <Fact>
+    Public Sub RankingWizard_MakesARankingSlidePerItem_AndTheChartSlideWithItsChart()
+        NewPresentation(fx)
+        ClickWithDialog(Of frmRankingWizard)(fx, "RankingWizard", Sub(f)
+                                                                      Member(Of ListBox)(f, "lstItems").Items.AddRange({"Apples", "Pears"})
+                                                                      Member(Of TextBox)(f, "txtXAxis").Text = "Taste"
+                                                                      Member(Of RadioButton)(f, "optStandardComparison").Checked = True
+                                                                      Dim go = Member(Of Control)(f, "btnContinue")
+                                                                      go.GetType().GetMethod("PerformClick").Invoke(go, Nothing)
+                                                                      go.GetType().GetMethod("PerformClick").Invoke(go, Nothing)
+                                                                  End Sub)
+        Dim slides = fx.OnUI(Function() fx.App.ActivePresentation.Slides.Cast(Of PP.Slide)().Select(Function(x) TPSlides.LoadSlide(x, True)).ToList())
+        Assert.Equal(2, slides.Where(Function(x) x IsNot Nothing AndAlso x.SlideType = ITPSlide.TPSlideType.RankingDataSlide).Count())
+        Dim chart = slides.Last()
+        Assert.Equal(ITPSlide.TPSlideType.RankingChartSlide, chart.SlideType)
+        Assert.Contains("TPChart", ShapeNames(fx, chart.PowerPointSlide))
+    End Sub
+
+    <Fact>
+    Public Sub Standards_TheStandardsTheMainProgramReturnsAreSavedOnTheSlide()
+        NewPresentation(fx)
+        Dim s = Click(fx, "MultipleChoice")
+        Dim q = fx.OnUI(Function() CType(TPSlides.LoadSlide(s, True), TPPollingSlide).Question)
+        Dim updated As New TTSession(TTSessionType.DraleZa)
+        Dim copy = updated.ExactCopyQuestion(q)
+        copy.GUID = q.GUID
+        copy.Standards.Add(New TTStandard("CCSS.1", "Counting"))
+        fx.Replies(ClientMessages.DLG_Standards) = New Dictionary(Of String, String) From {{"UpdatedSession", updated.GetXMLString}}
+        Dim before = fx.MessagesOf(ClientMessages.DLG_Standards).Count
+        Click(fx, "Standards")
+        Console.WriteLine("SESSION " & Sent(ClientMessages.DLG_Standards, before).Value("Session"))
+        Assert.Equal("CCSS.1", fx.OnUI(Function() CType(TPSlides.LoadSlide(s, True), TPPollingSlide).Question.Standards(0).ID))
+    End Sub
+
+    <Fact>
+    Public Sub Import_MakesASlidePerQuestionOfTheList()
+        NewPresentation(fx)
+        Dim list As New TTSession(TTSessionType.DraleZa)
+        CType(list.AddQuestion(TTQuestionType.SingleResponse), TTQuestion).Text = "Which fruit?"
+        CType(list.AddQuestion(TTQuestionType.SingleResponse), TTQuestion).Text = "Which colour?"
+        Dim file = Path.Combine(Path.GetTempPath(), "import024.tpqx")
+        Turning.Repository.SaveQuestionListFile(list, file)
+        Dim before = fx.OnUI(Function() fx.App.ActivePresentation.Slides.Count)
+        fx.OnUI(Sub() frmImport.ImportQuestionList(file))
+        Assert.Equal(before + 2, fx.OnUI(Function() fx.App.ActivePresentation.Slides.Count))
+    End Sub
+#End Region
+
+#Region "Participants, Polling, Sessions, Preferences"
+    <Theory>
+    <InlineData("RTR", ClientMessages.DisplayRTR)>
+    <InlineData("ParticipantMonitor", ClientMessages.SetupForParticipantMonitor)>
+    <InlineData("ResponseWare", ClientMessages.DLG_ShowResponseWare)>
+    <InlineData("MessagingButton", ClientMessages.DisplayActivityCenter)>
+    <InlineData("Reports", ClientMessages.DLG_Reports)>
+    <InlineData("UserGuide", ClientMessages.DLG_TPHelp)>
+    <InlineData("PowerPointContextHelp", ClientMessages.DLG_PowerPointHelp)>
+    <InlineData("OnlineTutorials", ClientMessages.DLG_Tutorials)>
+    <InlineData("About", ClientMessages.DLG_About)>
+    Public Sub DialogButtons_AskTheMainProgramForTheirDialog(control As String, message As ClientMessages)
+        Dim before = fx.MessagesOf(message).Count
+        Click(fx, control)
+        Sent(message, before)
+    End Sub
+
+    <Fact>
+    Public Sub ParticipantListDropDown_ChangesTheList_AndTakesTheMainProgramsAnswer()
+        fx.Replies(ClientMessages.ShowChangePList) = New Dictionary(Of String, String) From {
+            {"participantlisttype", "list"}, {"participantlist", "Class A"},
+            {"participantlists", "Auto" & vbNewLine & "Class A"}, {"participantlistfiles", "AUTO" & vbNewLine & "classa.tpl"},
+            {"enableuploadgrade", "False"}, {"allowuploadgrade", "False"}}
+        fx.Replies(ClientMessages.GetCourseAndListInfo) = fx.Replies(ClientMessages.ShowChangePList)
+        fx.OnUI(Sub() ControlModule.FetchCourseInfo())
+        Assert.True(fx.WaitFor(Function() fx.Host.MainMenuStrip.Items.Count > 2))
+        Dim before = fx.MessagesOf(ClientMessages.ShowChangePList).Count
+        Choose(fx, "ParticipantList", 1)
+        Assert.Equal("classa.tpl", Sent(ClientMessages.ShowChangePList, before).Value("id"))
+        Assert.True(fx.WaitFor(Function() ControlModule.ParticpantListName = "Class A"))
+    End Sub
+
+    <Fact>
+    Public Sub PollingSourceDropDown_SwitchesToSimulatedPolling()
+        Dim before = fx.MessagesOf(ClientMessages.UseSimulatedPolling).Count
+        Choose(fx, "PollingSource", 1)
+        Sent(ClientMessages.UseSimulatedPolling, before)
+    End Sub
+
+    <Fact>
+    Public Sub Settings_TakesTheSettingsTheMainProgramsDialogReturns()
+        fx.Replies(ClientMessages.DLG_Settings) = New Dictionary(Of String, String) From {{"Settings", "<Settings><IncludePPPresentation>True</IncludePPPresentation></Settings>"}}
+        fx.OnUI(Sub() ControlModule.g_oSettings.IncludePPPresentation = False)
+        Click(fx, "Settings")
+        Assert.True(ControlModule.g_oSettings.IncludePPPresentation)
+    End Sub
+
+    <Fact>
+    Public Sub SaveAndUpload_SendsThePolledPresentations()
+        NewPresentation(fx)
+        Click(fx, "TrueFalse")
+        fx.OnUI(Sub()
+                    ControlModule.g_oSettings.IncludePPPresentation = True
+                    ControlModule.AddPolledPresentation(fx.App.ActivePresentation)
+                End Sub)
+        Dim before = fx.MessagesOf(ClientMessages.SaveAndUploadSession).Count
+        Click(fx, "SaveAndUploadButton")
+        Dim m = Sent(ClientMessages.SaveAndUploadSession, before)
+        Assert.Equal("True", m.Value("Upload"))
+        Assert.Equal("False", m.Value("SaveAs"))
+        Assert.EndsWith(".pptx", m.Value("Files"))
+    End Sub
+
+    <Fact>
+    Public Sub ResetSession_ClearsTheSlidesResults_WhenTheMainProgramResets()
+        NewPresentation(fx)
+        Dim s = Click(fx, "TrueFalse")
+        fx.OnUI(Sub() s.Tags.Add("HasResults", "True"))
+        fx.Replies(ClientMessages.ResetSession) = New Dictionary(Of String, String) From {{"Reset", "True"}}
+        Click(fx, "ResetSession")
+        Assert.Equal("False", fx.OnUI(Function() s.Tags("HasResults")))
+    End Sub
+
+    <Fact>
+    Public Sub ResetSlides_ClearsTheSelectedSlidesResults()
+        NewPresentation(fx)
+        Dim s = Click(fx, "TrueFalse")
+        fx.OnUI(Sub() s.Tags.Add("HasResults", "True"))
+        Click(fx, "ResetSlides")
+        Assert.Equal("False", fx.OnUI(Function() s.Tags("HasResults")))
+    End Sub
+
+    <Fact>
+    Public Sub Continue_OpensThePresentationsOfTheSessionContinued()
+        Dim file = Path.Combine(Path.GetTempPath(), "continue024.pptx")
+        fx.Replies(ClientMessages.INF_GetPolledFileList) = New Dictionary(Of String, String) From {
+            {"Files", file}, {"participantlisttype", "classb.tpl"}, {"participantlist", "Class B"}}
+        Click(fx, "Continue")
+        Assert.True(fx.OnUI(Function() fx.App.Presentations.Cast(Of PP.Presentation)().Any(Function(p) p.FullName.ToLower() = file.ToLower() AndAlso p.Tags("WasPolled") <> "")))
+        ' The list of the session continued is offered in the participant list drop-down.
+        Assert.Contains("Class B", fx.OnUI(Function() ControlModule.GetParticipantLists))
+    End Sub
+#End Region
+
+    <Fact>
+    Public Sub RightClickDemote_TurnsAPollingSlideBackIntoAPlainSlide()
+        NewPresentation(fx)
+        Dim s = Click(fx, "MultipleChoice")
+        fx.OnUI(Sub()
+                    s.Select()
+                    fx.App.BeforeRightClick()
+                    fx.App.CommandBars("Thumbnails").Controls.List.Last(Function(b) b.Caption = PPTAddin.My.Resources.Localization.DemoteSlide).Execute()
+                End Sub)
+        Assert.Equal("", fx.OnUI(Function() s.Tags("Type")))
+        Assert.Null(fx.OnUI(Function() TPSlides.LoadSlide(s, True)))
+    End Sub
+
+    <Fact>
+    Public Sub ShortcutKeys_AreForwardedToTheMainProgram()
+        Dim before = fx.MessagesOf(ClientMessages.DATA_SLICE).Count
+        fx.OnUI(Sub() Turning.Repository.TTKeystrokes.Keystrokes.Press(Keys.D3, False, False, False))
+        Assert.Equal("3", Sent(ClientMessages.DATA_SLICE, before).Value("Key"))
+    End Sub
+
+    <Fact>
+    Public Sub MomentToMoment_SlidePollsThroughItsOwnMessage()
+        NewPresentation(fx)
+        fx.OnUI(Sub() AddIn(fx).controlM2M(Nothing))
+        Dim s = fx.OnUI(Function() fx.App.ActiveWindow.View.Slide)
+        Assert.Equal(ITPSlide.TPSlideType.M2MSlide, Current().SlideType)
+        Dim before = fx.MessagesOf(CType(104, ClientMessages)).Count
+        fx.OnUI(Sub() fx.Host.StartSlideShow())
+        Console.WriteLine("M2M " & Sent(CType(104, ClientMessages), before).Value("Question"))
+        fx.EndShows()
+    End Sub
+End Class
