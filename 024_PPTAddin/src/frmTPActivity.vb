@@ -81,10 +81,10 @@ Public Class frmTPActivity
             If (Now - _instance._firstShow).TotalMilliseconds > 3000 Then
                 If g_oPipeClient.HasResult(_instance.Message.ID) Then
                     _instance.Message = g_oPipeClient.GetResponse(_instance.Message.ID)
-                    _instance.Hide()
+                    _instance.DialogResult = DialogResult.OK
                 Else
                     If _timeOut < Now Then
-                        _instance.Hide()
+                        _instance.DialogResult = DialogResult.OK
                     End If
                 End If
             End If
@@ -94,14 +94,14 @@ Public Class frmTPActivity
     Private Sub tmrCheckResponse_Tick(sender As Object, e As EventArgs) Handles tmrCheckResponse.Tick
         If Not g_oPipeClient.IsConnected Then
             Message = Nothing
-            ' Hiding a modal form ends ShowDialog. Message is cleared first, so a dropped link
-            ' makes ShowPhoenixForm return Nothing.
-            Me.Hide()
+            ' A dialog result ends ShowDialog (and, unlike Hide under Mono, enables the host's windows
+            ' again). Message is cleared first, so a dropped link makes ShowPhoenixForm return Nothing.
+            Me.DialogResult = DialogResult.Cancel
             Return
         End If
         If g_oPipeClient.HasResult(Message.ID) Then
             Message = g_oPipeClient.GetResponse(Message.ID)
-            Me.Hide()
+            Me.DialogResult = DialogResult.OK
         End If
         ' Keep-alives are only sent while the foreground window is this thread's active window.
         If Form.ActiveForm IsNot Nothing Then

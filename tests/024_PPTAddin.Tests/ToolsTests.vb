@@ -18,6 +18,12 @@ Public Class ToolsTests
         Return fx.OnUI(Function() TPSlides.LoadSlide(fx.App.ActiveWindow.View.Slide, True))
     End Function
 
+    ''' <summary>Under Mono a form shown, hidden and then shown modally isn't closed by Close (the reset's progress
+    ''' window, shared with other jobs, is closed so); the reset tests start from a new one.</summary>
+    Private Sub FreshProgressWindow(ByVal fx As AddinFixture)
+        fx.OnUI(Sub() CYVIRO.frmProgress.GetForm().Dispose())
+    End Sub
+
     Private Function Sent(ByVal id As ClientMessages, ByVal before As Integer) As TTMessage
         Assert.True(fx.WaitFor(Function() fx.MessagesOf(id).Count > before), "message " & id.ToString())
         Return fx.MessagesOf(id).Last()
@@ -128,7 +134,7 @@ Public Class ToolsTests
         fx.Replies(ClientMessages.DLG_Standards) = New Dictionary(Of String, String) From {{"UpdatedSession", updated.GetXMLString}}
         Dim before = fx.MessagesOf(ClientMessages.DLG_Standards).Count
         Click(fx, "Standards")
-        Console.WriteLine("SESSION " & Sent(ClientMessages.DLG_Standards, before).Value("Session"))
+        Assert.Contains(q.GUID.ToString("N").ToUpper(), Sent(ClientMessages.DLG_Standards, before).Value("Session"))
         Assert.Equal("CCSS.1", fx.OnUI(Function() CType(TPSlides.LoadSlide(s, True), TPPollingSlide).Question.Standards(0).ID))
     End Sub
 
@@ -215,6 +221,7 @@ Public Class ToolsTests
         Dim s = Click(fx, "TrueFalse")
         fx.OnUI(Sub() s.Tags.Add("HasResults", "True"))
         fx.Replies(ClientMessages.ResetSession) = New Dictionary(Of String, String) From {{"Reset", "True"}}
+        FreshProgressWindow(fx)
         Click(fx, "ResetSession")
         Assert.Equal("False", fx.OnUI(Function() s.Tags("HasResults")))
     End Sub
@@ -224,6 +231,7 @@ Public Class ToolsTests
         NewPresentation(fx)
         Dim s = Click(fx, "TrueFalse")
         fx.OnUI(Sub() s.Tags.Add("HasResults", "True"))
+        FreshProgressWindow(fx)
         Click(fx, "ResetSlides")
         Assert.Equal("False", fx.OnUI(Function() s.Tags("HasResults")))
     End Sub
@@ -268,7 +276,7 @@ Public Class ToolsTests
         Assert.Equal(ITPSlide.TPSlideType.M2MSlide, Current().SlideType)
         Dim before = fx.MessagesOf(CType(104, ClientMessages)).Count
         fx.OnUI(Sub() fx.Host.StartSlideShow())
-        Console.WriteLine("M2M " & Sent(CType(104, ClientMessages), before).Value("Question"))
+        Assert.Contains("<m2m>", Sent(CType(104, ClientMessages), before).Value("Question"))
         fx.EndShows()
     End Sub
 End Class
