@@ -15,6 +15,11 @@ Namespace Microsoft.Office.Interop.Graph
         Public ReadOnly Property ChartArea As New Area
         Public ReadOnly Property Walls As New Area
         Public Property DisplayBlanksAs As XlDisplayBlanksAs
+        ''' <summary>The 3-D view of a column chart (degrees; right-angle axes; depth between the series).</summary>
+        Public Property Rotation As Integer = 20
+        Public Property Elevation As Integer = 15
+        Public Property RightAngleAxes As Boolean
+        Public Property GapDepth As Integer = 150
 
         Public Function Axes(Type As XlAxisType, Optional AxisGroup As XlAxisGroup = XlAxisGroup.xlPrimary) As Axis
             If Not axesByType.ContainsKey(Type) Then axesByType(Type) = New Axis

@@ -259,7 +259,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
             Dim c = target.NewShape(Type, Left, Top, Width, Height, Name)
             c.AutoShapeType = AutoShapeType : c.Visible = Visible : c.Rotation = Rotation : c.Picture = Picture
             c.Table = Table : c.OLEFormat = OLEFormat : c.PlaceholderFormat = PlaceholderFormat
-            c.Fill.Visible = Fill.Visible : c.Fill.ForeColor.RGB = Fill.ForeColor.RGB : c.Line.Visible = Line.Visible
+            c.Fill.Visible = Fill.Visible : c.Fill.ForeColor.RGB = Fill.ForeColor.RGB : c.Fill.PictureFile = Fill.PictureFile : c.Fill.Picture = Fill.Picture : c.Line.Visible = Line.Visible
             c.TextFrame.Text = TextFrame.Text : c.TextFrame.SharedFont.Size = TextFrame.SharedFont.Size
             c.TextFrame.SharedFormat.Bullet.Type = TextFrame.SharedFormat.Bullet.Type : c.TextFrame.SharedFormat.Bullet.Style = TextFrame.SharedFormat.Bullet.Style
             Tags.CopyTo(c.Tags)
@@ -280,11 +280,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
                     If AutoShapeType = MsoAutoShapeType.msoShapeOval Then g.FillEllipse(b, r) Else g.FillRectangle(b, r)
                 End Using
             End If
-            If Fill.PictureFile IsNot Nothing AndAlso IO.File.Exists(Fill.PictureFile) Then
-                Using img = Image.FromFile(Fill.PictureFile)
-                    g.DrawImage(img, r)
-                End Using
-            End If
+            If Fill.Picture IsNot Nothing Then g.DrawImage(Fill.Picture, r)
             If Picture IsNot Nothing Then g.DrawImage(Picture, r)
             If Line.Visible <> MsoTriState.msoFalse AndAlso Type <> MsoShapeType.msoTextBox AndAlso Type <> MsoShapeType.msoPlaceholder Then
                 Using p As New Pen(ColorTranslator.FromOle(Line.ForeColor.RGB), Math.Max(Line.Weight, 0.5F))
@@ -326,6 +322,8 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Public Property Visible As MsoTriState = MsoTriState.msoFalse
         Public Property Transparency As Single
         Friend PictureFile As String
+        ''' <summary>The picture itself: the fill keeps it, as the slide program embeds it (callers delete the file).</summary>
+        Friend Picture As Image
         Public Sub Solid()
             Visible = MsoTriState.msoTrue
         End Sub
@@ -334,6 +332,9 @@ Namespace Microsoft.Office.Interop.PowerPoint
         End Sub
         Public Sub UserPicture(PictureFile As String)
             Me.PictureFile = PictureFile
+            Using img = Image.FromFile(PictureFile)
+                Picture = New Bitmap(img)
+            End Using
             Visible = MsoTriState.msoTrue
         End Sub
         Public Sub PresetTextured(PresetTexture As MsoPresetTexture)

@@ -119,7 +119,8 @@ Public Class ToolsTests
         Assert.Equal(2, slides.Where(Function(x) x IsNot Nothing AndAlso x.SlideType = ITPSlide.TPSlideType.RankingDataSlide).Count())
         Dim chart = slides.Last()
         Assert.Equal(ITPSlide.TPSlideType.RankingChartSlide, chart.SlideType)
-        Assert.Contains("TPChart", ShapeNames(fx, chart.PowerPointSlide))
+        ' The chart is filled and formatted beside the slide, then moved onto it.
+        Assert.Equal(0.0F, fx.OnUI(Function() chart.PowerPointSlide.Shapes("TPChart").Left))
     End Sub
 
     <Fact>
