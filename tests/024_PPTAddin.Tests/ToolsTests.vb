@@ -155,8 +155,12 @@ Public Class ToolsTests
 
 #Region "Participants, Polling, Sessions, Preferences"
     <Theory>
+    <InlineData("LoadList", ClientMessages.DLG_LoadList)>
+    <InlineData("CreateNewList", ClientMessages.ParticipantList)>
+    <InlineData("EditCurrentList", ClientMessages.DLG_EditList)>
     <InlineData("RTR", ClientMessages.DisplayRTR)>
     <InlineData("ParticipantMonitor", ClientMessages.SetupForParticipantMonitor)>
+    <InlineData("Receiver", ClientMessages.DLG_SelectReceivers)>
     <InlineData("ResponseWare", ClientMessages.DLG_ShowResponseWare)>
     <InlineData("MessagingButton", ClientMessages.DisplayActivityCenter)>
     <InlineData("Reports", ClientMessages.DLG_Reports)>
@@ -250,6 +254,18 @@ Public Class ToolsTests
 #End Region
 
     <Fact>
+    Public Sub AfterADialogOfTheMainProgram_TheSlideProgramsWindowsAreEnabledAgain()
+        Dim f = fx.OnUI(Function()
+                            Dim w As New Form With {.ShowInTaskbar = False}
+                            w.Show()
+                            Return w
+                        End Function)
+        Click(fx, "About")
+        Assert.True(fx.OnUI(Function() f.Enabled))
+        fx.OnUI(Sub() f.Close())
+    End Sub
+
+    <Fact>
     Public Sub RightClickDemote_TurnsAPollingSlideBackIntoAPlainSlide()
         NewPresentation(fx)
         Dim s = Click(fx, "MultipleChoice")
@@ -278,6 +294,12 @@ Public Class ToolsTests
         Dim before = fx.MessagesOf(CType(104, ClientMessages)).Count
         fx.OnUI(Sub() fx.Host.StartSlideShow())
         Assert.Contains("<m2m>", Sent(CType(104, ClientMessages), before).Value("Question"))
+        ' The running values the main program sends fill the slide's line chart (at most one update each half second).
+        Assert.True(fx.WaitFor(Function() CType(TPSlides.g_oCurrentShowTPSlide, TPPollingSlide).IsPolling))
+        Threading.Thread.Sleep(600)
+        fx.Send(ServerMessages.ShowM2MResults, "Results", "3" & vbTab & "5" & vbTab & "4", "Seconds", "3")
+        Dim sheet = fx.OnUI(Function() CType(s.Shapes("TPChart").OLEFormat.Object, Microsoft.Office.Interop.Graph.Chart).Application.DataSheet)
+        Assert.True(fx.WaitFor(Function() CStr(sheet.Cells(2, 3).Value) = "5"), "chart data")
         fx.EndShows()
     End Sub
 End Class
