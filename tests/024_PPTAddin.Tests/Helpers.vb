@@ -15,7 +15,14 @@ Public Module Helpers
     Public Sub ClickWithDialog(Of T As Form)(ByVal fx As AddinFixture, ByVal id As String, ByVal work As Action(Of T))
         Dim done = fx.BeginOnUI(Sub() fx.Host.ClickControl(id))
         Assert.True(fx.WaitFor(Function() Application.OpenForms.OfType(Of T)().Any()), GetType(T).Name & " shown")
-        fx.OnUI(Sub() work(Application.OpenForms.OfType(Of T)().First()))
+        fx.OnUI(Sub()
+                    Dim f = Application.OpenForms.OfType(Of T)().First()
+                    Try
+                        work(f)
+                    Finally
+                        If f.Visible Then f.Close() ' a failed check doesn't leave the dialog open
+                    End Try
+                End Sub)
         Assert.True(done.AsyncWaitHandle.WaitOne(20000), id & " ended")
     End Sub
 

@@ -56,8 +56,8 @@ Public Class ToolsTests
                                                                              Member(Of ComboBox)(f, "cboSlides").SelectedIndex = 0
                                                                              Assert.Equal("Rule 1", Member(Of ListView)(f, "lvCBRules").Items(0).Text)
                                                                              Member(Of ListView)(f, "lvCBRules").Items(0).Selected = True
-                                                                             Member(Of Control)(f, "bDeleteRule").GetType().GetMethod("PerformClick").Invoke(Member(Of Control)(f, "bDeleteRule"), Nothing)
-                                                                             Member(Of Control)(f, "bOK").GetType().GetMethod("PerformClick").Invoke(Member(Of Control)(f, "bOK"), Nothing)
+                                                                             Member(Of Button)(f, "bDeleteRule").PerformClick()
+                                                                             Member(Of Button)(f, "bOK").PerformClick()
                                                                          End Sub)
         Assert.Equal("", fx.OnUI(Function() first.Tags("Branches")))
     End Sub
@@ -111,9 +111,8 @@ Public Class ToolsTests
                                                                       Member(Of ListBox)(f, "lstItems").Items.AddRange({"Apples", "Pears"})
                                                                       Member(Of TextBox)(f, "txtXAxis").Text = "Taste"
                                                                       Member(Of RadioButton)(f, "optStandardComparison").Checked = True
-                                                                      Dim go = Member(Of Control)(f, "btnContinue")
-                                                                      go.GetType().GetMethod("PerformClick").Invoke(go, Nothing)
-                                                                      go.GetType().GetMethod("PerformClick").Invoke(go, Nothing)
+                                                                      Member(Of Button)(f, "btnContinue").PerformClick()
+                                                                      Member(Of Button)(f, "btnContinue").PerformClick()
                                                                   End Sub)
         Dim slides = fx.OnUI(Function() fx.App.ActivePresentation.Slides.Cast(Of PP.Slide)().Select(Function(x) TPSlides.LoadSlide(x, True)).ToList())
         Assert.Equal(2, slides.Where(Function(x) x IsNot Nothing AndAlso x.SlideType = ITPSlide.TPSlideType.RankingDataSlide).Count())
