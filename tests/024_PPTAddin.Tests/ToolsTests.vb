@@ -204,7 +204,7 @@ Public Class ToolsTests
     End Sub
 
     <Fact>
-    Public Sub SaveAndUpload_SendsThePolledPresentations()
+    Public Sub SaveAndSaveAndUpload_SendThePolledPresentations()
         NewPresentation(fx)
         Click(fx, "TrueFalse")
         fx.OnUI(Sub()
@@ -217,6 +217,8 @@ Public Class ToolsTests
         Assert.Equal("True", m.Value("Upload"))
         Assert.Equal("False", m.Value("SaveAs"))
         Assert.EndsWith(".pptx", m.Value("Files"))
+        Click(fx, "SaveButton")
+        Assert.Equal("False", Sent(ClientMessages.SaveAndUploadSession, before + 1).Value("Upload"))
     End Sub
 
     <Fact>
