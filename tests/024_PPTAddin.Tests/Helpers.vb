@@ -33,11 +33,6 @@ Public Module Helpers
         Return CType(If(p IsNot Nothing, p.GetValue(o), o.GetType().GetField(name, all).GetValue(o)), T)
     End Function
 
-    ''' <summary>The add-in object the host loaded (for callbacks the ribbon markup doesn't name).</summary>
-    Public Function AddIn(ByVal fx As AddinFixture) As Connect
-        Return Member(Of List(Of Object))(fx.Host, "addIns").OfType(Of Connect)().First()
-    End Function
-
     ''' <summary>Picks an entry of a ribbon drop-down in the host's menus, as the user does (once the host shows it).</summary>
     Public Sub Choose(ByVal fx As AddinFixture, ByVal id As String, ByVal index As Integer)
         Dim found As ToolStripComboBox = Nothing

@@ -288,9 +288,15 @@ Public Class ToolsTests
 
     <Fact>
     Public Sub MomentToMoment_SlidePollsThroughItsOwnMessage()
+        ' The ribbon has no M2M button (its callback is named by no markup): M2M slides come from imported lists.
         NewPresentation(fx)
-        fx.OnUI(Sub() AddIn(fx).controlM2M(Nothing))
-        Dim s = fx.OnUI(Function() fx.App.ActiveWindow.View.Slide)
+        Dim list As New TTSession(TTSessionType.DraleZa)
+        list.AddQuestion(TTQuestionType.M2M)
+        Dim file = Path.Combine(Path.GetTempPath(), "m2m024.tpqx")
+        Turning.Repository.SaveQuestionListFile(list, file)
+        fx.OnUI(Sub() frmImport.ImportQuestionList(file))
+        Dim s = fx.OnUI(Function() fx.App.ActivePresentation.Slides(fx.App.ActivePresentation.Slides.Count))
+        fx.OnUI(Sub() s.Select())
         Assert.Equal(ITPSlide.TPSlideType.M2MSlide, Current().SlideType)
         Dim before = fx.MessagesOf(CType(104, ClientMessages)).Count
         fx.OnUI(Sub() fx.Host.StartSlideShow())
