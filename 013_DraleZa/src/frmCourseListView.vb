@@ -148,10 +148,9 @@ Public Class frmCourseListView
     End Sub
 
     Friend Sub oCourseView_ExportCourse(ByVal oCourse As TTCourseInfo)
-        For Each oInfo In oCourse.Sessions
-            oInfo.IsSelected = True
-        Next
         Using oForm As New frmExportSession
+            ' The dialog checks only its SelectedSession: the course's sessions are checked once it has listed them.
+            AddHandler oForm.Shown, Sub() oForm.lvwSessions.Items.Cast(Of ListViewItem).Where(Function(i) DirectCast(i.Tag, TTSessionInfo).Course Is oCourse).ToList().ForEach(Sub(i) i.Checked = True)
             oForm.ShowDialog()
         End Using
     End Sub

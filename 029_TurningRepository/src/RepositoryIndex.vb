@@ -511,8 +511,8 @@ Partial Public Module Repository
         End Function
 
         ''' <summary>Adds a grade column with no session file, worth dPoints.</summary>
-        Public Function AddManual(ByVal sName As String, ByVal sDescription As String, ByVal dWeight As Double, ByVal dPoints As Double, ByVal dDate As Date) As TTSessionInfo
-            Dim oMeta As TTSessionMetaData = OpenCourse.AddManualMetaData(sName, sDescription, dWeight, dPoints, dDate)
+        Public Function AddManual(ByVal sName As String, ByVal sDescription As String, ByVal dPoints As Double, ByVal dAttendance As Double, ByVal dDate As Date) As TTSessionInfo
+            Dim oMeta As TTSessionMetaData = OpenCourse.AddManualMetaData(sName, sDescription, dPoints, dAttendance, dDate)
             Dim info As New TTSessionInfo(Me, oMeta.RepositoryGUID, "", sName)
             Sessions.Add(info)
             OpenCourse.SaveFile()

@@ -127,10 +127,10 @@ Partial Public Module Repository
             Return oMeta
         End Function
 
-        Friend Function AddManualMetaData(ByVal sName As String, ByVal sDescription As String, ByVal dWeight As Double, ByVal dPoints As Double, ByVal dDate As Date) As TTSessionMetaData
+        Friend Function AddManualMetaData(ByVal sName As String, ByVal sDescription As String, ByVal dPoints As Double, ByVal dAttendance As Double, ByVal dDate As Date) As TTSessionMetaData
             Dim oMeta As New TTSessionMetaData With {.Name = sName, .Description = sDescription, .DateCreated = dDate, .SessionType = TTSessionType.Manual, .CourseID = CourseID}
             oMeta.OverrideMaxPoints(dPoints)
-            oMeta.LMSProperty("weight") = dWeight.ToString(Globalization.CultureInfo.InvariantCulture)
+            oMeta.ParticipationPoints = dAttendance
             For Each oPart In MasterList.Participants
                 oMeta.AddGradeEntry(oPart)
             Next

@@ -1,0 +1,193 @@
+' Tests of the Manage tab (013): the course page's commands, the results manager and their dialogs.
+Public Class ManageTests
+    Implements IDisposable
+
+    Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "manage013_" & Guid.NewGuid().ToString("N"))
+    ''' <summary>What a person does in each dialog, by its type; a dialog with no answer here is closed.</summary>
+    Private ReadOnly _answers As New Dictionary(Of Type, Action(Of Form))
+    Private ReadOnly _seen As New List(Of Form)
+
+    Public Sub New()
+        Directory.CreateDirectory(_dir)
+        Repository.SetRelativePaths()
+        Repository.Initialize()
+        Common.g_oSettings = New TCSettings()
+        Common.g_oSettings.SetPath(Path.Combine(_dir, ".settings"))
+        If ResponseDevices.m_oResponseSource Is Nothing Then ResponseDevices.Initialize()
+        AddHandler Application.Idle, AddressOf AnswerDialogs
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        RemoveHandler Application.Idle, AddressOf AnswerDialogs
+        Try
+            Directory.Delete(_dir, True)
+        Catch
+        End Try
+    End Sub
+
+    Private Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If Not f.Modal OrElse _seen.Contains(f) Then Continue For
+            _seen.Add(f)
+            Console.WriteLine("DIALOG " & f.GetType().Name & " " & AllText(f))
+            Dim oAnswer As Action(Of Form) = Nothing
+            If Not _answers.TryGetValue(f.GetType(), oAnswer) Then oAnswer = Sub(x) x.Close()
+            f.BeginInvoke(Sub() oAnswer(f))
+        Next
+    End Sub
+
+    Private Function AllText(ByVal c As Control) As String
+        Return c.Text & "|" & String.Join("|", c.Controls.Cast(Of Control).Select(Function(x) AllText(x)))
+    End Function
+
+    Private Function NewSession(ByVal sName As String, Optional ByVal oList As TTParticipantList = Nothing) As TTSession
+        Dim oSession As New TTSession(TTSessionType.DraleZa)
+        oSession.AddQuestion(TTQuestionType.SingleResponse).Text = "Capital?"
+        oSession.Name = sName & " " & Guid.NewGuid().ToString("N").Substring(0, 6)
+        If oList IsNot Nothing Then oSession.ApplyParticipantList(oList, Nothing)
+        oSession.FileName = Repository.SessionDirectory & oSession.Name & ".tpzx"
+        Assert.True(Repository.SaveSessionFile(oSession, Nothing, oSession.FileName, False))
+        Return oSession
+    End Function
+
+    Private Function NewCourse(ParamArray ByVal sNames As String()) As TTCourse
+        Dim oList As New TTParticipantList()
+        oList.Name = "Course " & Guid.NewGuid().ToString("N").Substring(0, 6)
+        oList.AddHeader(TTParticipantList.FIRST_NAME)
+        For Each sName In sNames
+            Dim oPart As TTParticipant = oList.AddParticipant()
+            oPart.ID = Guid.NewGuid().ToString()
+            oPart.FirstName = sName
+        Next
+        Return Repository.CreateCourse(oList, False)
+    End Function
+
+    <Fact>
+    Public Sub DeleteCourse_MovesItsSessionsToTheAutomaticCourse()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        Dim oInfo As TTSessionInfo = oCourse.Info.AddSession(NewSession("Week 1"))
+        _answers(GetType(frmRemoveCourse)) = Sub(f) DirectCast(f, frmRemoveCourse).btnOk.PerformClick()
+        Using oPage As New frmCourseListView
+            oPage.oCourseView_DeleteCourse(oCourse.Info)
+        End Using
+        Assert.DoesNotContain(oCourse.Info, Repository.Courses)
+        Assert.Contains(Repository.Auto.Sessions, Function(s) s.RepositoryID = oInfo.RepositoryID)
+    End Sub
+
+    <Fact>
+    Public Sub DeleteSession_DeleteChosen_RemovesTheFileToo()
+        Dim oSession As TTSession = NewSession("Doomed")
+        Dim oInfo As TTSessionInfo = Repository.Auto.AddSession(oSession)
+        _answers(GetType(frmRemoveSession)) = Sub(f)
+                                                   DirectCast(f, frmRemoveSession).optDeleteSession.Checked = True
+                                                   DirectCast(f, frmRemoveSession).btnOk.PerformClick()
+                                               End Sub
+        Using oPage As New frmCourseListView
+            oPage.oCourseView_DeleteSession(oInfo)
+        End Using
+        Assert.DoesNotContain(oInfo, Repository.Auto.Sessions)
+        Assert.False(File.Exists(oSession.FileName))
+    End Sub
+
+    <Fact>
+    Public Sub ExportCourse_WritesEachSessionUnderTheCourseFolder()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        Dim oSession As TTSession = NewSession("Week 2")
+        oCourse.Info.AddSession(oSession)
+        _answers(GetType(frmExportSession)) = Sub(f)
+                                                   DirectCast(f, frmExportSession).txtOutputDirectory.Text = _dir
+                                                   DirectCast(f, frmExportSession).btnExport.PerformClick()
+                                                   f.Close()
+                                               End Sub
+        Using oPage As New frmCourseListView
+            oPage.oCourseView_ExportCourse(oCourse.Info)
+        End Using
+        Assert.True(File.Exists(Path.Combine(_dir, oCourse.Name, oSession.Name & ".tpzx")))
+    End Sub
+
+    <Fact>
+    Public Sub ExportSession_FileGoneMeanwhile_RetryAsksAgainUntilCancelled()
+        Dim oSession As TTSession = NewSession("Gone")
+        Dim oInfo As TTSessionInfo = Repository.Auto.AddSession(oSession)
+        Dim nAsked As Integer = 0
+        _answers(GetType(frmExportSession)) = Sub(f)
+                                                   File.Delete(oSession.FileName)
+                                                   oInfo.checkfile()
+                                                   DirectCast(f, frmExportSession).txtOutputDirectory.Text = _dir
+                                                   DirectCast(f, frmExportSession).btnExport.PerformClick()
+                                                   f.Close()
+                                               End Sub
+        _answers(GetType(frmRetryDialog)) = Sub(f)
+                                                 nAsked += 1
+                                                 f.DialogResult = If(nAsked = 1, DialogResult.Retry, DialogResult.Cancel)
+                                             End Sub
+        Using oPage As New frmCourseListView
+            oPage.oCourseView_ExportSession(oInfo)
+        End Using
+        Assert.Equal(2, nAsked)
+        Assert.Empty(Directory.GetFiles(_dir, "*.tpzx", SearchOption.AllDirectories))
+    End Sub
+
+    Private Function ShowResults(ByVal oCourse As TTCourse) As frmResultsManager
+        Dim oForm As New frmResultsManager
+        oForm.Show()
+        oForm.ShowCourse(oCourse)
+        Return oForm
+    End Function
+
+    Private Shared Function RowOf(ByVal oForm As frmResultsManager, ByVal sName As String) As DataGridViewRow
+        Return oForm.oRMGrid.Rows.Cast(Of DataGridViewRow).Single(Function(r) TypeOf r.Tag Is TTParticipant AndAlso DirectCast(r.Tag, TTParticipant).FirstName = sName)
+    End Function
+
+    <Fact>
+    Public Sub ResultsManager_TypedPointsAndAttendanceOverrideTheEntry()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        oCourse.Info.AddManual("Quiz", "", 10, 2, Now)
+        Using oForm As frmResultsManager = ShowResults(oCourse)
+            Dim oRow As DataGridViewRow = RowOf(oForm, "Ann")
+            oRow.Cells("s1").Value = 7.0
+            oRow.Cells("sa1").Value = 1.0
+            Dim ge As TTGradeEntry = DirectCast(oRow.Cells("s1").Tag, TTGradeEntry)
+            Assert.Equal(7.0, ge.Score)
+            Assert.Equal(1.0, ge.ParticipationPoints)
+            Assert.Equal(8.0, CDbl(oRow.Cells("colTotal").Value))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ResultsManager_AddManualSession_KeepsPointsAndAttendanceAsTyped()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        _answers(GetType(frmAddManualSession)) = Sub(f)
+                                                      Dim oBoxes = f.Controls.OfType(Of TableLayoutPanel).Single().Controls.OfType(Of NumericUpDown).ToList()
+                                                      oBoxes(0).Value = 10
+                                                      oBoxes(1).Value = 2
+                                                      f.AcceptButton.PerformClick()
+                                                  End Sub
+        Using oForm As frmResultsManager = ShowResults(oCourse)
+            oForm.AddManualColumnToolStripMenuItem.PerformClick()
+        End Using
+        Dim oMeta As TTSessionMetaData = oCourse.Sessions.Single()
+        Assert.Equal(10.0, oMeta.Points)
+        Assert.Equal(2.0, oMeta.ParticipationPoints)
+    End Sub
+
+    <Fact>
+    Public Sub ResultsManager_BenchmarkAndPerformanceScale_MarkEachParticipant()
+        Dim oCourse As TTCourse = NewCourse("Ann", "Bob")
+        oCourse.Info.AddManual("Quiz", "", 10, 0, Now)
+        _answers(GetType(frmPerformanceScale)) = Sub(f) DirectCast(f, frmPerformanceScale).btnOk.PerformClick()
+        Using oForm As frmResultsManager = ShowResults(oCourse)
+            RowOf(oForm, "Ann").Cells("s1").Value = 9.0
+            RowOf(oForm, "Bob").Cells("s1").Value = 5.0
+            oForm.oRMPane.txtBenchmark.Text = "70"
+            GetType(Control).GetMethod("OnLostFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oForm.oRMPane.txtBenchmark, {EventArgs.Empty})
+            oForm.oRMPane.btnPerformanceScale.PerformClick()
+            Assert.Equal(70.0, oCourse.Benchmark)
+            Assert.Equal(6, oCourse.Ranges.Count)
+            Assert.Equal("+20.00%", RowOf(oForm, "Ann").Cells("colBenchmark").Value)
+            Assert.Equal("-20.00%", RowOf(oForm, "Bob").Cells("colBenchmark").Value)
+            Assert.Equal("A", RowOf(oForm, "Ann").Cells("colIndex").Value)
+            Assert.Equal("F", RowOf(oForm, "Bob").Cells("colIndex").Value)
+        End Using
+    End Sub
+End Class
