@@ -221,6 +221,8 @@ Public Class frmCourseListView
         If oInfo.Session Is Nothing Then Return
         Dim oList As New TTParticipantList()
         oList.Name = oInfo.Name
+        ' A list keeps (and copies) only the fields it has headers for.
+        oList.MergeHeaders(oInfo.Session.ParticipantList)
         For Each oPart As TTParticipant In oInfo.Session.Participants
             Dim oNew As TTParticipant = oList.AddParticipant()
             oNew.ID = oPart.ID

@@ -190,4 +190,49 @@ Public Class ManageTests
             Assert.Equal("F", RowOf(oForm, "Bob").Cells("colIndex").Value)
         End Using
     End Sub
+
+    ''' <summary>The main window (never shown) that the page hands its pages to: one per process, as in the program.</summary>
+    Private Shared Function MainWindow() As frmMain
+        If Common.g_frmMainNew Is Nothing Then
+            ' Its start makes the response source again, whose device-language tables (001) may be filled already.
+            For Each sField In {"oXRMaps", "oNXTLookup", "oNXTRussianLookup"}
+                Dim oField = GetType(Lorvonia.TTResponseSources.TTResponseSource).Assembly.GetType("Lorvonia.TTResponseSources.DeviceLanguage").GetField(sField, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+                oField.FieldType.GetMethod("Clear").Invoke(oField.GetValue(Nothing), Nothing)
+            Next
+            Dim oMain As New frmMain
+        End If
+        Return Common.g_frmMainNew
+    End Function
+
+    <Fact>
+    Public Sub DoubleClick_CourseOpensResults_SessionOpensReports()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        Dim oInfo As TTSessionInfo = oCourse.Info.AddSession(NewSession("Week 3"))
+        Dim oMain As frmMain = MainWindow()
+        Using oPage As New frmCourseListView
+            oPage.oCourseView_ShowResultsView(oCourse.Info)
+            Dim oResults As frmResultsManager = oMain.tpDataManager.Controls.OfType(Of frmResultsManager).Single()
+            Assert.Equal(oCourse.Name, oResults.lblCourse.Text)
+            oPage.oCourseView_ShowReports(oInfo)
+            Assert.Contains("Capital?", oMain.tpDataManager.Controls.OfType(Of frmReportsViewer).Single().ucTTReports.ReportHTML)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CreateParticipantList_FromASession_MakesACourseOfItsParticipants()
+        Dim oList As New TTParticipantList()
+        oList.AddHeader(TTParticipantList.FIRST_NAME)
+        Dim oPart As TTParticipant = oList.AddParticipant()
+        oPart.ID = "P1"
+        oPart.FirstName = "Cleo"
+        Dim oSession As TTSession = NewSession("Roster", oList)
+        Dim oInfo As TTSessionInfo = Repository.Auto.AddSession(oSession)
+        Dim nBefore As Integer = Repository.Courses.Count
+        Dim oMain As frmMain = MainWindow()
+        Using oPage As New frmCourseListView
+            oPage.oCourseView_CreateNewPList(oInfo)
+        End Using
+        Assert.Equal(nBefore + 1, Repository.Courses.Count)
+        Assert.Equal("Cleo", Repository.Courses.Last().OpenCourse.MasterList.Participants.Single().FirstName)
+    End Sub
 End Class
