@@ -29,23 +29,18 @@ Public Class ManageTests
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If Not f.Modal OrElse _seen.Contains(f) Then Continue For
             _seen.Add(f)
-            Console.WriteLine("DIALOG " & f.GetType().Name & " " & AllText(f))
             Dim oAnswer As Action(Of Form) = Nothing
             If Not _answers.TryGetValue(f.GetType(), oAnswer) Then oAnswer = Sub(x) x.Close()
             f.BeginInvoke(Sub() oAnswer(f))
         Next
     End Sub
 
-    Private Function AllText(ByVal c As Control) As String
-        Return c.Text & "|" & String.Join("|", c.Controls.Cast(Of Control).Select(Function(x) AllText(x)))
-    End Function
-
     Private Function NewSession(ByVal sName As String, Optional ByVal oList As TTParticipantList = Nothing) As TTSession
         Dim oSession As New TTSession(TTSessionType.DraleZa)
         oSession.AddQuestion(TTQuestionType.SingleResponse).Text = "Capital?"
         oSession.Name = sName & " " & Guid.NewGuid().ToString("N").Substring(0, 6)
         If oList IsNot Nothing Then oSession.ApplyParticipantList(oList, Nothing)
-        oSession.FileName = Repository.SessionDirectory & oSession.Name & ".tpzx"
+        oSession.FileName = _dir.Replace("/", "\") & "\" & oSession.Name & ".tpzx"
         Assert.True(Repository.SaveSessionFile(oSession, Nothing, oSession.FileName, False))
         Return oSession
     End Function
@@ -234,5 +229,85 @@ Public Class ManageTests
         End Using
         Assert.Equal(nBefore + 1, Repository.Courses.Count)
         Assert.Equal("Cleo", Repository.Courses.Last().OpenCourse.MasterList.Participants.Single().FirstName)
+    End Sub
+
+    ''' <summary>Types the file name into the (Mono) save dialog and clicks Save.</summary>
+    Private Sub AnswerSaveAs(ByVal sFile As String)
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        _answers(GetType(CommonDialog).GetNestedType("DialogForm", Reflection.BindingFlags.NonPublic)) =
+            Sub(f)
+                Dim oDialog As Object = f.GetType().GetField("owner", flags).GetValue(f)
+                DirectCast(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(oDialog), Control).Text = sFile
+                DirectCast(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(oDialog), Button).PerformClick()
+            End Sub
+        _answers(GetType(frmExportToCSV)) = Sub(f) Return
+    End Sub
+
+    <Fact>
+    Public Sub ResultsManager_OverviewExport_WritesTheGridAsCsv()
+        Dim oCourse As TTCourse = NewCourse("Ann", "Bob")
+        oCourse.Info.AddManual("Quiz 9", "", 10, 0, Now)
+        Dim sFile As String = Path.Combine(_dir, "overview.csv")
+        AnswerSaveAs(sFile)
+        Using oForm As frmResultsManager = ShowResults(oCourse)
+            RowOf(oForm, "Bob").Cells("s1").Value = 4.0
+            oForm.OverviewToolStripMenuItem.PerformClick()
+        End Using
+        Dim sLines As String() = File.ReadAllLines(sFile)
+        Assert.Equal("""" & oCourse.Name & """", sLines(0))
+        Assert.Contains(sLines, Function(l) l.StartsWith("""Name"","))
+        Assert.Contains(sLines, Function(l) l.StartsWith("""Bob"",""4""") AndAlso l.EndsWith("""40.00%"""))
+    End Sub
+
+    <Fact>
+    Public Sub MergeSessions_OfOneCourse_PromptFilesTheResultUnderTheCourse()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        Dim oInfos = {"Part A", "Part B"}.Select(Function(n) oCourse.Info.AddSession(NewSession(n, oCourse.MasterList))).ToList()
+        Dim sFile As String = Path.Combine(_dir, "merged.tpzx")
+        Dim bAsked As Boolean = False
+        AnswerSaveAs(sFile)
+        _answers(GetType(frmMergeSessions)) = Sub(f)
+                                                   For Each oItem As ListViewItem In DirectCast(f, frmMergeSessions).lstvSessions.Items
+                                                       oItem.Checked = oInfos.Contains(DirectCast(oItem.Tag, TTSessionInfo))
+                                                   Next
+                                                   DirectCast(f, frmMergeSessions).optParticipant.Checked = True
+                                                   DirectCast(f, frmMergeSessions).btnMerge.PerformClick()
+                                                   If f.Visible Then f.Close()
+                                               End Sub
+        _answers(GetType(frmMergePrompt)) = Sub(f)
+                                                 bAsked = True
+                                                 f.DialogResult = DialogResult.Yes
+                                             End Sub
+        Using oPage As New frmCourseListView
+            oPage.Show()
+            oPage.Controls.OfType(Of FlowLayoutPanel).Single().Controls.Cast(Of Button).Single(Function(b) b.Text = "Merge sessions").PerformClick()
+        End Using
+        Assert.True(bAsked)
+        Assert.True(File.Exists(sFile))
+        Dim oMerged As TTSessionInfo = oCourse.Info.Sessions.Single(Function(s) s.FilePath = sFile)
+        Assert.False(oMerged.Session.Merged)
+        Assert.Equal(2, oMerged.Session.QuestionCount)
+    End Sub
+    <Fact>
+    Public Sub ResultsManager_ExportSessionByScheme_WritesTheSchemeFile()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        Dim oInfo As TTSessionInfo = oCourse.Info.AddSession(NewSession("Week 5", oCourse.MasterList))
+        Directory.CreateDirectory(Repository.SchemesDirectory)
+        Dim sScheme As String = Path.Combine(Repository.SchemesDirectory, "manage-test.tpex")
+        File.WriteAllText(sScheme, "<scheme version='1.2'><export include='true'><guid>55555555555555555555555555555555</guid>" &
+                          "<delimiter>,</delimiter><extension>csv</extension><headercolumns><column type='ConstantString' value='Who'/></headercolumns>" &
+                          "<columns><column type='TotalPointsPossible'/></columns></export></scheme>")
+        Dim sFile As String = Path.Combine(_dir, "scheme.csv")
+        AnswerSaveAs(sFile)
+        _answers(GetType(frmExportSessionByScheme)) = Sub(f)
+                                                           DirectCast(f, frmExportSessionByScheme).btnExport.PerformClick()
+                                                           If f.Visible Then f.Close()
+                                                       End Sub
+        Using oForm As frmResultsManager = ShowResults(oCourse)
+            oForm.SelectSession(oInfo.RepositoryID, False)
+            oForm.SessionToolStripMenuItem.PerformClick()
+        End Using
+        File.Delete(sScheme)
+        Assert.StartsWith("Who", File.ReadAllText(sFile))
     End Sub
 End Class
