@@ -148,10 +148,9 @@ Public Class frmCourseListView
     End Sub
 
     Friend Sub oCourseView_ExportCourse(ByVal oCourse As TTCourseInfo)
-        For Each oInfo In oCourse.Sessions
-            oInfo.IsSelected = True
-        Next
         Using oForm As New frmExportSession
+            ' The dialog checks only its SelectedSession: the course's sessions are checked once it has listed them.
+            AddHandler oForm.Shown, Sub() oForm.lvwSessions.Items.Cast(Of ListViewItem).Where(Function(i) DirectCast(i.Tag, TTSessionInfo).Course Is oCourse).ToList().ForEach(Sub(i) i.Checked = True)
             oForm.ShowDialog()
         End Using
     End Sub
@@ -222,6 +221,8 @@ Public Class frmCourseListView
         If oInfo.Session Is Nothing Then Return
         Dim oList As New TTParticipantList()
         oList.Name = oInfo.Name
+        ' A list keeps (and copies) only the fields it has headers for.
+        oList.MergeHeaders(oInfo.Session.ParticipantList)
         For Each oPart As TTParticipant In oInfo.Session.Participants
             Dim oNew As TTParticipant = oList.AddParticipant()
             oNew.ID = oPart.ID

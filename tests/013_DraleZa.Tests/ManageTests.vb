@@ -1,0 +1,313 @@
+' Tests of the Manage tab (013): the course page's commands, the results manager and their dialogs.
+Public Class ManageTests
+    Implements IDisposable
+
+    Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "manage013_" & Guid.NewGuid().ToString("N"))
+    ''' <summary>What a person does in each dialog, by its type; a dialog with no answer here is closed.</summary>
+    Private ReadOnly _answers As New Dictionary(Of Type, Action(Of Form))
+    Private ReadOnly _seen As New List(Of Form)
+
+    Public Sub New()
+        Directory.CreateDirectory(_dir)
+        Repository.SetRelativePaths()
+        Repository.Initialize()
+        Common.g_oSettings = New TCSettings()
+        Common.g_oSettings.SetPath(Path.Combine(_dir, ".settings"))
+        If ResponseDevices.m_oResponseSource Is Nothing Then ResponseDevices.Initialize()
+        AddHandler Application.Idle, AddressOf AnswerDialogs
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        RemoveHandler Application.Idle, AddressOf AnswerDialogs
+        Try
+            Directory.Delete(_dir, True)
+        Catch
+        End Try
+    End Sub
+
+    Private Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If Not f.Modal OrElse _seen.Contains(f) Then Continue For
+            _seen.Add(f)
+            Dim oAnswer As Action(Of Form) = Nothing
+            If Not _answers.TryGetValue(f.GetType(), oAnswer) Then oAnswer = Sub(x) x.Close()
+            f.BeginInvoke(Sub() oAnswer(f))
+        Next
+    End Sub
+
+    Private Function NewSession(ByVal sName As String, Optional ByVal oList As TTParticipantList = Nothing) As TTSession
+        Dim oSession As New TTSession(TTSessionType.DraleZa)
+        oSession.AddQuestion(TTQuestionType.SingleResponse).Text = "Capital?"
+        oSession.Name = sName & " " & Guid.NewGuid().ToString("N").Substring(0, 6)
+        If oList IsNot Nothing Then oSession.ApplyParticipantList(oList, Nothing)
+        oSession.FileName = _dir.Replace("/", "\") & "\" & oSession.Name & ".tpzx"
+        Assert.True(Repository.SaveSessionFile(oSession, Nothing, oSession.FileName, False))
+        Return oSession
+    End Function
+
+    Private Function NewCourse(ParamArray ByVal sNames As String()) As TTCourse
+        Dim oList As New TTParticipantList()
+        oList.Name = "Course " & Guid.NewGuid().ToString("N").Substring(0, 6)
+        oList.AddHeader(TTParticipantList.FIRST_NAME)
+        For Each sName In sNames
+            Dim oPart As TTParticipant = oList.AddParticipant()
+            oPart.ID = Guid.NewGuid().ToString()
+            oPart.FirstName = sName
+        Next
+        Return Repository.CreateCourse(oList, False)
+    End Function
+
+    <Fact>
+    Public Sub DeleteCourse_MovesItsSessionsToTheAutomaticCourse()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        Dim oInfo As TTSessionInfo = oCourse.Info.AddSession(NewSession("Week 1"))
+        _answers(GetType(frmRemoveCourse)) = Sub(f) DirectCast(f, frmRemoveCourse).btnOk.PerformClick()
+        Using oPage As New frmCourseListView
+            oPage.oCourseView_DeleteCourse(oCourse.Info)
+        End Using
+        Assert.DoesNotContain(oCourse.Info, Repository.Courses)
+        Assert.Contains(Repository.Auto.Sessions, Function(s) s.RepositoryID = oInfo.RepositoryID)
+    End Sub
+
+    <Fact>
+    Public Sub DeleteSession_DeleteChosen_RemovesTheFileToo()
+        Dim oSession As TTSession = NewSession("Doomed")
+        Dim oInfo As TTSessionInfo = Repository.Auto.AddSession(oSession)
+        _answers(GetType(frmRemoveSession)) = Sub(f)
+                                                   DirectCast(f, frmRemoveSession).optDeleteSession.Checked = True
+                                                   DirectCast(f, frmRemoveSession).btnOk.PerformClick()
+                                               End Sub
+        Using oPage As New frmCourseListView
+            oPage.oCourseView_DeleteSession(oInfo)
+        End Using
+        Assert.DoesNotContain(oInfo, Repository.Auto.Sessions)
+        Assert.False(File.Exists(oSession.FileName))
+    End Sub
+
+    <Fact>
+    Public Sub ExportCourse_WritesEachSessionUnderTheCourseFolder()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        Dim oSession As TTSession = NewSession("Week 2")
+        oCourse.Info.AddSession(oSession)
+        _answers(GetType(frmExportSession)) = Sub(f)
+                                                   DirectCast(f, frmExportSession).txtOutputDirectory.Text = _dir
+                                                   DirectCast(f, frmExportSession).btnExport.PerformClick()
+                                                   f.Close()
+                                               End Sub
+        Using oPage As New frmCourseListView
+            oPage.oCourseView_ExportCourse(oCourse.Info)
+        End Using
+        Assert.True(File.Exists(Path.Combine(_dir, oCourse.Name, oSession.Name & ".tpzx")))
+    End Sub
+
+    <Fact>
+    Public Sub ExportSession_FileGoneMeanwhile_RetryAsksAgainUntilCancelled()
+        Dim oSession As TTSession = NewSession("Gone")
+        Dim oInfo As TTSessionInfo = Repository.Auto.AddSession(oSession)
+        Dim nAsked As Integer = 0
+        _answers(GetType(frmExportSession)) = Sub(f)
+                                                   File.Delete(oSession.FileName)
+                                                   oInfo.checkfile()
+                                                   DirectCast(f, frmExportSession).txtOutputDirectory.Text = _dir
+                                                   DirectCast(f, frmExportSession).btnExport.PerformClick()
+                                                   f.Close()
+                                               End Sub
+        _answers(GetType(frmRetryDialog)) = Sub(f)
+                                                 nAsked += 1
+                                                 f.DialogResult = If(nAsked = 1, DialogResult.Retry, DialogResult.Cancel)
+                                             End Sub
+        Using oPage As New frmCourseListView
+            oPage.oCourseView_ExportSession(oInfo)
+        End Using
+        Assert.Equal(2, nAsked)
+        Assert.Empty(Directory.GetFiles(_dir, "*.tpzx", SearchOption.AllDirectories))
+    End Sub
+
+    Private Function ShowResults(ByVal oCourse As TTCourse) As frmResultsManager
+        Dim oForm As New frmResultsManager
+        oForm.Show()
+        oForm.ShowCourse(oCourse)
+        Return oForm
+    End Function
+
+    Private Shared Function RowOf(ByVal oForm As frmResultsManager, ByVal sName As String) As DataGridViewRow
+        Return oForm.oRMGrid.Rows.Cast(Of DataGridViewRow).Single(Function(r) TypeOf r.Tag Is TTParticipant AndAlso DirectCast(r.Tag, TTParticipant).FirstName = sName)
+    End Function
+
+    <Fact>
+    Public Sub ResultsManager_TypedPointsAndAttendanceOverrideTheEntry()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        oCourse.Info.AddManual("Quiz", "", 10, 2, Now)
+        Using oForm As frmResultsManager = ShowResults(oCourse)
+            Dim oRow As DataGridViewRow = RowOf(oForm, "Ann")
+            oRow.Cells("s1").Value = 7.0
+            oRow.Cells("sa1").Value = 1.0
+            Dim ge As TTGradeEntry = DirectCast(oRow.Cells("s1").Tag, TTGradeEntry)
+            Assert.Equal(7.0, ge.Score)
+            Assert.Equal(1.0, ge.ParticipationPoints)
+            Assert.Equal(8.0, CDbl(oRow.Cells("colTotal").Value))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ResultsManager_AddManualSession_KeepsPointsAndAttendanceAsTyped()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        _answers(GetType(frmAddManualSession)) = Sub(f)
+                                                      Dim oBoxes = f.Controls.OfType(Of TableLayoutPanel).Single().Controls.OfType(Of NumericUpDown).ToList()
+                                                      oBoxes(0).Value = 10
+                                                      oBoxes(1).Value = 2
+                                                      f.AcceptButton.PerformClick()
+                                                  End Sub
+        Using oForm As frmResultsManager = ShowResults(oCourse)
+            oForm.AddManualColumnToolStripMenuItem.PerformClick()
+        End Using
+        Dim oMeta As TTSessionMetaData = oCourse.Sessions.Single()
+        Assert.Equal(10.0, oMeta.Points)
+        Assert.Equal(2.0, oMeta.ParticipationPoints)
+    End Sub
+
+    <Fact>
+    Public Sub ResultsManager_BenchmarkAndPerformanceScale_MarkEachParticipant()
+        Dim oCourse As TTCourse = NewCourse("Ann", "Bob")
+        oCourse.Info.AddManual("Quiz", "", 10, 0, Now)
+        _answers(GetType(frmPerformanceScale)) = Sub(f) DirectCast(f, frmPerformanceScale).btnOk.PerformClick()
+        Using oForm As frmResultsManager = ShowResults(oCourse)
+            RowOf(oForm, "Ann").Cells("s1").Value = 9.0
+            RowOf(oForm, "Bob").Cells("s1").Value = 5.0
+            oForm.oRMPane.txtBenchmark.Text = "70"
+            GetType(Control).GetMethod("OnLostFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oForm.oRMPane.txtBenchmark, {EventArgs.Empty})
+            oForm.oRMPane.btnPerformanceScale.PerformClick()
+            Assert.Equal(70.0, oCourse.Benchmark)
+            Assert.Equal(6, oCourse.Ranges.Count)
+            Assert.Equal("+20.00%", RowOf(oForm, "Ann").Cells("colBenchmark").Value)
+            Assert.Equal("-20.00%", RowOf(oForm, "Bob").Cells("colBenchmark").Value)
+            Assert.Equal("A", RowOf(oForm, "Ann").Cells("colIndex").Value)
+            Assert.Equal("F", RowOf(oForm, "Bob").Cells("colIndex").Value)
+        End Using
+    End Sub
+
+    ''' <summary>The main window (never shown) that the page hands its pages to: one per process, as in the program.</summary>
+    Private Shared Function MainWindow() As frmMain
+        If Common.g_frmMainNew Is Nothing Then
+            ' Its start makes the response source again, whose device-language tables (001) may be filled already.
+            For Each sField In {"oXRMaps", "oNXTLookup", "oNXTRussianLookup"}
+                Dim oField = GetType(Lorvonia.TTResponseSources.TTResponseSource).Assembly.GetType("Lorvonia.TTResponseSources.DeviceLanguage").GetField(sField, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+                oField.FieldType.GetMethod("Clear").Invoke(oField.GetValue(Nothing), Nothing)
+            Next
+            Dim oMain As New frmMain
+        End If
+        Return Common.g_frmMainNew
+    End Function
+
+    <Fact>
+    Public Sub DoubleClick_CourseOpensResults_SessionOpensReports()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        Dim oInfo As TTSessionInfo = oCourse.Info.AddSession(NewSession("Week 3"))
+        Dim oMain As frmMain = MainWindow()
+        Using oPage As New frmCourseListView
+            oPage.oCourseView_ShowResultsView(oCourse.Info)
+            Dim oResults As frmResultsManager = oMain.tpDataManager.Controls.OfType(Of frmResultsManager).Single()
+            Assert.Equal(oCourse.Name, oResults.lblCourse.Text)
+            oPage.oCourseView_ShowReports(oInfo)
+            Assert.Contains("Capital?", oMain.tpDataManager.Controls.OfType(Of frmReportsViewer).Single().ucTTReports.ReportHTML)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CreateParticipantList_FromASession_MakesACourseOfItsParticipants()
+        Dim oList As New TTParticipantList()
+        oList.AddHeader(TTParticipantList.FIRST_NAME)
+        Dim oPart As TTParticipant = oList.AddParticipant()
+        oPart.ID = "P1"
+        oPart.FirstName = "Cleo"
+        Dim oSession As TTSession = NewSession("Roster", oList)
+        Dim oInfo As TTSessionInfo = Repository.Auto.AddSession(oSession)
+        Dim nBefore As Integer = Repository.Courses.Count
+        Dim oMain As frmMain = MainWindow()
+        Using oPage As New frmCourseListView
+            oPage.oCourseView_CreateNewPList(oInfo)
+        End Using
+        Assert.Equal(nBefore + 1, Repository.Courses.Count)
+        Assert.Equal("Cleo", Repository.Courses.Last().OpenCourse.MasterList.Participants.Single().FirstName)
+    End Sub
+
+    ''' <summary>Types the file name into the (Mono) save dialog and clicks Save.</summary>
+    Private Sub AnswerSaveAs(ByVal sFile As String)
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        _answers(GetType(CommonDialog).GetNestedType("DialogForm", Reflection.BindingFlags.NonPublic)) =
+            Sub(f)
+                Dim oDialog As Object = f.GetType().GetField("owner", flags).GetValue(f)
+                DirectCast(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(oDialog), Control).Text = sFile
+                DirectCast(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(oDialog), Button).PerformClick()
+            End Sub
+        _answers(GetType(frmExportToCSV)) = Sub(f) Return
+    End Sub
+
+    <Fact>
+    Public Sub ResultsManager_OverviewExport_WritesTheGridAsCsv()
+        Dim oCourse As TTCourse = NewCourse("Ann", "Bob")
+        oCourse.Info.AddManual("Quiz 9", "", 10, 0, Now)
+        Dim sFile As String = Path.Combine(_dir, "overview.csv")
+        AnswerSaveAs(sFile)
+        Using oForm As frmResultsManager = ShowResults(oCourse)
+            RowOf(oForm, "Bob").Cells("s1").Value = 4.0
+            oForm.OverviewToolStripMenuItem.PerformClick()
+        End Using
+        Dim sLines As String() = File.ReadAllLines(sFile)
+        Assert.Equal("""" & oCourse.Name & """", sLines(0))
+        Assert.Contains(sLines, Function(l) l.StartsWith("""Name"","))
+        Assert.Contains(sLines, Function(l) l.StartsWith("""Bob"",""4""") AndAlso l.EndsWith("""40.00%"""))
+    End Sub
+
+    <Fact>
+    Public Sub MergeSessions_OfOneCourse_PromptFilesTheResultUnderTheCourse()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        Dim oInfos = {"Part A", "Part B"}.Select(Function(n) oCourse.Info.AddSession(NewSession(n, oCourse.MasterList))).ToList()
+        Dim sFile As String = Path.Combine(_dir, "merged.tpzx")
+        Dim bAsked As Boolean = False
+        AnswerSaveAs(sFile)
+        _answers(GetType(frmMergeSessions)) = Sub(f)
+                                                   For Each oItem As ListViewItem In DirectCast(f, frmMergeSessions).lstvSessions.Items
+                                                       oItem.Checked = oInfos.Contains(DirectCast(oItem.Tag, TTSessionInfo))
+                                                   Next
+                                                   DirectCast(f, frmMergeSessions).optParticipant.Checked = True
+                                                   DirectCast(f, frmMergeSessions).btnMerge.PerformClick()
+                                                   If f.Visible Then f.Close()
+                                               End Sub
+        _answers(GetType(frmMergePrompt)) = Sub(f)
+                                                 bAsked = True
+                                                 f.DialogResult = DialogResult.Yes
+                                             End Sub
+        Using oPage As New frmCourseListView
+            oPage.Show()
+            oPage.Controls.OfType(Of FlowLayoutPanel).Single().Controls.Cast(Of Button).Single(Function(b) b.Text = "Merge sessions").PerformClick()
+        End Using
+        Assert.True(bAsked)
+        Assert.True(File.Exists(sFile))
+        Dim oMerged As TTSessionInfo = oCourse.Info.Sessions.Single(Function(s) s.FilePath = sFile)
+        Assert.False(oMerged.Session.Merged)
+        Assert.Equal(2, oMerged.Session.QuestionCount)
+    End Sub
+    <Fact>
+    Public Sub ResultsManager_ExportSessionByScheme_WritesTheSchemeFile()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        Dim oInfo As TTSessionInfo = oCourse.Info.AddSession(NewSession("Week 5", oCourse.MasterList))
+        Directory.CreateDirectory(Repository.SchemesDirectory)
+        Dim sScheme As String = Path.Combine(Repository.SchemesDirectory, "manage-test.tpex")
+        File.WriteAllText(sScheme, "<scheme version='1.2'><export include='true'><guid>55555555555555555555555555555555</guid>" &
+                          "<delimiter>,</delimiter><extension>csv</extension><headercolumns><column type='ConstantString' value='Who'/></headercolumns>" &
+                          "<columns><column type='TotalPointsPossible'/></columns></export></scheme>")
+        Dim sFile As String = Path.Combine(_dir, "scheme.csv")
+        AnswerSaveAs(sFile)
+        _answers(GetType(frmExportSessionByScheme)) = Sub(f)
+                                                           DirectCast(f, frmExportSessionByScheme).btnExport.PerformClick()
+                                                           If f.Visible Then f.Close()
+                                                       End Sub
+        Using oForm As frmResultsManager = ShowResults(oCourse)
+            oForm.SelectSession(oInfo.RepositoryID, False)
+            oForm.SessionToolStripMenuItem.PerformClick()
+        End Using
+        File.Delete(sScheme)
+        Assert.StartsWith("Who", File.ReadAllText(sFile))
+    End Sub
+End Class
