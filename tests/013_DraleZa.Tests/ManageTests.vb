@@ -189,11 +189,8 @@ Public Class ManageTests
     ''' <summary>The main window (never shown) that the page hands its pages to: one per process, as in the program.</summary>
     Private Shared Function MainWindow() As frmMain
         If Common.g_frmMainNew Is Nothing Then
-            ' Its start makes the response source again, whose device-language tables (001) may be filled already.
-            For Each sField In {"oXRMaps", "oNXTLookup", "oNXTRussianLookup"}
-                Dim oField = GetType(Lorvonia.TTResponseSources.TTResponseSource).Assembly.GetType("Lorvonia.TTResponseSources.DeviceLanguage").GetField(sField, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
-                oField.FieldType.GetMethod("Clear").Invoke(oField.GetValue(Nothing), Nothing)
-            Next
+            ' Its start makes the response source again (001's tables take one build per process).
+            DropResponseSource()
             Dim oMain As New frmMain
         End If
         Return Common.g_frmMainNew
