@@ -403,10 +403,10 @@ Public Class frmProgress
         _LaunchTimer.Stop()
 
         If _progressCallback IsNot Nothing Then
-            ' Process runs on the UI thread inside this tick. Closing the form when it returns
-            ' ends the ShowDialog that started it.
+            ' Process runs on the UI thread inside this tick. Setting the result when it returns
+            ' ends the ShowDialog that started it (Close does not under Mono once the form was shown and hidden).
             _progressCallback.Process()
-            Me.Close()
+            Me.DialogResult = DialogResult.Cancel
         End If
     End Sub
 

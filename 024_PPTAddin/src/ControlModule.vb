@@ -637,8 +637,7 @@ Partial Public Module ControlModule
     ''' </summary>
     Private Sub LaunchCoreApp()
         Dim sFile As String = System.Reflection.Assembly.GetExecutingAssembly.Location
-        sFile = sFile.Substring(0, sFile.LastIndexOf("\"))
-        sFile = sFile & "\DraleZa.exe"
+        sFile = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(sFile), "DraleZa.exe")
         oCoreProcess = New Process()
         If Not System.IO.File.Exists(sFile) Then
             System.Windows.Forms.MessageBox.Show(DisplayString(My.Resources.Localization.DraleZaExeNotFoundWarning, My.Application.Info.ProductName), My.Application.Info.ProductName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
