@@ -353,6 +353,8 @@ Module FileIO
         ' settled.
         oSession.Name = FreeSessionName(oSession.PlainFileName, oCourse)
 
+        ' A moved, copied or converted session is written to its new file (the original may be deleted below).
+        If Not bPopup Then Repository.SaveSessionFile(oSession, Nothing, oSession.FileName, False)
         oCourse.AddSession(oSession)
         MakeDirty()
         oResult.NewFile = oSession.FileName

@@ -307,4 +307,109 @@ Public Class ManageTests
         File.Delete(sScheme)
         Assert.StartsWith("Who", File.ReadAllText(sFile))
     End Sub
+
+    ''' <summary>Answers the import prompt with the button of that text, noting the prompt's text; the summary's rows are kept.</summary>
+    Private Function AnswerImport(ByVal sChoice As String, ByVal oPrompts As List(Of String)) As List(Of String)
+        Dim oRows As New List(Of String)
+        _answers(GetType(frmSessionImport)) = Sub(f)
+                                                   oPrompts.Add(f.Controls.OfType(Of Label).Single().Text)
+                                                   f.Controls.OfType(Of FlowLayoutPanel).Single().Controls.Cast(Of Button).Single(Function(b) b.Text = sChoice).PerformClick()
+                                               End Sub
+        _answers(GetType(frmSessionImportSummary)) = Sub(f)
+                                                          oRows.AddRange(DirectCast(f, frmSessionImportSummary).lstvSummary.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))
+                                                          f.Close()
+                                                      End Sub
+        Return oRows
+    End Function
+
+    <Fact>
+    Public Sub ImportSessions_SettingLeave_FilesTheSessionWhereItIs()
+        Dim oSession As TTSession = NewSession("Leave")
+        Common.g_oSettings.DefaultImportAction = TCSettings.ImportAction.Leave
+        Dim oPrompts As New List(Of String)
+        Dim oRows As List(Of String) = AnswerImport("Skip", oPrompts)
+        Using oPage As New frmCourseListView
+            oPage.ImportSessions(New List(Of String) From {oSession.FileName})
+        End Using
+        Assert.Empty(oPrompts)
+        Assert.True(File.Exists(oSession.FileName))
+        Assert.Equal(oSession.FileName, Repository.Auto.Sessions.Single(Function(s) s.RepositoryID = oSession.RepositoryID).FilePath)
+        Assert.Single(oRows)
+    End Sub
+
+    <Fact>
+    Public Sub ImportSessions_SettingPrompt_SkipRecordsTheFileUnderNoCourse()
+        Dim oSession As TTSession = NewSession("Asked")
+        Common.g_oSettings.DefaultImportAction = TCSettings.ImportAction.Prompt
+        Dim oPrompts As New List(Of String)
+        Dim oRows As List(Of String) = AnswerImport("Skip", oPrompts)
+        Using oPage As New frmCourseListView
+            oPage.ImportSessions(New List(Of String) From {oSession.FileName})
+        End Using
+        Assert.Contains("outside the session folder", oPrompts.Single())
+        Assert.Null(Repository.FindSessionInfoByRepositoryID(oSession.RepositoryID))
+        Assert.Equal(Guid.Empty, Repository.FindRepositoryFileByPath(oSession.FileName).RepositoryID)
+        Assert.Equal({"Skipped"}, oRows)
+    End Sub
+
+    <Fact>
+    Public Sub ImportSessions_SameFileAgain_AskedAsDuplicate_SkipKeepsOneSession()
+        Dim oSession As TTSession = NewSession("Twice")
+        Common.g_oSettings.DefaultImportAction = TCSettings.ImportAction.Leave
+        Dim oPrompts As New List(Of String)
+        Dim oRows As List(Of String) = AnswerImport("Skip", oPrompts)
+        Using oPage As New frmCourseListView
+            oPage.ImportSessions(New List(Of String) From {oSession.FileName})
+            oPage.ImportSessions(New List(Of String) From {oSession.FileName})
+        End Using
+        Assert.Contains("already in the repository", oPrompts.Single())
+        Assert.Single(Repository.Auto.Sessions, Function(s) s.RepositoryID = oSession.RepositoryID)
+        Assert.Equal("Skipped", oRows.Last())
+    End Sub
+
+    <Fact>
+    Public Sub ImportSessions_CopyOfAnImportedSession_CopyAndAddWritesItIntoTheSessionFolder()
+        Dim oSession As TTSession = NewSession("Copied")
+        Common.g_oSettings.DefaultImportAction = TCSettings.ImportAction.Move
+        Dim oPrompts As New List(Of String)
+        Dim oRows As List(Of String) = AnswerImport("Copy and add", oPrompts)
+        Dim sCopy As String = _dir.Replace("/", "\") & "\copy.tpzx"
+        Assert.True(Repository.SaveSessionFile(oSession, Nothing, sCopy, False))
+        Using oPage As New frmCourseListView
+            oPage.ImportSessions(New List(Of String) From {oSession.FileName})
+            oPage.ImportSessions(New List(Of String) From {sCopy})
+        End Using
+        Assert.Contains("A copy of", oPrompts.Single())
+        Dim oPaths = Repository.Auto.Sessions.Where(Function(s) s.RepositoryID = oSession.RepositoryID).Select(Function(s) s.FilePath).ToList()
+        Assert.Equal(2, oPaths.Count)
+        Assert.NotEqual(oPaths(0), oPaths(1))
+        Assert.All(oPaths, Sub(p) Assert.True(File.Exists(p), p))
+        Assert.True(File.Exists(sCopy))
+    End Sub
+
+    <Fact>
+    Public Sub ImportSessions_MissingFile_ToldAndSkipped()
+        Dim sFile As String = _dir.Replace("/", "\") & "\none.tpzx"
+        Dim oPrompts As New List(Of String)
+        Dim oRows As List(Of String) = AnswerImport("Skip", oPrompts)
+        Dim oTold As New List(Of String)
+        Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(GetType(CYVIRO.TTMsgBox).TypeHandle)
+        Dim oHandler = TTMessageBox.DisplayHandler
+        TTMessageBox.DisplayHandler = Function(d, o)
+                                          oTold.Add(d.Title)
+                                          Return MsgBoxResult.Ok
+                                      End Function
+        Dim nBefore As Integer = Repository.Auto.Sessions.Count
+        Try
+            Using oPage As New frmCourseListView
+                oPage.ImportSessions(New List(Of String) From {sFile})
+            End Using
+        Finally
+            TTMessageBox.DisplayHandler = oHandler
+        End Try
+        Assert.Equal({"File DNE"}, oTold)
+        Assert.Empty(oPrompts)
+        Assert.Equal(nBefore, Repository.Auto.Sessions.Count)
+        Assert.Equal({"Skipped"}, oRows)
+    End Sub
 End Class
