@@ -1,5 +1,4 @@
 ' One response source for the whole run, as a host creates it once: on a thread whose dispatcher the remote-poll server uses.
-Imports System.ComponentModel
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading
@@ -29,26 +28,6 @@ Public Class HostSettings
     Public Property ProxyInfo As New ProxyInfo Implements ITTResponseSourceSettings.ProxyInfo
     Public Property PreferOriginalWebsockets As Boolean Implements Lorvonia.MelveRen.IMelveRenSettings.PreferOriginalWebsockets
     Public Property AlwaysDisconnectOnNetworkChange As Boolean = True Implements Lorvonia.MelveRen.IMelveRenSettings.AlwaysDisconnectOnNetworkChange
-End Class
-
-''' <summary>Runs what the response source posts at once, on the posting thread.</summary>
-Public Class InlineSync
-    Implements ISynchronizeInvoke
-    Public Function BeginInvoke(method As [Delegate], args() As Object) As IAsyncResult Implements ISynchronizeInvoke.BeginInvoke
-        method.DynamicInvoke(args)
-        Return Nothing
-    End Function
-    Public Function EndInvoke(result As IAsyncResult) As Object Implements ISynchronizeInvoke.EndInvoke
-        Return Nothing
-    End Function
-    Public Function Invoke(method As [Delegate], args() As Object) As Object Implements ISynchronizeInvoke.Invoke
-        Return method.DynamicInvoke(args)
-    End Function
-    Public ReadOnly Property InvokeRequired As Boolean Implements ISynchronizeInvoke.InvokeRequired
-        Get
-            Return False
-        End Get
-    End Property
 End Class
 
 Public Class SourceFixture

@@ -1,29 +1,8 @@
 ' The main program's side of the slide show (013 in the program): a signed-in repository, one response source with
 ' a stand-in receiver, and a window whose pipe server runs the showbar while the add-in is connected.
-Imports System.ComponentModel
 Imports Lorvonia.TTResponseSources
 Imports LorvoniaHID
 Imports Turning.Repository
-
-''' <summary>Runs what the pipe client posts at once, on its reading thread.</summary>
-Public Class InlineSync
-    Implements ISynchronizeInvoke
-    Public Function BeginInvoke(method As [Delegate], args() As Object) As IAsyncResult Implements ISynchronizeInvoke.BeginInvoke
-        method.DynamicInvoke(args)
-        Return Nothing
-    End Function
-    Public Function EndInvoke(result As IAsyncResult) As Object Implements ISynchronizeInvoke.EndInvoke
-        Return Nothing
-    End Function
-    Public Function Invoke(method As [Delegate], args() As Object) As Object Implements ISynchronizeInvoke.Invoke
-        Return method.DynamicInvoke(args)
-    End Function
-    Public ReadOnly Property InvokeRequired As Boolean Implements ISynchronizeInvoke.InvokeRequired
-        Get
-            Return False
-        End Get
-    End Property
-End Class
 
 Public Class ShowbarFixture
     Implements IDisposable

@@ -1,5 +1,4 @@
 ' The main program's side of Anywhere polling: its settings object, one response source with a stand-in receiver, and a driver that works the bar while TPAWShowBar.Show runs.
-Imports System.ComponentModel
 Imports System.Threading
 Imports Lorvonia.TTResponseSources
 Imports Lorvonia.TTSessionLibrary
@@ -122,26 +121,6 @@ Public Class BarSettings
     End Sub
     Public Sub LoadFormLocation(oForm As Form) Implements iTTTPAWSettings.LoadFormLocation, TTUserControls.iTTUserControlSettings.LoadFormLocation, TTMessaging.iTTMessageSettings.LoadFormLocation
     End Sub
-End Class
-
-''' <summary>Runs what the response source posts at once, on the posting thread.</summary>
-Public Class InlineSync
-    Implements ISynchronizeInvoke
-    Public Function BeginInvoke(method As [Delegate], args() As Object) As IAsyncResult Implements ISynchronizeInvoke.BeginInvoke
-        method.DynamicInvoke(args)
-        Return Nothing
-    End Function
-    Public Function EndInvoke(result As IAsyncResult) As Object Implements ISynchronizeInvoke.EndInvoke
-        Return Nothing
-    End Function
-    Public Function Invoke(method As [Delegate], args() As Object) As Object Implements ISynchronizeInvoke.Invoke
-        Return method.DynamicInvoke(args)
-    End Function
-    Public ReadOnly Property InvokeRequired As Boolean Implements ISynchronizeInvoke.InvokeRequired
-        Get
-            Return False
-        End Get
-    End Property
 End Class
 
 ''' <summary>One response source for the run (001 allows one per process) with a stand-in receiver plugged in, an instructor signed in with 30 seats, and a portable repository.</summary>

@@ -1,5 +1,4 @@
 ' The host's side of the controller: its settings, one response source with a stand-in receiver, and the subclass a host writes.
-Imports System.ComponentModel
 Imports System.IO
 Imports System.Threading
 Imports System.Windows.Forms
@@ -39,26 +38,6 @@ Public Class HostSettings
     Public Property BonjourName As String Implements ITTControllerSettings.BonjourName
     Public Property BonjourInstalled As Boolean Implements ITTControllerSettings.BonjourInstalled
     Public Property DefaultBulletStyle As TTBulletStyle Implements ITTControllerSettings.DefaultBulletStyle
-End Class
-
-''' <summary>Runs what the response source posts at once, on the posting thread.</summary>
-Public Class InlineSync
-    Implements ISynchronizeInvoke
-    Public Function BeginInvoke(method As [Delegate], args() As Object) As IAsyncResult Implements ISynchronizeInvoke.BeginInvoke
-        method.DynamicInvoke(args)
-        Return Nothing
-    End Function
-    Public Function EndInvoke(result As IAsyncResult) As Object Implements ISynchronizeInvoke.EndInvoke
-        Return Nothing
-    End Function
-    Public Function Invoke(method As [Delegate], args() As Object) As Object Implements ISynchronizeInvoke.Invoke
-        Return method.DynamicInvoke(args)
-    End Function
-    Public ReadOnly Property InvokeRequired As Boolean Implements ISynchronizeInvoke.InvokeRequired
-        Get
-            Return False
-        End Get
-    End Property
 End Class
 
 ''' <summary>What a host adds to BaseController (023's AnyWhereController inherits it the same way): a session file to save to and continue from.</summary>
