@@ -9,11 +9,7 @@ Public Class PollingLaunchTests
     Private _main As frmMain
 
     Public Sub New()
-        Directory.CreateDirectory(_dir)
-        Repository.SetRelativePaths()
-        Repository.Initialize()
-        Common.g_oSettings = New TCSettings()
-        Common.g_oSettings.SetPath(Path.Combine(_dir, ".settings"))
+        UseProgramFolder(_dir)
         Common.g_oSettings.AutoUpdate = False
         ' One response source at a time: the main window makes its own, which finds this RF receiver.
         DropResponseSource()

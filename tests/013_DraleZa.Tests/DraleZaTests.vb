@@ -7,11 +7,7 @@ Public Class DraleZaTests
     Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "draleza013_" & Guid.NewGuid().ToString("N"))
 
     Public Sub New()
-        Directory.CreateDirectory(_dir)
-        Repository.SetRelativePaths()
-        Repository.Initialize()
-        Common.g_oSettings = New TCSettings()
-        Common.g_oSettings.SetPath(Path.Combine(_dir, ".settings"))
+        UseProgramFolder(_dir)
         If ResponseDevices.m_oResponseSource Is Nothing Then ResponseDevices.Initialize()
     End Sub
 
@@ -21,13 +17,6 @@ Public Class DraleZaTests
             Directory.Delete(_dir, True)
         Catch
         End Try
-    End Sub
-
-    ''' <summary>Closes whatever modal dialog the code under test opens (a person would click it away).</summary>
-    Private Sub CloseDialogs(ByVal sender As Object, ByVal e As EventArgs)
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If f.Modal Then f.Close()
-        Next
     End Sub
 
     <Fact>

@@ -1,9 +1,26 @@
-' What every test that opens the main window needs: it holds two things that are one per process.
+' What the main program's tests share: its repository and settings in a folder of their own, dialogs clicked away, and the main
+' window, which holds two things that are one per process.
 Imports System.Reflection
 Imports Turning.TTNamedPipe
 
 Friend Module MainWindows
     Private _pipeServer As TTPipeServer
+
+    ''' <summary>The repository as the program finds it, and a settings file in the folder given (made here).</summary>
+    Public Sub UseProgramFolder(ByVal sDir As String)
+        Directory.CreateDirectory(sDir)
+        Repository.SetRelativePaths()
+        Repository.Initialize()
+        Common.g_oSettings = New TCSettings()
+        Common.g_oSettings.SetPath(Path.Combine(sDir, ".settings"))
+    End Sub
+
+    ''' <summary>Closes whatever modal dialog the code under test opens (a person would click it away).</summary>
+    Public Sub CloseDialogs(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If f.Modal Then f.Close()
+        Next
+    End Sub
 
     ''' <summary>The main window makes its own response source; 001's device character tables take one build per process.</summary>
     Public Sub DropResponseSource()

@@ -8,11 +8,7 @@ Public Class ManageTests
     Private ReadOnly _seen As New List(Of Form)
 
     Public Sub New()
-        Directory.CreateDirectory(_dir)
-        Repository.SetRelativePaths()
-        Repository.Initialize()
-        Common.g_oSettings = New TCSettings()
-        Common.g_oSettings.SetPath(Path.Combine(_dir, ".settings"))
+        UseProgramFolder(_dir)
         If ResponseDevices.m_oResponseSource Is Nothing Then ResponseDevices.Initialize()
         AddHandler Application.Idle, AddressOf AnswerDialogs
     End Sub

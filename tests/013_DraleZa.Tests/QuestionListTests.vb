@@ -7,11 +7,7 @@ Public Class QuestionListTests
     Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "draleza013ql_" & Guid.NewGuid().ToString("N"))
 
     Public Sub New()
-        Directory.CreateDirectory(_dir)
-        Repository.SetRelativePaths()
-        Repository.Initialize()
-        Common.g_oSettings = New TCSettings()
-        Common.g_oSettings.SetPath(Path.Combine(_dir, ".settings"))
+        UseProgramFolder(_dir)
         If ResponseDevices.m_oResponseSource Is Nothing Then ResponseDevices.Initialize()
         ' Message boxes are recorded (and answered OK) instead of shown.
         Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(GetType(CYVIRO.TTMsgBox).TypeHandle)
@@ -32,13 +28,6 @@ Public Class QuestionListTests
             Directory.Delete(_dir, True)
         Catch
         End Try
-    End Sub
-
-    ''' <summary>Closes whatever modal dialog the code under test opens (a person would click it away).</summary>
-    Private Sub CloseDialogs(ByVal sender As Object, ByVal e As EventArgs)
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If f.Modal Then f.Close()
-        Next
     End Sub
 
     ''' <summary>Fills the wizard, clicks Create and returns the file it was to write (the editor it opens afterwards needs the main window).</summary>

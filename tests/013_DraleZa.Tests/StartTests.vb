@@ -144,11 +144,7 @@ Public Class MainWindowFixture
     Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "draleza013m_" & Guid.NewGuid().ToString("N"))
 
     Public Sub New()
-        Directory.CreateDirectory(Dir)
-        Repository.SetRelativePaths()
-        Repository.Initialize()
-        Common.g_oSettings = New TCSettings()
-        Common.g_oSettings.SetPath(Path.Combine(Dir, ".settings"))
+        UseProgramFolder(Dir)
         Main = OpenMain()
         FirstTab = Main.tcMain.SelectedTab.Name
     End Sub
