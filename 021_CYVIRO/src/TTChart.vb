@@ -70,12 +70,12 @@ Public Class TTChart
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
     ''' <summary>
     ''' Default property: chart(eType) tells whether a question type can be drawn as bars.
-    ''' FillInBlank, Poll and Other cannot.
+    ''' ShortAnswer, Numeric and Essay cannot.
     ''' </summary>
     Default Public ReadOnly Property CanGraphData(ByVal eType As TTQuestionType) As Boolean
         Get
             Select Case eType
-                Case TTQuestionType.FillInBlank, TTQuestionType.Other, TTQuestionType.Poll
+                Case TTQuestionType.ShortAnswer, TTQuestionType.Essay, TTQuestionType.Numeric
                     Return False
                 Case Else
                     Return True
@@ -345,9 +345,9 @@ Public Class TTChart
                 Else
                     m_oAxisLabels = results.GetAnswers
                     m_oElements = results.GetCounts
-                    ' MickeyMouse questions always divide by responders, whatever Denominator
+                    ' M2M questions always divide by responders, whatever Denominator
                     ' says.
-                    If Denominator = DenominatorInfo.Responders OrElse m_oQuestion.TPQuestionType = TTQuestionType.MickeyMouse Then
+                    If Denominator = DenominatorInfo.Responders OrElse m_oQuestion.TPQuestionType = TTQuestionType.M2M Then
                         m_oDivisor = results.Responders
                     Else
                         m_oDivisor = results.Responses
@@ -362,9 +362,9 @@ Public Class TTChart
                     Dim iColor As Integer
                     ' _ChartColors has ten slots, so AnswerCount must not exceed 10. A ValueType
                     ' outside the three cases keeps the colour left by the previous question.
-                    If m_oQuestion.TPQuestionType <> TTQuestionType.MickeyMouse Then
+                    If m_oQuestion.TPQuestionType <> TTQuestionType.M2M Then
                         For iColor = 0 To .AnswerCount - 1
-                            Select Case .Answers(iColor).ValueType
+                            Select Case .MultichoiceBase.Answers(iColor).ValueType
                                 Case TTValueType.Correct
                                     Me.ChartColors(iColor) = _CorrectColor
                                 Case TTValueType.Incorrect
@@ -374,7 +374,7 @@ Public Class TTChart
                             End Select
                         Next
                     Else
-                        ' MickeyMouse questions colour every bar as correct.
+                        ' M2M questions colour every bar as correct.
                         For iColor = 0 To Me._ChartColors.Length - 1
                             Me.ChartColors(iColor) = _CorrectColor
                         Next
@@ -1929,7 +1929,7 @@ Public Class TTChart
 
                 If m_oQuestion IsNot Nothing Then
 
-                    If m_oQuestion.TPQuestionType = TTQuestionType.FillInBlank OrElse m_oQuestion.TPQuestionType = TTQuestionType.Poll Then
+                    If m_oQuestion.TPQuestionType = TTQuestionType.ShortAnswer OrElse m_oQuestion.TPQuestionType = TTQuestionType.Numeric Then
                         pnlChartDisplay.Visible = False
                         pnlLeaderBoard.Visible = False
                         pnlFIBDisplay.Visible = True
@@ -1947,7 +1947,7 @@ Public Class TTChart
                         lblComparative.Visible = False
 
                         UpdateText()
-                    ElseIf m_oQuestion.TPQuestionType = TTQuestionType.Other Then
+                    ElseIf m_oQuestion.TPQuestionType = TTQuestionType.Essay Then
                         pnlFIBDisplay.Visible = False
                         pnlLeaderBoard.Visible = False
                         pnlChartDisplay.Visible = False
@@ -2138,17 +2138,17 @@ Public Class TTChart
             Dim iIndex As Integer
 
             ' iAnswerCorrect is one-based and must be at least 1.
-            If m_oQuestion IsNot Nothing AndAlso .Answers(iAnswerCorrect - 1) IsNot Nothing Then
+            If m_oQuestion IsNot Nothing AndAlso .MultichoiceBase.Answers(iAnswerCorrect - 1) IsNot Nothing Then
 
-                If .Answers(iAnswerCorrect - 1).ValueType = TTValueType.Correct Then
-                    .Answers(iAnswerCorrect - 1).ValueType = TTValueType.Incorrect
+                If .MultichoiceBase.Answers(iAnswerCorrect - 1).ValueType = TTValueType.Correct Then
+                    .MultichoiceBase.Answers(iAnswerCorrect - 1).ValueType = TTValueType.Incorrect
                 Else
-                    .Answers(iAnswerCorrect - 1).ValueType = TTValueType.Correct
+                    .MultichoiceBase.Answers(iAnswerCorrect - 1).ValueType = TTValueType.Correct
                 End If
 
                 For iIndex = 0 To .AnswerCount - 1
-                    If .Answers(iIndex).ValueType = TTValueType.NoValue Then
-                        .Answers(iIndex).ValueType = TTValueType.Incorrect
+                    If .MultichoiceBase.Answers(iIndex).ValueType = TTValueType.NoValue Then
+                        .MultichoiceBase.Answers(iIndex).ValueType = TTValueType.Incorrect
                     End If
                 Next
 
@@ -2254,12 +2254,12 @@ Public Class TTChart
                 With CType(m_oQuestion, ITTMultiChoiceQuestion)
                     Dim iIndex As Integer
 
-                    If .Answers(iAnswerCorrect - 1) IsNot Nothing Then
-                        .Answers(iAnswerCorrect - 1).ValueType = TTValueType.Correct
+                    If .MultichoiceBase.Answers(iAnswerCorrect - 1) IsNot Nothing Then
+                        .MultichoiceBase.Answers(iAnswerCorrect - 1).ValueType = TTValueType.Correct
 
                         For iIndex = 0 To .AnswerCount - 1
-                            If .Answers(iIndex).ValueType = TTValueType.NoValue Then
-                                .Answers(iIndex).ValueType = TTValueType.Incorrect
+                            If .MultichoiceBase.Answers(iIndex).ValueType = TTValueType.NoValue Then
+                                .MultichoiceBase.Answers(iIndex).ValueType = TTValueType.Incorrect
                             End If
                         Next
                         m_oQuestion.Score()
@@ -2383,7 +2383,7 @@ Public Class TTChart
                         iAnswerCorrect = Index + 1
 
                         If oQuestion IsNot Nothing Then
-                            If oQuestion.Answers(Index).IsCorrect Then
+                            If oQuestion.MultichoiceBase.Answers(Index).IsCorrect Then
                                 cmsRightClick.Items(0).Text = Common.DisplayString(My.Resources.Localization.MarkAnswerIncorrect, (Index + 1).ToString)
                             Else
                                 cmsRightClick.Items(0).Text = Common.DisplayString(My.Resources.Localization.MarkAnswerCorrect, (Index + 1).ToString)
