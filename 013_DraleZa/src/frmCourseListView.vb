@@ -155,6 +155,16 @@ Public Class frmCourseListView
         End Using
     End Sub
 
+    ''' <summary>Asks where to save and writes the course with its sessions into one archive file (.tprx).</summary>
+    Friend Sub oCourseView_ArchiveCourse(ByVal oCourse As TTCourseInfo)
+        Using oDialog As New SaveFileDialog With {.Title = My.Resources.Localization.SelectTPRXFile, .FileName = Common.MakeFileNameSafe(oCourse.Name),
+                                                  .Filter = Common.DisplayString(My.Resources.Localization.GenericFileFilter, "Archive", "tprx")}
+            If oDialog.ShowDialog() <> DialogResult.OK Then Return
+            Dim bDone As Boolean = Repository.ArchiveCourse(oCourse, oDialog.FileName)
+            TTMsgBox.ShowForm(If(bDone, My.Resources.Localization.ArchiveSuccess_0, My.Resources.Localization.ArchiveFailed), MsgBoxStyle.OkOnly, "DraleZa", Nothing, "OK")
+        End Using
+    End Sub
+
     Private Sub MergeSessions()
         Using oForm As New frmMergeSessions
             oForm.Populate()
@@ -248,6 +258,7 @@ Friend Class CourseViewHost
         AddHandler View.ShowResultsView, AddressOf oPage.oCourseView_ShowResultsView
         AddHandler View.DeleteCourse, AddressOf oPage.oCourseView_DeleteCourse
         AddHandler View.ExportCourse, AddressOf oPage.oCourseView_ExportCourse
+        AddHandler View.ArchiveCourse, AddressOf oPage.oCourseView_ArchiveCourse
         AddHandler View.ShowReports, AddressOf oPage.oCourseView_ShowReports
         AddHandler View.EditSession, AddressOf oPage.oCourseView_EditSession
         AddHandler View.DeleteSession, AddressOf oPage.oCourseView_DeleteSession

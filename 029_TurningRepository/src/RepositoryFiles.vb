@@ -1,4 +1,4 @@
-' Question list (.tpqx) and session (.tpzx) files, backups, recycling and question list templates.
+' Question list (.tpqx) and session (.tpzx) files, course archives (.tprx), backups, recycling and question list templates.
 Imports System.IO
 Imports System.IO.Compression
 Imports System.Text
@@ -138,6 +138,28 @@ Partial Public Module Repository
         Catch ex As Exception
             TTLog.LogMessage(TTLog.LogEventType.ErrorEvent, "LoadSessionFile " & sFile, ex.ToString)
             Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Writes a course archive (.tprx): a zip of the course's file as kept under Courses (its participant lists and
+    ''' grade columns; a special course has none) and each of its session files under Sessions/. False on failure.
+    ''' </summary>
+    Public Function ArchiveCourse(ByVal oCourse As TTCourseInfo, ByVal sFileName As String) As Boolean
+        Try
+            Dim entries As New Dictionary(Of String, Byte())
+            If Not oCourse.IsSpecialCourse Then entries(Path.GetFileName(oCourse.OpenCourse.CourseFile)) = File.ReadAllBytes(oCourse.OpenCourse.CourseFile)
+            ' A manual grade column has no file; it is in the course's file.
+            For Each oInfo In oCourse.Sessions.Where(Function(s) s.FilePath <> "")
+                Dim sName As String = "Sessions/" & Path.GetFileName(oInfo.FilePath)
+                If entries.ContainsKey(sName) Then sName = "Sessions/" & oInfo.RepositoryID.ToString & Path.GetExtension(oInfo.FilePath)
+                entries(sName) = File.ReadAllBytes(oInfo.FilePath)
+            Next
+            WriteArchive(sFileName, entries, Nothing, False)
+            Return True
+        Catch ex As Exception
+            TTLog.LogMessage(TTLog.LogEventType.ErrorEvent, "ArchiveCourse " & sFileName, ex.ToString)
+            Return False
         End Try
     End Function
 

@@ -408,4 +408,51 @@ Public Class ManageTests
         Assert.Equal(nBefore, Repository.Auto.Sessions.Count)
         Assert.Equal({"Skipped"}, oRows)
     End Sub
+
+    ''' <summary>Runs the course tree's Archive on the course, saving to sFile; returns the messages told.</summary>
+    Private Function Archive(ByVal oCourse As TTCourse, ByVal sFile As String) As List(Of String)
+        AnswerSaveAs(sFile)
+        Dim oTold As New List(Of String)
+        Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(GetType(CYVIRO.TTMsgBox).TypeHandle)
+        Dim oHandler = TTMessageBox.DisplayHandler
+        TTMessageBox.DisplayHandler = Function(d, o)
+                                          oTold.Add(d.Message)
+                                          Return MsgBoxResult.Ok
+                                      End Function
+        Try
+            Using oPage As New frmCourseListView
+                oPage.oCourseView_ArchiveCourse(oCourse.Info)
+            End Using
+        Finally
+            TTMessageBox.DisplayHandler = oHandler
+        End Try
+        Return oTold
+    End Function
+
+    <Fact>
+    Public Sub ArchiveCourse_WritesTheCourseWithBothSessionsAndItsParticipantList()
+        Dim oCourse As TTCourse = NewCourse("Ann", "Bob")
+        Dim oSessions = {"Week 1", "Week 2"}.Select(Function(n) NewSession(n, oCourse.MasterList)).ToList()
+        oSessions.ForEach(Sub(x) oCourse.Info.AddSession(x))
+        Dim sFile As String = Path.Combine(_dir, "course.tprx")
+        Assert.Equal({DraleZa.My.Resources.Localization.ArchiveSuccess_0}, Archive(oCourse, sFile))
+        Dim sOut As String = Path.Combine(_dir, "read")
+        IO.Compression.ZipFile.ExtractToDirectory(sFile, sOut)
+        Dim oRead = Directory.GetFiles(Path.Combine(sOut, "Sessions")).Select(Function(f) Repository.LoadSessionFile(f, Path.Combine(sOut, "w" & Path.GetFileName(f)))).ToList()
+        Assert.Equal(oSessions.Select(Function(x) x.RepositoryID).OrderBy(Function(g) g), oRead.Select(Function(x) x.RepositoryID).OrderBy(Function(g) g))
+        Dim oDoc As New Xml.XmlDocument()
+        oDoc.Load(Path.Combine(sOut, oCourse.CourseID.ToString() & ".tpcx"))
+        Dim oList As New TTParticipantList()
+        oList.Load(Xml.XmlReader.Create(New StringReader(oDoc.DocumentElement("participantlist").OuterXml)))
+        Assert.Equal({"Ann", "Bob"}, oList.Participants.Select(Function(p) p.FirstName).OrderBy(Function(n) n))
+        Assert.Equal(2, oDoc.DocumentElement.SelectNodes("sessions/sessionmetadata").Count)
+    End Sub
+
+    <Fact>
+    Public Sub ArchiveCourse_UnwritablePath_ToldArchiveFailed()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        oCourse.Info.AddSession(NewSession("Week 1", oCourse.MasterList))
+        ' /proc takes no new files, even for root.
+        Assert.Equal({DraleZa.My.Resources.Localization.ArchiveFailed}, Archive(oCourse, "/proc/course.tprx"))
+    End Sub
 End Class
