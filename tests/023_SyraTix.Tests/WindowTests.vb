@@ -18,6 +18,12 @@ Public Class WindowTests
         End Using
     End Sub
 
+    ''' <summary>True when the container's visible controls lie inside it and none covers another.</summary>
+    Private Shared Function LaidOut(container As Control) As Boolean
+        Dim shown = container.Controls.Cast(Of Control)().Where(Function(c) c.Visible).Select(Function(c) c.Bounds).ToArray()
+        Return shown.All(Function(b) container.ClientRectangle.Contains(b) AndAlso shown.Count(Function(o) o.IntersectsWith(b)) = 1)
+    End Function
+
     <Fact>
     Public Sub ChartOpensWithTheBarChartAfterAPollAndTheChartButtonHidesIt()
         Settings.AWShowResults = True
@@ -36,10 +42,13 @@ Public Class WindowTests
                      Dim chart = AnywhereObject.ResultsForm
                      Draw(chart)
                      seen.Add(chart.pnlChart.Visible & " " & chart.Text & " " & Bar.btnCharts.Selected)
+                     ' The chart fills the window above its menu; the menu's buttons stand side by side.
+                     seen.Add((chart.pnlChart.Bounds = New Rectangle(0, 0, chart.ClientSize.Width, chart.pnlMenu.Top)) & " " &
+                              (chart.pnlMenu.Bottom = chart.ClientSize.Height) & " " & LaidOut(chart.pnlMenu) & " " & LaidOut(chart.pnlMenuContent))
                      Bar.btnCharts.PerformClick()
                      seen.Add(chart.Visible & " " & Bar.btnCharts.Selected)
                  End Sub))
-        Assert.Equal({"True Results for Question 1 True", "False False"}, seen)
+        Assert.Equal({"True Results for Question 1 True", "True True True True", "False False"}, seen)
     End Sub
 
     <Fact>
@@ -96,10 +105,10 @@ Public Class WindowTests
         RunBar("", Repository.Auto,
             [Do](Sub() Bar.mnu2Answer.PerformClick()),
             Once(Function() AnywhereObject.IsPolling,
-                 Sub() seen.Add(AnywhereObject.CountDownForm.Visible & " " & Bar.btnTimer.Selected & " " & Bar.btnTimer.Enabled)),
+                 Sub() seen.Add(AnywhereObject.CountDownForm.Visible & " " & Bar.btnTimer.Selected & " " & Bar.btnTimer.Enabled & " " & LaidOut(AnywhereObject.CountDownForm))),
             Once(Function() Not AnywhereObject.IsPolling,
                  Sub() seen.Add(Bar.btnTimer.Selected & " " & Application.OpenForms.OfType(Of frmCountdown)().Any(Function(f) f.Visible))))
-        Assert.Equal({"True True True", "False False"}, seen)
+        Assert.Equal({"True True True True", "False False"}, seen)
     End Sub
 
     <Fact>
