@@ -274,7 +274,6 @@ Public Class frmProgressMonitor
         End If
 
         ' Column 9 holds tooltip text only and is never shown.
-        Me.dgvIndividual.Columns(9).Width = CInt(0 * _scaleFactor.Width)
         Me.dgvIndividual.Columns(9).Frozen = True
         Me.dgvIndividual.Columns(9).Visible = False
 

@@ -139,7 +139,13 @@ Public Class SelfPacedFixture
 
     ''' <summary>Closes the self-paced window (polling ended, session marked clean) and waits for Show to return.</summary>
     Public Sub Finish()
-        If Idle.WaitOne(0) Then Return
+        ' Show may have ended early with an error (the window's message loop runs inside it): that error is the test's, once.
+        If Idle.WaitOne(0) Then
+            Dim ex = ShowError
+            ShowError = Nothing
+            If ex IsNot Nothing Then Throw New Exception("Show ended with an error", ex)
+            Return
+        End If
         ' A dialog a failed test left open goes first (its modal loop runs inside the window's).
         For i = 1 To 3
             Later(Sub()

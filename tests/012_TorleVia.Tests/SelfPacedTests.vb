@@ -78,15 +78,21 @@ Public Class SelfPacedTests
             fx.AnswerFileDialog(file)
             Assert.True(SelfPacedFixture.WaitUntil(Function() IO.File.Exists(file)))
             Assert.True(SelfPacedFixture.WaitUntil(Function() fx.OnUi(Function() form.btnPoll.ButtonText) = "Accept Logins"))
+            ' Live Results stays open through Reset and Continue, which rebuild its grid.
+            fx.Click("btnLiveResults")
+            Dim monitor = fx.WaitForForm(Of frmProgressMonitor)()
+            Assert.True(SelfPacedFixture.WaitUntil(Function() fx.OnUi(Function() monitor.dgvIndividual.Rows.Count) = 1))
             ' Reset: responses and responders are gone.
             fx.OnUi(Sub() form.mnuResetAnsKeySession.PerformClick())
             Assert.Equal(0, fx.OnUi(Function() Session.ResponderCount))
             Assert.Equal(0, fx.OnUi(Function() form.dgvParticipants.Rows.Count))
+            Assert.Equal(0, fx.OnUi(Function() monitor.dgvIndividual.Rows.Count))
             ' Continue Prior Session: the saved responses come back and logins reopen.
             fx.Later(Sub() form.mnuContinuePriorSession.PerformClick())
             fx.AnswerFileDialog(file)
             Assert.True(SelfPacedFixture.WaitUntil(Function() fx.OnUi(Function() ResponseDevices.PollingState) = TTPollingState.AcceptingLogins))
             Assert.Equal(100.0, fx.OnUi(Function() Session.Participants(k.Id).RunningPoints))
+            Assert.Equal(1, fx.OnUi(Function() monitor.dgvIndividual.Rows.Count))
         Finally
             fx.Finish()
         End Try
