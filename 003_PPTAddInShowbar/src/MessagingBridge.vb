@@ -142,15 +142,12 @@ Partial Public Class MessagingBridge
 	Public Sub RaiseFailedChatSend(ByVal errorCode As TTResponseSourceCodes, ByVal messageText As String)
 		' Codes other than these three raise no FailedChatSend.
 		Select Case errorCode
-			Case TTResponseSourceCodes.RWWParticipantNotInSession
-				RaiseEvent FailedChatSend(TTPollingController.ITTMessagingController.ChatErrorCode.ParticipantNotInSession, messageText)
-			' 001 and 027 have no unknown- or invalid-device chat codes; these cases build once they do.
-#If CHAT_DEVICE_CODES Then
+			Case TTResponseSourceCodes.ssrcLostCommunications
+				RaiseEvent FailedChatSend(TTPollingController.ITTMessagingController.ChatErrorCode.LostCommunications, messageText)
 			Case TTResponseSourceCodes.ssrcUnknownDevice
 				RaiseEvent FailedChatSend(TTPollingController.ITTMessagingController.ChatErrorCode.UnknownDevice, messageText)
 			Case TTResponseSourceCodes.ssrcInvalidDevice
 				RaiseEvent FailedChatSend(TTPollingController.ITTMessagingController.ChatErrorCode.InvalidDevice, messageText)
-#End If
 		End Select
 	End Sub
 

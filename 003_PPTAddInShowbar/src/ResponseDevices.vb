@@ -328,8 +328,6 @@ Module ResponseDevices
     Private Sub m_oResponseSource_ErrorMessage(ByVal ErrorCode As Lorvonia.TTResponseSources.TTResponseSourceCodes, ByVal Message As String, ByRef response As String) Handles m_oResponseSource.ErrorMessage
         Turning.Repository.TTLog.LogMessage(Turning.Repository.TTLog.LogEventType.Error, System.Enum.GetName(ErrorCode.GetType, ErrorCode), Message)
         Select Case ErrorCode
-            ' 001's TTResponseSourceCodes declares (and raises) no Bad* codes; these cases build once it does.
-#If RESPONSE_SOURCE_BAD_CODES Then
             Case Lorvonia.TTResponseSources.TTResponseSourceCodes.BadDeviceId  '2002
                 If ControlModule.m_oSession IsNot Nothing Then
                     ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadDeviceIdEvent(Message))
@@ -377,7 +375,6 @@ Module ResponseDevices
                         ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadUserInfoEvent("", ""))
                     End If
                 End If
-#End If
 
             Case Else
                 ' Error codes not listed above are only logged. The one message shown to the user

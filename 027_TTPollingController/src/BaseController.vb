@@ -784,8 +784,6 @@ Public MustInherit Class BaseController
         TTLog.LogMessage(TTLog.LogEventType.Warning, [Enum].GetName(errorCode.GetType, errorCode), message)
 
         Select Case errorCode
-            ' 001's TTResponseSourceCodes declares (and raises) no Bad* codes; these cases build once it does.
-#If RESPONSE_SOURCE_BAD_CODES Then
             Case TTResponseSourceCodes.BadDeviceID
                 If _session IsNot Nothing Then
                     _session.AddEvent(New BadDeviceIdEvent(message))
@@ -832,7 +830,6 @@ Public MustInherit Class BaseController
                         _session.AddEvent(New BadUserInfoEvent("", ""))
                     End If
                 End If
-#End If
             Case Else
                 ' Other error codes are only logged, unless the message is this disconnect marker,
                 ' which shows a modal box.

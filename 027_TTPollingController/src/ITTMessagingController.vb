@@ -9,6 +9,9 @@ Public Interface ITTMessagingController
         MessageTooLong
         ParticipantNotInSession
         UnknownMessageError
+        LostCommunications
+        UnknownDevice
+        InvalidDevice
     End Enum
 
     Event MessageReceived(ByVal sender As String, _
