@@ -112,9 +112,9 @@ Public Class TCSettings
     Public Property InvalidResponseNotification As Boolean = False Implements TTPollingController.ITTControllerSettings.InvalidResponseNotification, PPTAddInShowbar.iTTTPSettings.InvalidResponseNotification
     Public Property BonjourInstalled As Boolean = False Implements TTPollingController.ITTControllerSettings.BonjourInstalled, PPTAddInShowbar.iTTTPSettings.BonjourInstalled
     Public Property PresentationCardPairedDeviceId As String = "" Implements PPTAddInShowbar.iTTTPSettings.PresentationCardPairedDeviceId, SyraTix.iTTTPAWSettings.PresentationCardPairedDeviceId
-    Public Property PresentationCardProg1 As Settings.TPPresentationCardProgOptions = Settings.TPPresentationCardProgOptions.Timer Implements PPTAddInShowbar.iTTTPSettings.PresentationCardProg1
-    Public Property PresentationCardProg2 As Settings.TPPresentationCardProgOptions = Settings.TPPresentationCardProgOptions.ShowResponses Implements PPTAddInShowbar.iTTTPSettings.PresentationCardProg2
-    Public Property PresentationCardProg3 As Settings.TPPresentationCardProgOptions = Settings.TPPresentationCardProgOptions.ShowConnectionInfo Implements PPTAddInShowbar.iTTTPSettings.PresentationCardProg3
+    Public Property PresentationCardProg1 As Settings.TPPresentationCardProgOptions = Settings.TPPresentationCardProgOptions.Timer Implements PPTAddInShowbar.iTTTPSettings.PresentationCardProg1, SyraTix.iTTTPAWSettings.PresentationCardProg1
+    Public Property PresentationCardProg2 As Settings.TPPresentationCardProgOptions = Settings.TPPresentationCardProgOptions.ShowResponses Implements PPTAddInShowbar.iTTTPSettings.PresentationCardProg2, SyraTix.iTTTPAWSettings.PresentationCardProg2
+    Public Property PresentationCardProg3 As Settings.TPPresentationCardProgOptions = Settings.TPPresentationCardProgOptions.ShowConnectionInfo Implements PPTAddInShowbar.iTTTPSettings.PresentationCardProg3, SyraTix.iTTTPAWSettings.PresentationCardProg3
 
     Private _enableiPadPresenter As Boolean = False
     Public Property EnableiPadPresenter As Boolean Implements TTPollingController.ITTControllerSettings.EnableiPadPresenter, PPTAddInShowbar.iTTTPSettings.EnableiPadPresenter

@@ -17,6 +17,8 @@ Public Class AnyWhereController
     Private _presentationForm As frmPresentation
     Private _countDownForm As frmCountdown
     Private _messagingForm As Form
+    ' The settings as the bar's own interface, for the presenter settings it announces.
+    Private WithEvents _awSettings As iTTTPAWSettings
     ' The WPF messaging control, reached late-bound so its type is loaded only where the window is shown.
     Private _messageControl As Object
 
@@ -207,12 +209,14 @@ Public Class AnyWhereController
         _session.WorkingDirectory = Repository.WorkingSessionPath
         If Not Directory.Exists(_session.WorkingDirectory) Then Directory.CreateDirectory(_session.WorkingDirectory)
         SetBackupFile()
+        _awSettings = Me.Settings
         ' The chart and presentation windows exist (hidden) from the start, so they follow every poll.
         ResultsForm.Hide()
         PresentationForm.Hide()
     End Sub
 
     Public Overrides Sub Dispose(ByRef Cancel As Boolean)
+        _awSettings = Nothing
         If _messageControl IsNot Nothing Then _messageControl.Cleanup()
         For Each oForm As Form In New Form() {_responseGrid, _responseDisplayForm, _resultsForm, _presentationForm, _countDownForm, _messagingForm}
             If oForm IsNot Nothing AndAlso Not oForm.IsDisposed Then oForm.Dispose()
@@ -425,6 +429,170 @@ Public Class AnyWhereController
         If _presenterWare.oClient.Authenticated AndAlso MainForm IsNot Nothing Then
             MainForm.Invoke(New MethodInvoker(Sub() MainForm.ToggleResponseGrid(False)))
         End If
+    End Sub
+
+    ' The presenter's requests are answered in XML, off the UI thread. After Connect, only an
+    ' authenticated presenter gets more than the empty reply; an error still sends what was built.
+
+    ''' <summary>
+    ''' A presenter of version 1 ("1" or "1.0") is accepted as Anywhere polling (type 2), with the user name and
+    ''' the first baseboard serial number without dots as the id; any other version is denied.
+    ''' </summary>
+    Private Sub PresenterWare_Connect(ByRef oCommandNode As Xml.XmlNode) Handles _presenterWare.Connect
+        Dim oXmlDoc As New Xml.XmlDocument
+        If oCommandNode.Attributes("version") IsNot Nothing AndAlso Val(oCommandNode.Attributes("version").Value) = 1 Then
+            Dim sId As String = ""
+            Try
+                For Each oBoard As Management.ManagementObject In New Management.ManagementObjectSearcher("Select * From Win32_BaseBoard").Get()
+                    sId = Replace(CStr(oBoard("SerialNumber")), ".", "")
+                    Exit For
+                Next
+            Catch ex As NotImplementedException
+                ' Mono has no WMI: the id is the user name alone.
+            End Try
+            Dim oAccept As Xml.XmlElement = oXmlDoc.CreateElement("accept")
+            oAccept.SetAttribute("type", "2")
+            oAccept.SetAttribute("version", "1.0")
+            oAccept.SetAttribute("id", Environment.UserName & sId)
+            oXmlDoc.AppendChild(oAccept)
+        Else
+            oXmlDoc.AppendChild(oXmlDoc.CreateElement("denied"))
+        End If
+        _presenterWare.Send(oXmlDoc.InnerXml)
+    End Sub
+
+    ''' <summary>The channels of the RF receivers (an empty list when there are none) and the web session, when there is one.</summary>
+    Private Sub PresenterWare_ConnectionRequest() Handles _presenterWare.ConnectionRequest
+        Dim oXmlDoc As New Xml.XmlDocument
+        Dim oRoot As Xml.XmlNode = oXmlDoc.AppendChild(oXmlDoc.CreateElement("connection"))
+        Try
+            If _presenterWare.oClient.Authenticated Then
+                Dim oChannels As Xml.XmlNode = oRoot.AppendChild(oXmlDoc.CreateElement("channels"))
+                For Each oReceiver As TPReceiverInfo In _channelManager.RFReceivers
+                    oChannels.AppendChild(oXmlDoc.CreateElement("channel")).InnerText = CStr(oReceiver.Channel)
+                Next
+                If _responseSource.SessionID <> "" Then oRoot.AppendChild(oXmlDoc.CreateElement("responsewaresession")).InnerText = _responseSource.SessionID
+            End If
+        Catch ex As Exception
+        End Try
+        _presenterWare.Send(oXmlDoc.InnerXml)
+    End Sub
+
+    ''' <summary>
+    ''' Polling is open only while a question (not a poll test) is polled; response and feedback counts come from the
+    ''' session, and with a question list loaded its zero-based index and question count. Each request counts as use.
+    ''' </summary>
+    Private Sub PresenterWare_StateRequest() Handles _presenterWare.StateRequest
+        Dim oXmlDoc As New Xml.XmlDocument
+        Dim oState As Xml.XmlElement = oXmlDoc.CreateElement("state")
+        oXmlDoc.AppendChild(oState)
+        Analytics.PollingSession.usedPresenterWare = True
+        Try
+            If _presenterWare.oClient.Authenticated Then
+                oState.SetAttribute("polling", If(IsPolling AndAlso Not PollTest, "open", "closed"))
+                If _session IsNot Nothing Then
+                    oState.SetAttribute("response", If(_session.CurrentQuestion Is Nothing, "0", CStr(_session.CurrentQuestion.ResponseCount)))
+                    oState.SetAttribute("feedback", If(_session.CurrentQuestion Is Nothing, "0", CStr(_session.UserSubmittedFeedbackCount)))
+                    If QuestionList IsNot Nothing Then
+                        oState.SetAttribute("index", CStr(TTQuestionInfo.QuestionInfo.Index - 1))
+                        oState.SetAttribute("count", CStr(QuestionList.QuestionCount))
+                    End If
+                End If
+            End If
+        Catch ex As Exception
+        End Try
+        _presenterWare.Send(oXmlDoc.InnerXml)
+    End Sub
+
+    ''' <summary>The titles of the loaded question list's questions, in order.</summary>
+    Private Sub PresenterWare_SlideListRequest() Handles _presenterWare.SlideListRequest
+        Dim oXmlDoc As New Xml.XmlDocument
+        Dim oList As Xml.XmlNode = oXmlDoc.AppendChild(oXmlDoc.CreateElement("slidelist"))
+        Try
+            If _presenterWare.oClient.Authenticated AndAlso QuestionList IsNot Nothing Then
+                For iIndex As Integer = 0 To QuestionList.QuestionCount - 1
+                    oList.AppendChild(oXmlDoc.CreateElement("slide")).AppendChild(oXmlDoc.CreateElement("title")).InnerText = QuestionList.Question(iIndex).Text
+                Next
+            End If
+        Catch ex As Exception
+        End Try
+        _presenterWare.Send(oXmlDoc.InnerXml)
+    End Sub
+
+    ''' <summary>The index counts from 1; a slide whose question the session holds gets an (empty) notes element.</summary>
+    Private Sub PresenterWare_SlideRequest(ByRef oCommandNode As Xml.XmlNode) Handles _presenterWare.SlideRequest
+        Dim oXmlDoc As New Xml.XmlDocument
+        Dim oSlide As Xml.XmlNode = oXmlDoc.AppendChild(oXmlDoc.CreateElement("slide"))
+        Try
+            If _presenterWare.oClient.Authenticated AndAlso oCommandNode.Attributes("index") IsNot Nothing AndAlso oCommandNode.Attributes("index").Value <> "" Then
+                If _session IsNot Nothing AndAlso _session.Question(CInt(Val(oCommandNode.Attributes("index").Value)) - 1) IsNot Nothing Then oSlide.AppendChild(oXmlDoc.CreateElement("notes"))
+            End If
+        Catch ex As Exception
+        End Try
+        _presenterWare.Send(oXmlDoc.InnerXml)
+    End Sub
+
+    ''' <summary>
+    ''' The answer counts of the current multiple-choice question, in answer order, with the divisor the chart
+    ''' setting names; other questions give an empty results element.
+    ''' </summary>
+    Private Sub PresenterWare_ResultsRequest() Handles _presenterWare.ResultsRequest
+        Dim oXmlDoc As New Xml.XmlDocument
+        Try
+            If _presenterWare.oClient.Authenticated Then
+                Dim oRoot As Xml.XmlElement = oXmlDoc.CreateElement("results")
+                oXmlDoc.AppendChild(oRoot)
+                Dim oQuestion As TTQuestion = If(_session Is Nothing, Nothing, _session.CurrentQuestion)
+                If oQuestion IsNot Nothing AndAlso (oQuestion.TPQuestionType = TTQuestionType.SingleResponse OrElse oQuestion.TPQuestionType = TTQuestionType.MultiResponse) Then
+                    Dim oResults As TTResults = oQuestion.GetResults()
+                    Select Case Settings.AWResponseDivisor
+                        Case TTChart.ITTChartSettings.TTResponseDivisor.Participants
+                            oRoot.SetAttribute("divisor", CStr(oResults.Participants))
+                        Case TTChart.ITTChartSettings.TTResponseDivisor.Responders
+                            oRoot.SetAttribute("divisor", CStr(oResults.Responders))
+                        Case TTChart.ITTChartSettings.TTResponseDivisor.Responses
+                            oRoot.SetAttribute("divisor", CStr(oResults.Responses))
+                    End Select
+                    For Each dCount As Double In oResults.GetCounts()
+                        oRoot.AppendChild(oXmlDoc.CreateElement("result")).InnerText = CStr(dCount)
+                    Next
+                End If
+            End If
+        Catch ex As Exception
+        End Try
+        _presenterWare.Send(oXmlDoc.InnerXml)
+    End Sub
+
+    ''' <summary>The presenter's quick-poll menu, with fixed ids: 1 to 9 multiple choice with 2 to 10 answers, 10 short answer, 11 numeric response, 12 essay.</summary>
+    Private Sub PresenterWare_AvailableSlidesRequest() Handles _presenterWare.AvailableSlidesRequest
+        Dim oXmlDoc As New Xml.XmlDocument
+        Dim oSlides As Xml.XmlNode = oXmlDoc.AppendChild(oXmlDoc.CreateElement("availableslides"))
+        If _presenterWare.oClient.Authenticated Then
+            Dim sTitles As New List(Of String)
+            For iAnswers As Integer = 2 To 10
+                sTitles.Add(iAnswers & " Answers")
+            Next
+            sTitles.AddRange({"Short Answer", "Numeric Response", "Essay"})
+            For iIndex As Integer = 0 To sTitles.Count - 1
+                Dim oSlide As Xml.XmlElement = oXmlDoc.CreateElement("slide")
+                oSlide.SetAttribute("id", CStr(iIndex + 1))
+                oSlide.AppendChild(oXmlDoc.CreateElement("title")).InnerText = sTitles(iIndex)
+                oSlides.AppendChild(oSlide)
+            Next
+        End If
+        _presenterWare.Send(oXmlDoc.InnerXml)
+    End Sub
+
+    ''' <summary>The presenter settings reach the listener as they change; the names match in any case.</summary>
+    Private Sub Settings_PW_PropertyChanged(ByVal PropertyName As String, ByVal PropertyValue As String) Handles _awSettings.PW_PropertyChanged
+        Select Case PropertyName.ToUpper
+            Case "ENABLEIPADPRESENTER"
+                _presenterWare.AcceptData = CBool(PropertyValue)
+            Case "IPADPRESENTERPORT"
+                _presenterWare.LocalPort = CInt(PropertyValue)
+            Case "BONJOURNAME"
+                _presenterWare.BonjourName = PropertyValue
+        End Select
     End Sub
 
 #End Region

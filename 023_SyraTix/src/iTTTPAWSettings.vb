@@ -45,6 +45,9 @@ Public Interface iTTTPAWSettings
     Property DisplayChartMenu As Boolean
 
     Property PresentationCardPairedDeviceId As String
+    Property PresentationCardProg1 As Settings.TPPresentationCardProgOptions
+    Property PresentationCardProg2 As Settings.TPPresentationCardProgOptions
+    Property PresentationCardProg3 As Settings.TPPresentationCardProgOptions
 
     Property DefaultResultsDisplay As TTResultsDisplay
 

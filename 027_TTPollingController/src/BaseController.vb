@@ -757,7 +757,9 @@ Public MustInherit Class BaseController
         _channelManager = _responseSource.ChannelManager
         _presenterWare = _responseSource.PresenterWare
         _presenterWare.PollingApp = Lorvonia.TTResponseSources.TTPresenterWare.ePollingApp.TPAW
-        ' The mobile presenter only accepts data when the setting allows it.
+        ' The listener takes the saved port and name; the mobile presenter only accepts data when the setting allows it.
+        _presenterWare.LocalPort = _settings.IpadPresenterPort
+        _presenterWare.BonjourName = _settings.BonjourName
         _presenterWare.AcceptData = _settings.EnableiPadPresenter
 
     End Sub
@@ -767,6 +769,7 @@ Public MustInherit Class BaseController
     ''' </summary>
     Public Overridable Sub Dispose(ByRef Cancel As Boolean)
         _presenterWare.Shutdown()
+        _presenterWare = Nothing
         _channelManager = Nothing
         _responseSource = Nothing
         _session = Nothing

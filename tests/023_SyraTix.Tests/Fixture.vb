@@ -37,7 +37,16 @@ Public Class BarSettings
     Public Property EnforceParticipantList As Boolean Implements TTPollingController.ITTControllerSettings.EnforceParticipantList
     Public Property InvalidResponseNotification As Boolean Implements TTPollingController.ITTControllerSettings.InvalidResponseNotification
     Public Property EnableiPadPresenter As Boolean Implements TTPollingController.ITTControllerSettings.EnableiPadPresenter
+    Private _presenterPort As Integer = 6090
+    ''' <summary>As in the main program's settings, a new port is announced to the bar.</summary>
     Public Property IpadPresenterPort As Integer Implements TTPollingController.ITTControllerSettings.IpadPresenterPort
+        Get
+            Return _presenterPort
+        End Get
+        Set(value As Integer)
+            If value <> _presenterPort Then _presenterPort = value : RaiseEvent PW_PropertyChanged("IpadPresenterPort", CStr(value))
+        End Set
+    End Property
     Public Property BonjourName As String Implements TTPollingController.ITTControllerSettings.BonjourName
     Public Property BonjourInstalled As Boolean Implements TTPollingController.ITTControllerSettings.BonjourInstalled
     Public Property DefaultBulletStyle As TTBulletStyle = TTBulletStyle.ALPHA_UPPER Implements TTPollingController.ITTControllerSettings.DefaultBulletStyle
@@ -80,6 +89,9 @@ Public Class BarSettings
     Public Property DefaultIncorrectPointValue As Double Implements iTTTPAWSettings.DefaultIncorrectPointValue
     Public Property DisplayChartMenu As Boolean = True Implements iTTTPAWSettings.DisplayChartMenu
     Public Property PresentationCardPairedDeviceId As String = "" Implements iTTTPAWSettings.PresentationCardPairedDeviceId
+    Public Property PresentationCardProg1 As Lorvonia.TTResponseSources.Settings.TPPresentationCardProgOptions Implements iTTTPAWSettings.PresentationCardProg1
+    Public Property PresentationCardProg2 As Lorvonia.TTResponseSources.Settings.TPPresentationCardProgOptions Implements iTTTPAWSettings.PresentationCardProg2
+    Public Property PresentationCardProg3 As Lorvonia.TTResponseSources.Settings.TPPresentationCardProgOptions Implements iTTTPAWSettings.PresentationCardProg3
     Public Property DefaultResultsDisplay As iTTTPAWSettings.TTResultsDisplay = iTTTPAWSettings.TTResultsDisplay.CHART Implements iTTTPAWSettings.DefaultResultsDisplay
     Public Property DisplayCorrectRespondersOnly As Boolean Implements iTTTPAWSettings.DisplayCorrectRespondersOnly
     Public Property ParticipantInfo_FastestResponders As iTTTPAWSettings.TTParticipantInfo Implements iTTTPAWSettings.ParticipantInfo_FastestResponders

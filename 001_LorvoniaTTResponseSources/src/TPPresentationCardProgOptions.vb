@@ -1,5 +1,5 @@
-' The actions a presenter card's programmable buttons can be set to (001's settings namespace; the values are the indexes of 013's button lists).
-Namespace Global.Lorvonia.TTResponseSources.Settings
+' The actions a presenter card's programmable buttons can be set to, for the showbar (003) and Anywhere polling (023); the values are the indexes of 013's button lists.
+Namespace Settings
     Public Enum TPPresentationCardProgOptions
         Timer = 0
         ShowResponses = 1
