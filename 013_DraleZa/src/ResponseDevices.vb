@@ -107,6 +107,31 @@ Module ResponseDevices
 
     End Sub
 
+    ''' <summary>
+    ''' Every device refresh raises EnableRCAW again while the unit stays attached (the import
+    ''' itself asks for one), so its stored sessions are read once each time session management
+    ''' turns on.
+    ''' </summary>
+    Private m_bRCAWSessionMgt As Boolean
+
+    Private Sub m_oResponseSource_EnableRCAW() Handles m_oResponseSource.EnableRCAW
+        If m_bRCAWSessionMgt Then Return
+        m_bRCAWSessionMgt = True
+        Dim oSessions As List(Of TTSession) = m_oResponseSource.ImportRCAWSessions()
+        If oSessions.Count = 0 Then Return
+        ' Saved and filed as a recovered polling session is: the repository picks the course.
+        For Each oSession As TTSession In oSessions
+            oSession.FileName = TTDirectory.FreeFileName(Repository.SessionDirectory & oSession.Name & ".tpzx")
+            If Repository.SaveSessionFile(oSession, Nothing, oSession.FileName) Then Repository.UpdateSession(oSession, Nothing)
+        Next
+        g_frmMainNew.RefreshCourseView()
+        CYVIRO.TTMsgBox.ShowForm(Common.DisplayString(My.Resources.Localization.RCAW_XSessionsDetected, CStr(oSessions.Count)), MsgBoxStyle.OkOnly, "DraleZa", Nothing, "OK")
+    End Sub
+
+    Private Sub m_oResponseSource_DisableRCAW() Handles m_oResponseSource.DisableRCAW
+        m_bRCAWSessionMgt = False
+    End Sub
+
     Public Sub ReadDevices()
         ' Only raises a flag; the device read happens later inside the response source.
         m_oResponseSource.WorkNeedsUpdated = True

@@ -77,6 +77,8 @@ public static class FTDIAccess
             if (!handles.TryGetValue(handle, out d)) return FT_INVALID_HANDLE;
             handles.Remove(handle);
             d.IsOpen = false;
+            // What the driver had received and no one read goes with the handle.
+            d.Purge();
             return FT_OK;
         }
     }

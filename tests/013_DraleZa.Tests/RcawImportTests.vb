@@ -1,0 +1,85 @@
+' Tests of the RCAW unit's stored polls reaching the main program (013) when its response devices start.
+Imports FTDI
+
+Public Class RcawImportTests
+    Inherits DialogAnswerer
+
+    Private Shared Function Bytes(ByVal ParamArray b() As Integer) As Byte()
+        Return b.Select(Function(x) CByte(x)).ToArray()
+    End Function
+
+    ''' <summary>A reply frame of the given length: STX, the parts at their offsets, ETX last.</summary>
+    Private Shared Function Frame(ByVal length As Integer, ByVal ParamArray parts() As Object) As Byte()
+        Dim f(length - 1) As Byte
+        f(0) = 2
+        For i As Integer = 0 To parts.Length - 1 Step 2
+            Dim b = If(TypeOf parts(i + 1) Is String, Text.Encoding.ASCII.GetBytes(CStr(parts(i + 1))), CType(parts(i + 1), Byte()))
+            Array.Copy(b, 0, f, CInt(parts(i)), b.Length)
+        Next
+        f(length - 1) = 3
+        Return f
+    End Function
+
+    ''' <summary>Stored poll n as the unit sends it: intro, two 16-byte data packets, closer with the checksum.</summary>
+    Private Shared Sub StorePoll(ByVal unit As FTDevice, ByVal n As Integer, ByVal raw As Byte())
+        raw = raw.Concat(New Byte(31 - raw.Length) {}).ToArray()
+        Dim sum = CByte(raw.Sum(Function(x) CInt(x)) Mod 256)
+        unit.Reply(Bytes(2, &H52, &H31).Concat(Text.Encoding.ASCII.GetBytes(n.ToString("000"))).Concat({CByte(3)}).ToArray(),
+                   Frame(24, 3, "AW0042", 9, Bytes(0, 0), 11, "0020"),
+                   Frame(28, 3, "AW0042", 9, Bytes(0, 1), 11, raw.Take(16).ToArray()),
+                   Frame(28, 3, "AW0042", 9, Bytes(0, 2), 11, raw.Skip(16).ToArray()),
+                   Frame(24, 3, "AW0042", 9, Bytes(&HFF, &HFF), 14, Bytes(sum)))
+    End Sub
+
+    <Fact>
+    Public Sub StoredPollsAreImportedAsSessionsWhenTheDevicesStart()
+        Dim unit = FTDevice.Plug(New FTDevice("ResponseCard(R) AW", "FT1234", ""))
+        Dim oMain As frmMain = Nothing
+        Try
+            unit.Reply(Bytes(2, &H78, &H31, &H21, 3), Frame(26, 1, "w", 10, "AW0042".PadRight(15)))
+            unit.Reply(Bytes(2, &H76, &H30, 3), Frame(7, 1, "v", 3, "215"))
+            unit.Reply(Bytes(2, &H78, &H31, &H27, 3), Frame(26, 1, "w", 10, "41".PadRight(15)))
+            unit.Reply(Bytes(2, &H51, &H31, 3), Frame(7, 1, "Q", 3, "002"))
+            ' Poll 1 (session 1): answer 1 one vote, answer 2 two. Poll 2 (session 2): answer 3 one vote.
+            StorePoll(unit, 1, Bytes(1, 2, 0, 0, 0, 0, 0, 0, 0, 0, 1, &HA, &HB, &HC, &H11, &H22, &H33, &H44, &H55, &H66))
+            StorePoll(unit, 2, Bytes(0, 0, 1, 0, 0, 0, 0, 0, 0, 0, 2, &H1, &HAB, &H2F))
+
+            UseProgramFolder(_dir)
+            Dim sKnown = Repository.Auto.Sessions.Select(Function(s) s.FilePath).ToList()
+            oMain = OpenMain()
+            ' A device report raised before the window has its handle is dropped (001); the window reads the devices again on a device change.
+            ResponseDevices.ReadDevices()
+            Dim sMessage As String = DraleZa.My.Resources.Localization.RCAW_XSessionsDetected.Replace("{1}", "2")
+            Dim dEnd As Date = Now.AddSeconds(30)
+            While Not _seen.Contains(sMessage) AndAlso Now < dEnd
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            End While
+            Assert.Contains(sMessage, _seen)
+            ' The import asks for a device refresh, which raises EnableRCAW again: the polls are not imported twice.
+            dEnd = Now.AddSeconds(3)
+            While Now < dEnd
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            End While
+            Assert.Single(_seen, sMessage)
+
+            Dim oSessions = Repository.Auto.Sessions.Where(Function(s) Not sKnown.Contains(s.FilePath)).OrderBy(Function(s) s.Name).
+                Select(Function(s) Repository.LoadSessionFile(s.FilePath, Repository.WorkingSessionPath & Guid.NewGuid().ToString() & Path.DirectorySeparatorChar)).ToList()
+            Assert.Equal(2, oSessions.Count)
+            Dim q1 = DirectCast(oSessions(0).Questions.Single(), MultiChoiceQuestion)
+            Assert.Equal(3, q1.ResponseCount)
+            Assert.Equal({"1", "2", "2"}, {"0A0B0C", "112233", "445566"}.Select(Function(d) q1.Responses(d).Response))
+            Dim q2 = DirectCast(oSessions(1).Questions.Single(), MultiChoiceQuestion)
+            Assert.Equal(1, q2.ResponseCount)
+            Assert.Equal("3", q2.Responses("01AB2F").Response)
+        Finally
+            FTDevice.Unplug(unit)
+            If oMain IsNot Nothing Then
+                oMain.Dispose()
+                DropResponseSource()
+                Common.g_frmMainNew = Nothing
+            End If
+        End Try
+    End Sub
+End Class
