@@ -81,6 +81,8 @@ Public Class TTDoubleBufferedTabPage
             _Transition = e.Control
             FinalizePosition()
         Else
+            ' A slide still running would finalize this one on its next tick, dropping its snapshot.
+            _Timer.Stop()
             e.Control.Dock = DockStyle.None
             e.Control.Padding = New Padding(0, basePadding, 0, 0)
             e.Control.Size = Me.ClientSize
