@@ -19,7 +19,7 @@ Public Class frmParticipantEditor
         Text = My.Resources.Localization.ParticipantList
         ClientSize = New Size(600, 420)
         oTTParticipantEditor.Dock = DockStyle.Fill
-        Dim pnlButtons As New Panel With {.Dock = DockStyle.Bottom, .Height = 40}
+        Dim pnlButtons As New Panel With {.Dock = DockStyle.Bottom, .Size = New Size(600, 40)}
         btnSave.Text = My.Resources.Localization.Save
         btnCancel.Text = My.Resources.Localization.Cancel
         btnSave.SetBounds(412, 8, 85, 25)
