@@ -52,8 +52,9 @@ Public Class StandardButton
         Dim t = TextRenderer.MeasureText(Text, Font)
         Dim w = t.Width + 16 + If(TurningIcon.HasGlyph(_icon), Font.Height + 4, 0)
         Dim h = t.Height + 10
-        If IncludePadding Then Return New Size(w + Padding.Horizontal, h + Padding.Vertical)
-        Return New Size(w, h)
+        If IncludePadding Then w += Padding.Horizontal : h += Padding.Vertical
+        ' Never below MinimumSize, as Control.GetPreferredSize has it: a layout sizes its cell by this.
+        Return New Size(Math.Max(w, MinimumSize.Width), Math.Max(h, MinimumSize.Height))
     End Function
 
     Protected Overrides Sub OnMouseEnter(ByVal e As EventArgs)
