@@ -1,4 +1,4 @@
-' Shared by the test projects whose response source or pipe client posts to a form's thread (linked into 003, 023 and 027).
+' Shared by the test projects whose response source or pipe client posts to a form's thread (linked into 003, 023, 024 and 027).
 Imports System.ComponentModel
 
 ''' <summary>Runs what is posted at once, on the posting thread.</summary>

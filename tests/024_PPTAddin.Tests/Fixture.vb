@@ -2,7 +2,8 @@ Imports PP = Microsoft.Office.Interop.PowerPoint
 Imports PowerPointHost
 
 ''' <summary>The add-in registered as the main program registers it, the main program's end of the pipe (answering the
-''' add-in's requests on its own UI thread, as the main program does) and the slide program stand-in on another.</summary>
+''' add-in's requests as they arrive: a second message loop in the process isn't needed for that) and the slide program
+''' stand-in on a UI thread of its own.</summary>
 Public Class AddinFixture
     Implements IDisposable
 
@@ -12,9 +13,10 @@ Public Class AddinFixture
     Public ReadOnly Errors As New List(Of Exception)
     ''' <summary>Extra values a test puts into the reply to a request of that kind.</summary>
     Public ReadOnly Replies As New Dictionary(Of ClientMessages, Dictionary(Of String, String))
-    Private serverForm As Form
     Private uiForm As Form
-    Private ReadOnly serverThread, uiThread As Thread
+    Private ReadOnly uiThread As Thread
+    ''' <summary>The last call to the host's thread that did not end in time; later calls fail at once with its reason.</summary>
+    Private stuck As String
 
     Public Const SettingsXml As String = "<Settings><DefaultCountdownTime>30</DefaultCountdownTime><CountdownTimer>-1</CountdownTimer>" &
         "<TPChartType>0</TPChartType><TPChartValueFormat>0</TPChartValueFormat><TPShowResults>True</TPShowResults><AutoOpenPolling>True</AutoOpenPolling>" &
@@ -26,19 +28,10 @@ Public Class AddinFixture
         Globalization.CultureInfo.DefaultThreadCurrentCulture = New Globalization.CultureInfo("en-US")
         VallaNor.RegisterAddIn.RegisterTP()
         VallaNor.RegisterAddIn.EnableLoadBehavior()
+        Server = New TTPipeServer(New InlineSync())
+        AddHandler Server.ClientConnected, Sub() Server.SendMessage(Server.CreateMessage(ServerMessages.ServerConnected))
+        AddHandler Server.ReceivedMessage, AddressOf Answer
         Dim ready As New ManualResetEvent(False)
-        serverThread = New Thread(Sub()
-                                      serverForm = New Form
-                                      Dim h = serverForm.Handle
-                                      Server = New TTPipeServer(serverForm)
-                                      AddHandler Server.ClientConnected, Sub() Server.SendMessage(Server.CreateMessage(ServerMessages.ServerConnected))
-                                      AddHandler Server.ReceivedMessage, AddressOf Answer
-                                      ready.Set()
-                                      Application.Run()
-                                  End Sub)
-        serverThread.Start()
-        ready.WaitOne(10000)
-        ready.Reset()
         uiThread = New Thread(Sub()
                                   AddHandler Application.ThreadException, AddressOf OnThreadException
                                   uiForm = New Form
@@ -81,10 +74,10 @@ Public Class AddinFixture
     End Sub
 
     Public Sub OnUI(ByVal a As Action)
-        uiForm.Invoke(Sub()
-                          English()
-                          a()
-                      End Sub)
+        OnUI(Function()
+                 a()
+                 Return True
+             End Function)
     End Sub
 
     ''' <summary>Starts the action on the host's thread without waiting (for one that opens a dialog).</summary>
@@ -95,11 +88,29 @@ Public Class AddinFixture
                                   End Sub)
     End Function
 
+    ''' <summary>Runs f on the host's thread and returns its result (or throws its exception). A call that hasn't ended
+    ''' after a minute fails with what was open and what the main program's end last received, and so does every later
+    ''' call, so that the tests end instead of the run.</summary>
     Public Function OnUI(Of T)(ByVal f As Func(Of T)) As T
-        Return CType(uiForm.Invoke(Function()
+        If Not uiForm.InvokeRequired Then Return f() ' called from a call already on that thread
+        If stuck IsNot Nothing Then Throw New TimeoutException(stuck)
+        Dim r = uiForm.BeginInvoke(Function()
                                        English()
                                        Return f()
-                                   End Function), T)
+                                   End Function)
+        If Not r.AsyncWaitHandle.WaitOne(60000) Then
+            Dim open As String = "(not readable)"
+            Try
+                open = String.Join(", ", Application.OpenForms.Cast(Of Form)().Select(Function(x) x.Name & If(x.Modal, " (modal)", "")))
+            Catch ex As InvalidOperationException
+            End Try
+            SyncLock Received
+                stuck = "The slide program's thread did not finish a call within 60 s. Open windows: " & open &
+                    ". Last messages the main program's end received: " & String.Join(", ", Received.Skip(Math.Max(0, Received.Count - 5)).Select(Function(kv) kv.Key.ToString()))
+            End SyncLock
+            Throw New TimeoutException(stuck)
+        End If
+        Return CType(uiForm.EndInvoke(r), T)
     End Function
 
     ''' <summary>The user's slide program runs in English (a call made on its thread carries the caller's culture).</summary>
@@ -154,8 +165,6 @@ Public Class AddinFixture
         Catch ex As Exception
         End Try
         uiForm.BeginInvoke(New Action(AddressOf Application.ExitThread))
-        serverForm.BeginInvoke(New Action(AddressOf Application.ExitThread))
         uiThread.Join(5000)
-        serverThread.Join(5000)
     End Sub
 End Class
