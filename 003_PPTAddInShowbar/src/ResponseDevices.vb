@@ -221,6 +221,8 @@ Module ResponseDevices
         m_oChannelManager = m_oResponseSource.ChannelManager
         ' Each Initialize starts with live devices and an empty validation cache.
         UseSimulated = False
+        ' Simulated polling with no participant list that assigns devices answers from one device per licensed seat.
+        m_oResponseSource.SimulateCount = Turning.Repository.Repository.UserAccount.SeatCount
         oValidDevices.Clear()
         m_oPresenterware = m_oResponseSource.PresenterWare
         m_oPresenterware.PollingApp = Lorvonia.TTResponseSources.TTPresenterWare.ePollingApp.TPADDIN

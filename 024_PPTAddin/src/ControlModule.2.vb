@@ -25,19 +25,17 @@ Partial Public Module ControlModule
     Private Sub PPAppEvents_SlideShowBegin(ByVal Wn As PowerPoint.SlideShowWindow) Handles PPAppEvents.SlideShowBegin
         g_oCurrentShowTPSlide = Nothing
         m_BranchSlide = 0
-        g_oPipeClient.SendMessage(g_oPipeClient.CreateMessage(ClientMessages.PowerPoint_StartPresentation))
+        Dim oStart As TTMessage = g_oPipeClient.CreateMessage(ClientMessages.PowerPoint_StartPresentation)
+        oStart.Value("Name") = Wn.Presentation.Name
+        g_oPipeClient.SendMessage(oStart)
     End Sub
 
-    ''' <summary>Leaves the slide that was shown, follows a pending branch, and opens the slide now shown.</summary>
+    ''' <summary>Leaves the slide that was shown, follows a pending branch, and opens the slide now shown: the showbar is told
+    ''' of a plain slide (PowerPoint_StartSlide) or, before it opens, of a slide of the add-in's (PowerPoint_ExitSlide, which
+    ''' makes it the showbar's displayed slide, whose polls it keeps for review).</summary>
     Private Sub PPAppEvents_SlideShowNextSlide(ByVal Wn As PowerPoint.SlideShowWindow) Handles PPAppEvents.SlideShowNextSlide
         Try
-            If g_oCurrentShowTPSlide IsNot Nothing Then
-                Dim oExit As TTMessage = g_oPipeClient.CreateMessage(ClientMessages.PowerPoint_ExitSlide)
-                oExit.Value("SlideType") = CStr(CLng(g_oCurrentShowTPSlide.SlideType))
-                oExit.Value("TPSlideID") = g_oCurrentShowTPSlide.SlideGUID.ToString
-                g_oPipeClient.SendMessage(oExit)
-                g_oCurrentShowTPSlide.HandleSlideClose()
-            End If
+            If g_oCurrentShowTPSlide IsNot Nothing Then g_oCurrentShowTPSlide.HandleSlideClose()
             If m_BranchSlide > 0 Then
                 Dim iBranch As Integer = m_BranchSlide
                 m_BranchSlide = 0
@@ -52,6 +50,11 @@ Partial Public Module ControlModule
                 oStart.Value("SlideIndex") = CStr(Wn.View.Slide.SlideIndex)
                 g_oPipeClient.SendMessage(oStart)
             Else
+                Dim oExit As TTMessage = g_oPipeClient.CreateMessage(ClientMessages.PowerPoint_ExitSlide)
+                oExit.Value("SlideIndex") = CStr(Wn.View.Slide.SlideIndex)
+                oExit.Value("SlideType") = CStr(CLng(g_oCurrentShowTPSlide.SlideType))
+                oExit.Value("TPSlideID") = g_oCurrentShowTPSlide.SlideGUID.ToString
+                g_oPipeClient.SendMessage(oExit)
                 g_oCurrentShowTPSlide.HandleSlideOpen()
                 g_oCurrentShowTPSlide.HandleSlideShowNextSlide()
             End If
@@ -76,7 +79,9 @@ Partial Public Module ControlModule
             g_oCurrentShowTPSlide.HandleSlideClose()
         End If
         g_oCurrentShowTPSlide = Nothing
-        g_oPipeClient.SendMessage(g_oPipeClient.CreateMessage(ClientMessages.SlideShowEnded))
+        Dim oEnd As TTMessage = g_oPipeClient.CreateMessage(ClientMessages.SlideShowEnded)
+        oEnd.Value("Name") = Pres.Name
+        g_oPipeClient.SendMessage(oEnd)
     End Sub
 
     ''' <summary>The slide being edited follows the selection; the settings pane shows it.</summary>

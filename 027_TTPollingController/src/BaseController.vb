@@ -748,6 +748,8 @@ Public MustInherit Class BaseController
         _participants = New TTParticipantList
         _responseSource = responseSource
         _responseSource.RIDeviceStart()
+        ' Simulated polling with no participant list that assigns devices answers from one device per licensed seat.
+        _responseSource.SimulateCount = Repository.UserAccount.SeatCount
         _settings = settings
 
         ReadSettings()

@@ -1,7 +1,11 @@
-' Slide-show polling from the main window: LaunchPPT starts the slide program stand-in (stubs/PowerPointHost), whose add-in (024) joins over the pipe.
+' Slide-show polling from the main window: LaunchPPT starts the slide program stand-in (stubs/PowerPointHost), whose add-in (024) joins over the pipe;
+' the slide-show tests run the stand-in in this process, to work its slides and shows.
 Imports System.Threading
 Imports System.Reflection
 Imports Turning.TTNamedPipe
+Imports LorvoniaHID
+Imports PowerPointHost
+Imports PP = Microsoft.Office.Interop.PowerPoint
 
 ''' <summary>The main window on its own UI thread, as the program runs it (one per process: it holds the pipe's name).</summary>
 Public Class SlideShowFixture
@@ -11,11 +15,24 @@ Public Class SlideShowFixture
     Private ReadOnly _ui As Thread
     Public Main As frmMain
     Public ReadOnly Received As New List(Of Messages.ClientMessages)
+    Public ReadOnly Accounts As New AccountServer.AccountServer()
+    Public ReadOnly Receiver As StandInReceiver
 
     Public Sub New()
         Directory.CreateDirectory(_dir)
         Repository.SetRelativePaths()
         Repository.Initialize()
+        ' An instructor signed in with a 30-seat licence (without one the showbar polls simulated only), and a receiver plugged in.
+        Dim user As New AccountServer.AccountServer.User With {.id = Guid.NewGuid().ToString(), .email = "ada@example.com",
+            .firstName = "Ada", .lastName = "Lovelace", .state = "US-NY", .country = "US", .role = "instructor", .Token = "token-ada",
+            .OriginalKeySet = NewKeySet(), .DefaultKeySet = NewKeySet()}
+        user.licenses.Add(New AccountServer.AccountServer.License With {.product = UserAccount.LicenseProduct, .type = UserAccount.LicenseType,
+            .id = "lic-1", .seats = 30, .expirationDate = Date.Now.AddYears(1)})
+        Accounts.Users.Add(user)
+        VelviTra.LorviLor.Terminate()
+        VelviTra.LorviLor.Initialize(Accounts.Url & "/", Accounts.LegacyUrl, "tests", Nothing)
+        VelviTra.LorviLor.LoginWithCookie(New List(Of Net.Cookie) From {New Net.Cookie("A_T1", "token-ada"), New Net.Cookie("I_T1", "ident")})
+        Receiver = StandInReceiver.Plug("RCV013")
         ' Installed as the program installs it: the slide program's App Paths key, the add-in beside DraleZa.exe.
         Using p = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(SlideShowFixture).Assembly.Location), "POWERPNT.exe"), "/register") With {.UseShellExecute = False})
             p.WaitForExit(20000)
@@ -33,7 +50,13 @@ Public Class SlideShowFixture
         _ui.SetApartmentState(ApartmentState.STA)
         _ui.Start()
         ready.WaitOne(30000)
+        ' The first device scan runs 3 s after the response source is made; then the receiver listens.
+        SpinWait.SpinUntil(Function() Receiver.Polling, 15000)
     End Sub
+
+    Private Shared Function NewKeySet() As AccountServer.AccountServer.KeySet
+        Return New AccountServer.AccountServer.KeySet With {.id = Guid.NewGuid(), .key = Guid.NewGuid(), .vector = Guid.NewGuid()}
+    End Function
 
     Public Function OnUI(Of T)(ByVal f As Func(Of T)) As T
         Return CType(Main.Invoke(f), T)
@@ -52,6 +75,8 @@ Public Class SlideShowFixture
                         Application.ExitThread()
                     End Sub)
         _ui.Join(10000)
+        Accounts.Dispose()
+        Receiver.Unplug()
         Try
             Directory.Delete(_dir, True)
         Catch
@@ -71,6 +96,166 @@ Public Class SlideShowTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If _host IsNot Nothing AndAlso Not _host.HasExited Then _host.Kill()
+        If _ppt IsNot Nothing Then CloseSlideProgram()
+    End Sub
+
+    ' The slide program stand-in in this process (so that its slides and shows can be worked), with the add-in on the pipe.
+    Private _ppt As HostForm
+    Private _pptThread As Thread
+
+    Private Sub OnHost(ByVal a As Action)
+        _ppt.Invoke(a)
+    End Sub
+
+    Private Function OnHost(Of T)(ByVal f As Func(Of T)) As T
+        Return CType(_ppt.Invoke(f), T)
+    End Function
+
+    ''' <summary>The slide program starts with the add-in registered; the add-in joins and the showbar runs.</summary>
+    Private Sub OpenSlideProgram()
+        Assert.True(fx.WaitFor(Function() Not Common.g_oPipeServer.IsConnected AndAlso PPTAddInShowbar.ControlModule.g_oPipeServer Is Nothing, 15000), "no slide program left")
+        fx.OnUI(Function()
+                    Common.g_oSettings.AutoOpenPolling = True
+                    Common.g_oSettings.AutoSaveSessions = True
+                    VallaNor.RegisterAddIn.RegisterTP()
+                    VallaNor.RegisterAddIn.EnableLoadBehavior()
+                    Return True
+                End Function)
+        Dim ready As New ManualResetEvent(False)
+        _pptThread = New Thread(Sub()
+                                    Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("en-US")
+                                    _ppt = New HostForm(New String() {})
+                                    Dim h = _ppt.Handle
+                                    ready.Set()
+                                    Application.Run()
+                                End Sub)
+        _pptThread.SetApartmentState(ApartmentState.STA)
+        _pptThread.Start()
+        ready.WaitOne(10000)
+        OnHost(Sub() _ppt.Start())
+        Assert.True(fx.WaitFor(Function() PPTAddInShowbar.ControlModule.m_oSession IsNot Nothing AndAlso PPTAddin.ControlModule.ServerFound, 30000), "add-in joined")
+    End Sub
+
+    Private Sub CloseSlideProgram()
+        Try
+            OnHost(Sub()
+                       _ppt.Close()
+                       Application.ExitThread()
+                   End Sub)
+        Catch ex As Exception
+        End Try
+        _pptThread.Join(10000)
+        _ppt = Nothing
+        Assert.True(fx.WaitFor(Function() PPTAddInShowbar.ControlModule.g_oPipeServer Is Nothing, 30000), "showbar ended")
+    End Sub
+
+    ''' <summary>Clicks a control of the add-in's ribbon; returns the slide then being edited.</summary>
+    Private Function Click(ByVal id As String) As PP.Slide
+        Return OnHost(Function()
+                          _ppt.ClickControl(id)
+                          Return _ppt.App.ActiveWindow.View.Slide
+                      End Function)
+    End Function
+
+    Private Function Show() As PP.SlideShowView
+        Return OnHost(Function() _ppt.App.SlideShowWindows(1).View)
+    End Function
+
+    Private Shared Function ShowbarPolling() As Boolean
+        Return PPTAddInShowbar.ControlModule.IsPolling
+    End Function
+
+    Private Shared Function SlidesViewed() As Integer()
+        Dim index As FieldInfo = GetType(Lorvonia.TTSessionLibrary.TTEvents.SlideViewedEvent).GetField("_index", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Return PPTAddInShowbar.ControlModule.m_oSession.TTSessionEvents.OfType(Of Lorvonia.TTSessionLibrary.TTEvents.SlideViewedEvent)().Select(Function(e) CInt(index.GetValue(e))).ToArray()
+    End Function
+
+    ''' <summary>The lines the program has logged so far.</summary>
+    Private Shared Function LogLines() As String()
+        Dim sDir As String = Path.Combine(Repository.MasterDirectory, "Logs")
+        Return If(Directory.Exists(sDir), Directory.GetFiles(sDir, "*.log").SelectMany(Function(f) File.ReadAllLines(f)).ToArray(), New String() {})
+    End Function
+
+    <Fact>
+    Public Sub PollingSlide_PolledWithKeypadsAndLeft_RecordsTheViewClosesTheOverlayAndKeepsTheQuestionForReview()
+        OpenSlideProgram()
+        Dim logged As Integer = LogLines().Length
+        Click("MultipleChoice")
+        OnHost(Sub() _ppt.App.ActivePresentation.Slides.Add(2, PP.PpSlideLayout.ppLayoutText))
+        OnHost(Sub() _ppt.StartSlideShow())
+        Assert.True(fx.WaitFor(AddressOf ShowbarPolling, 15000), "polling")
+
+        ' Made anonymous (its overlay shows), then three keypads answer.
+        fx.OnUI(Function()
+                    PPTAddInShowbar.ControlModule.m_ofrmMain.tsbAnonymous.PerformClick()
+                    Return True
+                End Function)
+        Assert.True(fx.WaitFor(Function() PPTAddInShowbar.ControlModule.m_ofrmAnonymousQuestion IsNot Nothing AndAlso PPTAddInShowbar.ControlModule.m_ofrmAnonymousQuestion.Visible, 5000), "overlay")
+        For Each keypad In {"1A2B01", "1A2B02", "1A2B03"}
+            Assert.True(fx.Receiver.Send(HIDData.Response, keypad, "1"))
+        Next
+        Assert.True(fx.WaitFor(Function() PPTAddInShowbar.ControlModule.ResponseCount = 3, 5000), "three responses")
+
+        ' The presenter moves on to the plain slide: the poll closes, both slides were viewed, the overlay goes.
+        OnHost(Sub() Show().GotoSlide(2))
+        Assert.True(fx.WaitFor(Function() Not ShowbarPolling() AndAlso SlidesViewed().Length = 2, 10000), "slide 2 viewed")
+        Assert.Equal({1, 2}, fx.OnUI(AddressOf SlidesViewed))
+        Assert.False(fx.OnUI(Function() PPTAddInShowbar.ControlModule.m_ofrmAnonymousQuestion.Visible))
+
+        ' Back on the polled slide, the showbar has its question (with the three responses) for review.
+        OnHost(Sub() Show().GotoSlide(1))
+        Assert.True(fx.WaitFor(Function() PPTAddInShowbar.ControlModule.DisplayedQuestion IsNot Nothing, 10000), "question for review")
+        Assert.Equal(3, fx.OnUI(Function() PPTAddInShowbar.ControlModule.DisplayedQuestion.ResponseCount))
+        Assert.False(ShowbarPolling())
+        Assert.DoesNotContain(LogLines().Skip(logged), Function(l) l.Contains("Exception"))
+        OnHost(Sub() Show().Exit())
+        CloseSlideProgram()
+    End Sub
+
+    ''' <summary>Picks an entry of a drop-down of the add-in's ribbon in the slide program's menus, as the user does.</summary>
+    Private Sub Choose(ByVal id As String, ByVal index As Integer)
+        Dim found As ToolStripComboBox = Nothing
+        Dim walk As Action(Of ToolStripItemCollection) = Nothing
+        walk = Sub(items)
+                   For Each i As ToolStripItem In items
+                       If TypeOf i Is ToolStripComboBox AndAlso i.Name = id Then found = CType(i, ToolStripComboBox)
+                       If TypeOf i Is ToolStripMenuItem Then walk(CType(i, ToolStripMenuItem).DropDownItems)
+                   Next
+               End Sub
+        Assert.True(SpinWait.SpinUntil(Function() OnHost(Function()
+                                                             walk(_ppt.MainMenuStrip.Items)
+                                                             Return found IsNot Nothing AndAlso found.Items.Count > index
+                                                         End Function), 10000), id)
+        OnHost(Sub() found.SelectedIndex = index)
+    End Sub
+
+    ''' <summary>The picture file the chart shape's fill was last given (the chart the add-in drew).</summary>
+    Private Function ChartPicture(ByVal s As PP.Slide) As String
+        Return OnHost(Function()
+                          Dim f = s.Shapes("TPChart").Fill
+                          Return CStr(f.GetType().GetField("PictureFile", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+                      End Function)
+    End Function
+
+    <Fact>
+    Public Sub SimulatedPolling_WithTheAutoList_AnswersFromEachLicensedSeat_AndTheChartShowsIt()
+        OpenSlideProgram()
+        Choose("PollingSource", 1)
+        Assert.True(fx.WaitFor(Function() PPTAddInShowbar.ResponseDevices.UseSimulated, 10000), "simulated")
+        Dim s = Click("MultipleChoice")
+        Dim before = ChartPicture(s)
+        OnHost(Sub() _ppt.StartSlideShow())
+        Assert.True(fx.WaitFor(AddressOf ShowbarPolling, 15000), "polling")
+        ' One simulated device per seat of the 30-seat licence answers.
+        Assert.True(fx.WaitFor(Function() PPTAddInShowbar.ControlModule.ResponseCount = 30, 15000), "30 responses")
+
+        ' The presenter clicks on: polling closes and the slide's chart shows the results.
+        OnHost(Sub() Show().Next())
+        Assert.True(SpinWait.SpinUntil(Function() OnHost(Function() s.Tags("HasResults") = "True"), 15000), "results")
+        Assert.Equal(30, OnHost(Function() Lorvonia.TTSessionLibrary.TTResults.Load(s.Tags("Results")).Responses))
+        Assert.NotEqual(before, ChartPicture(s))
+        OnHost(Sub() Show().Exit())
+        CloseSlideProgram()
     End Sub
 
     ''' <summary>What the slide-show tile does (its polling page holds WPF controls, which Mono can't load).</summary>
