@@ -111,40 +111,35 @@ Public Class SlideShowTests
         Return CType(_ppt.Invoke(f), T)
     End Function
 
-    ''' <summary>The slide program starts with the add-in registered; the add-in joins and the showbar runs.</summary>
+    ''' <summary>The slide program starts, as POWERPNT.exe runs it, with the add-in registered; the add-in joins and the showbar runs.</summary>
     Private Sub OpenSlideProgram()
         Assert.True(fx.WaitFor(Function() Not Common.g_oPipeServer.IsConnected AndAlso PPTAddInShowbar.ControlModule.g_oPipeServer Is Nothing, 15000), "no slide program left")
         fx.OnUI(Function()
-                    Common.g_oSettings.AutoOpenPolling = True
                     Common.g_oSettings.AutoSaveSessions = True
                     VallaNor.RegisterAddIn.RegisterTP()
                     VallaNor.RegisterAddIn.EnableLoadBehavior()
                     Return True
                 End Function)
-        Dim ready As New ManualResetEvent(False)
+        Dim shown As New ManualResetEvent(False)
         _pptThread = New Thread(Sub()
                                     Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("en-US")
                                     _ppt = New HostForm(New String() {})
-                                    Dim h = _ppt.Handle
-                                    ready.Set()
-                                    Application.Run()
+                                    AddHandler _ppt.Shown, Sub() shown.Set()
+                                    Application.Run(_ppt)
                                 End Sub)
         _pptThread.SetApartmentState(ApartmentState.STA)
         _pptThread.Start()
-        ready.WaitOne(10000)
-        OnHost(Sub() _ppt.Start())
+        ' Shown, it loads the add-ins and then opens a blank presentation.
+        Assert.True(shown.WaitOne(20000) AndAlso SpinWait.SpinUntil(Function() OnHost(Function() _ppt.App.Presentations.Count > 0), 20000), "slide program")
         Assert.True(fx.WaitFor(Function() PPTAddInShowbar.ControlModule.m_oSession IsNot Nothing AndAlso PPTAddin.ControlModule.ServerFound, 30000), "add-in joined")
     End Sub
 
+    ''' <summary>The slide program's window closes, as a person closes it (not within the half second after a slide change,
+    ''' whose end-of-show check the add-in runs then); the showbar session ends.</summary>
     Private Sub CloseSlideProgram()
-        Try
-            OnHost(Sub()
-                       _ppt.Close()
-                       Application.ExitThread()
-                   End Sub)
-        Catch ex As Exception
-        End Try
-        _pptThread.Join(10000)
+        Thread.Sleep(1000)
+        OnHost(Sub() _ppt.Close())
+        Assert.True(_pptThread.Join(20000), "slide program ended")
         _ppt = Nothing
         Assert.True(fx.WaitFor(Function() PPTAddInShowbar.ControlModule.g_oPipeServer Is Nothing, 30000), "showbar ended")
     End Sub
