@@ -38,8 +38,6 @@ Public Module TPShowBar
         HideSlide()
 
         Try
-            ' 011 has no content server upload or ShowSlide yet; this builds once it does.
-#If RESPONSEWARE_SHOW_SLIDE Then
             If ResponseWareServer.GetInstance().IsConnected Then
                 Dim slideUrl As String = ContentServer.Instance.UploadImage("image.jpg", image, True)
                 Dim baseSlide = RWBaseSlide.Create(slideUrl)
@@ -49,7 +47,6 @@ Public Module TPShowBar
                 ' and HideSlide will not call EndPolling.
                 showingSlide = True
             End If
-#End If
         Catch ex As Exception
 
         End Try

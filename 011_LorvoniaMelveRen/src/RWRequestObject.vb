@@ -140,8 +140,8 @@ Friend Class RWRequestObject
                     status.RetryCount = message.RetryCount
                     Dim body As String = Newtonsoft.Json.JsonConvert.SerializeObject(message, Newtonsoft.Json.Formatting.None, _owner._jsonSettings)
                     ' An empty body gets no Content-Encoding header, so WriteRequestStream writes
-                    ' it uncompressed.
-                    If Not String.IsNullOrEmpty(body) Then
+                    ' it uncompressed. A multipart body is always written uncompressed.
+                    If Not String.IsNullOrEmpty(body) AndAlso Not message.IsMultiPartFileRequest Then
                         'We have a body to write out.
                         request.Headers.Add("Content-Encoding", "gzip")
                     End If

@@ -177,6 +177,12 @@ Partial Public Class ResponseWareServer
         AddCriticalMessage(New StartQuestionPollingMessage(_sessionId, question))
     End Sub
 
+    ''' <summary>Shows a slide (an image uploaded to the content server) on the participants' view; EndPolling(True) ends it.</summary>
+    Public Sub ShowSlide(slide As RWBaseSlide)
+        _currentState = ResponseWareState.PRESENTATION_POLLING_OPEN
+        AddCriticalMessage(New ShowSlideMessage(_sessionId, slide))
+    End Sub
+
     Public Sub EndPolling(clearDisplay As Boolean)
         If clearDisplay Then
             Me.ClearDisplay(Nothing)
@@ -211,15 +217,17 @@ Partial Public Class ResponseWareServer
         AddCriticalMessage(New PresentationModeMessage(_sessionId, text))
     End Sub
 
+    ' Without a session there is no display to change (a message queued then would go out, without its session, once
+    ' one starts, and its failure would end that session).
     Public Sub EnteredPresentationMode(text As String)
         _inPresentationMode = True
-        ClearDisplay(text)
+        If IsConnected Then ClearDisplay(text)
     End Sub
 
     Public Sub EnteredWaitingState(text As String)
         _inPresentationMode = False
         _currentState = ResponseWareState.WAITING
-        AddCriticalMessage(New WaitingStateMessage(_sessionId, text))
+        If IsConnected Then AddCriticalMessage(New WaitingStateMessage(_sessionId, text))
     End Sub
 
 #End Region

@@ -48,6 +48,14 @@ Partial Public Module ControlModule
             If g_oCurrentShowTPSlide Is Nothing Then
                 Dim oStart As TTMessage = g_oPipeClient.CreateMessage(ClientMessages.PowerPoint_StartSlide)
                 oStart.Value("SlideIndex") = CStr(Wn.View.Slide.SlideIndex)
+                ' With a web session, the picture of a plain slide goes to the web participants, unless the setting keeps
+                ' slides without polling from them. A picture that can't be made leaves the slide without one.
+                If g_oSettings.SendNonPollingSlides AndAlso RWWSessionID <> "" Then
+                    Try
+                        oStart.Value("ImageData") = Convert.ToBase64String(IO.File.ReadAllBytes(SlideShotManager.SlideShotImage(Wn.Presentation.Name & "." & Wn.View.Slide.SlideIndex, Wn.View.Slide)))
+                    Catch ex As Exception
+                    End Try
+                End If
                 g_oPipeClient.SendMessage(oStart)
             Else
                 Dim oExit As TTMessage = g_oPipeClient.CreateMessage(ClientMessages.PowerPoint_ExitSlide)

@@ -1,4 +1,5 @@
-' Stand-in for the web response (ResponseWare) server on 127.0.0.1: instructor REST calls, the presenter's push channel, and participants who join and answer.
+' Stand-in for the web response (ResponseWare) server on 127.0.0.1: instructor REST calls, the presenter's push channel, and participants who join and answer
+' and read the slide shown to them (its image uploaded here).
 Imports System.IO
 Imports System.IO.Compression
 Imports System.Net
@@ -47,6 +48,8 @@ Public Class StandInServer
 
     Public ReadOnly Instructors As New List(Of Instructor)
     Public ReadOnly Sessions As New Dictionary(Of String, Session)
+    ''' <summary>Uploaded images by the path under which participants' browsers read them.</summary>
+    Public ReadOnly Images As New Dictionary(Of String, Byte())
     Public Property HealthCheckDelay As Integer = 0
     Public Property ReservedLimit As Integer = 5
 
@@ -239,25 +242,32 @@ Public Class StandInServer
     Private Sub Answer(ByVal context As HttpListenerContext)
         Dim status As Integer
         Dim reply As JToken = Nothing
+        Dim image As Byte() = Nothing
         Try
             Dim input As Stream = context.Request.InputStream
             If context.Request.Headers("Content-Encoding") = "gzip" Then input = New GZipStream(input, CompressionMode.Decompress)
-            Dim text As String
-            Using reader As New StreamReader(input, Encoding.UTF8)
-                text = reader.ReadToEnd()
-            End Using
+            Dim raw As New MemoryStream()
+            input.CopyTo(raw)
+            Dim files As New Dictionary(Of String, Byte())
+            If If(context.Request.ContentType, "").StartsWith("multipart/form-data") Then files = FormParts(raw.ToArray(), context.Request.ContentType)
+            Dim text As String = If(files.ContainsKey("json"), Encoding.UTF8.GetString(files("json")), Encoding.UTF8.GetString(raw.ToArray()))
             Dim body As JObject = If(text = "", New JObject(), JObject.Parse(text))
             If context.Request.Url.AbsolutePath = "/instructor-polling/healthCheck" Then Thread.Sleep(HealthCheckDelay)
             SyncLock Me
-                status = Handle(context.Request, body, reply)
+                ' A participant's browser reads an uploaded image without signing in.
+                If context.Request.HttpMethod = "GET" AndAlso Images.TryGetValue(context.Request.Url.AbsolutePath, image) Then
+                    status = 200
+                Else
+                    status = Handle(context.Request, body, files, reply)
+                End If
             End SyncLock
         Catch ex As Exception
             status = 500
         End Try
         Try
             context.Response.StatusCode = status
-            Dim data As Byte() = Encoding.UTF8.GetBytes(If(reply Is Nothing, "", reply.ToString(Formatting.None)))
-            context.Response.ContentType = "application/json"
+            Dim data As Byte() = If(image, Encoding.UTF8.GetBytes(If(reply Is Nothing, "", reply.ToString(Formatting.None))))
+            context.Response.ContentType = If(image Is Nothing, "application/json", "image/jpeg")
             context.Response.ContentLength64 = data.Length
             context.Response.OutputStream.Write(data, 0, data.Length)
             context.Response.Close()
@@ -284,13 +294,53 @@ Public Class StandInServer
         Return 400
     End Function
 
-    Private Function Handle(ByVal request As HttpListenerRequest, ByVal body As JObject, ByRef reply As JToken) As Integer
+    ''' <summary>The parts of a multipart/form-data body by field name: the JSON part ("json") and the files.</summary>
+    Private Shared Function FormParts(ByVal data As Byte(), ByVal contentType As String) As Dictionary(Of String, Byte())
+        ' Latin-1 keeps one character a byte, so places in the text are places in the data.
+        Dim text As String = Encoding.GetEncoding("iso-8859-1").GetString(data)
+        Dim boundary As String = "--" & contentType.Substring(contentType.IndexOf("boundary=") + 9)
+        Dim parts As New Dictionary(Of String, Byte())
+        Dim at As Integer = text.IndexOf(boundary)
+        Do While at >= 0
+            Dim headStart As Integer = at + boundary.Length + 2
+            Dim nextAt As Integer = text.IndexOf(boundary, headStart)
+            If nextAt < 0 Then Exit Do
+            Dim headEnd As Integer = text.IndexOf(vbCrLf & vbCrLf, headStart) + 4
+            Dim name As String = Regex.Match(text.Substring(headStart, headEnd - headStart), "name=""([^""]*)""").Groups(1).Value
+            parts(name) = data.Skip(headEnd).Take(nextAt - 2 - headEnd).ToArray()
+            at = nextAt
+        Loop
+        Return parts
+    End Function
+
+    Private Function Handle(ByVal request As HttpListenerRequest, ByVal body As JObject, ByVal files As Dictionary(Of String, Byte()), ByRef reply As JToken) As Integer
         Dim applicationId As String = request.Headers("Application-Id")
         If applicationId Is Nothing OrElse request.Headers("Application-Secret") <> Secret(applicationId) Then Return 401
         Dim instructor As Instructor = FindInstructor(request.Headers("Cookie"))
         If instructor Is Nothing Then Return 401
         Dim path As String = request.Url.AbsolutePath
         If path = "/instructor-polling/healthCheck" OrElse path = "/polling-server/continueSession" Then Return 200
+        ' The session calls of the newer API: an image upload, and a slide shown to the participants.
+        Dim route As Match = Regex.Match(path, "^/instructor-polling/session/([^/]+)(/.*)$")
+        If route.Success Then
+            Dim shown As Session = Nothing
+            If Not Sessions.TryGetValue(route.Groups(1).Value, shown) OrElse shown.Owner IsNot instructor Then Return Fail("SESSION_NOT_FOUND", reply)
+            Select Case request.HttpMethod & " " & route.Groups(2).Value
+                Case "POST /content/image"
+                    If Not files.ContainsKey("file") Then Return Fail("VALIDATION_ERROR", reply)
+                    Dim imagePath As String = "/content/" & shown.Id & "/" & Uri.EscapeDataString(CStr(body("name")))
+                    Images(imagePath) = files("file")
+                    reply = New JObject(New JProperty("url", Url & imagePath))
+                Case "PUT /presentation/polling"
+                    shown.State = "PRESENTATION_POLLING"
+                    shown.Question = CType(body("question"), JObject)
+                    shown.PollStart = Date.Now
+                    shown.Display = body
+                Case Else
+                    Return 404
+            End Select
+            Return 200
+        End If
         If Not path.StartsWith(API) Then Return 404
         path = path.Substring(API.Length)
         Dim id As String = CStr(body("id"))

@@ -253,6 +253,55 @@ Public Class SlideShowTests
         CloseSlideProgram()
     End Sub
 
+    <Fact>
+    Public Sub PlainSlide_WithAWebSession_ItsImageReachesTheParticipants_UntilTheShowMovesOn()
+        Dim web As New ResponseWareStandIn.StandInServer()
+        web.AddInstructor("token-ada", "Ada", "Lovelace").Reserved.Add("ROOM42")
+        Repository.TTConfig.ResponsewareUrl = web.Url
+        Try
+            OpenSlideProgram()
+            ' The presenter starts the web session ROOM42 from the add-in's ResponseWare button, then closes that window.
+            Click("ResponseWare")
+            fx.OnUI(Function()
+                        Dim form = Application.OpenForms.OfType(Of Lorvonia.TTResponseSources.frmResponseWareLogin)().Single()
+                        DirectCast(form.Controls.Find("cboSessionIDs", True).Single(), ComboBox).SelectedIndex = 1
+                        DirectCast(form.Controls.Find("btnStart", True).Single(), Button).PerformClick()
+                        DirectCast(form.Controls.Find("btnCloseStatus", True).Single(), Button).PerformClick()
+                        Return True
+                    End Function)
+            Assert.True(fx.WaitFor(Function() PPTAddin.ControlModule.RWWSessionID = "ROOM42", 15000), "web session")
+            Dim session As ResponseWareStandIn.StandInServer.Session = web.Sessions("ROOM42")
+            OnHost(Sub() _ppt.App.ActivePresentation.Slides.Add(1, PP.PpSlideLayout.ppLayoutText))
+
+            ' On the plain slide, a participant's view shows the slide's picture, read from the web server.
+            OnHost(Sub() _ppt.StartSlideShow())
+            Assert.True(SpinWait.SpinUntil(Function() session.State = "PRESENTATION_POLLING", 15000), "slide shown")
+            Assert.Equal("INFO_SLIDE", CStr(session.Question("type")))
+            Dim url As String = CStr(session.Question("files")(0))
+            Assert.Contains(url, CStr(session.Question("html")))
+            Using picture = Image.FromStream(New MemoryStream(New Net.WebClient().DownloadData(url)))
+                Assert.Equal(OnHost(Function() New Size(CInt(_ppt.App.ActivePresentation.PageSetup.SlideWidth), CInt(_ppt.App.ActivePresentation.PageSetup.SlideHeight))), picture.Size)
+            End Using
+
+            ' Moving on (past the last slide, to the end of the show) takes it off the participants' view.
+            OnHost(Sub()
+                       Do While _ppt.App.SlideShowWindows.Count > 0
+                           _ppt.App.SlideShowWindows(1).View.Next()
+                       Loop
+                   End Sub)
+            Assert.True(SpinWait.SpinUntil(Function() session.State = "POLLING_CLOSED", 15000), "slide ended")
+            CloseSlideProgram()
+        Finally
+            ' The web session ends, as the sign-in window's End Session button ends it.
+            fx.OnUI(Function()
+                        If Lorvonia.MelveRen.ResponseWareServer.GetInstance().IsConnected Then Lorvonia.MelveRen.ResponseWareServer.GetInstance().DestroySession()
+                        ResponseDevices.m_oResponseSource.HideResponseWareForm()
+                        Return True
+                    End Function)
+            web.Dispose()
+        End Try
+    End Sub
+
     ''' <summary>What the slide-show tile does (its polling page holds WPF controls, which Mono can't load).</summary>
     Private Function Launch(ByVal bRegister As Boolean) As Boolean
         Return fx.OnUI(Function()
