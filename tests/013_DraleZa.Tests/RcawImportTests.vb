@@ -6,7 +6,7 @@ Public Class RcawImportTests
 
     <Fact>
     Public Sub StoredPollsAreImportedAsSessionsWhenTheDevicesStart()
-        Dim unit = FTDevice.Plug(New FTDevice("ResponseCard(R) AW", "FT1234", ""))
+        Dim unit As New FTDevice("ResponseCard(R) AW", "FT1234", "")
         Dim oMain As frmMain = Nothing
         Try
             Introduce(unit, 2)
@@ -17,7 +17,9 @@ Public Class RcawImportTests
             UseProgramFolder(_dir)
             Dim sKnown = Repository.Auto.Sessions.Select(Function(s) s.FilePath).ToList()
             oMain = OpenMain()
-            ' A device report raised before the window has its handle is dropped (001); the window reads the devices again on a device change.
+            ' The unit is plugged in once the window runs (earlier windows' response sources are gone), and the window reads
+            ' the devices on the device change.
+            FTDevice.Plug(unit)
             ResponseDevices.ReadDevices()
             Dim sMessage As String = DraleZa.My.Resources.Localization.RCAW_XSessionsDetected.Replace("{1}", "2")
             Dim dEnd As Date = Now.AddSeconds(30)
