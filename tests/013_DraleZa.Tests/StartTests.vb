@@ -312,7 +312,7 @@ Public Class MainWindowTests
         _main.btnAbout.PerformClick()
         Assert.Contains("frmAbout", _seen)
         Assert.Contains("frmEULA", _seen)
-        Assert.Contains(_aboutVersion, Global.DraleZa.My.Resources.Localization.VersionX.Replace("{1}", Application.ProductVersion))
+        Assert.Contains(GetType(frmAbout).Assembly.GetName().Version.ToString(), _aboutVersion)
     End Sub
 
     Private _aboutVersion As String = Nothing
