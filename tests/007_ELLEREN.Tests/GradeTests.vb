@@ -32,7 +32,7 @@ Public Class GradeTests
                      Click(form, "btnExportSession")
                  End Sub))
 
-        Assert.Equal({"Quiz 1", "Quiz 2", "Total Performance ELLEREN", "Total Participation ELLEREN", "Total Points ELLEREN"}, items)
+        Assert.Equal({"Quiz 1", "Quiz 2", "Total Performance DraleZa", "Total Participation DraleZa", "Total Points DraleZa"}, items)
         Dim quiz As LMSServers.LMSServer.Column = LmsCourse.Columns.Single(Function(c) c.Name = "Quiz 1")
         Assert.Equal(10.0, quiz.MaxScore)
         Assert.Equal(10.0, quiz.Scores(Bo.Id))
