@@ -41,6 +41,7 @@ namespace ValreNia
 
         public static void DisplayMonitor()
         {
+            RemotePollServer.monitorShown = true;
             if (instance == null)
             {
                 instance = new MonitorWindow();

@@ -81,6 +81,15 @@ namespace ValreNia
 
             RemotePollTCPListener.Stop();
             isEnabled = false;
+            if (monitorShown)
+            {
+                ShutdownMonitor();
+            }
+        }
+
+        // Kept apart from StopServer: MonitorWindow is WPF, which Mono can't load, and only a shown monitor needs closing.
+        static void ShutdownMonitor()
+        {
             MonitorWindow.ShutdownMonitor();
         }
 
@@ -187,6 +196,7 @@ namespace ValreNia
         internal static OpenPolling lastPollingState = null;
         internal static bool isEnabled = false;
         internal static Dispatcher dispatcher = null;
+        internal static bool monitorShown = false;
 
         static void SendStateMessage(RPMessage message)
         {

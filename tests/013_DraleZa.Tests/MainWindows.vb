@@ -24,19 +24,8 @@ Friend Module MainWindows
 
     ''' <summary>The main window makes its own response source; 001's device character tables take one build per process.</summary>
     Public Sub DropResponseSource()
-        Dim oSource = ResponseDevices.m_oResponseSource
-        If oSource IsNot Nothing Then
-            Try
-                ResponseDevices.Terminate()
-            Catch ex As Exception
-                ' The remote-poll server's monitor window is WPF, which Mono lacks: Dispose stops there, before it ends the
-                ' device update thread. Left running, that thread reads the devices again and holds open a unit plugged in later.
-                Dim oThread = CType(oSource.GetType().GetField("oUpdateThread", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oSource), Threading.Thread)
-                If oThread.IsAlive Then
-                    oThread.Abort()
-                    oThread.Join()
-                End If
-            End Try
+        If ResponseDevices.m_oResponseSource IsNot Nothing Then
+            ResponseDevices.Terminate()
             ResponseDevices.m_oResponseSource = Nothing
         End If
         For Each sTable In {"oXRMaps", "oNXTLookup", "oNXTRussianLookup"}

@@ -134,6 +134,20 @@ Public Class StartTests
             Repository.Initialize()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub MainWindow_Closed_EndsTheProgramsRun()
+        ' Closing runs Common.Terminate, which ends with the response source: that stops the remote-poll server.
+        UseProgramFolder(_dir)
+        Dim oMain As frmMain = OpenMain()
+        Try
+            oMain.Close()
+            Assert.True(oMain.IsDisposed)
+        Finally
+            Common.g_frmMainNew = Nothing
+            DropResponseSource()
+        End Try
+    End Sub
 End Class
 
 ''' <summary>The main window, opened once for the tests below as after a start (its WPF tab contents stay empty under Mono).</summary>
@@ -152,7 +166,7 @@ Public Class MainWindowFixture
     Public ReadOnly FirstTab As String
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        ' Closing would run Common.Terminate, whose disposal of the response source needs WPF (not under Mono).
+        ' Closing would run Common.Terminate, which ends the program's run once per process (StartTests closes a window of its own).
         ' The tab pages' transition timers (021) still tick after their page is disposed: let them finish first.
         Dim dEnd As Date = Now.AddSeconds(1)
         While Now < dEnd
