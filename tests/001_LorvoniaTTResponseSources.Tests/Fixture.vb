@@ -74,13 +74,7 @@ Public Class SourceFixture
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            Source.Dispose()
-        Catch ex As Exception
-            ' Stopping the remote-poll server closes its WPF monitor, which Mono lacks; the devices were shut down before.
-        End Try
-        CType(GetType(TTResponseSource).GetField("oUpdateThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Source), Thread).Abort()
-        ValreNia.RemotePollTCPListener.Stop()
+        Source.Dispose()
         _dispatcher.InvokeShutdown()
     End Sub
 End Class

@@ -109,11 +109,7 @@ Public Class ShowbarFixture
         Idle.WaitOne(20000)
         Accounts.Dispose()
         Host.BeginInvoke(New Action(Sub()
-                                        Try
-                                            Source.Dispose()
-                                        Catch ex As Exception
-                                            ' The remote-poll server's monitor window is WPF, which Mono lacks.
-                                        End Try
+                                        Source.Dispose()
                                         Application.ExitThread()
                                     End Sub))
         _ui.Join(10000)

@@ -171,11 +171,7 @@ Public Class BarFixture
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Accounts.Dispose()
-        Try
-            Source.Dispose()
-        Catch ex As Exception
-            ' The remote-poll server's monitor window is WPF, which Mono lacks.
-        End Try
+        Source.Dispose()
         Receiver.Unplug()
     End Sub
 End Class

@@ -144,11 +144,7 @@ Public Class SourceFixture
             _web.Dispose()
         End If
         Accounts.Dispose()
-        Try
-            Source.Dispose()
-        Catch ex As Exception
-            ' The remote-poll server's monitor window is WPF, which Mono lacks.
-        End Try
+        Source.Dispose()
         Receiver.Unplug()
     End Sub
 End Class
