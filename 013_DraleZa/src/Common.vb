@@ -259,6 +259,7 @@ Module Common
     ''' </summary>
     Public Sub OpenFileHandler(ByVal sFile As String, ByVal bAppRunning As Boolean)
         Dim FinalName As String
+        sFile = JoinedPath(sFile)
         ' The main form is hidden while polling (see g_oPipeServer_ClientConnected), so files are
         ' refused during a poll.
         If Not g_frmMainNew.Visible Then
@@ -321,7 +322,11 @@ Module Common
                         sel.Name = q.PlainFileName
                         sel.ParentDirectory = q.Path
                         g_frmMainNew.ShowContentManagerTab(False)
-                        SelectInContentView(sel)
+                        Try
+                            SelectInContentView(sel)
+                        Catch ex As Exception
+                            TTLog.LogMessage("OpenFileHandler: " & ex.Message, ex.StackTrace)
+                        End Try
                     Else
                         g_frmMainNew.ShowContentManagerTab(False)
                     End If
@@ -466,7 +471,17 @@ checkScheme:
         End If
     End Sub
 
-    ''' <summary>Kept apart from OpenFileHandler: the content view's WPF fields can't load under Mono, which would stop every file type.</summary>
+    ''' <summary>
+    ''' A path given to the program (argument, file dialog, folder listing) as the program joins its own: under Mono,
+    ''' where it comes with "/", the name then follows a "\" as in the repository's folders, so the name taken after
+    ''' the last "\" is the file's. Unchanged on Windows.
+    ''' </summary>
+    Public Function JoinedPath(ByVal sFile As String) As String
+        If Path.DirectorySeparatorChar = "\"c OrElse Not sFile.Contains(Path.DirectorySeparatorChar) Then Return sFile
+        Return Path.GetDirectoryName(Path.GetFullPath(sFile)) & "\" & Path.GetFileName(sFile)
+    End Function
+
+    ''' <summary>Kept apart from OpenFileHandler: the content view's WPF fields can't load under Mono, which would stop every file type (there this call fails and is logged).</summary>
     Private Sub SelectInContentView(ByVal sel As SelectionInfo)
         g_frmMainNew._questionListView.oTTDirectoryListing_Refresh()
         g_frmMainNew._questionListView.oTTDirectoryListing.SetSelectedItem(sel)

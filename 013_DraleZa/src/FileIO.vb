@@ -377,6 +377,7 @@ Module FileIO
         Dim oResults As New List(Of FileImportResult)
         Dim oResult As FileImportResult
         Dim dResult As System.Windows.Forms.DialogResult
+        oList = oList.ConvertAll(AddressOf JoinedPath)
         ' With bOverridePrompt, the detected-files dialog is skipped, everything is imported, and
         ' dResult is never read.
         If Not bOverridePrompt Then dResult = frmFilesDetected.DisplayMessage(DisplayString(My.Resources.Localization.XNewSessionFilesDetected, CStr(oList.Count)))

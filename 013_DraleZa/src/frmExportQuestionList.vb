@@ -101,9 +101,10 @@ RetryExport:
             RelativeFolder = Path.GetDirectoryName(fileName)
             ' The trailing separator lets Replace strip the repository root and leave a relative
             ' path that ends in "\". For example, if QuestionListDirectory is C:\Lists\, then
-            ' C:\Lists\Math\a.tpzx gives Math\.
-            If Not RelativeFolder.EndsWith("\") Then RelativeFolder = RelativeFolder & "\"
-            RelativeFolder = Replace(RelativeFolder, Repository.QuestionListDirectory, "")
+            ' C:\Lists\Math\a.tpzx gives Math\. Both are compared in the form GetDirectoryName gives
+            ' (under Mono with "/" throughout).
+            If Not RelativeFolder.EndsWith(Path.DirectorySeparatorChar) Then RelativeFolder = RelativeFolder & Path.DirectorySeparatorChar
+            RelativeFolder = Replace(RelativeFolder, Path.GetFullPath(Repository.QuestionListDirectory), "")
             ' Avoids a doubled separator when the chosen folder already ends with "\".
             If txtOutputDirectory.Text.EndsWith("\") Then
                 folderToSaveTo = txtOutputDirectory.Text & RelativeFolder

@@ -6,12 +6,12 @@ Imports System.IO
 Partial Public Module Repository
 
     ''' <summary>The folder that holds the repository's data, under the user's application data.</summary>
-    Public Property MasterDirectory As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "DraleZa8", "Repositories") & Path.DirectorySeparatorChar
+    Public Property MasterDirectory As String = FolderPath(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "DraleZa8", "Repositories")
 
     ''' <summary>The folder of the standards that the user adds, ending with a separator.</summary>
     Public ReadOnly Property CustomStandardsDirectory As String
         Get
-            Return Path.Combine(MasterDirectory, "Custom Standards") & Path.DirectorySeparatorChar
+            Return FolderPath(MasterDirectory, "Custom Standards")
         End Get
     End Property
 
@@ -31,8 +31,10 @@ Partial Public Module Repository
     Public Const PListFilter As String = "Participant Lists (*.tplx)|*.tplx"
     Public Const TurningPhoneNumber As String = "+1 555 0100"
 
+    ' A folder ends with "\": the program joins folder and file name and takes the name after the last "\"
+    ' (Mono takes "\" as a separator with MONO_IOMAP=all). Inside, it has the separators that Path gives.
     Private Function FolderPath(ByVal root As String, ByVal ParamArray names() As String) As String
-        Return Path.Combine(root, Path.Combine(names)) & Path.DirectorySeparatorChar
+        Return Path.Combine(root, Path.Combine(names)).Replace("\"c, Path.DirectorySeparatorChar) & "\"
     End Function
 
     Private Function WithSeparator(ByVal folder As String) As String

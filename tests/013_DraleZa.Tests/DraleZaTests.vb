@@ -88,7 +88,7 @@ Public Class DraleZaTests
         Dim oSession As New TTSession(TTSessionType.DraleZa)
         oSession.AddQuestion(TTQuestionType.SingleResponse).Text = "Capital?"
         oSession.Name = "Imported " & Guid.NewGuid().ToString("N").Substring(0, 6)
-        Dim sFile As String = _dir.Replace("/", "\") & "\" & oSession.Name & ".tpzx"
+        Dim sFile As String = Path.Combine(_dir, oSession.Name & ".tpzx")
         oSession.FileName = sFile
         Assert.True(Repository.SaveSessionFile(oSession, Nothing, sFile, False))
         Common.g_oSettings.DefaultImportAction = TCSettings.ImportAction.Move
@@ -96,7 +96,7 @@ Public Class DraleZaTests
 
         Using oPage As New frmCourseListView
             oPage.ImportSessions(New List(Of String) From {sFile})
-            Dim oInfo As TTSessionInfo = Repository.Auto.Sessions.Single(Function(s) s.FilePath.EndsWith(oSession.Name & ".tpzx"))
+            Dim oInfo As TTSessionInfo = Repository.Auto.Sessions.Single(Function(s) s.Name = oSession.Name)
             oPage.oCourseView_ExtractSession(oInfo)
         End Using
         Dim sList As String = Directory.GetFiles(Repository.QuestionListDirectory, "*" & oSession.Name & "*.tpqx").Single()

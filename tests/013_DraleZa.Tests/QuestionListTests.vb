@@ -183,17 +183,19 @@ Public Class QuestionListTests
     End Sub
 
     <Fact>
-    Public Sub ExportQuestionList_ReadOnlyCopyKeepsItsSubfolder()
+    Public Sub ExportQuestionList_ReadOnlyCopiesKeepTheirSubfolder()
         Dim sSub As String = NewName("Share")
-        Dim oList As New TTSession(TTSessionType.QuestionList)
-        oList.AddQuestion(TTQuestionType.SingleResponse).Text = "Shared"
-        Dim sFile As String = Repository.QuestionListDirectory & sSub & "\Quiz.tpqx"
-        Repository.SaveQuestionListFile(oList, sFile)
+        Dim sWeek As String = NewName("Week")
         Dim sOut As String = Path.Combine(_dir, "out")
         Directory.CreateDirectory(sOut)
         Using oForm As New frmExportQuestionList
             oForm.Show()
-            oForm.lvwQuestionLists.Items.Add(New ListViewItem("Quiz") With {.Tag = sFile, .Checked = True})
+            For Each sFile In {Repository.QuestionListDirectory & sSub & "\Quiz.tpqx", Repository.QuestionListDirectory & sWeek & ".tpqx"}
+                Dim oList As New TTSession(TTSessionType.QuestionList)
+                oList.AddQuestion(TTQuestionType.SingleResponse).Text = "Shared"
+                Repository.SaveQuestionListFile(oList, sFile)
+                oForm.lvwQuestionLists.Items.Add(New ListViewItem("Quiz") With {.Tag = sFile, .Checked = True})
+            Next
             oForm.txtOutputDirectory.Text = sOut
             oForm.chkReadOnly.Checked = True
             oForm.btnExport.PerformClick()
@@ -202,6 +204,7 @@ Public Class QuestionListTests
         Dim oCopy As TTSession = Repository.LoadQuestionListFile(Path.Combine(sOut, sSub, "Quiz.tpqx"), Repository.WorkingQuestionListPath, True)
         Assert.True(oCopy.IsReadOnly)
         Assert.Equal("Shared", oCopy.Question(0).Text)
+        Assert.True(File.Exists(Path.Combine(sOut, sWeek & ".tpqx")))
     End Sub
 
     <Fact>

@@ -192,8 +192,9 @@ Public Class MainWindowTests
         Return Repository.Courses.Single(Function(c) c.Name = sName).OpenCourse
     End Function
 
-    Private Function WinPath(ByVal sName As String) As String
-        Return _dir.Replace("/", "\") & "\" & sName
+    ''' <summary>A file of the user's, its path as given here (with "/").</summary>
+    Private Function UserFile(ByVal sName As String) As String
+        Return Path.Combine(_dir, sName)
     End Function
 
     <Fact>
@@ -210,8 +211,8 @@ Public Class MainWindowTests
         oList.Name = "Biology " & Guid.NewGuid().ToString("N").Substring(0, 6)
         oList.AddHeader(TTParticipantList.FIRST_NAME)
         oList.AddParticipant().FirstName = "Ann"
-        Dim sFile As String = WinPath("biology.tplx")
-        Using w As XmlWriter = XmlWriter.Create(sFile.Replace("\", "/"))
+        Dim sFile As String = UserFile("biology.tplx")
+        Using w As XmlWriter = XmlWriter.Create(sFile)
             oList.Save(w)
         End Using
         OpenByArgument(sFile)
@@ -225,20 +226,31 @@ Public Class MainWindowTests
         Dim oSession As New TTSession(TTSessionType.DraleZa)
         oSession.AddQuestion(TTQuestionType.SingleResponse).Text = "Capital?"
         oSession.Name = "Opened " & Guid.NewGuid().ToString("N").Substring(0, 6)
-        Dim sFile As String = WinPath(oSession.Name & ".tpzx")
+        Dim sFile As String = UserFile(oSession.Name & ".tpzx")
         oSession.FileName = sFile
         Assert.True(Repository.SaveSessionFile(oSession, Nothing, sFile, False))
         Common.g_oSettings.DefaultImportAction = TCSettings.ImportAction.Move
         OpenByArgument(sFile)
-        Assert.Contains(Repository.Auto.Sessions, Function(s) s.FilePath.EndsWith(oSession.Name & ".tpzx"))
+        Assert.Contains(Repository.Auto.Sessions, Function(s) s.Name = oSession.Name AndAlso s.FilePath = Repository.SessionDirectory & oSession.Name & ".tpzx")
         Assert.Equal("tpDataManager", _main.tcMain.SelectedTab.Name)
+    End Sub
+
+    <Fact>
+    Public Sub OpenFile_QuestionList_ImportedUnderItsName()
+        Dim sName As String = "Week " & Guid.NewGuid().ToString("N").Substring(0, 6) & ".tpqx"
+        Dim oList As New TTSession(TTSessionType.QuestionList)
+        oList.AddQuestion(TTQuestionType.SingleResponse).Text = "Which river?"
+        Repository.SaveQuestionListFile(oList, UserFile(sName))
+        OpenByArgument(UserFile(sName))
+        Assert.Equal("Which river?", Repository.LoadQuestionListFile(Repository.QuestionListDirectory & sName, Repository.WorkingQuestionListPath, True).Question(0).Text)
+        Assert.Equal("tpContentManager", _main.tcMain.SelectedTab.Name)
     End Sub
 
     <Fact>
     Public Sub OpenFile_Scheme_MovedToSchemes()
         Dim sName As String = "scheme" & Guid.NewGuid().ToString("N").Substring(0, 6) & ".tpex"
-        File.WriteAllText(WinPath(sName).Replace("\", "/"), "<scheme version=""1""><import included=""true""><guid>s1</guid></import></scheme>")
-        OpenByArgument(WinPath(sName))
+        File.WriteAllText(UserFile(sName), "<scheme version=""1""><import included=""true""><guid>s1</guid></import></scheme>")
+        OpenByArgument(UserFile(sName))
         Assert.True(File.Exists(Repository.SchemesDirectory & sName))
         Assert.Contains(Global.DraleZa.My.Resources.Localization.SchemeImportSuccess, _seen)
     End Sub
@@ -247,8 +259,8 @@ Public Class MainWindowTests
     Public Sub OpenFile_Template_ParticipantEditorSavesCourse()
         Dim oTemplate As New TTParticipantList()
         oTemplate.AddHeader(TTParticipantList.FIRST_NAME)
-        Dim sFile As String = WinPath("class.tptx")
-        Using w As XmlWriter = XmlWriter.Create(sFile.Replace("\", "/"))
+        Dim sFile As String = UserFile("class.tptx")
+        Using w As XmlWriter = XmlWriter.Create(sFile)
             oTemplate.Save(w, "participantlist", True)
         End Using
         _inputText = "Chemistry " & Guid.NewGuid().ToString("N").Substring(0, 6)
@@ -286,8 +298,8 @@ Public Class MainWindowTests
     <Fact>
     Public Sub Standards_OpenedLibraryAddsStandardToQuestion()
         Dim sName As String = "lib" & Guid.NewGuid().ToString("N").Substring(0, 6) & ".tps"
-        File.WriteAllText(WinPath(sName).Replace("\", "/"), "<standardslist><standard id=""M1"" category=""Math"">Adds fractions</standard></standardslist>")
-        OpenByArgument(WinPath(sName))
+        File.WriteAllText(UserFile(sName), "<standardslist><standard id=""M1"" category=""Math"">Adds fractions</standard></standardslist>")
+        OpenByArgument(UserFile(sName))
         Assert.True(File.Exists(Repository.CustomStandardsDirectory & sName))
 
         Dim oList As New TTSession(TTSessionType.QuestionList)

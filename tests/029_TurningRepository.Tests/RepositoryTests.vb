@@ -204,7 +204,7 @@ Public Class RepositoryTests
 
         Repository.SetRelativePaths()
         Assert.StartsWith(AppDomain.CurrentDomain.BaseDirectory, Repository.MasterDirectory)
-        Assert.StartsWith(Repository.MasterDirectory, Repository.QuestionListDirectory)
+        Assert.StartsWith(Path.GetFullPath(Repository.MasterDirectory), Path.GetFullPath(Repository.QuestionListDirectory))
         Assert.False(Repository.IsSettingsPathValid(sOther))
 
         Repository.ChangeSavePath(sOther)
