@@ -15,8 +15,8 @@ status=0
 # its summary, its results are counted from the per-test lines (-verbose).
 for dll in "${dlls[@]}"; do
   one="$(mktemp)"
-  timeout 240 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$dll" -noshadow -verbose -parallel none > "$one" 2>&1 || true
-  pkill -f "xunit.console.exe $dll" || true
+  timeout 240 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$PWD/$dll" -noshadow -verbose -parallel none > "$one" 2>&1 || true
+  pkill -f "xunit.console.exe $PWD/$dll" || true
   grep -av '\[STARTING\]\|\[FINISHED\]' "$one" | tee -a "$out"
   name="$(basename "$dll" .dll)"
   if ! grep -Eq "Total: +[0-9]+" "$one"; then

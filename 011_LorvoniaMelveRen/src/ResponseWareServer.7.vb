@@ -257,6 +257,8 @@ Partial Public Class ResponseWareServer
     Public Sub StartHealthCheck()
         _runningHealthCheck = True
         If _healthWorker Is Nothing OrElse Not _healthWorker.IsBusy Then
+            ' A new run's average starts from its own first check (it read the last run's until then).
+            _averageHealthCheckTime = 0
             _healthWorker = New BackgroundWorker
             _healthWorker.RunWorkerAsync()
         End If

@@ -61,9 +61,10 @@ Public Class StandInServer
 
     Public Sub New(Optional ByVal port As Integer = 0)
         _port = If(port = 0, FreePort(), port)
-        _channelPort = FreePort()
         _listener.Prefixes.Add("http://127.0.0.1:" & _port & "/")
         _listener.Start()
+        ' Taken once the listener holds its port, so that the two can't be the same.
+        _channelPort = FreePort()
         _channels = New WebSocketServer(IPAddress.Loopback, _channelPort, False)
         _channels.Log.Output = Sub(data As WebSocketSharp.LogData, path As String)
                                End Sub
@@ -152,7 +153,11 @@ Public Class StandInServer
     Public Sub DropChannel(ByVal sessionId As String)
         SyncLock Me
             Dim session As Session = Nothing
-            If Sessions.TryGetValue(sessionId, session) AndAlso session.Channel IsNot Nothing Then session.Channel.Drop()
+            If Sessions.TryGetValue(sessionId, session) AndAlso session.Channel IsNot Nothing Then
+                ' Messages pushed from now on wait in Pending for the reconnect, not on the closing channel.
+                session.Channel.Drop()
+                session.Channel = Nothing
+            End If
         End SyncLock
     End Sub
 
