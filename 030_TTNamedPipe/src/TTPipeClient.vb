@@ -46,7 +46,11 @@ Public Class TTPipeClient
                 oPipe.Dispose()
             End Try
         Loop
-        If _closed Then Return
+        If _closed Then
+            ' Disconnect may have come between Connect and taking the pipe: the server must still see it go.
+            If _pipe IsNot Nothing Then _pipe.Dispose()
+            Return
+        End If
         _connected = True
         _reached.Set()
         Try
