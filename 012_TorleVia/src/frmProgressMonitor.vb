@@ -307,10 +307,8 @@ Public Class frmProgressMonitor
         dgvicStatus.HeaderText = My.Resources.Localization.Status
         dgvicStatus.SortMode = DataGridViewColumnSortMode.Automatic
         Me.dgvIndividual.Columns.Add(dgvicStatus)
-
-        Me.dgvIndividual.Columns.Add("ToolTip", "")
-        Me.dgvIndividual.Columns("ToolTip").Visible = False
-        Me.dgvIndividual.Columns("ToolTip").DataPropertyName = "ToolTip"
+        ' The table's other columns, its ToolTip column (9) among them, are generated on binding
+        ' after these two, in the table's order.
 
         'Set all data
         Me.IndividualData.DefaultView.Sort = ""

@@ -141,10 +141,17 @@ Public Class SelfPacedTests
             ' The individual grid has a row per participant.
             Assert.True(SelfPacedFixture.WaitUntil(Function() fx.OnUi(Function() monitor.dgvIndividual.Rows.Count) = 2))
             ' Both of k1's answers are marked correct; k2 has none yet.
-            Dim marks = Function(id As String) fx.OnUi(Function() monitor.dgvIndividual.Rows.Cast(Of DataGridViewRow).Single(
-                Function(r) r.Cells.Cast(Of DataGridViewCell).Any(Function(c) Equals(c.Value, id))).Cells.Cast(Of DataGridViewCell).Count(Function(c) Equals(c.Value, "✓")))
+            Dim row = Function(id As String) fx.OnUi(Function() monitor.dgvIndividual.Rows.Cast(Of DataGridViewRow).Single(
+                Function(r) r.Cells.Cast(Of DataGridViewCell).Any(Function(c) Equals(c.Value, id))))
+            Dim marks = Function(id As String) fx.OnUi(Function() row(id).Cells.Cast(Of DataGridViewCell).Count(Function(c) Equals(c.Value, "✓")))
             Assert.True(SelfPacedFixture.WaitUntil(Function() marks(k1.Id) = 2))
             Assert.Equal(0, marks(k2.Id))
+            ' Score shows beside Progress (k1: 200); the tooltip column stays hidden.
+            Dim shown = fx.OnUi(Function() monitor.dgvIndividual.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).ToList())
+            Dim score = shown.Single(Function(c) c.HeaderText = "Score")
+            Assert.Equal("Progress", shown(shown.IndexOf(score) - 1).HeaderText)
+            Assert.Equal("200", fx.OnUi(Function() row(k1.Id).Cells(score.Index).FormattedValue))
+            Assert.DoesNotContain(shown, Function(c) c.DataPropertyName = "ToolTip")
         Finally
             fx.Finish()
         End Try
