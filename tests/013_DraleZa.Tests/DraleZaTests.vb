@@ -84,6 +84,29 @@ Public Class DraleZaTests
     End Sub
 
     <Fact>
+    Public Sub SettingsDialog_EverySectionsControlsCanBeReached()
+        Using oDialog As New frmSettings
+            oDialog.Show()
+            For Each eSection As frmSettings.SettingSection In [Enum].GetValues(GetType(frmSettings.SettingSection))
+                oDialog.SelectedSection = eSection
+                Application.DoEvents()
+                AssertInsideReach(oDialog.pnlMain, eSection.ToString())
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>Each shown control lies in its container's client area, or in the whole area it scrolls over.</summary>
+    Private Shared Sub AssertInsideReach(ByVal oParent As Control, ByVal sSection As String)
+        Dim bScrolls As Boolean = TypeOf oParent Is ScrollableControl AndAlso CType(oParent, ScrollableControl).AutoScroll
+        Dim oArea As Rectangle = If(bScrolls, oParent.DisplayRectangle, oParent.ClientRectangle)
+        For Each oChild As Control In oParent.Controls
+            If Not oChild.Visible Then Continue For
+            Assert.True(oArea.Contains(oChild.Bounds), sSection & ": " & oChild.Name & " " & oChild.Bounds.ToString() & " outside " & oParent.Name & " " & oArea.ToString())
+            AssertInsideReach(oChild, sSection)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub ManagePage_ImportsSessionAndExtractsItsQuestions()
         Dim oSession As New TTSession(TTSessionType.DraleZa)
         oSession.AddQuestion(TTQuestionType.SingleResponse).Text = "Capital?"
