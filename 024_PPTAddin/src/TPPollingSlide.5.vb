@@ -170,6 +170,8 @@ Partial Public MustInherit Class TPPollingSlide
     End Sub
 
     Public Overridable Sub HandleSlideClose() Implements ITPSlide.HandleSlideClose
+        ' A slide left while polling ends its poll as the show's end does, so that it keeps the results (and follows no branch).
+        If IsPolling Then EndPolling(True, False, False)
     End Sub
 
     Public Overridable Sub HandleSlideOpen() Implements ITPSlide.HandleSlideOpen

@@ -175,6 +175,7 @@ Public Class SlideShowTests
     Public Sub PollingSlide_PolledWithKeypadsAndLeft_RecordsTheViewClosesTheOverlayAndKeepsTheQuestionForReview()
         OpenSlideProgram()
         Dim logged As Integer = LogLines().Length
+        Dim sessions As String() = Directory.GetFiles(Repository.SessionDirectory, "*.tpzx")
         Click("MultipleChoice")
         OnHost(Sub() _ppt.App.ActivePresentation.Slides.Add(2, PP.PpSlideLayout.ppLayoutText))
         OnHost(Sub() _ppt.StartSlideShow())
@@ -197,14 +198,22 @@ Public Class SlideShowTests
         Assert.Equal({1, 2}, fx.OnUI(AddressOf SlidesViewed))
         Assert.False(fx.OnUI(Function() PPTAddInShowbar.ControlModule.m_ofrmAnonymousQuestion.Visible))
 
-        ' Back on the polled slide, the showbar has its question (with the three responses) for review.
-        OnHost(Sub() Show().GotoSlide(1))
+        ' Back on the polled slide, once the add-in has handled it: the slide has the results of the poll left, and polls no more.
+        Assert.True(OnHost(Function()
+                               Show().GotoSlide(1)
+                               Dim shown As PPTAddin.TPPollingSlide = GetType(PPTAddin.TPPollingSlide).Assembly.GetType("PPTAddin.TPSlides").GetField("g_oCurrentShowTPSlide").GetValue(Nothing)
+                               Return shown.HasResults AndAlso Not shown.IsPolling
+                           End Function), "results, not polled again")
+        ' The showbar has its question (with the three responses) for review.
         Assert.True(fx.WaitFor(Function() PPTAddInShowbar.ControlModule.DisplayedQuestion IsNot Nothing, 10000), "question for review")
         Assert.Equal(3, fx.OnUI(Function() PPTAddInShowbar.ControlModule.DisplayedQuestion.ResponseCount))
         Assert.False(ShowbarPolling())
         Assert.DoesNotContain(LogLines().Skip(logged), Function(l) l.Contains("Exception"))
         OnHost(Sub() Show().Exit())
         CloseSlideProgram()
+        ' The saved session holds one poll of the question, with its three responses.
+        Dim saved = Repository.LoadSessionFile(Directory.GetFiles(Repository.SessionDirectory, "*.tpzx").Except(sessions).Single(), Repository.WorkingSessionPath & Guid.NewGuid().ToString() & Path.DirectorySeparatorChar)
+        Assert.Equal(3, saved.Questions.Single().ResponseCount)
     End Sub
 
     ''' <summary>Picks an entry of a drop-down of the add-in's ribbon in the slide program's menus, as the user does.</summary>
