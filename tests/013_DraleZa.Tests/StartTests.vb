@@ -27,9 +27,12 @@ Public MustInherit Class DialogAnswerer
         End Try
     End Sub
 
-    ''' <summary>The program's application object; its handler of unhandled exceptions (which ends the program) is taken off again.</summary>
+    ''' <summary>The program's application object; its handler of unhandled exceptions (which shows the error box) is taken off again.</summary>
     Protected Shared Function NewApp() As WindowsFormsApplicationBase
-        Dim oApp As New Global.DraleZa.My.MyApplication()
+        Return DropErrorHandler(New Global.DraleZa.My.MyApplication())
+    End Function
+
+    Protected Shared Function DropErrorHandler(ByVal oApp As WindowsFormsApplicationBase) As WindowsFormsApplicationBase
         Dim oMethod As MethodInfo = oApp.GetType().GetMethod("MyApplication_UnhandledException", BindingFlags.NonPublic Or BindingFlags.Instance)
         GetType(WindowsFormsApplicationBase).GetEvent("UnhandledException").RemoveEventHandler(oApp, [Delegate].CreateDelegate(GetType(UnhandledExceptionEventHandler), oApp, oMethod))
         Return oApp
@@ -144,6 +147,35 @@ Public Class StartTests
             oMain.Close()
             Assert.True(oMain.IsDisposed)
         Finally
+            Common.g_frmMainNew = Nothing
+            DropResponseSource()
+        End Try
+    End Sub
+
+    Private _errorAnswer As String
+
+    Protected Overrides Sub OnDialog(ByVal f As Form)
+        If TypeOf f Is CYVIRO.TTExceptionForm Then Click(f, _errorAnswer) Else f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ErrorBox_ContinueKeepsTheProgram_ExitEndsIt()
+        UseProgramFolder(_dir)
+        Dim oMain As frmMain = OpenMain()
+        ' The program's application object: the application framework hands it each error that WinForms caught on the window thread.
+        Dim oApp As New Global.DraleZa.My.MyApplication()
+        Try
+            _errorAnswer = "btnContinue"
+            Application.OnThreadException(New InvalidOperationException("uncaught"))
+            Assert.Contains("TTExceptionForm", _seen)
+            Assert.False(oMain.IsDisposed)
+            oMain.ShowDataManagerTab()
+            Assert.Equal("tpDataManager", oMain.tcMain.SelectedTab.Name)
+            _errorAnswer = "btnExit"
+            Application.OnThreadException(New InvalidOperationException("uncaught"))
+            Assert.True(oMain.IsDisposed)
+        Finally
+            DropErrorHandler(oApp)
             Common.g_frmMainNew = Nothing
             DropResponseSource()
         End Try

@@ -92,7 +92,8 @@ Namespace My
 			End If
 
 			TTLog.LogMessage("Exception: " + e.Exception.Message, e.Exception.StackTrace)
-			TTExceptionForm.Display(e.Exception, My.Resources.Localization.UnknownError)
+			' Exit answers OK and ends the program; Continue (or a box already open) answers Cancel and keeps it running.
+			e.ExitApplication = TTExceptionForm.Display(e.Exception, My.Resources.Localization.UnknownError) = DialogResult.OK
 		End Sub
 
 	End Class
