@@ -80,12 +80,8 @@ Partial Public Module ControlModule
     End Sub
 
     Private Sub PPAppEvents_SlideShowEnd(ByVal Pres As PowerPoint.Presentation) Handles PPAppEvents.SlideShowEnd
-        If g_oCurrentShowTPSlide IsNot Nothing Then
-            If g_oCurrentShowTPSlide.IsPollingSlide AndAlso CType(g_oCurrentShowTPSlide, TPPollingSlide).IsPolling Then
-                CType(g_oCurrentShowTPSlide, TPPollingSlide).EndPolling(True, False, False)
-            End If
-            g_oCurrentShowTPSlide.HandleSlideClose()
-        End If
+        ' Closing the shown slide ends its poll, if it is polling (HandleSlideClose).
+        If g_oCurrentShowTPSlide IsNot Nothing Then g_oCurrentShowTPSlide.HandleSlideClose()
         g_oCurrentShowTPSlide = Nothing
         Dim oEnd As TTMessage = g_oPipeClient.CreateMessage(ClientMessages.SlideShowEnded)
         oEnd.Value("Name") = Pres.Name

@@ -170,7 +170,7 @@ Partial Public MustInherit Class TPPollingSlide
     End Sub
 
     Public Overridable Sub HandleSlideClose() Implements ITPSlide.HandleSlideClose
-        ' A slide left while polling ends its poll as the show's end does, so that it keeps the results (and follows no branch).
+        ' A slide left while polling (for another slide or at the show's end) ends its poll, so that it keeps the results (and follows no branch).
         If IsPolling Then EndPolling(True, False, False)
     End Sub
 
