@@ -36,6 +36,12 @@ partial class HIDReceiver
         while (i < length - 2)
         {
             int j = IRBufferCount;
+            if (j + i >= IRBuffer.Length)
+            {
+                var grown = new byte[IRBuffer.Length * 2];
+                Array.Copy(IRBuffer, grown, IRBuffer.Length);
+                IRBuffer = grown;
+            }
             IRBuffer[j + i] = report[i];
             if (IRBuffer[j + i] == '!')
             {
@@ -925,7 +931,7 @@ partial class HIDReceiver
                         iCRC = mRay.PacketCount;
                         if (iCRC > -1)
                         {
-                            int dValid = report[9] * 255 + report[10];
+                            int dValid = report[9] * 100 + report[10];
                             if (iCRC == dValid - 1)
                             {
                                 mRay.PacketCount = dValid;
@@ -1039,7 +1045,7 @@ partial class HIDReceiver
 
                 default:
                 {
-                    dValid = report[9] * 255 + report[10];
+                    dValid = report[9] * 100 + report[10];
                     int iVal = mRay.PacketCount;
                     if (iVal > -1)
                     {

@@ -207,10 +207,14 @@ public partial class HIDReceiver2012 : IHIDReceiver, System.IDisposable
 			IRBuffer = new byte[512];
 			IRBufferCount = 0;
 		}
-		if (length < 2 || IRBufferCount + length - 2 > IRBuffer.Length)
+		if (length < 2)
 		{
 			IRBufferCount = 0;
 			return;
+		}
+		if (IRBufferCount + length - 2 > IRBuffer.Length)
+		{
+			Array.Resize(ref IRBuffer, IRBuffer.Length + length);
 		}
 		Encoding encoding = Encoding.ASCII;
 		for (int i = 0; i < length - 2; i++)
@@ -850,7 +854,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, System.IDisposable
 			int packetCount = value.PacketCount;
 			if (packetCount > -1)
 			{
-				int sequence = packet[9] * 255 + packet[10];
+				int sequence = packet[9] * 100 + packet[10];
 				if (packetCount == sequence - 1)
 				{
 					value.PacketCount = sequence;
@@ -929,7 +933,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, System.IDisposable
 		}
 		else
 		{
-			int sequence = packet[9] * 255 + packet[10];
+			int sequence = packet[9] * 100 + packet[10];
 			int packetCount = value.PacketCount;
 			if (packetCount > -1)
 			{
