@@ -627,7 +627,10 @@ namespace SelreTec.RCAW_01
                     StoredPoll poll = new StoredPoll();
 
                     //Get Poll info for pollNumber i
-                    GetStoredPoll(i, ref poll);
+                    if (!GetStoredPoll(i, ref poll))
+                    {
+                        continue;
+                    }
                     
                     //If we have found polls for our session, we found all of the them, get out
                     if(poll.Session == sessionNumber)
@@ -673,9 +676,11 @@ namespace SelreTec.RCAW_01
                 StoredPoll poll = new StoredPoll();
 
                 //Get Poll info for pollNumber i
-                GetStoredPoll(i, ref poll);
-
-                if (poll.Session < AllSessions.Count)
+                if (!GetStoredPoll(i, ref poll))
+                {
+                    ret = false;
+                }
+                else if (poll.Session < AllSessions.Count)
                 {
                     AllSessions[poll.Session].Add(poll);
                 }
