@@ -138,14 +138,13 @@ namespace com.belrabex.chartparsing {
 		/// grow the chart.
 		/// </summary>
 		public bool isConsidered(int i, int B) {
-			SymbolNode[] stVector = sn[i];
 			if (grammar.isTerminalCategory(B)) {
 				int a = findTerminal(i, B);
 				if (a < 0)
 					a = addTerminal(i, B);
 				B = posTerminal + a;
 			}
-			SymbolNode sn0 = stVector[B];
+			SymbolNode sn0 = sn[i][B];
 			if (sn0 != null)
 				return sn0.considered;
 			return false;
