@@ -95,8 +95,8 @@ namespace com.belrabex.chartparsing
 			
 		/// <summary>
 		/// map[j] holds the index of an earlier terminal with equal value plus one, so zero means
-		/// "keep"; later equal values overwrite, leaving the last earlier duplicate that was
-		/// scanned.
+		/// "keep"; once set, an entry is not overwritten, so it names the first terminal with
+		/// that value.
 		/// </summary>
 		public void fixDuplicates() {
 			Terminal[] t= terminal;
@@ -106,7 +106,7 @@ namespace com.belrabex.chartparsing
 			while (i<t.Length) {
 				j = i + 1;
 				while (j<t.Length) {
-					if (t[i].value.Equals(t[j].value)) {
+					if (map[j] == 0 && t[i].value.Equals(t[j].value)) {
 						map[j] = i + 1;
 					}
 					j++;
