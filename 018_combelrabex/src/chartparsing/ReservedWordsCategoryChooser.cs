@@ -18,7 +18,7 @@ namespace com.belrabex.chartparsing
 			int[] cat = base.getCategories(t, g);
 			// This applies only when the base chooser gave exactly the string's own terminal. A
 			// word that is not reserved may then also be read as a variable.
-			if (cat.Length == 1 && cat[0] == g.getTerminalByValue(t) && t is String)
+			if (cat != null && cat.Length == 1 && cat[0] == g.getTerminalByValue(t) && t is String)
 			{
 				for (int i = 0; i < this.reservedWords.Length; i++)
 				{
