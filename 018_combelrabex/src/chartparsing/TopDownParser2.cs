@@ -71,6 +71,7 @@ namespace com.belrabex.chartparsing {
                     process(e);
                 }
             } catch (ChartParsingException exc) {
+                pending = new com.belrabex.std.Array<Edge>();
                 chart.lastError = exc;
             }
         }
