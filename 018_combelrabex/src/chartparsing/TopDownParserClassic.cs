@@ -160,7 +160,7 @@ namespace com.belrabex.chartparsing {
                             System.Console.Error.WriteLine(ChartTree.toString2(node, tokens));
                         }
                         // the higher precedence wins, on a tie the rule declared first
-                        if (prec > other.precedence || r.id < otherRule.id) {
+                        if (prec > other.precedence || (prec == other.precedence && r.id < otherRule.id)) {
                             return chart.changeCompleteEdge(start, end, rule, gap, i, prec);
                         }
                         // Only the first edge of the same category is compared; the loop never
