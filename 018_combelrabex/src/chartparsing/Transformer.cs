@@ -166,7 +166,7 @@ namespace com.belrabex.chartparsing {
                 start = ((TransformedToken) result.peek()).end;
             }
             long end;
-            if (i == ruleTransformation.Length - 1 || result.length == 0) {
+            if (i == ruleTransformation.Length - 1) {
                 end = c.end;
             } else {
                 object next = ruleTransformation[i + 1];
