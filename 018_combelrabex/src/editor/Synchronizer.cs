@@ -85,26 +85,26 @@ namespace com.belrabex.editor {
 			Iterator<BoxInfo> i = boxInfoArray.iterator();
 			while (i.hasNext() && contextLength < CONTEXT_MAX_LENGTH) {
 				BoxInfo box = i.next();
-				// A null imageFactory reaches this line only with an mtable present, and calls
-				// getImageBySrc on it directly.
+				// With a null imageFactory the table buttons are built without images, as the tab
+				// above is.
 				if (box.tagName.Equals("mtable")) {
 					Section section = new Section (0, 0, 2);
-					Button b = new Button (toolbarModel, "prependRow", imageFactory.getImageBySrc ("prepend_row"));
+					Button b = new Button (toolbarModel, "prependRow", imageFactory == null ? null : imageFactory.getImageBySrc ("prepend_row"));
 					b.action = new Action ("prependRow", "prependRow");
 					section.addComponent (b, false);
-					b = new Button (toolbarModel, "appendRow", imageFactory.getImageBySrc ("append_row"));
+					b = new Button (toolbarModel, "appendRow", imageFactory == null ? null : imageFactory.getImageBySrc ("append_row"));
                     b.action = new Action ("appendRow", "appendRow");
 					section.addComponent (b, false);
-					b = new Button (toolbarModel, "prependColumn", imageFactory.getImageBySrc ("prepend_column"));
+					b = new Button (toolbarModel, "prependColumn", imageFactory == null ? null : imageFactory.getImageBySrc ("prepend_column"));
                     b.action = new Action ("prependColumn", "prependColumn");
 					section.addComponent (b, false);
-					b = new Button (toolbarModel, "appendColumn", imageFactory.getImageBySrc ("append_column"));
+					b = new Button (toolbarModel, "appendColumn", imageFactory == null ? null : imageFactory.getImageBySrc ("append_column"));
                     b.action = new Action ("appendColumn", "appendColumn");
 					section.addComponent (b, false);
-					b = new Button (toolbarModel, "removeRow", imageFactory.getImageBySrc ("remove_row"));
+					b = new Button (toolbarModel, "removeRow", imageFactory == null ? null : imageFactory.getImageBySrc ("remove_row"));
 					b.action = new Action ("removeRow", "removeRow");
                     section.addComponent (b, false);
-					b = new Button (toolbarModel, "removeColumn", imageFactory.getImageBySrc ("remove_column"));
+					b = new Button (toolbarModel, "removeColumn", imageFactory == null ? null : imageFactory.getImageBySrc ("remove_column"));
                     b.action = new Action ("removeColumn", "removeColumn");
 					section.addComponent (b, false);
 					tab.panel.addSection (section);
