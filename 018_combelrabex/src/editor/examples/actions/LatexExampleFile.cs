@@ -48,7 +48,11 @@ namespace com.belrabex.editor.examples.actions {
 				}
 				// No earlier break point was found, so search forward; IndexOf returns -1 when
 				// there is none.
-				if (j <= i) j = latex.IndexOf('\\', j);
+				if (j <= i) {
+					j = i;
+					while (j < latex.Length && latex[j] == '\\') j++;
+					j = latex.IndexOf('\\', j);
+				}
 				if (j > latex.Length || j == -1) j = latex.Length;
 				b.add(latex.Substring(i, j - i));
 				b.add("<br/>");
