@@ -180,16 +180,17 @@ namespace com.belrabex.editor.formula {
 								m2 = m.createElement("m" + m.nodeName);
 								joinAttributes(m2, m);
 								m3 = m.createElement("mrow");
+								int at = j;
 								i2 = n.iterator();
 								for (int k = 0; k < j; k++) {
 									Xml prev = i2.next();
-									if (prev.nodeType == Xml.Element) m3 = prev;
+									if (prev.nodeType == Xml.Element) { m3 = prev; at = j - 1; }
 								}
 								m2.addChild(m3);
 								Xml sub;
 								while ((sub = m.firstChild()) != null) m2.addChild(sub);
 								n.removeChild(m);
-								n.insertChild(m2, j - 1);
+								n.insertChild(m2, at);
 								i = n.iterator();
 								j = 0;
 							} else {
@@ -204,6 +205,7 @@ namespace com.belrabex.editor.formula {
 							parent.removeChild(n);
 							parent.insertChild(m, pos);
 							joinAttributes(m, n);
+							n = m;
 						}
 					}
 					string ds = n.get(ATT_DISPLAYSTYLE);
