@@ -114,6 +114,7 @@ namespace com.belrabex.editor.formula
 			if (c==WCharacter.ROOT)
             {
 				drawRoot(gc, x, y, baseline, width, height);
+				gc.setStyle(oldStyle);
 			} 
 			else 
 			{
@@ -122,6 +123,8 @@ namespace com.belrabex.editor.formula
 					if (verticals[i][0]==c)
 					{
 						drawVerticalStretchy(gc,verticals[i],x,y,baseline,height);
+						gc.setBracketsSmaller(false);
+						gc.setStyle(oldStyle);
 						return;
 					}
 				}
