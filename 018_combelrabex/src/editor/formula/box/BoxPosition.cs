@@ -32,12 +32,12 @@ namespace com.belrabex.editor.formula.box
         public int getPosition()
         {
             int p = 0;
-            for(int i = 0; i < p; i++)
+            for(int i = 0; i < x && i < b.getCount(); i++)
             {
                 p += BoxUtils.getAllPositions(b.getChild(i));
             }
             
-            return p + BoxUtils.getPositionToTop(b) + p;
+            return x + BoxUtils.getPositionToTop(b) + p;
         }
         
         public AbstractSelection getSelection()
