@@ -56,6 +56,7 @@ namespace com.belrabex.editor.formula.box
 				// tokens.
 				if (textSelection.box.getText().Length == 0){
 					sel.insertBox(box);
+					return sel;
 				}
 				else{
 					splitTextBox(textSelection.box, textSelection.x0);
