@@ -315,7 +315,7 @@ namespace com.belrabex.editor.formula.box
 
 		public void deleteColumn(int j, int m)
 		{
-			if (columnes == 1)
+			if (columnes == 1 || m >= columnes)
 				return;
 			// Reduced first so that i * columnes + j finds the right cell in rows already
 			// shortened.
