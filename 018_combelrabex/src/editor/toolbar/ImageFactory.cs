@@ -128,14 +128,14 @@ namespace com.belrabex.editor.toolbar
 		/// </summary>
 		private void parseImageGroup(Hash<Object> node)
 		{
-			string filePath = (string)node.get("filePath");
+			string filePath = (string)((Hash<Object>)node.get("attrs")).get("filePath");
 			Iterator<Object> it = ((Array<Object>)node.get("childs")).iterator();
 			while (it.hasNext())
 			{
 				Hash<Object> el = (Hash<Object>)it.next();
 				if (string.Equals(el.get("name"), "image"))
 				{
-					el.set("filePath", filePath);
+					((Hash<Object>)el.get("attrs")).set("filePath", filePath);
 					parseImage(el);
 				}
 			}
