@@ -320,7 +320,7 @@ namespace com.belrabex.servlet {
 		private static int counter = 0;
 		private static long firstRequestTimestamp = DateTime.Now.Ticks;
 		
-		public ViewerScriptDispatcher () : base("editor.js"){
+		public ViewerScriptDispatcher () : base("viewer.js"){
 			
 		}
 
