@@ -5,13 +5,17 @@ using com.belrabex.std;
 namespace com.belrabex.std {
 	public class EReg {
 		private Regex regex;
+		private bool global = true;
 
 		public EReg(string pattern) {
 			regex = new Regex(pattern);
 		}
 		
 		public EReg(string pattern, string opts) {
-			regex = new Regex(pattern);
+			RegexOptions ro = RegexOptions.None;
+			if (opts != null && opts.IndexOf('i') >= 0) ro |= RegexOptions.IgnoreCase;
+			global = opts != null && opts.IndexOf('g') >= 0;
+			regex = new Regex(pattern, ro);
 		}
 
 		/// <summary>
@@ -24,7 +28,7 @@ namespace com.belrabex.std {
 		}
 		
 		public String replace(string s, string by) {
-			return regex.Replace(s, by);
+			return global ? regex.Replace(s, by) : regex.Replace(s, by, 1);
 		}
 	}
 }
