@@ -28,6 +28,11 @@ namespace com.belrabex.std
 
 				string address = url;
 				c = new WebClient ();
+				Iterator<string> h = headers.keys();
+				while (h.hasNext()) {
+					string k = h.next();
+					c.Headers[k] = headers.get(k);
+				}
 				String answer;
 				if (!post) {
 					if(p.Length>0)
