@@ -5,7 +5,10 @@ namespace com.belrabex.std {
 		private IEnumerator<T> _enumerator;
 		private T _current;
 		
-		public Iterator(Iterator<T> iterator) : this(iterator._enumerator) {
+		public Iterator(Iterator<T> iterator) {
+			_enumerator = iterator._enumerator;
+			_isNext = iterator._isNext;
+			_current = iterator._current;
 				
 		}		
 		
