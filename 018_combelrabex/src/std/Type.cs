@@ -25,7 +25,7 @@ namespace com.belrabex.std {
                 {
                     object[] obj = new object[args.Length];
                     args.copyInto(obj);
-                    return Activator.CreateInstance(cls, new object[] { args });
+                    return Activator.CreateInstance(cls, obj);
                 }
                 return Activator.CreateInstance(cls);
 			} catch (Exception e) {
