@@ -186,7 +186,7 @@ namespace com.belrabex.tokens
 			
 			if (isCommandCharacter(c))
 			{
-				i0 = (i - 1);
+				i0 = (i - 2);
 				i1 = i;
 				sb.addChar(c);
 				next();
@@ -202,14 +202,14 @@ namespace com.belrabex.tokens
 			else if (isBlank(c))
 			{
 				// Is spacing (    \ ;    ). No break tokens.
-				i0 = (i - 1);
+				i0 = (i - 2);
 				i1 = i;
 				next();
 			}
 			else
 			{
 				//For instance "\+"
-				i0 = (i - 1);
+				i0 = (i - 2);
 				i1 = i;
 				sb.addChar(c);
 				next();
@@ -254,6 +254,8 @@ namespace com.belrabex.tokens
 			}
 			else
 			{
+				i0 = (i - 1);
+				i1 = i;
 				token = "" + ((char) c);
 				next();
 			}
