@@ -56,12 +56,14 @@ namespace com.belrabex.tokens
 		/// <summary>
 		/// Maps a range through the table: left ends are found from a going up, right ends from b
 		/// going down. If only one end matches it is used for both. If nothing matches the result
-		/// is [0, max], and it is always returned in order.
+		/// is [0, max], and it is always returned in order. An empty map gives [0, 0].
 		/// </summary>
 		public long[] get(long a, long b, bool inv)
 		{
 			if (a > b)
 				return get(b, a, inv);
+			if (leftPos.Length == 0)
+				return new long[2];
 			long c =  - 1, d =  - 1;
 			c = find(leftPos, a, 0, inv, false);
 			if (c < 0)
