@@ -66,6 +66,7 @@ namespace com.belrabex.tokens.system
                                 addToken("\"", XMLToken.CLOSE_QUOTE, (IXmlLineInfo)li);
                             }
                             addToken(">", XMLToken.END_TAG_ELEMENT, (IXmlLineInfo)li);
+                            reader.MoveToElement();
                         }
                         else
                         {
