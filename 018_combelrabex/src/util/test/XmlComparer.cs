@@ -24,11 +24,12 @@ namespace com.belrabex.util.test {
 		}
 	
 		/// <summary>
-		/// Returns null when the node types or text differ; the caller takes that as a mismatch at
+		/// Returns null when the node types, element names or text differ; the caller takes that as a mismatch at
 		/// this spot.
 		/// </summary>
 		public virtual com.belrabex.std.Xml compareImpl(com.belrabex.std.Xml xml1, com.belrabex.std.Xml xml2) {
 			if(!(xml1.nodeType == xml2.nodeType)) return null;
+			if(xml1.nodeType == com.belrabex.std.Xml.Element && !xml1.nodeName.Equals(xml2.nodeName)) return null;
 			if(xml1.nodeType == com.belrabex.std.Xml.PCData) {
 				if(xml1.getNodeValue().Equals(xml2.getNodeValue())) {
 					return cloneXml("", xml1);
