@@ -31,4 +31,28 @@ Public Class RCAW01Tests
             FTDevice.Unplug(unit)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub SessionsLeaveOutAStoredPollThatFailsToRead()
+        Dim unit = FTDevice.Plug(New FTDevice("ResponseCard(R) AW", "FT1234", ""))
+        Try
+            Introduce(unit, 2)
+            StorePoll(unit, 1, Bytes(1, 0, 0, 0, 0, 0, 0, 0, 0, 0, 1, &H1, &HAB, &H2F))
+            ' Poll 2 of session 1 counts eight votes for B, but its transfer holds only seven voters.
+            StorePoll(unit, 2, Bytes(0, 8, 0, 0, 0, 0, 0, 0, 0, 0, 1))
+
+            Dim rcaw As New RCAW01()
+            Assert.True(rcaw.Initialize("") AndAlso rcaw.Connect())
+            ' Session by session, as the RCAW import reads them, and from the cache of all sessions.
+            Dim session As New List(Of StoredPoll)()
+            Assert.True(rcaw.GetSession(1, session))
+            Assert.Equal(1, session.Count)
+            Assert.False(rcaw.GetAllSessions())
+            Assert.True(rcaw.GetSession(1, session))
+            Assert.Equal(1, session.Count)
+            rcaw.Disconnect()
+        Finally
+            FTDevice.Unplug(unit)
+        End Try
+    End Sub
 End Class
