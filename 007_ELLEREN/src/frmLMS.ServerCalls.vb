@@ -638,7 +638,7 @@ Partial Public Class frmLMS
         End Try
     End Function
 
-#Region "VST-717-CanvasBrowserLogin - Chat and Helpdesk issues"
+#Region "CanvasBrowserLogin - Chat and Helpdesk issues"
     Private Function BrowserLogin() As Boolean
         EnableDisableControlsWhilelogin(False)
         loadImage.BringToFront()

@@ -158,9 +158,7 @@ Partial Public Class frmLMS
 
 #End Region
 
-#Region "ADDED PMR-41"
     Private updateWorking As Boolean = False
-#End Region
 
 #Region " Constructors and Form Events "
 

@@ -3,7 +3,6 @@ Imports Lorvonia.TTSessionLibrary
 Partial Public Class TTQuestionSettings
     Inherits UserControl
 
-    'Blade3500
     'We can't ...
     'just call SetQuestion directly from here because this control can easily be giant and slow. Instead
     'we just set every control's property state to match the event fired by the question in TTSession that was modified.

@@ -108,7 +108,6 @@ Partial Public Class CourseView
         If oSInfo.Course Is oCourse Then Return
         oSession = oSInfo.Session
 
-        'Fix for 11638
         If oCourse.IsSpecialCourse AndAlso oCourse Is Repository.Anonymous Then
             Dim retval As System.Windows.Forms.DialogResult = CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.MoveToAnonymousWarning, MsgBoxStyle.YesNo, My.Resources.Localization.MoveToAnonymous, Nothing, "OK")
             ' Answering No cancels the move before any data changes.

@@ -155,7 +155,7 @@ Public Class frmPollingManager
                 If selectedQuestionList <> "" AndAlso selectedQuestionList.EndsWith(".tpqx", StringComparison.CurrentCultureIgnoreCase) Then
                     Dim oSession As TTSession = Repository.LoadQuestionListFile(selectedQuestionList, Repository.WorkingQuestionListPath, True)
                     If oSession Is Nothing Then
-                        Repository.DisplayCorruptedFileMessage(selectedQuestionList) 'TTP-3269
+                        Repository.DisplayCorruptedFileMessage(selectedQuestionList)
                         Return
                     End If
                 End If
@@ -191,7 +191,7 @@ Public Class frmPollingManager
                 If selectedQuestionList <> "" Then
                     Dim oSession As TTSession = Repository.LoadQuestionListFile(selectedQuestionList, Repository.WorkingQuestionListPath, True)
                     If oSession Is Nothing Then
-                        Repository.DisplayCorruptedFileMessage(selectedQuestionList) 'TTP-3269
+                        Repository.DisplayCorruptedFileMessage(selectedQuestionList)
                         Return
                     End If
                 End If
@@ -215,7 +215,7 @@ Public Class frmPollingManager
                 Dim oSession As TTSession = Repository.LoadQuestionListFile(_selectedQuestionList, Repository.WorkingQuestionListPath, False)
 
                 If selectedQuestionList <> "" AndAlso oSession Is Nothing Then
-                    Repository.DisplayCorruptedFileMessage(_selectedQuestionList) 'TTP-3269
+                    Repository.DisplayCorruptedFileMessage(_selectedQuestionList)
                 ElseIf selectedQuestionList <> "" AndAlso Not selectedQuestionList.EndsWith(".tpqx", StringComparison.CurrentCultureIgnoreCase) Then
                     TTMsgBox.ShowForm(My.Resources.Localization.NotValidSelfPaced, MsgBoxStyle.OkOnly, "DraleZa", Nothing, "OK")
                 ElseIf selectedQuestionList <> "" AndAlso Not IO.File.Exists(selectedQuestionList) Then

@@ -200,7 +200,6 @@ Partial Public Class D2LServiceAdapter
         Dim devcount As Integer = 0
 
 
-        'SCP 133532
         host = lmsType.LMSUrl
 
         Try
@@ -247,7 +246,6 @@ Partial Public Class D2LServiceAdapter
                     fname = sel.Attributes("firstname").InnerText
                     lname = sel.Attributes("lastname").InnerText
                     Dim devs As String = sel.Attributes("deviceId").InnerText
-                    'SCP96322
                     Dim pEmail As String = sel.Attributes("email").Value
 
                     userid = xel.Attributes("userid").Value
