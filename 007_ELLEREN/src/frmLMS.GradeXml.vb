@@ -338,14 +338,14 @@ Partial Public Class frmLMS
                         AnswerNode = AppendNode(AnswersRootNode, "answer")
                         AppendNode(AnswerNode, "answerNumber", xq.AcceptableValue.ToString())
                         AppendNode(AnswerNode, "answerType", "numeric")
-                        AppendNode(AnswerNode, "correctValue", CType(xq, TTQuestion).ScoringInfo.Correct.ToString())
+                        AppendNode(AnswerNode, "correctValue", xq.ScoringInfo.Correct.ToString())
                     Case TTQuestionType.ShortAnswer
                         AnswerNode = AppendNode(AnswersRootNode, "answer")
                         ' IsValidPMQuestion allows exactly one keyword and requires it to be
                         ' numeric, which is why the answer is typed numeric here.
                         AppendNode(AnswerNode, "answerNumber", sa.Keywords(0))
                         AppendNode(AnswerNode, "answerType", "numeric")
-                        AppendNode(AnswerNode, "correctValue", CType(sa, TTQuestion).ScoringInfo.Correct.ToString())
+                        AppendNode(AnswerNode, "correctValue", sa.ScoringInfo.Correct.ToString())
                 End Select
 
                 Dim response As TTResponse = Nothing

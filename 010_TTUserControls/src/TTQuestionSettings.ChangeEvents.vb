@@ -20,7 +20,7 @@ Partial Public Class TTQuestionSettings
             Dim oTemp = CType(oExisting.Base, MatchingQuestion)
 
             If oTemp IsNot Nothing Then
-                If CType(oTemp, MultiChoiceQuestion).AllOrNothingScoring Then
+                If oTemp.AllOrNothingScoring Then
                     bShowAdvancedPoints = False
                 Else
                     'If any match points are overridden, show advanced points
@@ -46,7 +46,7 @@ Partial Public Class TTQuestionSettings
                     ' Each entry reads as bullet, ". ", then text, for example "A. Paris". The
                     ' array index equals the answer index, which SetMatchingControls relies on
                     ' when it sets SelectedIndex.
-                    answerChoices(j) = CType(oTemp, MultiChoiceQuestion).GetBullet(j) & ". " & answerChoice
+                    answerChoices(j) = oTemp.GetBullet(j) & ". " & answerChoice
                 Next
 
                 For i As Integer = 0 To oTemp.MatchCount - 1 Step 1
@@ -54,7 +54,7 @@ Partial Public Class TTQuestionSettings
                     ' 1.5 is at 105. The first argument is the 1-based row number used in the
                     ' control names.
                     AddMatch(CStr(i + 1), GetMatchDisplayBullet(i,
-                         CType(oTemp, MultiChoiceQuestion).BulletStyle), i * 35 * _scaleFactor.Height, bShowAdvancedPoints,
+                         oTemp.BulletStyle), i * 35 * _scaleFactor.Height, bShowAdvancedPoints,
                          answerChoices)
                 Next
 
@@ -246,7 +246,7 @@ Partial Public Class TTQuestionSettings
 
             If oMatching IsNot Nothing Then
                 'get the bullet style and set the combobox value
-                Select Case CType(oMatching, MultiChoiceQuestion).BulletStyle
+                Select Case oMatching.BulletStyle
                     Case TTBulletStyle.ALPHA_LOWER
                         cboBulletStyle.SelectedItem = "a, b, c, d"
                     Case TTBulletStyle.ALPHA_UPPER
@@ -259,11 +259,11 @@ Partial Public Class TTQuestionSettings
                         cboBulletStyle.SelectedItem = "A, B, C, D"
                 End Select
 
-                chkAllOrNothing.Checked = CType(oMatching, MultiChoiceQuestion).AllOrNothingScoring
+                chkAllOrNothing.Checked = oMatching.AllOrNothingScoring
 
                 'look at each of the matches, and if any are overridden, show the advanced points
                 Dim canShowAdvancedProperties As Boolean = False
-                If CType(oMatching, MultiChoiceQuestion).AllOrNothingScoring Then
+                If oMatching.AllOrNothingScoring Then
                     canShowAdvancedProperties = False
                 Else
                     For i As Integer = 0 To oMatching.MatchCount - 1 Step 1
@@ -458,7 +458,7 @@ Partial Public Class TTQuestionSettings
                             Else
                                 ' The placeholder shows what a match that is not overridden will
                                 ' score.
-                                tbPointsPerMatch.PlaceHolderText = CStr(CType(oExisting, TTQuestion).ScoringInfo.Correct)
+                                tbPointsPerMatch.PlaceHolderText = CStr(oExisting.ScoringInfo.Correct)
                                 tbPointsPerMatch.Text = ""
                             End If
                         End If
@@ -569,7 +569,7 @@ Partial Public Class TTQuestionSettings
                     Dim oMatching = CType(oExisting.Base, MatchingQuestion)
                     ' The style is set before the correct text is built, because the text is made
                     ' from GetBullet and must use the new bullets.
-                    CType(oMatching, MultiChoiceQuestion).BulletStyle = style
+                    oMatching.BulletStyle = style
 
                     sCorrect = GetMatchingCorrectText(oMatching)
                     ' The flag is held only while the event is raised, so property-change echoes
@@ -731,9 +731,9 @@ Partial Public Class TTQuestionSettings
 
                 If oExisting IsNot Nothing Then
                     If correct = True Then
-                        CType(oExisting, TTQuestion).ScoringInfo.KeywordValueType = TTValueType.Correct
+                        oExisting.ScoringInfo.KeywordValueType = TTValueType.Correct
                     Else
-                        CType(oExisting, TTQuestion).ScoringInfo.KeywordValueType = TTValueType.Incorrect
+                        oExisting.ScoringInfo.KeywordValueType = TTValueType.Incorrect
                     End If
                 End If
             ElseIf Me.oQuestion.TPQuestionType = TTQuestionType.Numeric Then
@@ -741,9 +741,9 @@ Partial Public Class TTQuestionSettings
 
                 If oExisting IsNot Nothing Then
                     If correct = True Then
-                        CType(oExisting, TTQuestion).ScoringInfo.KeywordValueType = TTValueType.Correct
+                        oExisting.ScoringInfo.KeywordValueType = TTValueType.Correct
                     Else
-                        CType(oExisting, TTQuestion).ScoringInfo.KeywordValueType = TTValueType.Incorrect
+                        oExisting.ScoringInfo.KeywordValueType = TTValueType.Incorrect
                     End If
                 End If
             End If
