@@ -304,7 +304,7 @@ Partial Public Class frmLMS
                 If Not checkauthentication Then
                     objILMSService = objLMSMangerClass.GetLMSAdapter(cboLMS.SelectedItem.ToString())
                     If oDescriptor IsNot Nothing Then
-                        oDescriptor.UserName = txtUname.Text.Trim().ToString()
+                        oDescriptor.UserName = txtUname.Text.Trim()
                         ' The password is trimmed like the other fields, so leading and trailing
                         ' spaces never reach the server.
                         oDescriptor.Password = txtPwd.Text.Trim()
@@ -351,7 +351,7 @@ Partial Public Class frmLMS
                         EnableDisableControlsWhilelogin_WRT(False)
                         If LoginToServer_WRT(Trim(txtServerName.Text)) Then
                             ' This tool saves no user name and no institution.
-                            help.SaveLoginInfo(cboLMS.SelectedItem.ToString(), "", txtServerName.Text.Trim(), "", CBool(chkRemInfo.Checked.ToString()))
+                            help.SaveLoginInfo(cboLMS.SelectedItem.ToString(), "", txtServerName.Text.Trim(), "", chkRemInfo.Checked)
                             ShowUpdateParticipantPanel()
                             RDBSession.Enabled = False
                         Else
@@ -414,7 +414,7 @@ Partial Public Class frmLMS
                     End If
                     ' selected_institute is expected to be set by Afterauthentication before this
                     ' branch is reached.
-                    help.SaveLoginInfo(cboLMS.SelectedItem.ToString(), txtUname.Text.Trim(), txtServerName.Text.Trim(), selected_institute.ToString(), CBool(chkRemInfo.Checked.ToString()))
+                    help.SaveLoginInfo(cboLMS.SelectedItem.ToString(), txtUname.Text.Trim(), txtServerName.Text.Trim(), selected_institute.ToString(), chkRemInfo.Checked)
                 End If
                 BtnBack.Enabled = True
                 btnCancel.Enabled = True
@@ -441,7 +441,7 @@ Partial Public Class frmLMS
         Dim instituteCount As Integer = BindInstitute()
         If instituteCount > 0 Then
             selected_institute = cboInstitution.SelectedItem.ToString()
-            help.SaveLoginInfo(cboLMS.SelectedItem.ToString(), txtUname.Text.Trim(), txtServerName.Text.Trim(), selected_institute.ToString(), CBool(chkRemInfo.Checked.ToString()))
+            help.SaveLoginInfo(cboLMS.SelectedItem.ToString(), txtUname.Text.Trim(), txtServerName.Text.Trim(), selected_institute.ToString(), chkRemInfo.Checked)
             If instituteCount = 1 Then
                 selected_institute = cboInstitution.SelectedItem.ToString()
                 If action = LMSActionType.Download Then
