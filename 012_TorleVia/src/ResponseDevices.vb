@@ -942,7 +942,7 @@ Module ResponseDevices
                     If newversion = "" OrElse Not IsNumeric(newversion) Then
                         bContains = False
                     End If
-                    'ENCE-1510: If the version exist but the question list is empty, then show the "This version is not available" message on the device.
+                    'If the version exist but the question list is empty, then show the "This version is not available" message on the device.
                     If bContains AndAlso (oTest.Version(newversion).QuestionCount = 0) Then bContains = False
                     If bContains Then
                         oInfo.Version = oTest.Version(newversion)
@@ -1189,7 +1189,7 @@ Module ResponseDevices
                     oQ = vq
                     oPart.ValidVersionRef = vr
 
-                    'ENCE-1665 MultipleAnswer Clear the all the responses, if new response comes
+                    'MultipleAnswer Clear the all the responses, if new response comes
                     If vq.TPQuestionType = TTQuestionType.MultiResponse OrElse
                         vq.TPQuestionType = TTQuestionType.MultiResponse OrElse
                         vq.TPQuestionType = TTQuestionType.PriorityRanking OrElse

@@ -255,7 +255,7 @@ Partial Public Class frmMainSelfPaced
 
         Dim ofrmPollMenu As New frmPollMenu()
 
-        'FB 31878 - Make myself modal so it doesn't behave badly
+        'Make myself modal so it doesn't behave badly
         If ControlModule.g_oSettings.ShowLoginWindow Then
             ' The login window is modal. Any result other than OK leaves the method, so no login
             ' event is logged and the timer settings stay unchanged.

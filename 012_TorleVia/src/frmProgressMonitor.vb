@@ -84,9 +84,6 @@ Public Class frmProgressMonitor
     ''' On form creation, setup the flag values for the GUI control,
     ''' setup the grid displays and start the timers that fill them.
     ''' </summary>
-    ''' <history>
-    ''' <revision version="8.3.0" date="2/20/2013">Fix for TP-714</revision>
-    ''' </history>
     Public Sub New(ByVal eActivePanel As frmProgressMonitor.ActivePanel)
 
         ' This call is required by the Windows Form Designer.
@@ -164,7 +161,7 @@ Public Class frmProgressMonitor
     '''   Sets the form's text
     ''' </summary>
     ''' <history>
-    '''   <revision date="02/26/2013" version="8.3.0">Works as is in languages other than English. TP-244.</revision>
+    '''   <revision date="02/26/2013" version="8.3.0">Works as is in languages other than English.</revision>
     ''' </history>
     Public Sub SetFormText()
         Me.Text = My.Resources.Localization.LiveResultsMonitor
@@ -412,8 +409,7 @@ Public Class frmProgressMonitor
     ''' Changed to call to R_S and delegate the population of the table via UpdateResponse
     ''' </remarks>
     ''' <history>
-    ''' <revision date="02/19/2013" version="8.3.0">Fixed incorrect response displaying within the individual monitor. TP-776.</revision>
-    ''' <revision date="04/24/2013" version="8.3.3">Fix for TP-1827</revision>
+    ''' <revision date="02/19/2013" version="8.3.0">Fixed incorrect response displaying within the individual monitor.</revision>
     ''' <revision date="06/13/2014" version="8.5.0">Fixed index for questions when versions are active and you open the live monitor</revision>
     ''' </history>
     Public Sub InitIndividualGrid()
@@ -430,7 +426,7 @@ Public Class frmProgressMonitor
             ' to have no rows; otherwise each participant would get a second row.
             Me.oPreviousResponders = New SortedList(Of String, String)
 
-            'fix (8.3.0): TP-776: Clear out all existing rows in the gridview to avoid incorrectly displaying cached data within the individual monitor
+            'fix (8.3.0): Clear out all existing rows in the gridview to avoid incorrectly displaying cached data within the individual monitor
             If m_oSession IsNot Nothing Then
                 'Create the new tables
                 Me.oTableLookup = New SortedList(Of Integer, Integer)
@@ -505,9 +501,6 @@ Public Class frmProgressMonitor
     ''' <summary>
     ''' Stop the initialization timer, and then call InitIndividualGrid
     ''' </summary>
-    ''' <history>
-    ''' <revision version="8.3.0" date="2/20/2013">Fix for TP-714</revision>
-    ''' </history>
     Private Sub oInitTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles oInitTimer.Tick
         ' The timer is stopped first, so the full grid load runs exactly once, even if it takes
         ' longer than the interval.
@@ -523,9 +516,6 @@ Public Class frmProgressMonitor
     ''' <remarks>
     ''' Gets queue items from R_S.  Processes each one.
     ''' </remarks>
-    ''' <history>
-    ''' <revision version="8.3.2" date="8/23/2013">Fix for TP-744</revision>
-    ''' </history>
     Private Sub oUpdateTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles oUpdateTimer.Tick
         'We begin by capturing the current time we enter this sub
         Dim dTimeEntered As Date = Now
@@ -539,7 +529,7 @@ Public Class frmProgressMonitor
                     ProcessEvent(oEventQueue.Dequeue)
                 End While
             End If
-            'fix (8.3.2): TP-744: The application must 'process' the next UI event in the Main UI's Event Queue to allow for the thread 
+            'fix (8.3.2): The application must 'process' the next UI event in the Main UI's Event Queue to allow for the thread 
             '           to respond to all Queued UI events from previous operations in a timely manner.
             Application.DoEvents()
         Catch ex As Exception
@@ -589,7 +579,7 @@ Public Class frmProgressMonitor
     ''' Over ride the cell formatting to display the correct bit of stuff as the response
     ''' </summary>
     ''' <history>
-    ''' <revision version="8.5.0" date="5/12/2014">TP-2792 Work with versions when finding response.</revision>
+    ''' <revision version="8.5.0" date="5/12/2014">Work with versions when finding response.</revision>
     ''' </history>
     Private Sub dgvIndividual_CellFormatting(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles dgvIndividual.CellFormatting
 
@@ -741,11 +731,10 @@ Public Class frmProgressMonitor
         Me.dgvOverall.Rows.Add(20)
         If m_oSession.HasVersions Then
             For i = 0 To m_oSession.VersionCount - 1
-                'TP-510
                 'This needed to be in place since we need some means to confirm that all rows have been added and we have something to reference when sorting and such and such
                 Me.dgvOverall.Rows(i).Tag = m_oSession.Version(i).Code
 
-                'fix (8.3.0):TP-243: Display the version string with a space between "Version" and the version number
+                'fix (8.3.0): Display the version string with a space between "Version" and the version number
                 Me.dgvOverall.Rows(i).Cells(0).Value = ControlModule.DisplayString(My.Resources.Localization.VersionSpaceNumber, m_oSession.Version(i).Code)
                 Me.dgvOverall.Rows(i).Cells(0).Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                 Me.dgvOverall.Rows(i).Cells(1).Style.Alignment = DataGridViewContentAlignment.MiddleCenter
@@ -770,7 +759,7 @@ Public Class frmProgressMonitor
     ''' average score.
     ''' </summary>
     ''' <history>
-    ''' <revision date="12/9/2015" version="8.9.1" for="TTP-2448">
+    ''' <revision date="12/9/2015" version="8.9.1">
     ''' Added handling for Participation Scoring for bottom bar components; generating string for displaying average score
     ''' </revision>
     ''' </history>
@@ -845,10 +834,10 @@ Public Class frmProgressMonitor
             iResponseCountAverage = CDbl(iResponseCountTotal) / CDbl(m_oSession.RespondedVersionCount)
         End If
 
-        'TP-538 I found this later in the Adament Thread code, and figured I fix it here
+        'I found this later in the Adament Thread code, and figured I fix it here
         'if the initialization flag is active, do NOT invoke here.
 
-        'TP-1465: The counts are not updating correctly for the overall tab.
+        'The counts are not updating correctly for the overall tab.
 
         ' Update the UI
         If bInitializing Then
@@ -880,7 +869,7 @@ Public Class frmProgressMonitor
     ''' </summary>
     ''' <param name="oProgress">The progress object to be added</param>
     ''' <history>
-    ''' <revision version="8.3.2" date="09/13/2013">TP-1375: Fixed the Polling Monitor for external monitors display issue.
+    ''' <revision version="8.3.2" date="09/13/2013">Fixed the Polling Monitor for external monitors display issue.
     ''' </revision>
     ''' </history>
     Public Sub QueueEvent(oProgress As AKProgress)
@@ -899,8 +888,7 @@ Public Class frmProgressMonitor
     ''' </summary>
     ''' <param name="oProgress">The delta update event to be processed</param>
     ''' <history>
-    ''' <revision date="11/25/2015" version="8.9.1">work with TTP-2448</revision>
-    ''' <revision date="04/09/2015" version="8.8.0">TTP-2621 work with versions</revision>
+    ''' <revision date="04/09/2015" version="8.8.0">work with versions</revision>
     ''' </history>
     Private Sub ProcessEvent(ByVal oProgress As AKProgress)
         If Not Me.IsDisposed AndAlso oProgress IsNot Nothing Then
@@ -914,7 +902,7 @@ Public Class frmProgressMonitor
                     ' update, including one with no participant, goes through AddParticipantInfo,
                     ' which ignores rows it cannot place.
                     If oProgress.Participant IsNot Nothing AndAlso oProgress.Participant.TestSubmitStatus = TTSubmitStatus.NoSubmit Then
-                        'TTG-1592 we need to remove this user from the grid because we got the command to remove them!
+                        'we need to remove this user from the grid because we got the command to remove them!
                         RemoveParticipantFromGrid(oProgress.Participant)
                     Else
                         AddParticipantInfo(oProgress.Participant)
@@ -935,9 +923,6 @@ Public Class frmProgressMonitor
     ''' </summary>
     ''' <param name="oParticipant">The participant</param>
     ''' <returns>The row index of the participant's row</returns>
-    ''' <history>
-    ''' <revision date="04/31/2014" version="8.5.0">Fix for TTP-2369</revision>
-    ''' </history>
     Private Function FindPartMatch(ByVal oParticipant As TTParticipant) As Integer
         Dim i As Integer
 
@@ -987,7 +972,7 @@ Public Class frmProgressMonitor
                 Dim iOldPartID As Integer = oTableLookup.IndexOfValue(iRow)
                 oTableLookup.RemoveAt(iOldPartID)
 
-                'TP-510 we need to add this to its device representative.
+                'we need to add this to its device representative.
                 oTableLookup.Add(oParticipant.Key, iRow)
 
             End If
@@ -1075,13 +1060,12 @@ Public Class frmProgressMonitor
     ''' </summary>
     ''' <param name="oParticipant">The participant to be added to the grid</param>
     ''' <history>
-    ''' <revision date="12/9/2015" version="8.9.1" for="TTP-2448">
+    ''' <revision date="12/9/2015" version="8.9.1">
     ''' Updated CalculatedPoints string for Participation Scoring
     ''' </revision>
-    ''' <revision date="07/23/2015" version="8.7.0" for="TTP-2496">
+    ''' <revision date="07/23/2015" version="8.7.0">
     ''' Added code to show "-" in the progress column if non-anonymous or if there is a score.
     ''' </revision>
-    ''' <revision date="04/31/2014" version="8.5.0">Fix for TTP-2369</revision>
     ''' </history>
     Private Sub AddParticipantInfo(ByVal oParticipant As TTParticipant)
         ' should this check for validity here? Or someplace else like client link? I say here. Lets do it at the service level so it's easy on the client
@@ -1118,11 +1102,11 @@ Public Class frmProgressMonitor
     ''' question that have occured prior to activation being populated.
     ''' </param>
     ''' <history>
-    ''' <revision date="01/30/2015" version="8.8.1" for="TP-2434">
+    ''' <revision date="01/30/2015" version="8.8.1">
     ''' Fixed bug in the individual progress tab when answers show up on the "next qustions" after a student clobbers a previous, submitted response.
     ''' </revision>
-    ''' <revision date="08/30/2013" version="8.4.1">Updated AddParticipantInfo function for TP-1273</revision>
-    ''' <revision date="09/17/2013" version="8.4.1">TP-1194 work with answers instead of values</revision>
+    ''' <revision date="08/30/2013" version="8.4.1">Updated AddParticipantInfo function</revision>
+    ''' <revision date="09/17/2013" version="8.4.1">work with answers instead of values</revision>
     ''' </history>
     Private Sub AddResponse(ByVal oParticipant As TTParticipant,
                             ByVal oResponse As TTResponse,
@@ -1134,16 +1118,16 @@ Public Class frmProgressMonitor
         If (iRow >= 0) Then
             ' A question index whose column does not exist skips the whole update. That includes
             ' the status, progress and score for this participant.
-            If ((iQuestionIndex + 10) < Me.IndividualData.Columns.Count) Then 'TP-1028 boundary validation. Index out of bounds happens because one is an index and the other is a count, start them both at the same place to validate
-                ' set the version number here now that we know we have a participant with data to show. TP-1231
-                'TTP-2434: Make sure the version does not change when a response is reset. Otherwise this moves a response to
+            If ((iQuestionIndex + 10) < Me.IndividualData.Columns.Count) Then 'boundary validation. Index out of bounds happens because one is an index and the other is a count, start them both at the same place to validate
+                ' set the version number here now that we know we have a participant with data to show.
+                'Make sure the version does not change when a response is reset. Otherwise this moves a response to
                 '          the next question. This can cause a shift in the response slide for the participant in the grid. 
                 Me.IndividualData.Rows(iRow).Item(6) = GetVersionNumber(oParticipant)
 
                 'We need to reuse the function to set REsponseDevices.ParticipationScoringEnabled
-                Dim varRespQuestion As ITTMultiChoiceQuestion = Nothing  'TP-1273 For Participation Scoring in Individual Visual Data
+                Dim varRespQuestion As ITTMultiChoiceQuestion = Nothing  'For Participation Scoring in Individual Visual Data
 
-                If oResponse IsNot Nothing Then  'TP-1273 For Participation Scoring in Individual Visual Data
+                If oResponse IsNot Nothing Then  'For Participation Scoring in Individual Visual Data
                     If oResponse.Question IsNot Nothing AndAlso ((CType(oResponse.Question.BaseQuestionType, TTQuestionType) = TTQuestionType.SingleResponse) Or (CType(oResponse.Question.BaseQuestionType, TTQuestionType) = TTQuestionType.SingleResponse)) Then
                         varRespQuestion = oResponse.Question
                     End If
@@ -1151,7 +1135,7 @@ Public Class frmProgressMonitor
                     ' Anonymous sessions, responses without a question, and choice questions with
                     ' no answer defined cannot be judged. A non-empty response to any of these
                     ' shows the circled slash instead of a right or wrong mark.
-                    If (m_oSession.IsAnonymous OrElse oResponse.Question Is Nothing OrElse (varRespQuestion IsNot Nothing AndAlso varRespQuestion.AnswerCount = 0)) Then  'TP-1273 Added OrElse (varRespQuestion IsNot Nothing AndAlso varRespQuestion.AnswerCount = 0)
+                    If (m_oSession.IsAnonymous OrElse oResponse.Question Is Nothing OrElse (varRespQuestion IsNot Nothing AndAlso varRespQuestion.AnswerCount = 0)) Then  'Added OrElse (varRespQuestion IsNot Nothing AndAlso varRespQuestion.AnswerCount = 0)
                         If oResponse.Response = "" Then
                             Me.IndividualData.Rows(iRow).Item(iQuestionIndex + 10) = "-"
                         Else
@@ -1204,7 +1188,7 @@ Public Class frmProgressMonitor
                 End If
 
 
-                'TP-510 Make sure you suplly the generic id, so that participants can be identified.
+                'Make sure you suplly the generic id, so that participants can be identified.
                 'The first time a participant responds, add a "-" to every empty response cell.
 
                 If Me.oPreviousResponders.ContainsKey(ControlModule.GetParticipantDeviceID(oParticipant)) = False Then
@@ -1356,7 +1340,7 @@ Public Class frmProgressMonitor
     ''' <param name="oParticipant">The participant to get the version of.</param>
     ''' <returns>The version of the participant</returns>
     ''' <history>
-    ''' <revision date="04/15/2013" version="8.3.3">Work with Surge (versions)(task 404110)</revision>
+    ''' <revision date="04/15/2013" version="8.3.3">Work with Surge (versions)</revision>
     ''' </history>
     Private Function GetVersionNumber(ByVal oParticipant As TTParticipant) As String
         ' A participant without a version shows an empty version cell.
