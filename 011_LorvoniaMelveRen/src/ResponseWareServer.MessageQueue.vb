@@ -48,18 +48,15 @@ Partial Public Class ResponseWareServer
             ' empty.
             While Me._criticalMessageQueue.Count > 0
                 message = Me._criticalMessageQueue.Dequeue()
-                Dim waitSeconds2 = (Now - message.CreationTime).TotalMilliseconds
                 Me.HandleMessage(request, message)
             End While
 
             If Me._nonCriticalMessageQueue.Count > 0 Then
                 message = Me._nonCriticalMessageQueue.Dequeue()
-                Dim waitSeconds2 = (Now - message.CreationTime).TotalMilliseconds
                 Me.HandleMessage(request, message)
             ElseIf Me._participantAlerts.Count > 0 Then
                 ' limit the number of messages to get everyone..
                 Dim participantAlertMessage = New ParticipantAlertMessage(Me._sessionId)
-                Dim start As DateTime = Now
                 ' A throttle of zero or less adds no alerts, so the message goes out empty and
                 ' the queue never drains. The throttle must be at least 1 before alerts are
                 ' queued.

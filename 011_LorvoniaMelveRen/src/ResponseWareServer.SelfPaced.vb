@@ -347,7 +347,6 @@ Partial Public Class ResponseWareServer
                         howMany += 1
                         assignment.AddAssignment(_testAssignmentQueue.Dequeue)
                     Loop
-                    Dim time1 = Now
 
                     Dim err As ResponseWareException = handler.HandleMessage(assignment)
                     If err IsNot Nothing Then
@@ -543,15 +542,13 @@ Partial Public Class ResponseWareServer
 
     Private Function CreateNumericRequest(deviceId As String, text As String, fieldId As String, defaultValue As String, errorText As String) As ParamRequest
 
-        Dim request As ParamRequest = CreateParamRequest(deviceId, "NUMERIC", text, fieldId, defaultValue, errorText)
-        Return request
+        Return CreateParamRequest(deviceId, "NUMERIC", text, fieldId, defaultValue, errorText)
     End Function
 
     Private Function CreateTextRequest(deviceId As String, text As String, fieldId As String, defaultValue As String,
                                        errorText As String) As ParamRequest
 
-        Dim request As ParamRequest = CreateParamRequest(deviceId, "ALPHA_NUMERIC", text, fieldId, defaultValue, errorText)
-        Return request
+        Return CreateParamRequest(deviceId, "ALPHA_NUMERIC", text, fieldId, defaultValue, errorText)
     End Function
 
     Private Function CreateChoiceRequest(deviceId As String, text As String, fieldId As String, defaultValue As String,
