@@ -121,7 +121,7 @@ Partial Public Class ResponseWareServer
             If recovery <> ResponseWareSelfPaced.RecoveryResult.Success Then
                 ' A RecoveryResult is offset into the error codes, so a recovery value of 3 is
                 ' reported as code 453.
-                result = ResponseWareResult.CreateFailure(CType(450 + recovery, ErrorCodes), Nothing)
+                result = ResponseWareResult.CreateFailure(CType(ErrorCodes.SELF_PACED_SESSION + recovery, ErrorCodes), Nothing)
             Else
                 Dim waitingMessage As String = ""
                 Dim questionIdsRequest As GetSelfPacedQuestionIds
@@ -146,7 +146,7 @@ Partial Public Class ResponseWareServer
                 End Try
 
                 If result.Success AndAlso recovery <> ResponseWareSelfPaced.RecoveryResult.Success Then
-                    result = ResponseWareResult.CreateFailure(CType(450 + recovery, ErrorCodes), Nothing)
+                    result = ResponseWareResult.CreateFailure(CType(ErrorCodes.SELF_PACED_SESSION + recovery, ErrorCodes), Nothing)
                 End If
             End If
         Catch ex As ResponseWareException
@@ -375,7 +375,7 @@ Partial Public Class ResponseWareServer
         End Try
 
         If recovery <> ResponseWareSelfPaced.RecoveryResult.Success Then
-            result = ResponseWareResult.CreateFailure(CType(450 + recovery, ErrorCodes), Nothing)
+            result = ResponseWareResult.CreateFailure(CType(ErrorCodes.SELF_PACED_SESSION + recovery, ErrorCodes), Nothing)
         Else
             assignmentsResponse = New GetVersionAssignmentsResponse
             Try
@@ -403,7 +403,7 @@ Partial Public Class ResponseWareServer
             ' The code arithmetic is the same as in TryReclaimSelfPacedSession: 450 plus the
             ' recovery value.
             If recovery <> ResponseWareSelfPaced.RecoveryResult.Success Then
-                result = ResponseWareResult.CreateFailure(CType(450 + recovery, ErrorCodes), Nothing)
+                result = ResponseWareResult.CreateFailure(CType(ErrorCodes.SELF_PACED_SESSION + recovery, ErrorCodes), Nothing)
             Else
                 result = ResponseWareResult.CreateSuccess()
             End If
