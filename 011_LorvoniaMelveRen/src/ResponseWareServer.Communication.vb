@@ -130,8 +130,8 @@ Partial Public Class ResponseWareServer
                 ElseIf response.StatusCode = HttpStatusCode.BadRequest Then
                     'Don't throw error for bad request as it is managed and fed back to ResponseWare for correction
                     body = ReadResponseStream(response)
-                    Dim ewEx As TurningCommEvent = JsonConvert.DeserializeObject(Of TurningCommEvent)(body, _responsewareJsonConverter, _jsonDateConverter)
-                    resultException = ResponseWareException.GetErrorResult(ewEx)
+                    Dim errorEvent As TurningCommEvent = JsonConvert.DeserializeObject(Of TurningCommEvent)(body, _responsewareJsonConverter, _jsonDateConverter)
+                    resultException = ResponseWareException.GetErrorResult(errorEvent)
                 ElseIf (response.StatusCode < HttpStatusCode.OK) Or (response.StatusCode >= HttpStatusCode.MultipleChoices) Then
                     'Define the exception to throw based upon the status of the response
                     Select Case (response.StatusCode)
