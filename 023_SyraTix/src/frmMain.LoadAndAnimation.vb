@@ -219,7 +219,7 @@ Partial Public Class frmMain
     ''' oResultsForm with a new instance.
     ''' </summary>
     Private Sub FixResultsForm()
-        'VSTS 50471 - Only need to create results once and leave invisible for voting.
+        'Only need to create results once and leave invisible for voting.
         ControlModule.oResultsForm = New frmResults(g_oSettings)
         ControlModule.oResultsForm.Opacity = 0
         ControlModule.oResultsForm.Show()

@@ -90,7 +90,6 @@ Partial Public Class frmMain
         mnuCloseQuestionList.Enabled = False
         mnuSelectedQuestionList.Text = My.Resources.Localization.ListColon & " " & My.Resources.Localization.None
         TTQuestionInfo.QuestionInfo.HideQuestionInfo()
-        ' 4.8.271  Really Fix 0002744
         If m_ofrmPresentation IsNot Nothing Then
             m_ofrmPresentation.Close()
         End If
@@ -137,7 +136,7 @@ Partial Public Class frmMain
 
     Private Sub mnuMain_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
         ' If the form has n Keyboard.DoubleClick events it doesn't fire mnuMain_Paint correctly
-        ' for every open up the TP menu.  Bug 251
+        ' for every open up the TP menu.
         Application.DoEvents()
 
     End Sub
@@ -310,7 +309,7 @@ Partial Public Class frmMain
     ''' take focus, focus goes to the first open form that can, and the loop stops there.
     ''' </summary>
     Private Sub frmMain_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs)
-        'bring focus back to TPAW if its window is active window    Bug 631
+        'bring focus back to TPAW if its window is active window
         'restored from being accidently grayed out by no-focus screen saver
         If TopMost <> CanFocus Then
             TopMost = CanFocus

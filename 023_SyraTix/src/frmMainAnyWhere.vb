@@ -133,7 +133,7 @@ Partial Public Class frmMainAnyWhere
     ''' question list row is shown.
     ''' </summary>
     Private Const FORM_EXPANDED_HEIGHT_QUESTIONLIST As Integer = 142  ' THIS IS THE CONSTANT BECAUSE OF THE DRAGON BUTTONS SHOWN
-    Private Const FORM_EXPANDED_HEIGHT As Integer = 115   ' PT# 2924 New Session Window is resizing by size change factor issue - so made form expand height constant
+    Private Const FORM_EXPANDED_HEIGHT As Integer = 115   ' New Session Window is resizing by size change factor issue - so made form expand height constant
 
     Private scaleFactor As SizeF
 

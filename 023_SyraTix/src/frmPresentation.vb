@@ -336,7 +336,7 @@ Public Class frmPresentation
 
                 ' When polling stops, a visible window redraws the current question with its own
                 ' correct-answer setting.
-                If Me.Visible AndAlso 'BUG 4893 - Show the correct answer indicator for the previous question if new one is about to be asked
+                If Me.Visible AndAlso 'Show the correct answer indicator for the previous question if new one is about to be asked
                         AnyWhereObject.CurrentQuestion IsNot Nothing Then
                     DisplayQuestion(AnyWhereObject.CurrentQuestion, AnyWhereObject.CurrentQuestion.Base.UseCorrectAnswerIndicator)
                 End If

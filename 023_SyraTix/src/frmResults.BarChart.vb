@@ -28,7 +28,7 @@ Partial Public Class frmResults
 		' **
 		' **	DrawRects() IS THE ROUTINE THAT DRAWS HORIZONTAL BAR CHARTS. HOWEVER, THE VERY ROUTINE IS ALSO USED TO
 		' **	CONSTRUCT VERTICAL BAR CHARTS. ON FIRST AND SECOND REVIEW, THE MOST LOGICAL THING MIGHT HAVE BEEN TO CHECK
-		' **	THE CHART TYPE (HORIZONTAL/VERTICAL) AND CALL ONE OF TWO ROUTINES. NOT SO. (MM-58)
+		' **	THE CHART TYPE (HORIZONTAL/VERTICAL) AND CALL ONE OF TWO ROUTINES. NOT SO.
 		' **
 		' **********************************************************************************************************
 
@@ -226,7 +226,7 @@ Partial Public Class frmResults
 			End If
 
 			If bFlip Then													' ** IF FLIPPED ...
-				If m_bRightToLeft Then										' ****!!!! MM-202
+				If m_bRightToLeft Then
 					pStart = New Point(50, CInt(nStopY - 5))				' ** LOCATION OF BASE OF Y AXIS (CORRECT LOCATION FOR NORMAL DATA)
 				Else
 					pStart = New Point(5, CInt(nStopY - 5))					' ** LOCATION OF BASE OF Y AXIS (CORRECT LOCATION FOR NORMAL DATA)
@@ -237,7 +237,6 @@ Partial Public Class frmResults
 				pStart = New Point(5, 5)									' ** LOCATION OF BASE OF Y AXIS
 				pEdge = oZeroPoint
 			End If
-			'                                                       MM-412
 			'*** CODE PATCH INCLUDED IN ORDER TO ACCOMMODATE REDUCTIONS IN BAR CHART SIZE SUCCEEDING THE DROPDOWN LEGEND CONTROL INTEGRATION
 			nStopX -= 30
 			nStopY -= 5
@@ -494,7 +493,7 @@ Partial Public Class frmResults
 				nStopY -= 2
 			End If
 
-			' ** BOTTOM BUFFER ' ** MM-16
+			' ** BOTTOM BUFFER
 			If nStopY < 0 Then nStopY = 0
 
 			If nExtreme > 0 Then
@@ -618,7 +617,7 @@ Partial Public Class frmResults
 				' Only the left-to-right format sets NoWrap, so right-to-left labels may wrap
 				' inside their box.
 				If m_bRightToLeft Then
-					nvSEngine = New StringFormat(StringFormatFlags.DirectionRightToLeft)					' ****!!!! MM-202
+					nvSEngine = New StringFormat(StringFormatFlags.DirectionRightToLeft)
 					nvSEngine.Alignment = StringAlignment.Far
 					nvSEngine.LineAlignment = StringAlignment.Near
 				Else
@@ -653,7 +652,7 @@ Partial Public Class frmResults
 							xForm.RotateAt(-45, New Point(CInt(pStart.X - (nBarWidth * 0.5) + (nCounter3 * nBarWidth) + (nCounter3 * 2) * nXSpacing + nXSpacing + nExtrapolatedBarWidth + nStaggeredHorizontalSpacing), pStart.Y))
 							lpDPATH.Transform(xForm)
 							e.Graphics.FillPath(Brushes.Black, lpDPATH)
-							' *** MODIFIED DATES: JULY 2014 MM-12
+							' *** MODIFIED DATES: JULY 2014
 						Next
 					End If
 				Else

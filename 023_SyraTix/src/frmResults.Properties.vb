@@ -34,7 +34,7 @@ Partial Public Class frmResults
     ''' Public field behind the EditMode property, which reads and writes it directly and does not
     ''' hold its own copy.
     ''' </summary>
-    Public m_bEditMode As Boolean = False ' TF-5202 - don't use the API EditMode for the local edit status
+    Public m_bEditMode As Boolean = False ' don't use the API EditMode for the local edit status
 
     Public Property EditMode() As Boolean
         Get
@@ -49,7 +49,6 @@ Partial Public Class frmResults
         End Set
     End Property
 
-    'TF-2064
     Private m_bCaptureChartSize As Boolean = False
 
     Private bFlip As Boolean = True

@@ -60,7 +60,7 @@ Partial Public Class frmResults
                 Else
                     bTable.BackColor = Color.WhiteSmoke
                 End If
-                If column Mod 2 = 0 Then 'BugID 467
+                If column Mod 2 = 0 Then
                     oAnswerLabels(iAnswer) = lblTable
                     lblTable.TextAlign = ContentAlignment.MiddleLeft
                     ' Fewer than six answers leaves the extra rows as empty labels. They still
@@ -174,12 +174,12 @@ Partial Public Class frmResults
                 oCorrectValue.Font = Me.m_Settings.TableFont
                 oCorrectValue.AutoEllipsis = True
                 oCorrectValue.Text = m_CorrectValue
-            End If  'Task #116 Changes to Keywords 
+            End If  'Changes to Keywords 
 
             If Not oMatchCountLabel Is Nothing Then
                 oMatchCountLabel.Font = Me.m_Settings.TableFont
                 oMatchCountLabel.Text = m_MatchCount
-            End If  'Task #115 Changes to Keywords 
+            End If  'Changes to Keywords 
         Else
             For i = 0 To 5 Step 1
                 If Not oAnswerLabels(i) Is Nothing AndAlso Not oCountLabels(i) Is Nothing Then
@@ -195,7 +195,7 @@ Partial Public Class frmResults
                 End If
 
             Next
-            'Task #116 Changes to Keywords 
+            'Changes to Keywords 
             If Not oCorrectValue Is Nothing Then
                 oCorrectValue.Font = Me.m_Settings.TableFont
                 oCorrectValue.Text = ""
@@ -315,7 +315,7 @@ Partial Public Class frmResults
         PopulateFastestResponders()
         DisplayControls()
         ResumeLayout()
-        'BugID 475 for fastest responder 
+        'for fastest responder 
 
     End Sub
 
@@ -358,7 +358,6 @@ Partial Public Class frmResults
         End Try
 
 
-        'Launch2010- Fix for Bug1990
         If Not lst Is Nothing Then
             pnlLeaderBoard.Controls.Clear()
             For iteration = 0 To 19 '--Do 20 iterations
@@ -559,7 +558,6 @@ Partial Public Class frmResults
 
         Turning.Repository.Analytics.PollingSession.used_fastest_responder = True
 
-        'Launch2010- Fix for Bug2027, 2028, 2029
         If Not Me.m_oQuestion Is Nothing Then
             ' Passing DisplayCorrectRespondersOnly limits the list to correct answers when that
             ' setting is on.
