@@ -32,14 +32,14 @@ Partial Public Class frmResults
 		' **
 		' **********************************************************************************************************
 
-		Dim nFont As Font = CType(m_Settings, TTChart.ITTChartSettings).TableFont
+		Dim nFont As Font = m_Settings.TableFont
 		' Bars take colours from these ten entries by index, so m_oElements must hold at most
 		' ten values.
-		Dim lColors() As Color = {CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(0), CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(1), CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(2), CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(3), CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(4), _
-		 CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(5), CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(6), CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(7), CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(8), CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(9)}
+		Dim lColors() As Color = {m_Settings.AWChartColors(0), m_Settings.AWChartColors(1), m_Settings.AWChartColors(2), m_Settings.AWChartColors(3), m_Settings.AWChartColors(4), _
+		 m_Settings.AWChartColors(5), m_Settings.AWChartColors(6), m_Settings.AWChartColors(7), m_Settings.AWChartColors(8), m_Settings.AWChartColors(9)}
 
 		Dim bStacked As Boolean = False										' ** REFERENCES ITTChartSettings
-		If CType(m_Settings, TTChart.ITTChartSettings).AWChartType = TTChart.ITTChartSettings.TTChartType.Bar3D Then
+		If m_Settings.AWChartType = TTChart.ITTChartSettings.TTChartType.Bar3D Then
 			bStacked = True
 		End If
 
@@ -84,7 +84,7 @@ Partial Public Class frmResults
 				lPercentTrends(nCounter) = "0"
 			Next
 		Else
-			Select Case CType(m_Settings, TTChart.ITTChartSettings).AWChartValueFormat
+			Select Case m_Settings.AWChartValueFormat
 				Case TTChart.ITTChartSettings.DataValueFormat.NoDecimal
 					' Counts are padded on the left to the digit count of the largest value.
 					' For example, with nExtreme 125 the value 7 becomes "  7".
@@ -423,7 +423,7 @@ Partial Public Class frmResults
 
 			' Formats outside these four cases leave nSizeOfLabel at the size of the last axis
 			' label measured above.
-			Select Case CType(m_Settings, TTChart.ITTChartSettings).AWChartValueFormat
+			Select Case m_Settings.AWChartValueFormat
 				Case TTChart.ITTChartSettings.DataValueFormat.NoDecimal
 					nSizeOfLabel = e.Graphics.MeasureString(sTestLabel2, nFont)
 
@@ -447,7 +447,7 @@ Partial Public Class frmResults
 			nTextOffset = CDbl((nBarWidth + xTranslationForAngle(nBarDisplacement, nBarDepth)) / 2 - nMaxTextWidth / 2)
 
 			If bStacked = True Then
-				Select Case CType(m_Settings, TTChart.ITTChartSettings).AWChartValueFormat
+				Select Case m_Settings.AWChartValueFormat
 					Case TTChart.ITTChartSettings.DataValueFormat.NoDecimal
 						nTextOffset -= 5
 
@@ -458,7 +458,7 @@ Partial Public Class frmResults
 					Case TTChart.ITTChartSettings.DataValueFormat.TwoDecimals
 				End Select
 			Else
-				Select Case CType(m_Settings, TTChart.ITTChartSettings).AWChartValueFormat
+				Select Case m_Settings.AWChartValueFormat
 					Case TTChart.ITTChartSettings.DataValueFormat.NoDecimal
 						nTextOffset -= 10
 
