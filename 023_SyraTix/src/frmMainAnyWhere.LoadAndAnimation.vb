@@ -342,16 +342,16 @@ Partial Public Class frmMainAnyWhere
                 gbPoll.Visible = False
                 ' The taller height is used only when a non-empty question list is shown.
                 If Not AnywhereObject.QuestionList Is Nothing AndAlso AnywhereObject.QuestionList.QuestionCount <> 0 AndAlso Me.mnuViewQuestionList.Checked Then
-                    targetHeight = 142 * scaleFactor.Height
+                    targetHeight = FORM_EXPANDED_HEIGHT_QUESTIONLIST * scaleFactor.Height
                 Else
-                    targetHeight = 115 * scaleFactor.Height
+                    targetHeight = FORM_EXPANDED_HEIGHT * scaleFactor.Height
                 End If
 
                 tExpand = New Windows.Forms.Timer
                 tExpand.Interval = CInt(kLEFT_TICK)
                 AddHandler tExpand.Tick, AddressOf moveLeftAndDown
 
-                targetWidth = 256 * scaleFactor.Width
+                targetWidth = FORM_EXPANDED_WIDTH * scaleFactor.Width
                 wFrameRate = (targetWidth - Me.Width) / tExpand.Interval
                 targetLeft = Me.Left - (targetWidth - w)
                 lFrameRate = (targetLeft - Me.Left) / tExpand.Interval
@@ -586,8 +586,8 @@ Partial Public Class frmMainAnyWhere
 
 
             gbExpand.Location = New Point(gbExpand.Location.X, gbExpand.Location.Y + 2)
-            gbPoll.Size = New System.Drawing.Size(111 * scaleFactor.Width, 53 * scaleFactor.Height)
-            btnPoll.Size = New System.Drawing.Size(91 * scaleFactor.Width, 51 * scaleFactor.Height)
+            gbPoll.Size = New System.Drawing.Size(POLL_GROUP_EXPANDED_WIDTH * scaleFactor.Width, 53 * scaleFactor.Height)
+            btnPoll.Size = New System.Drawing.Size(POLL_BUTTON_EXPANDED_WIDTH * scaleFactor.Width, 51 * scaleFactor.Height)
             btnPoll.Highlight = True
             btnPoll.Location = New System.Drawing.Point(0, 2 * scaleFactor.Height)
             If AnywhereObject.IsPolling Then
