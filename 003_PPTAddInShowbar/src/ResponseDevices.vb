@@ -180,11 +180,11 @@ Module ResponseDevices
                 End If
 
                 If oLastQuestion.IsReadOnly Then
-                    ControlModule.m_oSession.IsReadOnly = True                          'PPT-413
+                    ControlModule.m_oSession.IsReadOnly = True
                 End If
 
                 If oLastQuestion.IncludeinParticipantList Then
-                    oLastQuestion.AddToParticipantList()                    'WR-16 
+                    oLastQuestion.AddToParticipantList()
                 End If
                 ControlModule.m_oSession.MakeDirty()
                 If UseSimulated Then ControlModule.m_oSession.Simulated = True
@@ -645,14 +645,14 @@ Module ResponseDevices
         ' Unknown responders are created with their user data; known ones just have their data
         ' updated.
         If ControlModule.m_oSession.Responder(DeviceID) Is Nothing Then
-            '-- Moved to new device (PPT-588)
+            '-- Moved to new device
             'Our session is best suited to deal with the devices. He's got all the tables required
             'and logic used to validate and otherwise mess with devices. The response source has some as well but 
             'it's not sole purpose in life is to invalidate and link up new devices like the session does. 
             'He'll determine if it's legal and if so he will initialize it if needed.
             ControlModule.m_oSession.AddResponder(DeviceID, FirstName, LastName, UserInfo, email)
         Else
-            ' Moved to new device (PPT-588)
+            ' Moved to new device
             ControlModule.m_oSession.Responder(DeviceID).AddUserData(FirstName, LastName, UserInfo, email)
         End If
 

@@ -76,7 +76,7 @@ Module ResponseGrids
             m_oGrid = New frmResponseGrid(g_oSettings, frmResponseGrid.TTSettingsType.ShowBar)
         End If
 
-        ' TT-252 Make sure the response grid has the current settings. Don't change the position.
+        ' Make sure the response grid has the current settings. Don't change the position.
         m_oGrid.UpdateSettings()
 
         m_oGrid.SetDisplayType(g_oSettings.TPCellText)

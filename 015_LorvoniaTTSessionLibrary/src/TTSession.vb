@@ -382,7 +382,7 @@ Partial Public Class TTSession
             Dim response = singleQuestion.Responses(newParticipantDevice)
             Dim hist = singleQuestion.ResponseHistory(newParticipantDevice)
             If response IsNot Nothing OrElse hist IsNot Nothing Then
-                'COLA-776 gathering & disposing wager for both devices
+                'gathering & disposing wager for both devices
                 Dim wager As TTWager = singleQuestion.Wager
                 If wager IsNot Nothing Then
                     wager.DeleteWager(originalParticipantDevice)

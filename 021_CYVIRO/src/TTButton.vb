@@ -1083,7 +1083,7 @@ Description("The text for the button."), _
                 Exit Select
         End Select
 
-        sf.Trimming = StringTrimming.EllipsisCharacter ' DMI-797 - allow shortening text when autoSize = false
+        sf.Trimming = StringTrimming.EllipsisCharacter ' allow shortening text when autoSize = false
 
         If Me.Enabled Then
             g.DrawString(ButtonText, Me.Font, b, rec, sf)

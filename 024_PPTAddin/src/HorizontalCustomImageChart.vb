@@ -63,7 +63,6 @@ Public Class HorizontalCustomImageChart
                     End Try
             End Select
 
-            'fix in for TP-1070
             AdjustAnswerShapeWidth(slide)
         Else
             iTop = 126
@@ -93,7 +92,7 @@ Public Class HorizontalCustomImageChart
         PopulateChart(question, oShape, slide)
     End Sub
 
-    'TP-1070 code added to let chart code set the answers shapes left and top and width.
+    'code added to let chart code set the answers shapes left and top and width.
     Friend Shared Function OnFormatToAnswers(ByVal slide As PowerPoint.Slide, ByVal chartGenerator As TTChartEngine.TTChartGenerator, ByVal currentShape As PowerPoint.Shape, Optional ByVal AddingChart As Boolean = False) As Rectangle
         ' Returns the shape's bounds from before any change. Resizes only when adding a chart or
         ' when AutoFormatChart is not "FALSE". Height is line*count + 1.5*line. Example: a 30pt

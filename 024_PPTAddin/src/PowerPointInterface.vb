@@ -32,7 +32,7 @@ Module PowerPointInterface
 
         oNewMessage = frmTPActivity.ShowPhoenixForm(oMessage, True)
         If oNewMessage.Value("Files").Length > 0 Then
-            'fix for TP-942, AddPolledPresentation will only not be called if the activity is not successful, ShowPhoenixForm handles this
+            'AddPolledPresentation will only not be called if the activity is not successful, ShowPhoenixForm handles this
             Dim oPresentation As Microsoft.Office.Interop.PowerPoint.Presentation
             ' The reply lists paths separated by CRLF. An empty entry matches neither extension,
             ' so it opens nothing.
@@ -68,11 +68,10 @@ Module PowerPointInterface
                 Catch ex As Exception
                     'most likely the presentation is the active presentaion
                     'this can happen if you activate something besides the
-                    'active pres which would open it again(TP-1307)
+                    'active pres which would open it again
                 End Try
             Next
         End If
-        'updated for TP-4685 
         ParticpantListType = oNewMessage.Value("participantlisttype")
         ' Set even when no files came back, so the list chosen in the dialog always replaces the
         ' current one.
@@ -106,7 +105,7 @@ Module PowerPointInterface
     Public Sub DisplayConditionalBranching()
         Dim oOptions As New frmBranchingRules
         oOptions.ShowDialog()
-        'TP-3475 if string format is changed get string representations changed
+        'if string format is changed get string representations changed
         questionSettingsPane.ShowTPSlide(g_oCurrentEditTPSlide)
 
 

@@ -418,7 +418,7 @@ Partial Public MustInherit Class TPPollingSlide
             End Try
             ' This runs after the Finally and outside the Try, so an exception from it reaches the
             ' caller.
-            AfterShowResults() 'TUR-525
+            AfterShowResults()
             TTLog.LogTrace(TTLog.LogEventType.ActionEvent, "Ended", Nothing)
         End If
 
@@ -428,7 +428,7 @@ Partial Public MustInherit Class TPPollingSlide
         ShowResults(results)
     End Sub
 
-    Protected Sub AfterShowResults()  'TUR-525
+    Protected Sub AfterShowResults()
     End Sub
 
     Public Overridable Sub SaveResults(results As TTResults)
@@ -474,7 +474,7 @@ Partial Public MustInherit Class TPPollingSlide
     End Sub
 
     Private Sub ValidateReadOnlySlide()
-        If _slide.Tags("IsReadOnly").ToUpper = "True".ToUpper Then      'Added toupper for TUR-210 Gaurd 2
+        If _slide.Tags("IsReadOnly").ToUpper = "True".ToUpper Then      'Added toupper
             If _slide.Tags("ReadOnlyShapeCount") <> "" Then
                 ' Repair runs only when the shape count differs from the stored count. One shape
                 ' deleted and another added leaves the count equal and nothing is repaired.
@@ -557,10 +557,9 @@ Partial Public MustInherit Class TPPollingSlide
                     End If
                 End If
             End If
-        End If  'Added toupper for TUR-210 Gaurd 2
+        End If
     End Sub
 
-    'TUR-155
     Public Overridable Function GetSlideObject(iObject As iTPSlideObject.TpSlideObjectType) As List(Of iTPSlideObject) Implements ITPSlide.GetSlideObject
         ' A new list is always returned, empty when nothing matches, in the order the objects are
         ' stored.
@@ -657,12 +656,12 @@ Partial Public MustInherit Class TPPollingSlide
             grid.Visible = MsoTriState.msoTrue
         End If
 
-        Dim prompt As PowerPoint.Shape = Common.GetShape(_slide, "TPPrompt")  'TUR-466
+        Dim prompt As PowerPoint.Shape = Common.GetShape(_slide, "TPPrompt")
         If prompt IsNot Nothing Then
             prompt.Visible = MsoTriState.msoTrue
         End If
 
-        'TUR-525 New code with screenshots
+        'New code with screenshots
         If Not ControlModule.g_oSettings.ResponseWareTextOnly AndAlso CInt(ControlModule.g_oSettings.ResponseWareRender) = TTTPSettings.ResponseWareRendering.SLIDE_EXPORT Then
             ' The image key joins the question GUID and slide index, so moving the slide changes
             ' the key.

@@ -1066,7 +1066,7 @@ Module TPSlides
                     If PPApp.SlideShowWindows(1).View.State = PpSlideShowState.ppSlideShowDone Then
 
                         'PowerPoint the slideshow is finished, View.Slide returns nothing.
-                        'For the .TPS, the accurate indexx should be the total number of slides.Issue 9913
+                        'For the .TPS, the accurate indexx should be the total number of slides.
                         'fix for ResponseWare.
                         If PowerPointVersion > 11 Then
                             ' Moves the show to the last slide and inserts after it, so the new
@@ -1113,7 +1113,7 @@ Module TPSlides
                 ' load.
                 If g_oCurrentEditTPSlide IsNot Nothing AndAlso g_oCurrentEditTPSlide.PowerPointSlide Is oSlide Then
 
-                    'Setting up Undo, Issue 3912
+                    'Setting up Undo
                     Return g_oCurrentEditTPSlide
                 End If
 
@@ -1306,7 +1306,7 @@ Module TPSlides
 
         ' Live charting here applies only to True/False slides, and not on PowerPoint version 12.
         If PowerPointVersion <> 12 Then
-            'ResponseWare does not support Live Charting.  Issue 5917
+            'ResponseWare does not support Live Charting.
             If iTPSlideType = ITPSlide.TPSlideType.TrueFalse AndAlso g_oSettings.ResultsDisplay = TTTPSettings.ResultsDisplayType.DURING Then
                 oSlide.Tags.Add("LiveCharting", "True")
             End If
@@ -1421,7 +1421,7 @@ Module TPSlides
         oTPSlide.AddChart(iTPSlideType, iTPChartType, True)
 
         ' Live charting is not enabled on PowerPoint version 12.
-        If PowerPointVersion <> 12 Then 'Condition of ResponseWare.ResponseWare does not support Live Charting.  Issue 5917
+        If PowerPointVersion <> 12 Then 'Condition of ResponseWare.ResponseWare does not support Live Charting.
             If g_oSettings.ResultsDisplay = TTTPSettings.ResultsDisplayType.DURING Then
                 oSlide.Tags.Add("LiveCharting", "True")
             End If
@@ -1689,7 +1689,7 @@ Module TPSlides
             ' Each slide is converted inside its own Try. A failing slide is logged and the
             ' remaining slides are still converted.
             Try
-                'fixed 39656 App hung trying to convert a newly downloaded presentation from MyTP
+                'App hung trying to convert a newly downloaded presentation from MyTP
                 System.Windows.Forms.Application.DoEvents()
 
                 ' These per-slide values are reset for every slide, so correct-answer counts and
@@ -1714,13 +1714,13 @@ Module TPSlides
                         tpPollingSlide = CType(oTPSlide, TPPollingSlide)
                         ' Version 12 gets live charting explicitly switched off.
                         If ControlModule.PowerPointVersion = 12 Then
-                            'ResponseWare does not support Live Charting.  Issue 5917
+                            'ResponseWare does not support Live Charting.
                             tpPollingSlide.PowerPointSlide.Tags.Add("LiveCharting", "False")
                         End If
 
                         'question
                         oPPChart = GetShape(oTPSlide.PowerPointSlide, "TPChart")
-                        'check for a polling object.Issue 41645. 
+                        'check for a polling object.
                         If GetShape(oTPSlide.PowerPointSlide, "TPPolling") Is Nothing Then
                             Dim tpConvMissingPoll As New TPPolling
                             tpConvMissingPoll.AddObject(tpPollingSlide.Question, tpPollingSlide)
@@ -1838,7 +1838,7 @@ Module TPSlides
                         ' above reflects the slide before the countdown is reinserted.
                         If tpCountdownConvMacro IsNot Nothing Then tpCountdownConvMacro.ReinsertObject(GetShape(tpPollingSlide.PowerPointSlide, "TPCountdown"), tpPollingSlide.Question, tpPollingSlide)
 
-                        'Need to store this for DeCompiler for slide selection. Issue 4740
+                        'Need to store this for DeCompiler for slide selection.
                         If iReadOnly Then
                             ' The count and names are taken after conversion, so they describe the
                             ' converted slide.
@@ -1854,7 +1854,7 @@ Module TPSlides
 
 
                         If oPPChart IsNot Nothing Then
-                            'Special logic for textbox with timer to prevent loading out of Legacy files. Issue 41188
+                            'Special logic for textbox with timer to prevent loading out of Legacy files.
 
                             Dim newChartTextBox As POWERPOINT.Shape = oTPSlide.PowerPointSlide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, oPPChart.Left, oPPChart.Top, oPPChart.Width, oPPChart.Height)
                             newChartTextBox.Line.Visible = False
@@ -1898,7 +1898,7 @@ Module TPSlides
         Dim oSession As New TTSession(TTSessionType.Unknown)
         IsConvertingPresentation = True
         For iCount = 1 To oPres.Slides.count
-            'fixed 39656 App hung trying to convert a newly downloaded presentation from MyTP
+            'App hung trying to convert a newly downloaded presentation from MyTP
             System.Windows.Forms.Application.DoEvents()
             ' Only slides with a SlideGUID tag are converted. The SlideType code picks the slide
             ' class, and unknown codes are left as they are.
