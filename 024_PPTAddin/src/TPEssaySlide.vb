@@ -21,7 +21,7 @@ Public Class TPEssaySlide
     ''' runs, and SaveSlide then persists the result.
     ''' </summary>
     Public Overrides Sub Convert2008Slide(ByRef slide As Slide)
-        Dim session As TTSession = New TTSession(CType(-500, TTSessionType))
+        Dim session As TTSession = New TTSession(TTSessionType.Unknown)
         _slide = slide
         _question = session.AddQuestion(CType(5, TTQuestionType))
         slide.Tags.Add("Type", ITPSlide.TPSlideType.EssaySlide)

@@ -31,7 +31,7 @@ Public Class TPM2MSlide
     End Property
 
     Public Overrides Sub Convert2008Slide(ByRef slide As Slide)
-        Dim session As TTSession = New TTSession(CType(-500, TTSessionType))
+        Dim session As TTSession = New TTSession(TTSessionType.Unknown)
         _slide = slide
         _question = session.AddQuestion(CType(3, TTQuestionType))
         slide.Tags.Add("Type", ITPSlide.TPSlideType.M2MSlide)

@@ -447,7 +447,7 @@ Partial Public MustInherit Class TPPollingSlide
 
         ' The question XML is stored in the "TPQuestionXML" slide tag. Only the first question of
         ' the parsed list becomes this slide's question.
-        session = New TTSession(CType(-1000, TTSessionType))
+        session = New TTSession(TTSessionType.QuestionList)
         questionXml = slide.Tags("TPQuestionXML")
         stream = New MemoryStream(Encoding.UTF8.GetBytes(questionXml))
         session.LoadQuestionList(stream, Nothing, True)
