@@ -662,7 +662,7 @@ Partial Public MustInherit Class TPPollingSlide
         End If
 
         'New code with screenshots
-        If Not ControlModule.g_oSettings.ResponseWareTextOnly AndAlso CInt(ControlModule.g_oSettings.ResponseWareRender) = TTTPSettings.ResponseWareRendering.SLIDE_EXPORT Then
+        If Not ControlModule.g_oSettings.ResponseWareTextOnly AndAlso ControlModule.g_oSettings.ResponseWareRender = TTTPSettings.ResponseWareRendering.SLIDE_EXPORT Then
             ' The image key joins the question GUID and slide index, so moving the slide changes
             ' the key.
             Dim slideShot = SlideShotManager.SlideShotImage(_question.GUID.ToString & "." & CStr(_slide.SlideIndex), _slide)
