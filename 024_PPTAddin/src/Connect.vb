@@ -234,7 +234,7 @@ Public Class Connect
                     If LoadedContent = False Then
                         ' Only versions below 14 take the timer path. Version 14 and later
                         ' open the content immediately.
-                        If ControlModule.PowerPointVersion < 14 Then
+                        If ControlModule.PowerPointVersion < POWERPOINT2010 Then
                             'PowerPoint 2007 and 2010 have problems with thread marshalling.
                             'giving PowerPoint a moment to load its dependencies is important.
                             'This class's timer will then start the rest of the session loading.
@@ -1373,7 +1373,7 @@ Public Class Connect
             Exit Sub
         End If
 
-        If ControlModule.PowerPointVersion > 11 AndAlso Common.g_oTPRibbon IsNot Nothing Then
+        If ControlModule.PowerPointVersion > POWERPOINT2003 AndAlso Common.g_oTPRibbon IsNot Nothing Then
 
             ' Each invalidate has its own Try, so a failure on one dropdown still lets the
             ' other refresh.

@@ -30,7 +30,7 @@ Public Class PPTAddinTaskPane
         InitializeComponent()
         ' Major version 12 is PowerPoint 2007; the question settings control is told so before the
         ' pane is shown.
-        If PowerPointVersion = 12 Then
+        If PowerPointVersion = POWERPOINT2007 Then
             TtQuestionSettings.IsOffice2007 = True
         End If
         'Add any initialization after the InitializeComponent() call.

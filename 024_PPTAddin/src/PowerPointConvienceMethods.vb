@@ -5,13 +5,13 @@ Public Module PowerPointConvienceMethods
 
     Public Sub PPSetShapeTitle(shape As PowerPoint.Shape, title As String)
         ' The title is set only when PowerPointVersion exceeds 12; otherwise nothing happens.
-        If (PowerPointVersion > 12) Then
+        If (PowerPointVersion > POWERPOINT2007) Then
             shape.Title = title
         End If
     End Sub
 
     Friend Sub PPStartNewUndoEntry()
-        If (PowerPointVersion > 12) Then
+        If (PowerPointVersion > POWERPOINT2007) Then
             PPApp.StartNewUndoEntry()
         End If
     End Sub

@@ -44,7 +44,7 @@ Module PowerPointInterface
                     ' the one passed to Open.
                     sFile = LCase(sFile)
                     If sFile.EndsWith(".ppt") Then
-                        If PPApp.Presentations.Count = 0 AndAlso PowerPointVersion = 11 Then
+                        If PPApp.Presentations.Count = 0 AndAlso PowerPointVersion = POWERPOINT2003 Then
                             'this is here solely to fix a PPT2003 bug where opening a second PPT the client
                             'gets a com excpt and stops responding
                             PPApp.Presentations.Add(Microsoft.Office.Core.MsoTriState.msoTrue)
@@ -56,7 +56,7 @@ Module PowerPointInterface
                     ElseIf sFile.EndsWith(".pptx") OrElse sFile.EndsWith(".pptm") Then
                         ' Version 11 and below cannot read .pptx or .pptm, so those files are
                         ' passed over without a message.
-                        If PowerPointVersion > 11 Then
+                        If PowerPointVersion > POWERPOINT2003 Then
                             oPresentation = PPApp.Presentations.Open(sFile, Core.MsoTriState.msoFalse, Core.MsoTriState.msoFalse, Core.MsoTriState.msoTrue)
                         End If
                     End If

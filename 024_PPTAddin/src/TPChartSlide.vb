@@ -105,7 +105,7 @@ Public MustInherit Class TPChartSlide
 
     ' Use to clean up Power Point 2007 bugs
     Protected Sub RefreshGraph(ByRef oChartShape As PowerPoint.Shape)
-        If ControlModule.PowerPointVersion <> 12 OrElse oChartShape Is Nothing Then
+        If ControlModule.PowerPointVersion <> POWERPOINT2007 OrElse oChartShape Is Nothing Then
             Return
         End If
 
@@ -119,7 +119,7 @@ Public MustInherit Class TPChartSlide
     ''' releases the COM object, and sets the caller's variable to Nothing.
     ''' </summary>
     Protected Sub CloseChartGraph(ByRef oChartGraph As Microsoft.Office.Interop.Graph.Chart)
-        If PowerPointVersion > 11 Then
+        If PowerPointVersion > POWERPOINT2003 Then
             oChartGraph.Refresh()
             Windows.Forms.Application.DoEvents()
         End If

@@ -295,14 +295,14 @@ Partial Public MustInherit Class TPPollingSlide
         Column = tableModel.Columns.Item(1)
         ' Version 11 gets columns of 130 and 240 points (370 in total); other versions get 230 and
         ' 230 (460).
-        If (PowerPointVersion = 11) Then
+        If (PowerPointVersion = POWERPOINT2003) Then
             Column.Width = 130
         Else
             Column.Width = 230
         End If
 
         Column = tableModel.Columns.Add(-1)
-        If (PowerPointVersion = 11) Then
+        If (PowerPointVersion = POWERPOINT2003) Then
             Column.Width = 240
         Else
             Column.Width = 230
@@ -339,7 +339,7 @@ Partial Public MustInherit Class TPPollingSlide
             tableModel.Cell(currentRow, 2).Shape.TextFrame.TextRange.Font.Color.SchemeColor = PowerPoint.PpColorSchemeIndex.ppTitle
         Next currentRow
 
-        If (PowerPointVersion < 14) Then
+        If (PowerPointVersion < POWERPOINT2010) Then
             For rowIndex As Integer = 1 To tableModel.Rows.Count
                 For columnIndex As Integer = 1 To tableModel.Columns.Count
                     tableModel.Cell(rowIndex, columnIndex).Shape.Fill.Visible = MsoTriState.msoFalse
@@ -364,7 +364,7 @@ Partial Public MustInherit Class TPPollingSlide
         Dim wordTable As PowerPoint.Shape = oSlide.Shapes.AddTable(1, 1)
         Dim tableModel As PowerPoint.Table = wordTable.Table
         Dim rowModel As PowerPoint.Row
-        If (PowerPointVersion > 12) Then
+        If (PowerPointVersion > POWERPOINT2007) Then
             wordTable.Fill.Transparency = 0.99
         Else
             wordTable.Fill.Visible = MsoTriState.msoFalse
@@ -413,7 +413,7 @@ Partial Public MustInherit Class TPPollingSlide
             rowModel.Height = 23
         End If
 
-        If (PowerPointVersion > 12) Then
+        If (PowerPointVersion > POWERPOINT2007) Then
             For rowIndex As Integer = 1 To tableModel.Rows.Count
                 For columnIndex As Integer = 1 To tableModel.Columns.Count
                     tableModel.Cell(rowIndex, columnIndex).Shape.Fill.Transparency = 0.99

@@ -34,11 +34,11 @@ Partial Public MustInherit Class TPPollingSlide
         'Fixes CC/MVP Graph before slide displays
 
         If Me.ChartType = ITPChart.TpChartType.RESPONSESONLY Then
-            If ControlModule.PowerPointVersion = 12 Then
+            If ControlModule.PowerPointVersion = POWERPOINT2007 Then
                 blnOnline = True
             End If
         Else
-            If ControlModule.PowerPointVersion = 12 Then
+            If ControlModule.PowerPointVersion = POWERPOINT2007 Then
                 blnOnline = True
             End If
         End If

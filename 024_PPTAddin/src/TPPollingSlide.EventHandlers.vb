@@ -67,7 +67,7 @@ Partial Public MustInherit Class TPPollingSlide
         If PPApp.SlideShowWindows.Count = 0 Then
             LogMessage(LogEventType.ActionEvent, "SlideShowEnded")
             g_oPipeClient.SendMessage(g_oPipeClient.CreateMessage(Turning.TTNamedPipe.Messages.ClientMessages.QuestionSettingOff))
-            If PowerPointVersion > 11 Then
+            If PowerPointVersion > POWERPOINT2003 Then
                 If g_oTPRibbon IsNot Nothing Then
                     ' Invalidating makes the ribbon query these controls again so they reflect
                     ' the ended show.

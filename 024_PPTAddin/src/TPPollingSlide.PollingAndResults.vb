@@ -172,7 +172,7 @@ Partial Public MustInherit Class TPPollingSlide
         Me.IsPolling = False
 
         ' Ribbon controls only exist from version 12 on, so older versions skip the invalidation.
-        If ControlModule.PowerPointVersion > 11 AndAlso Not Common.g_oTPRibbon Is Nothing Then
+        If ControlModule.PowerPointVersion > POWERPOINT2003 AndAlso Not Common.g_oTPRibbon Is Nothing Then
             Common.g_oTPRibbon.InvalidateControl(My.Resources.Localization.ResetText)
             Common.g_oTPRibbon.InvalidateControl("PollingSource")
             Common.g_oTPRibbon.InvalidateControl("RTR")
@@ -402,7 +402,7 @@ Partial Public MustInherit Class TPPollingSlide
                         RefreshSlide(shpChart)
                         ' This advance reads SlideShowWindows.Item(1), which throws when no show
                         ' is running. The exception is caught below.
-                        If ChartType = ITPChart.TpChartType.RESPONSESONLY AndAlso ControlModule.PowerPointVersion < 14 Then
+                        If ChartType = ITPChart.TpChartType.RESPONSESONLY AndAlso ControlModule.PowerPointVersion < POWERPOINT2010 Then
                             Common.PPApp.SlideShowWindows.Item(1).View.Next()
                         End If
                     End If
@@ -462,9 +462,9 @@ Partial Public MustInherit Class TPPollingSlide
         ElseIf textRange.Text.EndsWith(vbCrLf) Then
             textRange.Characters(textRange.Characters(, -1).Count, 1).Delete()
         End If
-        If ControlModule.PowerPointVersion > 11 AndAlso textRange.Paragraphs(textRange.Count).Text.Replace(vbCr, "") <> textRange.Paragraphs(textRange.Count).Text Then
+        If ControlModule.PowerPointVersion > POWERPOINT2003 AndAlso textRange.Paragraphs(textRange.Count).Text.Replace(vbCr, "") <> textRange.Paragraphs(textRange.Count).Text Then
             textRange.Paragraphs(textRange.Count).Text = textRange.Paragraphs(textRange.Count).Text.Replace(vbCr, "")
-        ElseIf ControlModule.PowerPointVersion > 11 AndAlso textRange.Paragraphs(textRange.Count).Text.Replace(vbCrLf, "") <> textRange.Paragraphs(textRange.Count).Text Then
+        ElseIf ControlModule.PowerPointVersion > POWERPOINT2003 AndAlso textRange.Paragraphs(textRange.Count).Text.Replace(vbCrLf, "") <> textRange.Paragraphs(textRange.Count).Text Then
             textRange.Paragraphs(textRange.Count).Text = textRange.Paragraphs(textRange.Count).Text.Replace(vbCrLf, "")
         End If
         ' At most 10 paragraphs are kept. A count of 13 deletes 3 paragraphs starting at the 11th.

@@ -451,7 +451,7 @@ Friend Class TPRankingChartSlide
 
         ' Only when PowerPointVersion is 12, the object is taken from the shape again and closed a
         ' second time before the refresh.
-        If PowerPointVersion = 12 Then
+        If PowerPointVersion = POWERPOINT2007 Then
             oChart = oShape.OLEFormat.Object
             CloseChartGraph(oChart)
         End If

@@ -1068,7 +1068,7 @@ Module TPSlides
                         'PowerPoint the slideshow is finished, View.Slide returns nothing.
                         'For the .TPS, the accurate indexx should be the total number of slides.
                         'fix for ResponseWare.
-                        If PowerPointVersion > 11 Then
+                        If PowerPointVersion > POWERPOINT2003 Then
                             ' Moves the show to the last slide and inserts after it, so the new
                             ' slide is appended at the end.
                             PPApp.SlideShowWindows(1).View.GotoSlide(PPApp.SlideShowWindows(1).Presentation.Slides.count, MsoTriState.msoTrue)
@@ -1305,7 +1305,7 @@ Module TPSlides
         oTPSlide.AddChart(iTPSlideType, iTPChartType, True)
 
         ' Live charting here applies only to True/False slides, and not on PowerPoint version 12.
-        If PowerPointVersion <> 12 Then
+        If PowerPointVersion <> POWERPOINT2007 Then
             'ResponseWare does not support Live Charting.
             If iTPSlideType = ITPSlide.TPSlideType.TrueFalse AndAlso g_oSettings.ResultsDisplay = TTTPSettings.ResultsDisplayType.DURING Then
                 oSlide.Tags.Add("LiveCharting", "True")
@@ -1421,7 +1421,7 @@ Module TPSlides
         oTPSlide.AddChart(iTPSlideType, iTPChartType, True)
 
         ' Live charting is not enabled on PowerPoint version 12.
-        If PowerPointVersion <> 12 Then 'Condition of ResponseWare.ResponseWare does not support Live Charting.
+        If PowerPointVersion <> POWERPOINT2007 Then 'Condition of ResponseWare.ResponseWare does not support Live Charting.
             If g_oSettings.ResultsDisplay = TTTPSettings.ResultsDisplayType.DURING Then
                 oSlide.Tags.Add("LiveCharting", "True")
             End If
@@ -1537,7 +1537,7 @@ Module TPSlides
 
         ' Versions before 12 use the text layout and later ones the object layout, so each ends up
         ' with a title and a body placeholder.
-        If ControlModule.PowerPointVersion < 12 Then
+        If ControlModule.PowerPointVersion < POWERPOINT2007 Then
             If oSlide.Layout <> Microsoft.Office.Interop.PowerPoint.PpSlideLayout.ppLayoutText Then
                 oSlide.Layout = Microsoft.Office.Interop.PowerPoint.PpSlideLayout.ppLayoutText
             End If
@@ -1713,7 +1713,7 @@ Module TPSlides
                         '' ''need to check every question type
                         tpPollingSlide = CType(oTPSlide, TPPollingSlide)
                         ' Version 12 gets live charting explicitly switched off.
-                        If ControlModule.PowerPointVersion = 12 Then
+                        If ControlModule.PowerPointVersion = POWERPOINT2007 Then
                             'ResponseWare does not support Live Charting.
                             tpPollingSlide.PowerPointSlide.Tags.Add("LiveCharting", "False")
                         End If

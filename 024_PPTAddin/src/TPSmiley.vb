@@ -87,7 +87,7 @@ Public Class TPSmiley
                 shapeCorrectAnswer.Fill.BackColor.RGB = RGB(255, 153, 0)
                 ' The two-colour gradient is applied only when PowerPointVersion is below 12.
                 ' Otherwise the solid yellow fill stays.
-                If ControlModule.PowerPointVersion < 12 Then
+                If ControlModule.PowerPointVersion < POWERPOINT2007 Then
                     shapeCorrectAnswer.Fill.TwoColorGradient(MsoGradientStyle.msoGradientFromCenter, 1)
                 End If
 

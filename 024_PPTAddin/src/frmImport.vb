@@ -58,7 +58,7 @@ Public Class frmImport
                 Case EffectType.STRIKETHROUGH
                     ' With PowerPointVersion 11 or lower no strikethrough is applied; otherwise it
                     ' is set through TextFrame2 of the first selected shape.
-                    If PowerPointVersion > 11 Then
+                    If PowerPointVersion > POWERPOINT2003 Then
                         PPApp.ActiveWindow.Selection.ShapeRange(1).TextFrame2.TextRange(Start, Length).Font.StrikeThrough = MsoTriState.msoTrue
                     End If
                 Case EffectType.SUPERSCRIPT

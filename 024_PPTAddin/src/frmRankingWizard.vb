@@ -457,7 +457,7 @@ Public Class frmRankingWizard
 
             ' Only for PowerPoint version 11. Auto-size is switched off to set a fixed height and
             ' font size, then switched back on so the shape fits its text.
-            If ControlModule.PowerPointVersion = 11 Then
+            If ControlModule.PowerPointVersion = POWERPOINT2003 Then
                 Dim answerShape As Microsoft.Office.Interop.PowerPoint.Shape = _baseSlide.PowerPointSlide.Shapes("TPAnswers")
                 If Not answerShape Is Nothing Then
                     answerShape.TextFrame.AutoSize = Microsoft.Office.Interop.PowerPoint.PpAutoSize.ppAutoSizeNone
@@ -478,7 +478,7 @@ Public Class frmRankingWizard
                 question.ResponseLimit = 1
                 slide.PowerPointSlide.Shapes("TPQuestion").TextFrame.TextRange.Text = question.Text
 
-                If ControlModule.PowerPointVersion = 11 Then
+                If ControlModule.PowerPointVersion = POWERPOINT2003 Then
                     Dim answerShape As Microsoft.Office.Interop.PowerPoint.Shape = _baseSlide.PowerPointSlide.Shapes("TPAnswers")
                     If Not answerShape Is Nothing Then
                         answerShape.TextFrame.AutoSize = Microsoft.Office.Interop.PowerPoint.PpAutoSize.ppAutoSizeNone
