@@ -74,9 +74,9 @@ namespace com.belrabex.util.test {
 			System.String createProperty = com.belrabex.std.Std.getProperty("com.belrabex.util.test.assertions.images.create");
 			// Only the exact value "true" turns on creation mode.
 			create = createProperty != null && com.belrabex.std.StdBoolean.valueOf(createProperty.Equals("true")).booleanValue();
-			com.belrabex.system.Storage issue = com.belrabex.system.Storage.newStorage(file2);
+			com.belrabex.system.Storage result = com.belrabex.system.Storage.newStorage(file2);
 			com.belrabex.system.Storage reference = com.belrabex.system.Storage.newStorage(file1);
-			com.belrabex.system.ImageForTest img2 = issue.exists() ? new com.belrabex.system.ImageForTest() : null;
+			com.belrabex.system.ImageForTest img2 = result.exists() ? new com.belrabex.system.ImageForTest() : null;
 			if(img2 != null) {
 				img2.read(file2);
 			}
@@ -88,7 +88,7 @@ namespace com.belrabex.util.test {
 
 			// A missing result image fails even in creation mode, because there is nothing to copy
 			// to the reference.
-			if(!issue.exists()) {
+			if(!result.exists()) {
 				errors++;
 				System.String r = "Missing file " + file2;
 				if(img1 != null) {
