@@ -556,7 +556,7 @@ namespace SelreTec.RCAW_01
 
 
             bool ret = false;
-            string sPollNumber = "";
+            string rawData = "";
 
             //Setup Command to been sent
             int length = 7;
@@ -579,8 +579,8 @@ namespace SelreTec.RCAW_01
             if (rcawComms.SendCommand(command, command.Length))
             {
                 //If we received some data back, extract info
-                sPollNumber = GetLargePacketData();
-                if(storedPoll.FromRawData(sPollNumber))
+                rawData = GetLargePacketData();
+                if(storedPoll.FromRawData(rawData))
                 {
                     ret = true;
                 }
