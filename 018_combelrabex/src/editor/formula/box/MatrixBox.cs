@@ -233,7 +233,7 @@ namespace com.belrabex.editor.formula.box
 			halign = Styles.CENTER;
 			s_marge_exterior = null;
 			alignRowNumber = -1;
-			if (s.mode == 1)
+			if (s.mode == Serializer.WRITE_MODE)
 			{
 				int f;
 
@@ -251,7 +251,7 @@ namespace com.belrabex.editor.formula.box
 				}
 			}
 			else
-				if (s.mode == 2)
+				if (s.mode == Serializer.READ_MODE)
 				{
 					files = 0;
 					while (s.beginQTag(this, Constants.TAG_MTR))
