@@ -48,18 +48,18 @@ namespace ValreNia.Messages
         {
             // Type 0 marks a data message; type 5 below marks a control message and type 6 an
             // acknowledgement.
-            return new TCPWrapperMessage { packetId = RemotePollClient.GetPacketId(), messageType = 0, message = JsonConvert.SerializeObject(internalMessage) };
+            return new TCPWrapperMessage { packetId = RemotePollClient.GetPacketId(), messageType = RemotePollClient.NUL, message = JsonConvert.SerializeObject(internalMessage) };
         }
 
         public static TCPWrapperMessage CreateControlMessage(ControlMessage internalMessage)
         {
-            return new TCPWrapperMessage { messageType = 5, message = JsonConvert.SerializeObject(internalMessage), packetId = RemotePollClient.GetPacketId() };
+            return new TCPWrapperMessage { messageType = RemotePollClient.ENQ, message = JsonConvert.SerializeObject(internalMessage), packetId = RemotePollClient.GetPacketId() };
         }
 
         public static TCPWrapperMessage CreateAckMessage(int PacketId)
         {
             TCPWrapperMessage msg = new TCPWrapperMessage();
-            msg.messageType = 6;
+            msg.messageType = RemotePollClient.ACK;
             msg.packetId = PacketId;
             return msg;
         }
@@ -79,12 +79,12 @@ namespace ValreNia.Messages
             {
                 data = new byte[7];
             }
-            data[0] = 2;
+            data[0] = RemotePollClient.STX;
             data[1] = messageType;
             // "x4" gives four digits only up to 0xFFFF; a longer hex string still copies only its
             // first four characters, so the id no longer reads back the same.
             Array.Copy(Encoding.UTF8.GetBytes(packetId.ToString("x4")), 0, data, 2, 4);
-            data[data.Length - 1] = 3;
+            data[data.Length - 1] = RemotePollClient.ETX;
             return data;
         }
 
