@@ -83,15 +83,13 @@ namespace MivoRia
 					// case-sensitively like every other element name below.
 					if (Operators.CompareString(xmlNode.Name, "standards", false) == 0)
 					{
-						foreach (XmlNode o in xmlNode.ChildNodes)
+						foreach (XmlNode xn in xmlNode.ChildNodes)
 						{
-							XmlNode xn = o;
 							string text = xn.Name;
 							if (Operators.CompareString(text, "settings", false) == 0)
 							{
-								foreach (XmlNode o2 in xn.ChildNodes)
+								foreach (XmlNode xn2 in xn.ChildNodes)
 								{
-									XmlNode xn2 = o2;
 									string text2 = xn2.Name;
 									if (Operators.CompareString(text2, "defaultstate", false) == 0)
 									{
@@ -124,9 +122,8 @@ namespace MivoRia
 							}
 							else if (Operators.CompareString(text, "standardslist", false) == 0)
 							{
-								foreach (XmlNode o3 in xn.ChildNodes)
+								foreach (XmlNode xn3 in xn.ChildNodes)
 								{
-									XmlNode xn3 = o3;
 									string text3 = xn3.Name;
 									if (Operators.CompareString(text3, "standard", false) == 0)
 									{
