@@ -109,8 +109,8 @@ namespace MivoRia
 									}
 									else if (Operators.CompareString(text2, "promptforupdate", false) == 0)
 									{
-										// ToBoolean accepts the "True"/"False" text written at
-										// line 399, and also numeric strings; any other text
+										// ToBoolean accepts the "True"/"False" text written by
+										// WriteStandardsSettings, and also numeric strings; any other text
 										// throws and stops the load.
 										g_PromptForStandardUpdate = Conversions.ToBoolean(xn2.InnerText);
 									}
@@ -135,7 +135,7 @@ namespace MivoRia
 										try
 										{
 											// Conversions.ToDate parses with the current culture,
-											// and line 420 writes with Conversions.ToString, so a
+											// and WriteStandards writes with Conversions.ToString, so a
 											// file written under one regional date format may fail
 											// to parse under another and fall back to the default
 											// below.
