@@ -351,7 +351,7 @@ Public Class MatchingQuestion
                     If (iAnswer = -1) Then iAnswer = 9
                 End If
 
-                ' Crash fix for wiki 8856
+                ' Crash fix
                 If iItem < _matches.Count AndAlso iAnswer < _answers.Count Then
                     If _matches(iItem).Answer Is _answers(iAnswer) Then
                         ' A row gains the response's voting weight only when that position
