@@ -2263,7 +2263,7 @@ Partial Public Class TTResponseSource
 
         If oRCAW.Initialize("") AndAlso oRCAW.Connect() Then
 
-            Dim itmp3 As Integer = 0
+            Dim iSessionCount As Integer = 0
             iTmpCount = 0
 
             iTotalPolls = oRCAW.GetNumberOfStoredPolls
@@ -2274,7 +2274,7 @@ Partial Public Class TTResponseSource
                 oPolls(X) = New List(Of RCAW_01.StoredPoll)()
                 If oRCAW.GetSession(X, oPolls(X)) Then
                     iTmpCount += oPolls(X).Count
-                    itmp3 += 1
+                    iSessionCount += 1
 
                     ' Sessions are read in order from 1 to 100. The scan stops once the polls
                     ' found reach the receiver's stored total; if fewer are found, all 100 slots
@@ -2286,8 +2286,8 @@ Partial Public Class TTResponseSource
                 End If
             Next
 
-            ' itmp3 counts the sessions that answered. With none, an empty list is returned.
-            If itmp3 > 0 Then
+            ' iSessionCount counts the sessions that answered. With none, an empty list is returned.
+            If iSessionCount > 0 Then
 
                 For X As Integer = 1 To oPolls.Length - 1
                     Application.DoEvents()

@@ -82,10 +82,10 @@ Public Module JavaLibrary
                 pi.Start()
                 ' "java -version" prints to standard error, which is why only that stream is
                 ' redirected. Any output there counts as installed.
-                Dim error1 As String = pi.StandardError.ReadToEnd()
+                Dim versionText As String = pi.StandardError.ReadToEnd()
                 pi.WaitForExit()
-                RaiseEvent LogAction(String.Format("Java version {0} Detected", error1))
-                result = Not String.IsNullOrEmpty(error1)
+                RaiseEvent LogAction(String.Format("Java version {0} Detected", versionText))
+                result = Not String.IsNullOrEmpty(versionText)
             Catch ex As Exception
 
             End Try

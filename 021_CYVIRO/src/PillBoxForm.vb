@@ -534,8 +534,8 @@ Public Class PillBoxForm
     Private Sub DrawText(g As Graphics)
 
         ' Get Back color and create solid brush for text.
-        Dim color__1 As Color = TTStyle.TextColor(BackColor)
-        Dim textBrush As SolidBrush = New SolidBrush(color__1)
+        Dim textColor As Color = TTStyle.TextColor(BackColor)
+        Dim textBrush As SolidBrush = New SolidBrush(textColor)
 
         Dim layoutRectangle As RectangleF = contentRect
 
@@ -596,7 +596,7 @@ Public Class PillBoxForm
         f = New Font(f.FontFamily, 16)
         If Me.Enabled Then
             If (Me.RightToLeft = Windows.Forms.RightToLeft.Yes) Then
-                TextRenderer.DrawText(g, m_DisplayText, f, New Point(shrinkRect.X, shrinkRect.Y), color__1)
+                TextRenderer.DrawText(g, m_DisplayText, f, New Point(shrinkRect.X, shrinkRect.Y), textColor)
             Else
                 g.DrawString(m_DisplayText, f, textBrush, shrinkRect, drawFormat)
             End If

@@ -527,15 +527,15 @@ Public Class TTPanel
     ''' is pure white.
     ''' </summary>
     Private Function GetPillColors() As System.Drawing.Color()
-        Dim testColor As System.Drawing.Color = LightenColor(BackColor, 90)
-        Dim test2Color As System.Drawing.Color = LightenColor(BackColor, 85)
-        Dim test3Color As System.Drawing.Color = LightenColor(BackColor, 80)
-        Dim test4Color As System.Drawing.Color = LightenColor(BackColor, 85)
-        Dim test5Color As System.Drawing.Color = LightenColor(BackColor, 90)
-        Dim test6Color As System.Drawing.Color = LightenColor(BackColor, 95)
-        Dim test7Color As System.Drawing.Color = LightenColor(BackColor, 100)
-        Return New System.Drawing.Color() {testColor, test2Color, test3Color, test4Color, test5Color, _
-                                           test6Color, test7Color}
+        Dim stop1Color As System.Drawing.Color = LightenColor(BackColor, 90)
+        Dim stop2Color As System.Drawing.Color = LightenColor(BackColor, 85)
+        Dim stop3Color As System.Drawing.Color = LightenColor(BackColor, 80)
+        Dim stop4Color As System.Drawing.Color = LightenColor(BackColor, 85)
+        Dim stop5Color As System.Drawing.Color = LightenColor(BackColor, 90)
+        Dim stop6Color As System.Drawing.Color = LightenColor(BackColor, 95)
+        Dim stop7Color As System.Drawing.Color = LightenColor(BackColor, 100)
+        Return New System.Drawing.Color() {stop1Color, stop2Color, stop3Color, stop4Color, stop5Color, _
+                                           stop6Color, stop7Color}
     End Function
 
     ''' <summary>
