@@ -144,7 +144,7 @@ Public Class PriorityRankingQuestion
         ' defaults when the file is loaded again.
         For I As Integer = 0 To ResponseLimit - 1
             If I > iaWeights.Length Then
-                SimpleNode(xWriter, "weight", CStr(CInt(1)))    '  Set all the weights equal to 1
+                SimpleNode(xWriter, "weight", CStr(1))    '  Set all the weights equal to 1
             Else
                 SimpleNode(xWriter, "weight", CStr(iaWeights(I)))
             End If

@@ -610,10 +610,9 @@ Public Class PillBoxForm
     ''' The grip image sits at the bottom of the content area, two pixels in from its right edge.
     ''' </summary>
     Private Sub DrawGripperImage(g As Graphics)
-        Dim image__1 As Image = Me.m_ResizeImage
-        If image__1 IsNot Nothing Then
+        Dim bmp As Image = Me.m_ResizeImage
+        If bmp IsNot Nothing Then
             ' Position to draw grip bitmap.
-            Dim bmp = image__1
             Dim pt As Point = New Point()
 
             pt.X = contentRect.Right - bmp.Width - 2
