@@ -556,7 +556,7 @@ namespace SelreTec.RCAW_01
 
 
             bool ret = false;
-            string sPollNumber = "";
+            string rawData = "";
 
             //Setup Command to been sent
             int length = 7;
@@ -579,8 +579,8 @@ namespace SelreTec.RCAW_01
             if (rcawComms.SendCommand(command, command.Length))
             {
                 //If we received some data back, extract info
-                sPollNumber = GetLargePacketData();
-                if(storedPoll.FromRawData(sPollNumber))
+                rawData = GetLargePacketData();
+                if(storedPoll.FromRawData(rawData))
                 {
                     ret = true;
                 }
@@ -627,7 +627,10 @@ namespace SelreTec.RCAW_01
                     StoredPoll poll = new StoredPoll();
 
                     //Get Poll info for pollNumber i
-                    GetStoredPoll(i, ref poll);
+                    if (!GetStoredPoll(i, ref poll))
+                    {
+                        continue;
+                    }
                     
                     //If we have found polls for our session, we found all of the them, get out
                     if(poll.Session == sessionNumber)
@@ -673,9 +676,11 @@ namespace SelreTec.RCAW_01
                 StoredPoll poll = new StoredPoll();
 
                 //Get Poll info for pollNumber i
-                GetStoredPoll(i, ref poll);
-
-                if (poll.Session < AllSessions.Count)
+                if (!GetStoredPoll(i, ref poll))
+                {
+                    ret = false;
+                }
+                else if (poll.Session < AllSessions.Count)
                 {
                     AllSessions[poll.Session].Add(poll);
                 }

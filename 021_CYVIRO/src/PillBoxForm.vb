@@ -534,8 +534,8 @@ Public Class PillBoxForm
     Private Sub DrawText(g As Graphics)
 
         ' Get Back color and create solid brush for text.
-        Dim color__1 As Color = TTStyle.TextColor(BackColor)
-        Dim textBrush As SolidBrush = New SolidBrush(color__1)
+        Dim textColor As Color = TTStyle.TextColor(BackColor)
+        Dim textBrush As SolidBrush = New SolidBrush(textColor)
 
         Dim layoutRectangle As RectangleF = contentRect
 
@@ -596,7 +596,7 @@ Public Class PillBoxForm
         f = New Font(f.FontFamily, 16)
         If Me.Enabled Then
             If (Me.RightToLeft = Windows.Forms.RightToLeft.Yes) Then
-                TextRenderer.DrawText(g, m_DisplayText, f, New Point(shrinkRect.X, shrinkRect.Y), color__1)
+                TextRenderer.DrawText(g, m_DisplayText, f, New Point(shrinkRect.X, shrinkRect.Y), textColor)
             Else
                 g.DrawString(m_DisplayText, f, textBrush, shrinkRect, drawFormat)
             End If
@@ -610,10 +610,9 @@ Public Class PillBoxForm
     ''' The grip image sits at the bottom of the content area, two pixels in from its right edge.
     ''' </summary>
     Private Sub DrawGripperImage(g As Graphics)
-        Dim image__1 As Image = Me.m_ResizeImage
-        If image__1 IsNot Nothing Then
+        Dim bmp As Image = Me.m_ResizeImage
+        If bmp IsNot Nothing Then
             ' Position to draw grip bitmap.
-            Dim bmp = image__1
             Dim pt As Point = New Point()
 
             pt.X = contentRect.Right - bmp.Width - 2

@@ -32,7 +32,7 @@ Module PowerPointInterface
 
         oNewMessage = frmTPActivity.ShowPhoenixForm(oMessage, True)
         If oNewMessage.Value("Files").Length > 0 Then
-            'fix for TP-942, AddPolledPresentation will only not be called if the activity is not successful, ShowPhoenixForm handles this
+            'AddPolledPresentation will only not be called if the activity is not successful, ShowPhoenixForm handles this
             Dim oPresentation As Microsoft.Office.Interop.PowerPoint.Presentation
             ' The reply lists paths separated by CRLF. An empty entry matches neither extension,
             ' so it opens nothing.
@@ -44,7 +44,7 @@ Module PowerPointInterface
                     ' the one passed to Open.
                     sFile = LCase(sFile)
                     If sFile.EndsWith(".ppt") Then
-                        If PPApp.Presentations.Count = 0 AndAlso PowerPointVersion = 11 Then
+                        If PPApp.Presentations.Count = 0 AndAlso PowerPointVersion = POWERPOINT2003 Then
                             'this is here solely to fix a PPT2003 bug where opening a second PPT the client
                             'gets a com excpt and stops responding
                             PPApp.Presentations.Add(Microsoft.Office.Core.MsoTriState.msoTrue)
@@ -56,7 +56,7 @@ Module PowerPointInterface
                     ElseIf sFile.EndsWith(".pptx") OrElse sFile.EndsWith(".pptm") Then
                         ' Version 11 and below cannot read .pptx or .pptm, so those files are
                         ' passed over without a message.
-                        If PowerPointVersion > 11 Then
+                        If PowerPointVersion > POWERPOINT2003 Then
                             oPresentation = PPApp.Presentations.Open(sFile, Core.MsoTriState.msoFalse, Core.MsoTriState.msoFalse, Core.MsoTriState.msoTrue)
                         End If
                     End If
@@ -68,11 +68,10 @@ Module PowerPointInterface
                 Catch ex As Exception
                     'most likely the presentation is the active presentaion
                     'this can happen if you activate something besides the
-                    'active pres which would open it again(TP-1307)
+                    'active pres which would open it again
                 End Try
             Next
         End If
-        'updated for TP-4685 
         ParticpantListType = oNewMessage.Value("participantlisttype")
         ' Set even when no files came back, so the list chosen in the dialog always replaces the
         ' current one.
@@ -106,7 +105,7 @@ Module PowerPointInterface
     Public Sub DisplayConditionalBranching()
         Dim oOptions As New frmBranchingRules
         oOptions.ShowDialog()
-        'TP-3475 if string format is changed get string representations changed
+        'if string format is changed get string representations changed
         questionSettingsPane.ShowTPSlide(g_oCurrentEditTPSlide)
 
 

@@ -28,18 +28,18 @@ Partial Public Class frmResults
 		' **
 		' **	DrawRects() IS THE ROUTINE THAT DRAWS HORIZONTAL BAR CHARTS. HOWEVER, THE VERY ROUTINE IS ALSO USED TO
 		' **	CONSTRUCT VERTICAL BAR CHARTS. ON FIRST AND SECOND REVIEW, THE MOST LOGICAL THING MIGHT HAVE BEEN TO CHECK
-		' **	THE CHART TYPE (HORIZONTAL/VERTICAL) AND CALL ONE OF TWO ROUTINES. NOT SO. (MM-58)
+		' **	THE CHART TYPE (HORIZONTAL/VERTICAL) AND CALL ONE OF TWO ROUTINES. NOT SO.
 		' **
 		' **********************************************************************************************************
 
-		Dim nFont As Font = CType(m_Settings, TTChart.ITTChartSettings).TableFont
+		Dim nFont As Font = m_Settings.TableFont
 		' Bars take colours from these ten entries by index, so m_oElements must hold at most
 		' ten values.
-		Dim lColors() As Color = {CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(0), CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(1), CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(2), CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(3), CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(4), _
-		 CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(5), CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(6), CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(7), CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(8), CType(m_Settings, TTChart.ITTChartSettings).AWChartColors(9)}
+		Dim lColors() As Color = {m_Settings.AWChartColors(0), m_Settings.AWChartColors(1), m_Settings.AWChartColors(2), m_Settings.AWChartColors(3), m_Settings.AWChartColors(4), _
+		 m_Settings.AWChartColors(5), m_Settings.AWChartColors(6), m_Settings.AWChartColors(7), m_Settings.AWChartColors(8), m_Settings.AWChartColors(9)}
 
 		Dim bStacked As Boolean = False										' ** REFERENCES ITTChartSettings
-		If CType(m_Settings, TTChart.ITTChartSettings).AWChartType = TTChart.ITTChartSettings.TTChartType.Bar3D Then
+		If m_Settings.AWChartType = TTChart.ITTChartSettings.TTChartType.Bar3D Then
 			bStacked = True
 		End If
 
@@ -84,7 +84,7 @@ Partial Public Class frmResults
 				lPercentTrends(nCounter) = "0"
 			Next
 		Else
-			Select Case CType(m_Settings, TTChart.ITTChartSettings).AWChartValueFormat
+			Select Case m_Settings.AWChartValueFormat
 				Case TTChart.ITTChartSettings.DataValueFormat.NoDecimal
 					' Counts are padded on the left to the digit count of the largest value.
 					' For example, with nExtreme 125 the value 7 becomes "  7".
@@ -226,7 +226,7 @@ Partial Public Class frmResults
 			End If
 
 			If bFlip Then													' ** IF FLIPPED ...
-				If m_bRightToLeft Then										' ****!!!! MM-202
+				If m_bRightToLeft Then
 					pStart = New Point(50, CInt(nStopY - 5))				' ** LOCATION OF BASE OF Y AXIS (CORRECT LOCATION FOR NORMAL DATA)
 				Else
 					pStart = New Point(5, CInt(nStopY - 5))					' ** LOCATION OF BASE OF Y AXIS (CORRECT LOCATION FOR NORMAL DATA)
@@ -237,7 +237,6 @@ Partial Public Class frmResults
 				pStart = New Point(5, 5)									' ** LOCATION OF BASE OF Y AXIS
 				pEdge = oZeroPoint
 			End If
-			'                                                       MM-412
 			'*** CODE PATCH INCLUDED IN ORDER TO ACCOMMODATE REDUCTIONS IN BAR CHART SIZE SUCCEEDING THE DROPDOWN LEGEND CONTROL INTEGRATION
 			nStopX -= 30
 			nStopY -= 5
@@ -424,7 +423,7 @@ Partial Public Class frmResults
 
 			' Formats outside these four cases leave nSizeOfLabel at the size of the last axis
 			' label measured above.
-			Select Case CType(m_Settings, TTChart.ITTChartSettings).AWChartValueFormat
+			Select Case m_Settings.AWChartValueFormat
 				Case TTChart.ITTChartSettings.DataValueFormat.NoDecimal
 					nSizeOfLabel = e.Graphics.MeasureString(sTestLabel2, nFont)
 
@@ -448,7 +447,7 @@ Partial Public Class frmResults
 			nTextOffset = CDbl((nBarWidth + xTranslationForAngle(nBarDisplacement, nBarDepth)) / 2 - nMaxTextWidth / 2)
 
 			If bStacked = True Then
-				Select Case CType(m_Settings, TTChart.ITTChartSettings).AWChartValueFormat
+				Select Case m_Settings.AWChartValueFormat
 					Case TTChart.ITTChartSettings.DataValueFormat.NoDecimal
 						nTextOffset -= 5
 
@@ -459,7 +458,7 @@ Partial Public Class frmResults
 					Case TTChart.ITTChartSettings.DataValueFormat.TwoDecimals
 				End Select
 			Else
-				Select Case CType(m_Settings, TTChart.ITTChartSettings).AWChartValueFormat
+				Select Case m_Settings.AWChartValueFormat
 					Case TTChart.ITTChartSettings.DataValueFormat.NoDecimal
 						nTextOffset -= 10
 
@@ -494,7 +493,7 @@ Partial Public Class frmResults
 				nStopY -= 2
 			End If
 
-			' ** BOTTOM BUFFER ' ** MM-16
+			' ** BOTTOM BUFFER
 			If nStopY < 0 Then nStopY = 0
 
 			If nExtreme > 0 Then
@@ -618,7 +617,7 @@ Partial Public Class frmResults
 				' Only the left-to-right format sets NoWrap, so right-to-left labels may wrap
 				' inside their box.
 				If m_bRightToLeft Then
-					nvSEngine = New StringFormat(StringFormatFlags.DirectionRightToLeft)					' ****!!!! MM-202
+					nvSEngine = New StringFormat(StringFormatFlags.DirectionRightToLeft)
 					nvSEngine.Alignment = StringAlignment.Far
 					nvSEngine.LineAlignment = StringAlignment.Near
 				Else
@@ -653,7 +652,7 @@ Partial Public Class frmResults
 							xForm.RotateAt(-45, New Point(CInt(pStart.X - (nBarWidth * 0.5) + (nCounter3 * nBarWidth) + (nCounter3 * 2) * nXSpacing + nXSpacing + nExtrapolatedBarWidth + nStaggeredHorizontalSpacing), pStart.Y))
 							lpDPATH.Transform(xForm)
 							e.Graphics.FillPath(Brushes.Black, lpDPATH)
-							' *** MODIFIED DATES: JULY 2014 MM-12
+							' *** MODIFIED DATES: JULY 2014
 						Next
 					End If
 				Else

@@ -172,7 +172,7 @@ Partial Public MustInherit Class TPPollingSlide
         Me.IsPolling = False
 
         ' Ribbon controls only exist from version 12 on, so older versions skip the invalidation.
-        If ControlModule.PowerPointVersion > 11 AndAlso Not Common.g_oTPRibbon Is Nothing Then
+        If ControlModule.PowerPointVersion > POWERPOINT2003 AndAlso Not Common.g_oTPRibbon Is Nothing Then
             Common.g_oTPRibbon.InvalidateControl(My.Resources.Localization.ResetText)
             Common.g_oTPRibbon.InvalidateControl("PollingSource")
             Common.g_oTPRibbon.InvalidateControl("RTR")
@@ -402,7 +402,7 @@ Partial Public MustInherit Class TPPollingSlide
                         RefreshSlide(shpChart)
                         ' This advance reads SlideShowWindows.Item(1), which throws when no show
                         ' is running. The exception is caught below.
-                        If ChartType = ITPChart.TpChartType.RESPONSESONLY AndAlso ControlModule.PowerPointVersion < 14 Then
+                        If ChartType = ITPChart.TpChartType.RESPONSESONLY AndAlso ControlModule.PowerPointVersion < POWERPOINT2010 Then
                             Common.PPApp.SlideShowWindows.Item(1).View.Next()
                         End If
                     End If
@@ -418,7 +418,7 @@ Partial Public MustInherit Class TPPollingSlide
             End Try
             ' This runs after the Finally and outside the Try, so an exception from it reaches the
             ' caller.
-            AfterShowResults() 'TUR-525
+            AfterShowResults()
             TTLog.LogTrace(TTLog.LogEventType.ActionEvent, "Ended", Nothing)
         End If
 
@@ -428,7 +428,7 @@ Partial Public MustInherit Class TPPollingSlide
         ShowResults(results)
     End Sub
 
-    Protected Sub AfterShowResults()  'TUR-525
+    Protected Sub AfterShowResults()
     End Sub
 
     Public Overridable Sub SaveResults(results As TTResults)
@@ -462,9 +462,9 @@ Partial Public MustInherit Class TPPollingSlide
         ElseIf textRange.Text.EndsWith(vbCrLf) Then
             textRange.Characters(textRange.Characters(, -1).Count, 1).Delete()
         End If
-        If ControlModule.PowerPointVersion > 11 AndAlso textRange.Paragraphs(textRange.Count).Text.Replace(vbCr, "") <> textRange.Paragraphs(textRange.Count).Text Then
+        If ControlModule.PowerPointVersion > POWERPOINT2003 AndAlso textRange.Paragraphs(textRange.Count).Text.Replace(vbCr, "") <> textRange.Paragraphs(textRange.Count).Text Then
             textRange.Paragraphs(textRange.Count).Text = textRange.Paragraphs(textRange.Count).Text.Replace(vbCr, "")
-        ElseIf ControlModule.PowerPointVersion > 11 AndAlso textRange.Paragraphs(textRange.Count).Text.Replace(vbCrLf, "") <> textRange.Paragraphs(textRange.Count).Text Then
+        ElseIf ControlModule.PowerPointVersion > POWERPOINT2003 AndAlso textRange.Paragraphs(textRange.Count).Text.Replace(vbCrLf, "") <> textRange.Paragraphs(textRange.Count).Text Then
             textRange.Paragraphs(textRange.Count).Text = textRange.Paragraphs(textRange.Count).Text.Replace(vbCrLf, "")
         End If
         ' At most 10 paragraphs are kept. A count of 13 deletes 3 paragraphs starting at the 11th.
@@ -474,7 +474,7 @@ Partial Public MustInherit Class TPPollingSlide
     End Sub
 
     Private Sub ValidateReadOnlySlide()
-        If _slide.Tags("IsReadOnly").ToUpper = "True".ToUpper Then      'Added toupper for TUR-210 Gaurd 2
+        If _slide.Tags("IsReadOnly").ToUpper = "True".ToUpper Then      'Added toupper
             If _slide.Tags("ReadOnlyShapeCount") <> "" Then
                 ' Repair runs only when the shape count differs from the stored count. One shape
                 ' deleted and another added leaves the count equal and nothing is repaired.
@@ -557,10 +557,9 @@ Partial Public MustInherit Class TPPollingSlide
                     End If
                 End If
             End If
-        End If  'Added toupper for TUR-210 Gaurd 2
+        End If
     End Sub
 
-    'TUR-155
     Public Overridable Function GetSlideObject(iObject As iTPSlideObject.TpSlideObjectType) As List(Of iTPSlideObject) Implements ITPSlide.GetSlideObject
         ' A new list is always returned, empty when nothing matches, in the order the objects are
         ' stored.
@@ -657,13 +656,13 @@ Partial Public MustInherit Class TPPollingSlide
             grid.Visible = MsoTriState.msoTrue
         End If
 
-        Dim prompt As PowerPoint.Shape = Common.GetShape(_slide, "TPPrompt")  'TUR-466
+        Dim prompt As PowerPoint.Shape = Common.GetShape(_slide, "TPPrompt")
         If prompt IsNot Nothing Then
             prompt.Visible = MsoTriState.msoTrue
         End If
 
-        'TUR-525 New code with screenshots
-        If Not ControlModule.g_oSettings.ResponseWareTextOnly AndAlso CInt(ControlModule.g_oSettings.ResponseWareRender) = TTTPSettings.ResponseWareRendering.SLIDE_EXPORT Then
+        'New code with screenshots
+        If Not ControlModule.g_oSettings.ResponseWareTextOnly AndAlso ControlModule.g_oSettings.ResponseWareRender = TTTPSettings.ResponseWareRendering.SLIDE_EXPORT Then
             ' The image key joins the question GUID and slide index, so moving the slide changes
             ' the key.
             Dim slideShot = SlideShotManager.SlideShotImage(_question.GUID.ToString & "." & CStr(_slide.SlideIndex), _slide)
