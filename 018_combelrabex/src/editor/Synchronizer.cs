@@ -71,6 +71,13 @@ namespace com.belrabex.editor {
 		#endregion
 
 		/// <summary>
+		/// A table button's image, or null when the editor has no image factory.
+		/// </summary>
+		private Image tableImage (string src) {
+			return imageFactory == null ? null : imageFactory.getImageBySrc (src);
+		}
+
+		/// <summary>
 		/// At most CONTEXT_MAX_LENGTH table sections are added. A tab with no sections is never
 		/// added.
 		/// </summary>
@@ -89,22 +96,22 @@ namespace com.belrabex.editor {
 				// above is.
 				if (box.tagName.Equals("mtable")) {
 					Section section = new Section (0, 0, 2);
-					Button b = new Button (toolbarModel, "prependRow", imageFactory == null ? null : imageFactory.getImageBySrc ("prepend_row"));
+					Button b = new Button (toolbarModel, "prependRow", tableImage ("prepend_row"));
 					b.action = new Action ("prependRow", "prependRow");
 					section.addComponent (b, false);
-					b = new Button (toolbarModel, "appendRow", imageFactory == null ? null : imageFactory.getImageBySrc ("append_row"));
+					b = new Button (toolbarModel, "appendRow", tableImage ("append_row"));
                     b.action = new Action ("appendRow", "appendRow");
 					section.addComponent (b, false);
-					b = new Button (toolbarModel, "prependColumn", imageFactory == null ? null : imageFactory.getImageBySrc ("prepend_column"));
+					b = new Button (toolbarModel, "prependColumn", tableImage ("prepend_column"));
                     b.action = new Action ("prependColumn", "prependColumn");
 					section.addComponent (b, false);
-					b = new Button (toolbarModel, "appendColumn", imageFactory == null ? null : imageFactory.getImageBySrc ("append_column"));
+					b = new Button (toolbarModel, "appendColumn", tableImage ("append_column"));
                     b.action = new Action ("appendColumn", "appendColumn");
 					section.addComponent (b, false);
-					b = new Button (toolbarModel, "removeRow", imageFactory == null ? null : imageFactory.getImageBySrc ("remove_row"));
+					b = new Button (toolbarModel, "removeRow", tableImage ("remove_row"));
 					b.action = new Action ("removeRow", "removeRow");
                     section.addComponent (b, false);
-					b = new Button (toolbarModel, "removeColumn", imageFactory == null ? null : imageFactory.getImageBySrc ("remove_column"));
+					b = new Button (toolbarModel, "removeColumn", tableImage ("remove_column"));
                     b.action = new Action ("removeColumn", "removeColumn");
 					section.addComponent (b, false);
 					tab.panel.addSection (section);
