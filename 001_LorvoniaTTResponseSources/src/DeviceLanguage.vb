@@ -204,7 +204,7 @@ Public Module DeviceLanguage
         ' This copy is a snapshot taken after the base XR entries above are set, so later changes
         ' to caXRMap do not reach the language maps. Each language then overrides only its own
         ' slots.
-        Array.Copy(caXRMap, aNewMap, 255)
+        Array.Copy(caXRMap, aNewMap, caXRMap.Length)
         aNewMap(133) = "č"
         aNewMap(135) = "ě"
         aNewMap(136) = "ř"
@@ -215,7 +215,7 @@ Public Module DeviceLanguage
 
         ' FRENCH-FR
         aNewMap = New Char(0 To 255) {}
-        Array.Copy(caXRMap, aNewMap, 255)
+        Array.Copy(caXRMap, aNewMap, caXRMap.Length)
         aNewMap(133) = "º"
         aNewMap(135) = "à"
         aNewMap(136) = "è"
@@ -223,7 +223,7 @@ Public Module DeviceLanguage
 
         ' GERMAN-DE
         aNewMap = New Char(0 To 255) {}
-        Array.Copy(caXRMap, aNewMap, 255)
+        Array.Copy(caXRMap, aNewMap, caXRMap.Length)
         ' German replaces the accented a, e and i at 127 to 129 with umlauts.
         aNewMap(127) = "ä"
         aNewMap(128) = "ö"
@@ -233,7 +233,7 @@ Public Module DeviceLanguage
 
         ' PORTUGESE-BR
         aNewMap = New Char(0 To 255) {}
-        Array.Copy(caXRMap, aNewMap, 255)
+        Array.Copy(caXRMap, aNewMap, caXRMap.Length)
         aNewMap(133) = "º"
         aNewMap(135) = "ã"
         aNewMap(136) = "õ"
@@ -242,7 +242,7 @@ Public Module DeviceLanguage
 
         ' SPAINISH-ES
         aNewMap = New Char(0 To 255) {}
-        Array.Copy(caXRMap, aNewMap, 255)
+        Array.Copy(caXRMap, aNewMap, caXRMap.Length)
         aNewMap(132) = "¿"
         aNewMap(133) = "º"
         oXRMaps.Add("SPANISH-ES", aNewMap)
