@@ -41,7 +41,7 @@ Friend Class HIDDevices
     End Property
 
     ''' <summary>
-    ''' Open receivers are closed before they are removed. Afterwards oReceivers is Nothing, and
+    ''' Open receivers are closed before they are removed. Afterwards oReceivers is empty, and
     ''' ReceiverCount then returns 0.
     ''' </summary>
     Public Sub Shutdown()
@@ -57,7 +57,7 @@ Friend Class HIDDevices
         If oHID IsNot Nothing Then
             oHID.Clear()
         End If
-        oReceivers = Nothing
+        oReceivers = New List(Of HIDReceiver)
     End Sub
 
     Public ReadOnly Property UnknownReceivers As List(Of String)
@@ -103,6 +103,9 @@ Friend Class HIDDevices
             oLock.WaitOne()
             ' The list is rebuilt from scratch on every call, under the lock.
             While oReceivers.Count > 0
+                If oReceivers.Item(0).IsOpen = True Then
+                    oReceivers.Item(0).Close()
+                End If
                 oReceivers.RemoveAt(0)
             End While
         Catch
@@ -121,29 +124,35 @@ Friend Class HIDDevices
             Next
 
         End If
+        Dim bAllConnected As Boolean = True
         Try
             oLock.WaitOne()
             For i = 0 To iCount - 1
-                sID = oHID.AvailableDevices(i)
-                ' ConnectToHID relorvonia 0 means connected. Devices that fail to connect are
-                ' skipped without a report.
-                If oHID.ConnectToHID(sID) = 0 Then
-                    Dim oReceiver As New HIDReceiver(Me, sID)
-                    ' With irOnly set, receivers of any other type are closed straight after
-                    ' connecting and not kept.
-                    If (Not irOnly) OrElse (oReceiver.Type = "IR") Then
-                        oReceivers.Add(oReceiver)
-                    Else
-                        oReceiver.Close()
+                Try
+                    sID = oHID.AvailableDevices(i)
+                    ' ConnectToHID relorvonia 0 means connected. Devices that fail to connect are
+                    ' skipped without a report.
+                    If oHID.ConnectToHID(sID) = 0 Then
+                        Dim oReceiver As New HIDReceiver(Me, sID)
+                        ' With irOnly set, receivers of any other type are closed straight after
+                        ' connecting and not kept.
+                        If (Not irOnly) OrElse (oReceiver.Type = "IR") Then
+                            oReceivers.Add(oReceiver)
+                        Else
+                            oReceiver.Close()
+                        End If
                     End If
-                End If
+                Catch ex As Exception
+                    bAllConnected = False
+                End Try
             Next
         Catch ex As Exception
+            bAllConnected = False
         Finally
             oLock.Release()
         End Try
 
-        Return True
+        Return bAllConnected
     End Function
 
     Private iReceiveMode As Integer = 0
@@ -190,10 +199,13 @@ Friend Class HIDDevices
 
     Public Sub StartCorrectPolling(ByVal sValid As String)
         Try
-            ' An exception from one receiver stops the command for the receivers after it.
             oLock.WaitOne()
             For Each oReceiver As HIDReceiver In oReceivers
-                oReceiver.StartCorrectPolling(sValid)
+                Try
+                    oReceiver.StartCorrectPolling(sValid)
+                Catch ex As Exception
+                    Repository.TTLog.LogMessage(Repository.TTLog.LogEventType.ErrorMessage, "Receiver " & oReceiver.SerialNumber & " failed to start polling", ex)
+                End Try
             Next
         Catch ex As Exception
         Finally
@@ -205,7 +217,11 @@ Friend Class HIDDevices
         Try
             oLock.WaitOne()
             For Each oReceiver As HIDReceiver In oReceivers
-                oReceiver.StartPolling()
+                Try
+                    oReceiver.StartPolling()
+                Catch ex As Exception
+                    Repository.TTLog.LogMessage(Repository.TTLog.LogEventType.ErrorMessage, "Receiver " & oReceiver.SerialNumber & " failed to start polling", ex)
+                End Try
             Next
         Catch ex As Exception
         Finally
@@ -230,7 +246,11 @@ Friend Class HIDDevices
         Try
             oLock.WaitOne()
             For Each oReceiver As HIDReceiver In oReceivers
-                oReceiver.EndPolling()
+                Try
+                    oReceiver.EndPolling()
+                Catch ex As Exception
+                    Repository.TTLog.LogMessage(Repository.TTLog.LogEventType.ErrorMessage, "Receiver " & oReceiver.SerialNumber & " failed to end polling", ex)
+                End Try
             Next
         Catch ex As Exception
         Finally
