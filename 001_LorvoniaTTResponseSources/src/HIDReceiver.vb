@@ -81,7 +81,7 @@ Friend Class HIDReceiver
             'Set the new channel
             oHID.SetRFChannel(sSerial, CInt(value).ToString.PadLeft(2, "0"))
             Threading.Thread.Sleep(40)
-            _Channel = value
+            _Channel = CInt(value).ToString.PadLeft(2, "0")
 
             ' Correct polling restarts with the answer key held from the last StartCorrectPolling.
             If iPollingMode = ePollingMode.Correct Then
@@ -89,7 +89,10 @@ Friend Class HIDReceiver
                oHID.StartCorrectPolling(sValid, sSerial)
             ElseIf iPollingMode = ePollingMode.Standard Then
                'Restart if we are Standard polling
+               Dim ci As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+               Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
                oHID.StartPolling(sSerial)
+               Threading.Thread.CurrentThread.CurrentCulture = ci
             End If
          End If
       End Set
