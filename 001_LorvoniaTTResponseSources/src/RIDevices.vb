@@ -233,9 +233,9 @@ Friend Class RIDevices
                             _RCAWReceivers.Add(oDevice)
                         End If
                         If oDevice.Disabled Then
-                            ' Relorvonia here still releases oLock through Finally. It leaves
-                            ' _Initialized False and keeps the receivers added so far.
-                            Return False
+                            ' A disabled receiver is skipped, so later receivers are still
+                            ' built and hooked up.
+                            Continue For
                         End If
                         _Receivers.Add(oDevice)
                         AddHandler oDevice.Response, NewResponseHandler
@@ -248,12 +248,14 @@ Friend Class RIDevices
                     End If
                 Next
             Catch ex As Exception
+                _Initialized = False
+                Return False
             Finally
                 ' make the adapter inaccessible again.
                 oLock.Release()
             End Try
         End If
-        ' This line is also reached with zero receivers, and after an exception ends the loop.
+        ' This line is also reached with zero receivers.
         ' True therefore does not mean any receiver was found.
         _Initialized = True
 
@@ -410,13 +412,18 @@ Friend Class RIDevices
                 Try
                     oLock.WaitOne()
                     For Each oDevice As iReceiver In _Receivers
-                        oDevice.StartUserDataPolling()
+                        Try
+                            oDevice.StartUserDataPolling()
+                        Catch dex As Exception
+                            Repository.TTLog.LogMessage(Repository.TTLog.LogEventType.ErrorMessage, "Receiver " & oDevice.SerialNumber & " failed to start user-data polling", dex)
+                        End Try
                     Next
                 Catch ex As Exception
                 Finally
                     oLock.Release()
                 End Try
-                ' This is set even when a receiver threw, because the exception is swallowed.
+                ' This is set even when a receiver threw, so EndPolling still reaches the
+                ' receivers that started; the error is logged, not passed to the caller.
                 _PollOpen = True
             End If
         End If
@@ -430,7 +437,11 @@ Friend Class RIDevices
                 Try
                     oLock.WaitOne()
                     For Each oDevice As iReceiver In _Receivers
-                        oDevice.StartCorrectPolling(sAnswers)
+                        Try
+                            oDevice.StartCorrectPolling(sAnswers)
+                        Catch dex As Exception
+                            Repository.TTLog.LogMessage(Repository.TTLog.LogEventType.ErrorMessage, "Receiver " & oDevice.SerialNumber & " failed to start polling", dex)
+                        End Try
                     Next
                 Catch ex As Exception
                 Finally
@@ -448,7 +459,11 @@ Friend Class RIDevices
                 Try
                     oLock.WaitOne()
                     For Each oDevice As iReceiver In _Receivers
-                        oDevice.EndPolling()
+                        Try
+                            oDevice.EndPolling()
+                        Catch dex As Exception
+                            Repository.TTLog.LogMessage(Repository.TTLog.LogEventType.ErrorMessage, "Receiver " & oDevice.SerialNumber & " failed to end polling", dex)
+                        End Try
                     Next
                 Catch ex As Exception
                 Finally
@@ -833,6 +848,9 @@ Friend Class RIDevices
 
         For i As Integer = 0 To iLength - 1
             Message(25 + i) = sLine2(i)
+        Next
+        For i As Integer = iLength To 9
+            Message(25 + i) = 32
         Next
 
         Message(35) = 3
