@@ -16,6 +16,7 @@ Public Class TPReceiverInfo
 	Friend Receiver As iReceiver = Nothing
 	Public ReadOnly Property IsFTDI As Boolean
 		Get
+			If Receiver Is Nothing Then Return False
 			Return Receiver.IsFTDI
 		End Get
 	End Property
