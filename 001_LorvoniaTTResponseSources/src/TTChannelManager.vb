@@ -614,63 +614,67 @@ Public Class TTChannelManager
 
            objSearcher.Query = New WqlObjectQuery("Select * FROM Win32_PnPEntity")
 
-           objSearcher.Get()
+           objSearcher.Get().Dispose()
 
-           For Each ManObj In objSearcher.Get()
+           Using oResults As ManagementObjectCollection = objSearcher.Get()
+               For Each ManObj In oResults
 			If _IROnly Then
-                   If CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_0403&PID_DB10") Then
-                       sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
-                   End If
-               Else
-                   If CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("USB\VID_0403&PID_DB12") Then
-                       ' Original designs were Vid=0403, Pid=DB12, Interface=02
-                       ' Address is USB\VID_0403&PID_DB12&MI_02\(serialnumber?)
-                       sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
-                   ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_0403&PID_DB10") Then
-                       ' Revised design Vid=0403, Pid=DB10, Interface=00
-                       ' Address is HID\VID_0403&PID_DB10&MI_00\(serialnumber?)
-                       sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
-                   ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_0403&PID_DB13") Then
-                       ' New revised design Vid=0403, Pid=DB13, Interface=00
-                       ' Address is  HID\VID_0403&PID_DB13&MI_00\(serialnumber?)
-                       sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
-                   ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_04D8&PID_FEAF") Then
-                       sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
-                   ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_2047&PID_FFBF") Then
-                       sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
-                   ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_2047&PID_FFBE") Then
-                       sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
-                   ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_04D8&PID_FF2A") Then
-                       ' Future expansion Vid=04D8, Pid=FF2A, Interface=00
-                       ' Address is HID\VID_04D8&PID_FF2A&MI_00\(serialnumber?)
-                       sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
-                   ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_2798&PID_0002") Then
-                       sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
-                   ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_2798&PID_0001") Then
-                       sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
-                   ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("USB\VID_0403&PID_DB14") Then
-                       sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
+                       If CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_0403&PID_DB10") Then
+                           sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
+                       End If
                    Else
-                       Try
-                           If CStr(ManObj.Properties.Item("Caption").Value).StartsWith("SelreTec") Then
-                               sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
-                           Else
+                       If CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("USB\VID_0403&PID_DB12") Then
+                           ' Original designs were Vid=0403, Pid=DB12, Interface=02
+                           ' Address is USB\VID_0403&PID_DB12&MI_02\(serialnumber?)
+                           sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
+                       ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_0403&PID_DB10") Then
+                           ' Revised design Vid=0403, Pid=DB10, Interface=00
+                           ' Address is HID\VID_0403&PID_DB10&MI_00\(serialnumber?)
+                           sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
+                       ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_0403&PID_DB13") Then
+                           ' New revised design Vid=0403, Pid=DB13, Interface=00
+                           ' Address is  HID\VID_0403&PID_DB13&MI_00\(serialnumber?)
+                           sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
+                       ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_04D8&PID_FEAF") Then
+                           sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
+                       ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_2047&PID_FFBF") Then
+                           sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
+                       ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_2047&PID_FFBE") Then
+                           sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
+                       ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_04D8&PID_FF2A") Then
+                           ' Future expansion Vid=04D8, Pid=FF2A, Interface=00
+                           ' Address is HID\VID_04D8&PID_FF2A&MI_00\(serialnumber?)
+                           sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
+                       ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_2798&PID_0002") Then
+                           sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
+                       ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("HID\VID_2798&PID_0001") Then
+                           sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
+                       ElseIf CStr(ManObj.Properties.Item("DeviceID").Value).StartsWith("USB\VID_0403&PID_DB14") Then
+                           sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
+                       Else
+                           Try
+                               If CStr(ManObj.Properties.Item("Caption").Value).StartsWith("SelreTec") Then
+                                   sDeviceID = ManObj.Properties.Item("DeviceID").Value.ToString
+                               Else
+                                   sDeviceID = ""
+                               End If
+                           Catch
                                sDeviceID = ""
-                           End If
-                       Catch
-                           sDeviceID = ""
-                       End Try
+                           End Try
+                       End If
                    End If
-               End If
-               If sDeviceID <> "" Then
-                   If oDevices.ContainsKey(sDeviceID) Then
-                       oDevices(sDeviceID) = True
-                   Else
-                       oDevices.Add(sDeviceID, True)
-                       bDevicesChanged = True
+                   If sDeviceID <> "" Then
+                       If oDevices.ContainsKey(sDeviceID) Then
+                           oDevices(sDeviceID) = True
+                       Else
+                           oDevices.Add(sDeviceID, True)
+                           bDevicesChanged = True
+                       End If
                    End If
-               End If
-           Next
+                   ManObj.Dispose()
+               Next
+           End Using
+           objSearcher.Dispose()
            z = 0
            While z < oDevices.Count
                If oDevices(oDevices.Keys(z)) = False Then
