@@ -268,7 +268,9 @@ Public Class TTPresenterWare
         End If
 
         If m_oiPadData IsNot Nothing Then
-            m_oiPadData.Clear()
+            SyncLock m_oiPadData
+                m_oiPadData.Clear()
+            End SyncLock
         End If
 
 
@@ -304,6 +306,10 @@ Public Class TTPresenterWare
             End If
             If tcpListener IsNot Nothing Then
                 tcpListener.Stop()
+            End If
+            If tmrProcessiPadData IsNot Nothing Then
+                tmrProcessiPadData.Stop()
+                tmrProcessiPadData.Dispose()
             End If
             tmrProcessiPadData = New System.Timers.Timer
             tmrProcessiPadData.Interval = 100
@@ -392,7 +398,9 @@ Public Class TTPresenterWare
                                     If bytes = 0 Then
                                         Exit While
                                     End If
-                                    m_oiPadData.Add(New iPhoneData(Encoding.ASCII.GetString(myReadBuffer, 0, bytes)))
+                                    SyncLock m_oiPadData
+                                        m_oiPadData.Add(New iPhoneData(Encoding.ASCII.GetString(myReadBuffer, 0, bytes)))
+                                    End SyncLock
                                 End If
                             End If
                         Catch ex1 As SocketException
@@ -427,8 +435,10 @@ Public Class TTPresenterWare
         Dim node As XmlNode
         If (m_oiPadData IsNot Nothing) AndAlso (m_oiPadData.Count > 0) Then
             Do While m_oiPadData.Count > 0
-                sProcessedText = m_oiPadData.Item(0).Data
-                m_oiPadData.RemoveAt(0)
+                SyncLock m_oiPadData
+                    sProcessedText = m_oiPadData.Item(0).Data
+                    m_oiPadData.RemoveAt(0)
+                End SyncLock
                 Try
                     Returndoc = New XmlDocument
                     Returndoc.LoadXml(sProcessedText)
@@ -437,7 +447,7 @@ Public Class TTPresenterWare
                     Returndoc = New XmlDocument
                     Returndoc.LoadXml("<invalidrequest />")
                 End Try
-                node = Returndoc.ChildNodes.Item(0)
+                node = Returndoc.DocumentElement
                 If node IsNot Nothing Then
                     ExecuteFunctions(node)
                 End If
