@@ -36,7 +36,8 @@ Friend Class TTPulseReceiver
     Public ReadOnly Property SupportsSelfPaced As Boolean
         Get
             ' Self-paced tests need firmware newer than 1.52.
-            Return _receiver.FirmwareVersion > 1.52
+            Dim s() As String = Split(_receiver.FirmwareVersion, ".")
+            Return CInt(s(0)) > 1 OrElse (CInt(s(0)) = 1 AndAlso s.Length > 1 AndAlso CInt(s(1)) > 52)
         End Get
     End Property
     Property JoinCode As Integer
