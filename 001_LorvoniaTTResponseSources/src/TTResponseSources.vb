@@ -50,9 +50,9 @@ Partial Public Class TTResponseSource
             m_oSettings = Settings
             ResponseWareServer.Settings = m_oSettings
 
-            ResponseWareServer.ModifyResponseWareTimeout(m_oSettings.ResponseWareTimeoutModifier)
-
             If m_oSettings Is Nothing Then Return Nothing
+
+            ResponseWareServer.ModifyResponseWareTimeout(m_oSettings.ResponseWareTimeoutModifier)
 
             ' The instance is kept in the shared m_oResponseSource, which AddResponse and
             ' ImportRCAWSessions reach.
@@ -90,7 +90,7 @@ Partial Public Class TTResponseSource
     Public Shared ReadOnly Property ObtainKey() As String
         Get
             If sKey Is Nothing Then
-                Dim oGuid As New Guid()
+                Dim oGuid As Guid = Guid.NewGuid()
 
                 sKey = oGuid.ToString.Replace("-", "")
             End If
@@ -490,7 +490,7 @@ Partial Public Class TTResponseSource
 
         Dim args() As Object = {ErrorCode, Data, response}
 
-        oSyncObject.BeginInvoke(oRaiseErrorMessage, args)
+        oSyncObject.Invoke(oRaiseErrorMessage, args)
 
         response = CStr(args(2))
     End Sub
@@ -2261,7 +2261,7 @@ Partial Public Class TTResponseSource
 
         Me.oChannelManager.RCAWDisable()
 
-        If oRCAW.Initialize("") AndAlso oRCAW.Connect() Then
+        If oRCAW IsNot Nothing AndAlso oRCAW.Initialize("") AndAlso oRCAW.Connect() Then
 
             Dim iSessionCount As Integer = 0
             iTmpCount = 0
@@ -2327,7 +2327,7 @@ Partial Public Class TTResponseSource
         End If
 
         ' Disconnect runs whether or not Connect succeeded.
-        oRCAW.Disconnect()
+        If oRCAW IsNot Nothing Then oRCAW.Disconnect()
         ' Flagging the worker makes UpdateWorker rebuild the devices and restore polling or
         ' user-data listening after the import.
         Common.m_oResponseSource.WorkerNeedsUpdated = True
