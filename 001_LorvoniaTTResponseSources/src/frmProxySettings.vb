@@ -41,6 +41,7 @@ Public Class frmProxySettings
             oRequest.Proxy = oProxy
             oWebresponse = oRequest.GetResponse
             If oWebresponse.GetResponseStream IsNot Nothing Then
+                oWebresponse.Close()
                 oWebresponse = Nothing
                 GC.Collect()
                 Return True
@@ -185,7 +186,10 @@ Public Class frmProxySettings
     Private Sub btnDone_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnDone.Click
         If Me.radManual.Checked = True Then
 
-            Me.SetProxyMode()
+            If Me.SetProxyMode() = False Then
+                CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.Proxy_MsgTestFailed, MsgBoxStyle.OkOnly, "DraleZa", DirectCast(Nothing, Form), "OK")
+                Exit Sub
+            End If
         End If
 
         If Me.radAuto.Checked = True Then
