@@ -275,7 +275,11 @@ Friend Class frmResponseWareWeb
             ssRWSite.SetSignal(oRS.RWWStrength)
 
             lblAvgRespTime.Text = Common.DisplayString(My.Resources.Localization.Milliseconds, CStr(CInt(oRS.RWWAvgReadTime)))
-            lblErrorRate.Text = Common.DisplayString(My.Resources.Localization.Number_Percent, FormatNumber(oRS.RWWReadErrors / oRS.RWWReadCount * 100, 2))
+            If oRS.RWWReadCount = 0 Then
+                lblErrorRate.Text = Common.DisplayString(My.Resources.Localization.Number_Percent, "0")
+            Else
+                lblErrorRate.Text = Common.DisplayString(My.Resources.Localization.Number_Percent, FormatNumber(oRS.RWWReadErrors / oRS.RWWReadCount * 100, 2))
+            End If
             lblCurConnect.Text = oRS.RWWUserCount
         End If
     End Sub
@@ -336,6 +340,7 @@ Friend Class frmResponseWareWeb
     Private Sub btnProxy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnProxy.Click
         Dim oProxySetting As New frmProxySettings
         oProxySetting.ShowDialog()
+        oProxySetting.Dispose()
     End Sub
 
 End Class
