@@ -3,6 +3,7 @@ Imports Newtonsoft.Json
 Imports System.Globalization
 Imports System.IO
 Imports System.Text
+Imports System.Threading.Tasks
 
 ''' <summary>
 ''' Checks for a Java runtime and drives the bundled jar by writing one JSON request to its
@@ -54,14 +55,20 @@ Public Module JavaLibrary
             Else
                 ' Explicit registry views let a 32-bit or 64-bit process see the JavaSoft key
                 ' under either view.
-                key = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry32).OpenSubKey(JAVA_REGISTRY_KEY_PATH2)
+                Using baseKey32 As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry32)
+                    key = baseKey32.OpenSubKey(JAVA_REGISTRY_KEY_PATH2)
+                End Using
                 If Not IsNothing(key) Then
                     result = True
+                    key.Close()
                 Else
-                    key = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64).OpenSubKey(JAVA_REGISTRY_KEY_PATH2)
+                    Using baseKey64 As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
+                        key = baseKey64.OpenSubKey(JAVA_REGISTRY_KEY_PATH2)
+                    End Using
 
                     If Not IsNothing(key) Then
                         result = True
+                        key.Close()
                     End If
                 End If
             End If
@@ -115,20 +122,28 @@ Public Module JavaLibrary
                 End If
                 result &= JAVA_FILE_NAME
             Else
-                key = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry32).OpenSubKey(JAVA_REGISTRY_KEY_PATH2)
+                Using baseKey32 As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry32)
+                    key = baseKey32.OpenSubKey(JAVA_REGISTRY_KEY_PATH2)
+                End Using
                 If Not IsNothing(key) Then
-                    ' CurrentVersion names the subkey holding JavaHome.
-                    Dim regVersionNumber As String = key.GetValue("CurrentVersion").ToString
-                    Using subkey As RegistryKey = key.OpenSubKey(regVersionNumber)
-                        result = subkey.GetValue("JavaHome").ToString
-                    End Using
-                Else
-                    key = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64).OpenSubKey(JAVA_REGISTRY_KEY_PATH2)
-
-                    If Not IsNothing(key) Then
+                    Using key
+                        ' CurrentVersion names the subkey holding JavaHome.
                         Dim regVersionNumber As String = key.GetValue("CurrentVersion").ToString
                         Using subkey As RegistryKey = key.OpenSubKey(regVersionNumber)
                             result = subkey.GetValue("JavaHome").ToString
+                        End Using
+                    End Using
+                Else
+                    Using baseKey64 As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
+                        key = baseKey64.OpenSubKey(JAVA_REGISTRY_KEY_PATH2)
+                    End Using
+
+                    If Not IsNothing(key) Then
+                        Using key
+                            Dim regVersionNumber As String = key.GetValue("CurrentVersion").ToString
+                            Using subkey As RegistryKey = key.OpenSubKey(regVersionNumber)
+                                result = subkey.GetValue("JavaHome").ToString
+                            End Using
                         End Using
                     End If
 
@@ -192,6 +207,8 @@ Public Module JavaLibrary
             ' a tool reading to end of input would never answer.
             swInputToExe.Close()
 
+            ' Standard error is drained in the background so a full error pipe cannot stall the jar.
+            Dim stdErrTask As Task(Of String) = pr.StandardError.ReadToEndAsync()
             srFromStdOut = pr.StandardOutput
             ' Standard output is read to the end before WaitForExit, so the reply is complete
             ' when the exit code is checked.
@@ -205,7 +222,7 @@ Public Module JavaLibrary
             Else
                 Dim responseError As String = Nothing
                 srFromStdErr = pr.StandardError()
-                responseError = srFromStdErr.ReadToEnd()
+                responseError = stdErrTask.Result
                 responseData = String.Empty
                 RaiseEvent LogError(String.Format("Error from {0}", TP_JAVA_LIBRARY_NAME), responseError, Nothing)
                 result = False
