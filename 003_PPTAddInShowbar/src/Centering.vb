@@ -10,7 +10,7 @@ Public Class DialogPosition
 
     Public ReadOnly Property Handle() As System.IntPtr Implements System.Windows.Forms.IWin32Window.Handle
         Get
-            Return System.Diagnostics.Process.GetProcessById(6048).MainWindowHandle
+            Return System.Diagnostics.Process.GetCurrentProcess().MainWindowHandle
         End Get
     End Property
 End Class
@@ -66,7 +66,7 @@ Friend Module Centering
             ' Centers horizontally on the primary screen. For example, a screen at Left 0 that is
             ' 1920 wide and a 400-wide dialog give x = 0 + 960 - 200 = 760.
             x = CType(psScreen.Bounds.Left + (psScreen.Bounds.Width / 2) - (formRect.Right - formRect.Left) / 2, Long)
-            y = CType(windowRect.Top + ((windowRect.Bottom - windowRect.Top) / 2) - (formRect.Bottom - formRect.Top) / 2, Long)
+            y = CType(psScreen.Bounds.Top + (psScreen.Bounds.Height / 2) - (formRect.Bottom - formRect.Top) / 2, Long)
             ' SWP_NOSIZE makes the zero width and height ignored. NOACTIVATE keeps this call from
             ' activating the window again from inside the activation hook.
             SetWindowPos(wParam, 0, x, y, 0, 0, SWP_NOSIZE Or SWP_NOZORDER Or SWP_NOACTIVATE)
@@ -166,6 +166,7 @@ Friend Module Centering
         Dim fp As CenteringHookDelegate
 
         fp = AddressOf CenteringHandler
+        callback = fp
         idThread = GetCurrentThreadId()
         hHook = SetWindowsHookEx(WH_CBT, fp, hInst, idThread)
     End Sub
