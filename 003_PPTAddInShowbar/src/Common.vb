@@ -407,7 +407,7 @@ Module Common
         If m_bRightToLeft = False And oContainer.RightToLeft = RightToLeft.No Then
             Exit Sub
         End If
-        If m_bRightToLeft = True And oContainer.RightToLeft = True Then
+        If m_bRightToLeft = True And oContainer.RightToLeft = RightToLeft.Yes Then
             Exit Sub
         End If
 
@@ -456,7 +456,9 @@ Module Common
 
                 If TypeOf oChildControl Is CYVIRO.TTButton Then
                     With CType(oChildControl, CYVIRO.TTButton)
-                        .Image = FlipImage(.Image)
+                        If .Image IsNot Nothing Then
+                            .Image = FlipImage(.Image)
+                        End If
                     End With
                 End If
 
