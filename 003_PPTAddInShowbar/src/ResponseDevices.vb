@@ -553,10 +553,11 @@ Module ResponseDevices
         If m_oResponseSource.PollingMode = Lorvonia.TTResponseSources.TTResponseSource.TPPollingMode.Closed Then Exit Sub
         If ControlModule.m_oSession.CurrentQuestion Is Nothing Then Exit Sub
 
+        DeviceID = NewDeviceID(DeviceID)
         oResponse = ControlModule.m_oSession.CurrentQuestion.Responses(DeviceID)
         If oResponse Is Nothing Then Exit Sub
         oResponse.Remove()
-        If Not ResponseGrids.m_oGrid Is Nothing Then
+        If Not ResponseGrids.m_oGrid Is Nothing AndAlso (oResponse.Responder IsNot Nothing) AndAlso (oResponse.Responder.Participant IsNot Nothing) Then
             ResponseGrids.m_oGrid.Toggle(oResponse.Responder.Participant.Key, Nothing)
         End If
         ' Requires responseDisplayBridge to be set; unlike the response handlers there is no null
@@ -1052,8 +1053,11 @@ Module ResponseDevices
             For Each oObject As System.Management.ManagementObject In oCollection
                 sId = oObject.Item("SerialNumber")
                 sId = Replace(sId, ".", "")
+                oObject.Dispose()
                 Exit For
             Next
+            oCollection.Dispose()
+            oSearch.Dispose()
 
             sId = Environment.UserName() & sId
             oElement = Response.CreateElement("accept")

@@ -443,10 +443,13 @@ Public Class AnyWhereController
         If oCommandNode.Attributes("version") IsNot Nothing AndAlso Val(oCommandNode.Attributes("version").Value) = 1 Then
             Dim sId As String = ""
             Try
-                For Each oBoard As Management.ManagementObject In New Management.ManagementObjectSearcher("Select * From Win32_BaseBoard").Get()
-                    sId = Replace(CStr(oBoard("SerialNumber")), ".", "")
-                    Exit For
-                Next
+                Using oSearcher As New Management.ManagementObjectSearcher("Select * From Win32_BaseBoard"), oBoards As Management.ManagementObjectCollection = oSearcher.Get()
+                    For Each oBoard As Management.ManagementObject In oBoards
+                        sId = Replace(CStr(oBoard("SerialNumber")), ".", "")
+                        oBoard.Dispose()
+                        Exit For
+                    Next
+                End Using
             Catch ex As NotImplementedException
                 ' Mono has no WMI: the id is the user name alone.
             End Try
