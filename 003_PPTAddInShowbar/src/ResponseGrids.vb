@@ -72,8 +72,9 @@ Module ResponseGrids
         ' show the grid.
         Turning.Repository.Analytics.PollingSession.used_response_grid = True
 
-        If (IsNothing(m_oGrid)) Then
+        If (IsNothing(m_oGrid) OrElse m_oGrid.IsDisposed) Then
             m_oGrid = New frmResponseGrid(g_oSettings, frmResponseGrid.TTSettingsType.ShowBar)
+            UpdateParticipantList()
         End If
 
         ' Make sure the response grid has the current settings. Don't change the position.
