@@ -127,6 +127,7 @@ Namespace TPFileHandler
 				' gives "Week1". Returns "" when no path is stored.
 				Dim sTemp As String = _FileSavePath.Substring(_FileSavePath.LastIndexOf("\") + 1)
 				If sTemp <> "" Then
+					If sTemp.LastIndexOf(".") < 0 Then Return sTemp
 					Return sTemp.Remove(sTemp.LastIndexOf("."))
 				Else
 					Return ""
@@ -292,8 +293,10 @@ Namespace TPFileHandler
 				oWriter.Close()
 				Return True
 			Catch oEx As Exception
-				oWriter.WriteEndDocument()
-				oWriter.Flush()
+				If oWriter.WriteState <> WriteState.Error Then
+					oWriter.WriteEndDocument()
+					oWriter.Flush()
+				End If
 				oWriter.Close()
 				Return False
 			End Try
