@@ -48,7 +48,7 @@ Public Module TPShowBar
                 showingSlide = True
             End If
         Catch ex As Exception
-
+            Call Turning.Repository.TTLog.LogMessage(TTLog.LogEventType.One, ex.Message, vbCrLf & ex.StackTrace)
         End Try
 
     End Sub
