@@ -31,7 +31,9 @@ Public Class WagerHandler
 		' Numeric bullets are shifted up one ("0" becomes "1") so both bullet styles map onto
 		' the same five options.
 		If Me.BulletStyle = TTBulletStyle.NUMERIC_ZERO Then
-			Response = CStr(CInt(Response) + 1)
+			Dim nNumber As Integer
+			If Not Integer.TryParse(Response, nNumber) Then Exit Sub
+			Response = CStr(nNumber + 1)
 		End If
 
 		Dim nResponse As Double
