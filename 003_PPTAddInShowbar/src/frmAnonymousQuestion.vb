@@ -283,5 +283,7 @@ Public Class frmAnonymousQuestion
         End If
         ' With centred alignment the X coordinate is the centre line of the text.
         e.Graphics.DrawString(_Message, oFont, Brushes.Black, CInt((Me.Width / 2D) - 5), 10, oFormat)
+        oFormat.Dispose()
+        oFont.Dispose()
     End Sub
 End Class
