@@ -246,8 +246,8 @@ Partial Public Class frmConnectionInfo
 
         Dim oScreen As Screen = Common.GetScreen()
 
-        If Me.Top > oScreen.WorkingArea.Height - 20 Then
-            Me.Top = oScreen.WorkingArea.Height - 20
+        If Me.Top > oScreen.WorkingArea.Bottom - 20 Then
+            Me.Top = oScreen.WorkingArea.Bottom - 20
         End If
 
         If Me.Top < oScreen.WorkingArea.Top Then
@@ -355,6 +355,8 @@ Partial Public Class frmConnectionInfo
         End If
 
         e.Graphics.DrawString(_Message, oFont, Brushes.Black, CInt(Me.Width / 2.0# - 5.0#), 10, oSF)
+        oSF.Dispose()
+        oFont.Dispose()
 
         ' A size change moves the window again, so a docked edge or corner stays in place as the
         ' text grows or shrinks.

@@ -136,7 +136,7 @@ Partial Public Class OverlayForm
         ' Always measures against the primary screen and keeps at least 20 px of the form inside
         ' its working area.
         Dim RectPrim As Screen = Screen.PrimaryScreen
-        If Me.Top > RectPrim.WorkingArea.Height - 20 Then Me.Top = RectPrim.WorkingArea.Height - 20
+        If Me.Top > RectPrim.WorkingArea.Bottom - 20 Then Me.Top = RectPrim.WorkingArea.Bottom - 20
         If Me.Top < RectPrim.WorkingArea.Top Then Me.Top = RectPrim.WorkingArea.Top
         If Me.Left + Me.Width < RectPrim.WorkingArea.Left + 20 Then Me.Left = RectPrim.WorkingArea.Left - Me.Width + 20
         If Me.Left > RectPrim.WorkingArea.Left + RectPrim.WorkingArea.Width - 20 Then Me.Left = RectPrim.WorkingArea.Left + RectPrim.WorkingArea.Width - 20

@@ -426,7 +426,7 @@ Public Class frmLoginInfo
     ''' </summary>
     Private Sub ValidatePosition()
         Dim scrn As Screen = My.Computer.Screen
-        If Top > scrn.WorkingArea.Height - 20 Then Top = scrn.WorkingArea.Height - 20
+        If Top > scrn.WorkingArea.Bottom - 20 Then Top = scrn.WorkingArea.Bottom - 20
         If Top < scrn.WorkingArea.Top Then Top = scrn.WorkingArea.Top
         If Left + Width < scrn.WorkingArea.Left + 20 Then Left = scrn.WorkingArea.Left - Width + 20
         If Left > scrn.WorkingArea.Left + scrn.WorkingArea.Width - 20 Then Left = scrn.WorkingArea.Left + scrn.WorkingArea.Width - 20
