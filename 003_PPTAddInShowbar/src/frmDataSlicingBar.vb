@@ -29,7 +29,9 @@ Public Class frmDataSlicingBar
                 oForm.Left = m_ofrmMain.Left - oForm.Width
             End If
         End If
+        oForm.bSupressDemographicChange = True
         oForm.PopulateDemographics(oForm._Demo)
+        oForm.bSupressDemographicChange = False
 		' Item 0 is None, so group Index maps to item Index + 1 and an Index of -1 selects None;
 		' an Index past GroupCount - 1 throws.
 		oForm.cboDemographic.SelectedIndex = Index + 1
