@@ -13,35 +13,38 @@ Public Class frmParticipantList
     End Property
 
     Public Shared Function Display(oCurrent As TTParticipantList) As TTParticipantList
-        Dim dlg As New frmParticipantList
-        Dim i As Integer
-        Dim iSelected As Integer = -1
-        Dim oList As New List(Of DictionaryEntry)
-        Dim dEntry As DictionaryEntry
+        Using dlg As New frmParticipantList
+            Dim i As Integer
+            Dim iSelected As Integer = -1
+            Dim oList As New List(Of DictionaryEntry)
+            Dim dEntry As DictionaryEntry
 
-        For i = 0 To Repository.CourseCount - 1
-            dEntry = New DictionaryEntry(Repository.Course(i).CourseID, Repository.Course(i))
-            oList.Add(dEntry)
-            If Not oCurrent Is Nothing Then
-                If Repository.Course(i).CourseID = oCurrent.GUID Then
-                    iSelected = i
+            For i = 0 To Repository.CourseCount - 1
+                dEntry = New DictionaryEntry(Repository.Course(i).CourseID, Repository.Course(i))
+                oList.Add(dEntry)
+                If Not oCurrent Is Nothing Then
+                    If Repository.Course(i).CourseID = oCurrent.GUID Then
+                        iSelected = i
+                    End If
                 End If
+            Next
+            ' No stored course matches the current list's GUID, so it is appended as its own entry and
+            ' selected; its value is the name, not a course.
+            If Not oCurrent Is Nothing AndAlso iSelected = -1 Then 'Must be an imported list
+                dEntry = New DictionaryEntry(oCurrent.GUID, oCurrent.Name)
+                oList.Add(dEntry)
+                iSelected = oList.Count - 1
             End If
-        Next
-        ' No stored course matches the current list's GUID, so it is appended as its own entry and
-        ' selected; its value is the name, not a course.
-        If Not oCurrent Is Nothing AndAlso iSelected = -1 Then 'Must be an imported list
-            dEntry = New DictionaryEntry(oCurrent.GUID, oCurrent.Name)
-            oList.Add(dEntry)
-            iSelected = oList.Count - 1
-        End If
-        dlg.cboCourse.DataSource = oList
-        ' Stays -1 when oCurrent is Nothing, so nothing is preselected.
-        dlg.cboCourse.SelectedIndex = iSelected
-        dlg.cboCourse.DisplayMember = "Value"
-        If dlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            Return dlg.ParticipantList
-        End If
+            dlg.cboCourse.DataSource = oList
+            ' Stays -1 when oCurrent is Nothing, so nothing is preselected.
+            dlg.cboCourse.SelectedIndex = iSelected
+            dlg.cboCourse.DisplayMember = "Value"
+            ' OK on the imported entry, which is no course, keeps the current list.
+            dlg._ParticipantList = oCurrent
+            If dlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                Return dlg.ParticipantList
+            End If
+        End Using
 
         ' Cancel or close returns the caller's list unchanged.
         Return oCurrent
@@ -49,7 +52,8 @@ Public Class frmParticipantList
 
     Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
-        Dim oCurrent As TTCourse = cboCourse.SelectedValue
+        Dim oCurrent As TTCourse = Nothing
+        If Not cboCourse.SelectedItem Is Nothing Then oCurrent = TryCast(CType(cboCourse.SelectedItem, DictionaryEntry).Value, TTCourse)
         ' With no selection, ParticipantList keeps its prior value.
         If Not oCurrent Is Nothing Then
             _ParticipantList = oCurrent.MasterList
@@ -72,6 +76,7 @@ Public Class frmParticipantList
                 strFile &= oStream.ReadToEnd
             Catch ex As Exception
                 TTMsgBox.ShowForm(Common.DisplayString(My.Resources.Localization.LoadFileFailed, ex.Message), MsgBoxStyle.OkOnly, My.Resources.Localization.ErrorTitle, Nothing, "OK")
+                Exit Sub
             Finally
                 If Not IsNothing(oStream) Then
                     oStream.Close()
@@ -79,7 +84,7 @@ Public Class frmParticipantList
             End Try
             ' Only .tplx files are parsed; any other file leaves ParticipantList Nothing, and
             ' Display returns Nothing.
-            If dlgOpenPList.FileName.EndsWith(".tplx") Then
+            If dlgOpenPList.FileName.EndsWith(".tplx", StringComparison.OrdinalIgnoreCase) Then
                 oList = TurningFileIO.LoadParticipantListFile(dlgOpenPList.FileName, False)
                 _ParticipantList = oList
             Else
