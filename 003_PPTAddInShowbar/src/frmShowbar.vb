@@ -274,11 +274,11 @@ Public Class frmShowbar
         If pagedQuestion IsNot Nothing Then
             pagedResults = results
             ' More than 6 results turn on paging and grow the form to show the paging panel. For
-            ' 14 results, 14 \ 6 + 1 gives 3 pages.
+            ' 14 results, (14 + 5) \ 6 gives 3 pages.
             If results.Results.Count > 6 Then
                 pnlResultPaging.Visible = True
                 Me.Height = Me.pnlResultPaging.Top + Me.pnlResultPaging.Height
-                pageCount = results.Results.Count \ 6 + 1
+                pageCount = (results.Results.Count + 5) \ 6
                 lblPage.Text = DisplayString(My.Resources.Localization.XofY, CStr(1), CStr(pageCount))
                 pagedQuestion = question
             Else

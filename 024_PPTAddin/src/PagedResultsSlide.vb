@@ -13,7 +13,7 @@ Public MustInherit Class PagedResultsSlide
 
     Public ReadOnly Property PageCount() As Integer
         Get
-            Return (_results.Results.Count + 1) \ PageSize + 1
+            Return (_results.Results.Count + PageSize - 1) \ PageSize
         End Get
     End Property
 
@@ -37,7 +37,7 @@ Public MustInherit Class PagedResultsSlide
         ElseIf offset >= results.Results.Count Then
             ResultsIndex = 0
         ElseIf offset < 0 Then
-            ResultsIndex = results.Results.Count - results.Results.Count Mod PageSize
+            ResultsIndex = ((results.Results.Count - 1) \ PageSize) * PageSize
         Else
             ResultsIndex = offset
         End If
@@ -60,7 +60,7 @@ Public MustInherit Class PagedResultsSlide
             Dim index As Integer = Me.ResultsIndex
             ResultsIndex -= PageSize
             If ResultsIndex < 0 Then
-                ResultsIndex = .Results.Count - .Results.Count Mod PageSize
+                ResultsIndex = ((.Results.Count - 1) \ PageSize) * PageSize
             End If
             Call ShowResults(_results)
         End With
