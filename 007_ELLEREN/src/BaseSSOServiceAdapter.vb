@@ -252,6 +252,7 @@ Friend MustInherit Class BaseSSOServiceAdapter
             oCourse.SaveFile()
             Return True
         Catch oEx As Exception
+            TTLog.LogMessage(TTLog.LogEventType.ErrorType, "SaveIntoRepository ERROR", oEx.ToString())
             Return False
         End Try
     End Function

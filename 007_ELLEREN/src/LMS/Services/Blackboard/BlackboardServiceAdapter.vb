@@ -364,6 +364,7 @@ Public Class BlackboardServiceAdapter
             objcourse.SaveFile()
             Return True
         Catch ex As Exception
+            TTLog.LogMessage(TTLog.LogEventType.ErrorType, "SaveIntoRepository ERROR", ex.ToString())
             Return False
         End Try
     End Function

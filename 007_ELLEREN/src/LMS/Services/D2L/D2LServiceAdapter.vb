@@ -304,6 +304,7 @@ Partial Public Class D2LServiceAdapter
             Return True
 
         Catch ex As Exception
+            Global.Turning.Repository.TTLog.LogMessage(Global.Turning.Repository.TTLog.LogEventType.ErrorType, "SaveIntoRepository ERROR", ex.ToString())
             Return False
         End Try
 

@@ -363,6 +363,7 @@ Public Class SakaiServiceAdapter
 
 
 		Catch ex As Exception
+			TTLog.LogMessage(TTLog.LogEventType.ErrorType, "SaveIntoRepository ERROR", ex.ToString())
 			Return False
 		End Try
 	End Function
