@@ -21,8 +21,11 @@ Friend Class myLifeSpanHandler
                                   userGesture As Boolean, popupFeatures As IPopupFeatures, windowInfo As IWindowInfo, browserSettings As IBrowserSettings,
                                   ByRef noJavascriptAccess As Boolean, ByRef newBrowser As IWebBrowser) As Boolean Implements ILifeSpanHandler.OnBeforePopup
 
-        'any popup calls go to the system's default browser instead.
-        Process.Start(targetUrl)
+        'web (http/https) popup calls go to the system's default browser instead.
+        Dim popupUri As Uri = Nothing
+        If Uri.TryCreate(targetUrl, UriKind.Absolute, popupUri) AndAlso (popupUri.Scheme = Uri.UriSchemeHttp OrElse popupUri.Scheme = Uri.UriSchemeHttps) Then
+            Process.Start(popupUri.AbsoluteUri)
+        End If
 
         Return True
 
