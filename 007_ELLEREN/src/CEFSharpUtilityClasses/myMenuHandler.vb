@@ -28,7 +28,7 @@ Friend Class myMenuHandler
     End Sub
 
     Public Function RunContextMenu(browserControl As IWebBrowser, browser As IBrowser, frame As IFrame, parameters As IContextMenuParams, model As IMenuModel, callback As IRunContextMenuCallback) As Boolean Implements IContextMenuHandler.RunContextMenu
-        Return True
+        Return False
     End Function
 End Class
 End Namespace
