@@ -131,40 +131,43 @@ Namespace Helper
             If (IO.File.Exists(GetXMlPathforUserInfo("TTPSessions.xml"))) Then
                 Dim XmlReader As Xml.XmlTextReader
                 XmlReader = New Xml.XmlTextReader(GetXMlPathforUserInfo("TTPSessions.xml"))
-                Dim session As New LMSDescriptor.LMSDescriptor
-                XmlReader.XmlResolver = Nothing
-                XmlReader.WhitespaceHandling = Xml.WhitespaceHandling.None
-                ' These two reads step over the XML declaration and the comment that
-                ' SaveExportSessionInfo writes. A file with a different prologue would be read out
-                ' of step.
-                XmlReader.Read()
-                XmlReader.Read()
-
-                While XmlReader.EOF = False
+                Try
+                    Dim session As New LMSDescriptor.LMSDescriptor
+                    XmlReader.XmlResolver = Nothing
+                    XmlReader.WhitespaceHandling = Xml.WhitespaceHandling.None
+                    ' These two reads step over the XML declaration and the comment that
+                    ' SaveExportSessionInfo writes. A file with a different prologue would be read out
+                    ' of step.
                     XmlReader.Read()
-                    If XmlReader.IsStartElement = False Then
-                        Exit While
-                    End If
                     XmlReader.Read()
-                    While XmlReader.NodeType = Xml.XmlNodeType.Element AndAlso XmlReader.NodeType <> Xml.XmlNodeType.EndElement
-                        Select Case (XmlReader.Name)
-                            Case "CourseName"
-                                session.CourseName = XmlReader.ReadElementString("CourseName")
-                                Continue While
 
-                            Case "SessionName"
-                                session.SessionNames = XmlReader.ReadElementString("SessionName")
-                                Continue While
+                    While XmlReader.EOF = False
+                        XmlReader.Read()
+                        If XmlReader.IsStartElement = False Then
+                            Exit While
+                        End If
+                        XmlReader.Read()
+                        While XmlReader.NodeType = Xml.XmlNodeType.Element AndAlso XmlReader.NodeType <> Xml.XmlNodeType.EndElement
+                            Select Case (XmlReader.Name)
+                                Case "CourseName"
+                                    session.CourseName = XmlReader.ReadElementString("CourseName")
+                                    Continue While
 
-                            ' The Session_Info wrapper lands here and ends the inner loop; the
-                            ' outer loop then reads on to Session_Settings and its children.
-                            Case Else
-                                Exit While
-                        End Select
+                                Case "SessionName"
+                                    session.SessionNames = XmlReader.ReadElementString("SessionName")
+                                    Continue While
+
+                                ' The Session_Info wrapper lands here and ends the inner loop; the
+                                ' outer loop then reads on to Session_Settings and its children.
+                                Case Else
+                                    Exit While
+                            End Select
+                        End While
                     End While
-                End While
-                XmlReader.Close()
-                Return session
+                    Return session
+                    Finally
+                        XmlReader.Close()
+                End Try
             Else
                 Return Nothing
             End If
