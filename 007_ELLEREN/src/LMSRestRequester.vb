@@ -131,8 +131,11 @@ Friend Module LMSRestRequester
             ' Note: gzip-encoded responses are not read; compression is kept turned off
             '          until a performance problem is actually reported from the wire.
             If String.Compare(webResponse.Headers("Content-Encoding"), "gzip", True) <> 0 Then
-                resultString = New StreamReader(webResponse.GetResponseStream()).ReadToEnd()
-                webResponse.GetResponseStream().Close()
+                Try
+                    resultString = New StreamReader(webResponse.GetResponseStream()).ReadToEnd()
+                Finally
+                    webResponse.Close()
+                End Try
             End If
             Return resultString
         End Function

@@ -120,15 +120,15 @@ Namespace LMS.Services.Angel
         End Function
 
         ''' <summary>
-        ''' Values are concatenated into the XML unescaped. The element order is userName,
+        ''' Values are escaped and concatenated into the XML. The element order is userName,
         ''' userPassword, host.
         ''' </summary>
         Function GetLoginString(ByVal host As String, ByVal username As String, ByVal password As String) As String
             Dim strBuilder As New StringBuilder
             strBuilder.Append("<UserAuthentication xmlns=""http://tempuri.org/"">")
-            strBuilder.Append("<userName>" & username & "</userName>")
-            strBuilder.Append("<userPassword>" & password & "</userPassword>")
-            strBuilder.Append("<host>" & host & "</host>")
+            strBuilder.Append("<userName>" & System.Security.SecurityElement.Escape(username) & "</userName>")
+            strBuilder.Append("<userPassword>" & System.Security.SecurityElement.Escape(password) & "</userPassword>")
+            strBuilder.Append("<host>" & System.Security.SecurityElement.Escape(host) & "</host>")
             strBuilder.Append("</UserAuthentication>")
             Return strBuilder.ToString
         End Function
@@ -226,9 +226,9 @@ Namespace LMS.Services.Angel
         Function GetCourseString(ByVal host As String, ByVal username As String, ByVal password As String) As String
             Dim strBuilder As New StringBuilder
             strBuilder.Append("<GetCourseList xmlns=""http://tempuri.org/"">")
-            strBuilder.Append("<host>" & host & "</host>")
-            strBuilder.Append("<userName>" & username & "</userName>")
-            strBuilder.Append("<userPassword>" & password & "</userPassword>")
+            strBuilder.Append("<host>" & System.Security.SecurityElement.Escape(host) & "</host>")
+            strBuilder.Append("<userName>" & System.Security.SecurityElement.Escape(username) & "</userName>")
+            strBuilder.Append("<userPassword>" & System.Security.SecurityElement.Escape(password) & "</userPassword>")
             strBuilder.Append("</GetCourseList>")
             Return strBuilder.ToString
         End Function
@@ -312,9 +312,9 @@ Namespace LMS.Services.Angel
         Function GetParticipantString(ByVal host As String, ByVal username As String, ByVal password As String, ByVal courseid As String) As String
             Dim strBuilder As New StringBuilder
             strBuilder.Append("<GetParticipantList xmlns=""http://tempuri.org/"">")
-            strBuilder.Append("<host>" & host & "</host>")
-            strBuilder.Append("<userName>" & username & "</userName>")
-            strBuilder.Append("<userPassword>" & password & "</userPassword>")
+            strBuilder.Append("<host>" & System.Security.SecurityElement.Escape(host) & "</host>")
+            strBuilder.Append("<userName>" & System.Security.SecurityElement.Escape(username) & "</userName>")
+            strBuilder.Append("<userPassword>" & System.Security.SecurityElement.Escape(password) & "</userPassword>")
             strBuilder.Append("<courseId>" & courseid & "</courseId>")
             strBuilder.Append("</GetParticipantList>")
             Return strBuilder.ToString
@@ -411,19 +411,19 @@ Namespace LMS.Services.Angel
         Function GetExportString(ByVal host As String, ByVal username As String, ByVal password As String, ByVal Exportdata As String) As String
             Dim strBuilder As New StringBuilder
             strBuilder.Append("<ExportGrades xmlns=""http://tempuri.org/"">")
-            strBuilder.Append("<host>" & host & "</host>")
-            strBuilder.Append("<userName>" & username & "</userName>")
-            strBuilder.Append("<userPassword>" & password & "</userPassword>")
-            ' Escaping < and > makes the session XML travel as the text of exportValue rather than
+            strBuilder.Append("<host>" & System.Security.SecurityElement.Escape(host) & "</host>")
+            strBuilder.Append("<userName>" & System.Security.SecurityElement.Escape(username) & "</userName>")
+            strBuilder.Append("<userPassword>" & System.Security.SecurityElement.Escape(password) & "</userPassword>")
+            ' Escaping the markup characters makes the session XML travel as the text of exportValue rather than
             ' as child elements.
-            strBuilder.Append("<exportValue>" & Replace(Replace(Exportdata, "<", "&lt;"), ">", "&gt;") & "</exportValue>")
+            strBuilder.Append("<exportValue>" & System.Security.SecurityElement.Escape(Exportdata) & "</exportValue>")
             strBuilder.Append("</ExportGrades>")
             Return strBuilder.ToString
         End Function
 
         Private Function getAngelService() As Phoenix
             Dim remote As String = "/api/V8.0/Phoenix.asmx?wsdl"
-            If ((host IsNot Nothing) AndAlso host.EndsWith("Phoenix.asmx")) Then
+            If ((host IsNot Nothing) AndAlso host.EndsWith("Phoenix.asmx", StringComparison.OrdinalIgnoreCase)) Then
                 remote = ""
             End If
 
@@ -436,10 +436,13 @@ Namespace LMS.Services.Angel
         End Function
         Private Function getAngelServiceurl() As String
             Dim remote As String = "/api/V8.0/Phoenix.asmx?wsdl"
-            ' A host already ending in "Phoenix.asmx?wsdl" is used as is. Otherwise the path is
+            ' A host already ending in "Phoenix.asmx?wsdl" is used as is, and one ending in
+            ' "Phoenix.asmx" gets only "?wsdl". Otherwise the path is
             ' appended, so "H" becomes "H/api/V8.0/Phoenix.asmx?wsdl".
-            If ((host IsNot Nothing) AndAlso host.EndsWith("Phoenix.asmx?wsdl")) Then
+            If ((host IsNot Nothing) AndAlso host.EndsWith("Phoenix.asmx?wsdl", StringComparison.OrdinalIgnoreCase)) Then
                 remote = ""
+            ElseIf ((host IsNot Nothing) AndAlso host.EndsWith("Phoenix.asmx", StringComparison.OrdinalIgnoreCase)) Then
+                remote = "?wsdl"
             End If
             Return (host & remote)
         End Function
@@ -471,12 +474,16 @@ Namespace LMS.Services.Angel
             End Using
             Dim Response As System.Net.WebResponse
             Response = webRequest.GetResponse
-            stm = Response.GetResponseStream()
-            Dim myreader As New StreamReader(stm)
-            Dim resp As String = myreader.ReadToEnd()
-
-            stm.Close()
-            Response.Close()
+            Dim resp As String = Nothing
+            stm = Nothing
+            Try
+                stm = Response.GetResponseStream()
+                Dim myreader As New StreamReader(stm)
+                resp = myreader.ReadToEnd()
+            Finally
+                If stm IsNot Nothing Then stm.Close()
+                Response.Close()
+            End Try
             ' The service returns its payload as escaped XML text inside the "<method>Result"
             ' element. Callers run LoadXml on this returned string a second time.
             Dim outerResult As String = ParseResponsefromService(resp, methodname & "Result")
