@@ -274,8 +274,8 @@ Friend MustInherit Class BaseSSOServiceAdapter
     Public Function ExportSessionData(ByVal lmsType As LMSDescriptor.LMSDescriptor, ByVal strxmlsessiondata As String) As String Implements LMSServiceAdapter.ILMSServiceAdapter.ExportSessionData
         Try
             Dim result As String = ""
-            ' Posts to the host left by the last call that read lmsType.LMSUrl; lmsType itself is
-            ' not read here. The session data is sent as the request body unchanged.
+            host = lmsType.LMSUrl
+            ' The session data is sent as the request body unchanged.
             result = LMSRestRequester.RequestApi.Instance.Request(LMSRestRequester.RequestApi.ConstructUri(host, POST_ADD_GRADES_PATH, Nothing), "POST", strxmlsessiondata, 300000)
             ' statusCode is a String, so Visual Basic converts it to compare it with 200.
             If JsonConvert.DeserializeObject(Of StatusResponse)(result).status.statusCode = 200 Then

@@ -366,8 +366,7 @@ Namespace LMS.Services.Angel
             Dim ReturnedErrorCode As String = ""
             Dim responseErrorCode As String = ""
             Try
-                ' The endpoint comes from the host field stored by an earlier call on this
-                ' instance, not from lmsType. Only the request body uses lmsType.LMSUrl.
+                host = lmsType.LMSUrl
                 Dim exportServiceurl As String = getAngelServiceurl()
                 Dim result As String = ""
                 result = getresponsefromservice(exportServiceurl, GetExportString(help.Adjusturl(lmsType.LMSUrl), lmsType.UserName, lmsType.Password, strxmlsessiondata), "ExportGrades")

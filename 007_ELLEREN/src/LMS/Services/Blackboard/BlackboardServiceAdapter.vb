@@ -15,9 +15,8 @@ Public Class BlackboardServiceAdapter
 
     Private help As New LMSHelper
     ''' <summary>
-    ''' login, getInstitutions, GetCourse and getParticipantList set this from lmsType.LMSUrl.
-    ''' ExportSessionData does not set it, so it posts to the host of the most recent of those
-    ''' calls.
+    ''' login, getInstitutions, GetCourse, getParticipantList and ExportSessionData set this from
+    ''' lmsType.LMSUrl.
     ''' </summary>
     Private host As String = ""
     ''' <summary>
@@ -392,6 +391,8 @@ Public Class BlackboardServiceAdapter
     Public Function ExportSessionData(ByVal lmsType As LMSDescriptor.LMSDescriptor, ByVal strxmlsessiondata As String) As String Implements ILMSServiceAdapter.ExportSessionData
         Dim errorcode As String = ""
         Dim resData As String = ""
+
+        host = lmsType.LMSUrl
 
         Try
 
