@@ -257,8 +257,8 @@ Public Class CanvasServiceAdapter
         Try
 
             Dim strHost As String
-            ' This method never sets host, so the URL comes from an earlier call on this instance.
-            ' If there was none, host is still "".
+            ' The URL is built from this descriptor's LMSUrl.
+            host = lmsType.LMSUrl
             strHost = getCanvasService.Url
 
             Dim ret As String = ""
