@@ -329,6 +329,7 @@ Partial Public Class D2LServiceAdapter
     Public Function ExportSessionData(ByVal lmsType As LMSDescriptor.LMSDescriptor, ByVal strxmlsessiondata As String) As String Implements ILMSServiceAdapter.ExportSessionData
         Try
             Dim result_str As String = ""
+            host = lmsType.LMSUrl
 
             result_str = getD2LService().exportGrade(lmsType.UserName, lmsType.Password, strxmlsessiondata, lmsType.ChkLDAP)
 
