@@ -179,6 +179,7 @@ Namespace LMS.Services.Moodle
                 objCourse.SaveFile()
                 Return True
             Catch ex As Exception
+                TTLog.LogMessage(TTLog.LogEventType.ErrorType, "SaveIntoRepository ERROR", ex.ToString())
                 Return False
             End Try
         End Function
