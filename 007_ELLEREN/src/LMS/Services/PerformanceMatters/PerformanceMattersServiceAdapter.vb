@@ -244,7 +244,7 @@ Namespace LMS.Services.PerformanceMatters
                 ' Nothing and the loop throws, which surfaces as LMSServices_UnableGetCourses. The
                 ' building is picked by Name against the institutionid argument.
                 For Each v As LMS.API.ILMSInstitution In m_Institutions
-                    If v.Name Is institutionid Then
+                    If v.Name = institutionid Then
                         Building = v
                         Exit For
                     End If
