@@ -369,9 +369,12 @@ Public Class SakaiServiceAdapter
 	End Function
 
 	''' <summary>
-	''' host is not set here, so the export goes to whatever host an earlier call left.
+	''' host is set from the descriptor here, so the export goes to that descriptor's server.
 	''' </summary>
 	Public Function ExportSessionData(lmsType As LMSDescriptor.LMSDescriptor, strxmlsessiondata As String) As String Implements LMSServiceAdapter.ILMSServiceAdapter.ExportSessionData
+
+		host = lmsType.LMSUrl
+
 		Dim result As String
 
 		Try
