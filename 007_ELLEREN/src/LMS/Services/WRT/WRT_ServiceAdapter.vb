@@ -20,7 +20,7 @@ Public Class WRT_ServiceAdapter
     ''' <summary>
     ''' Produces &lt;data&gt;&lt;students&gt;&lt;student&gt;userid, firstname,
     ''' lastname&lt;/student&gt;…&lt;/students&gt;&lt;devices&gt;&lt;deviceid&gt;…&lt;/deviceid&gt;…&lt;/devices&gt;&lt;/data&gt;.
-    ''' Values are inserted as-is, and device ids are trimmed. On any exception a message box is
+    ''' User ids and names are escaped, and device ids are trimmed. On any exception a message box is
     ''' shown and Nothing is returned.
     ''' </summary>
     Public Shared Function CreatePartListWRT(ByVal oCourse As TTCourse) As String
@@ -32,9 +32,9 @@ Public Class WRT_ServiceAdapter
             sPartXML = sPartXML + "<students>"
             For Each part As TTParticipant In oCourse.MasterList.Participants
                 sPartXML = sPartXML + "<student>"
-                sPartXML = sPartXML + "<userid>" + part.Userinfo + "</userid> "
-                sPartXML = sPartXML + "<firstname>" + part.FirstName + "</firstname>"
-                sPartXML = sPartXML + "<lastname>" + part.LastName + "</lastname>"
+                sPartXML = sPartXML + "<userid>" + System.Security.SecurityElement.Escape(part.Userinfo) + "</userid> "
+                sPartXML = sPartXML + "<firstname>" + System.Security.SecurityElement.Escape(part.FirstName) + "</firstname>"
+                sPartXML = sPartXML + "<lastname>" + System.Security.SecurityElement.Escape(part.LastName) + "</lastname>"
                 sPartXML = sPartXML + "</student>"
             Next
             sPartXML = sPartXML + "</students>"
@@ -100,9 +100,9 @@ Public Class WRT_ServiceAdapter
             Dim assignmentList As XmlNodeList = xmlDoc.SelectNodes("soap:Envelope/soap:Body/ns:getDeviceListResponse/ns:return/response/assignment", xmlnsMgr)
             UpdatedCount = Course.UpdateParticipantListFromWRT(assignmentList)
         End If
-        ' Returns True even when the service reported an error. In that case UpdatedCount keeps
+        ' Returns False when the service reported an error. In that case UpdatedCount keeps
         ' its incoming value.
-        Return True
+        Return errCode = ""
     End Function
 
 
@@ -125,6 +125,10 @@ Public Class WRT_ServiceAdapter
                 Throw New ELLEREN.LMSException(My.Resources.Localization.Update_Participant_Fail, e, LMSException.Type.LMSGeneral)
             End If
         End Try
+
+        If Not httpData.StartsWith("<?xml version='1.0' encoding='utf-8'?>") Then
+            httpData = "<?xml version='1.0' encoding='utf-8'?><soapenv:Envelope xmlns:soapenv=""http://schemas.xmlsoap.org/soap/envelope/""><soapenv:Body><ns:getDeviceListResponse xmlns:ns=""http://webreg""><ns:return>" & httpData & "</ns:return></ns:getDeviceListResponse></soapenv:Body></soapenv:Envelope>"
+        End If
 
         xmlDoc.LoadXml(httpData)
         Dim xRoot As XmlElement = xmlDoc.DocumentElement
