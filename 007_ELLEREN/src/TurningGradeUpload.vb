@@ -128,12 +128,13 @@ Public Module TurningGradeUpload
 
                 columnId = GradebookServer.Instance.UploadTotalColumn(course.Info, totalColumn, totalString, gradeComment, participants, columnId)
                 ' The key is the lower-cased enum name, so Performance reads and writes
-                ' "performance". The returned id is stored even when it is Nothing.
-                course.LMSProperty(System.Enum.GetName(GetType(GradebookServer.TotalColumnEnum), totalColumn).ToLower()) = columnId
+                ' "performance". A Nothing column id leaves the stored id and the upload flag untouched.
+                If columnId IsNot Nothing Then
+                    course.LMSProperty(System.Enum.GetName(GetType(GradebookServer.TotalColumnEnum), totalColumn).ToLower()) = columnId
 
-                ' Cleared whenever the upload call returns without throwing, whatever column id it
-                ' gave back.
-                course.Info.TotalColumnRequiresUpload(totalColumn) = False
+                    ' Cleared only when the upload call gave back a column id.
+                    course.Info.TotalColumnRequiresUpload(totalColumn) = False
+                End If
             End If
         Catch ex As Exception
             TTLog.LogMessage(TTLog.LogEventType.Error, "Exception Uploading Totals", TTExceptionForm.RecursiveExceptionText(ex, 3))
