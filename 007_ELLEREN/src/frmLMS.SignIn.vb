@@ -327,6 +327,7 @@ Partial Public Class frmLMS
                             BrowserLogin()
                         Catch ex As Exception
                             CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.LOGIN_FAILED, MsgBoxStyle.Critical, My.Application.Info.ProductName, Nothing, "OK")
+                            BrowserToLogin()
                             EnableDisableControlsWhilelogin(True)
                         End Try
                     ElseIf cboLMS.SelectedItem.ToString() <> "Web Registration Tool" And cboLMS.SelectedItem.ToString() <> "Brightspace" And cboLMS.SelectedItem.ToString() <> "Canvas" Then
@@ -340,7 +341,7 @@ Partial Public Class frmLMS
                     ElseIf cboLMS.SelectedItem.ToString() = "Web Registration Tool" Then
                         ' The Web Registration Tool needs at least one unassigned participant and
                         ' a non-empty master list. Both checks show the same message.
-                        If oCourse.Unassigned.Count = 0 Then
+                        If oCourse Is Nothing OrElse oCourse.Unassigned.Count = 0 Then
                             CYVIRO.TTMsgBox.ShowForm(Language.DisplayString(My.Resources.Localization.LMS_InsufficentPrivs_WRT, My.Application.Info.ProductName), MsgBoxStyle.Critical, My.Application.Info.ProductName, Nothing, "OK")
                             Return
                         End If
