@@ -368,6 +368,7 @@ Partial Public Class frmLMS
             End If
 
         Else
+            coursecount = 0
             Btnback_method()
             BrowserToLogin()
             TTMsgBox.ShowForm(Localization.NO_COURSES, MsgBoxStyle.Critical, My.Application.Info.ProductName, Nothing, "OK")
@@ -595,6 +596,8 @@ Partial Public Class frmLMS
         ' Session metadata is matched by name, and the first match wins.
         For Each item As CCBoxItem In chklstboxexportsession.CheckedItems
             sessionname = item.Name
+            sessionMeta = Nothing
+            session = Nothing
 
             For Each meta As TTSessionMetaData In oCourse.Sessions
                 If meta.Name = sessionname Then
