@@ -120,6 +120,7 @@ Partial Public Class frmLMS
         chksessionselectall.SendToBack()
         lblExportSessionOverridable.Visible = False
         lblExportSessionOverridable.SendToBack()
+        chkActiveOnly.Visible = False
 
         lblUserMessage.Location = New Point(50 * _scaleFactor.Width, 120 * _scaleFactor.Height)
         lblUserMessage.Size = New Point(400 * _scaleFactor.Width, 100 * _scaleFactor.Height)
@@ -131,14 +132,18 @@ Partial Public Class frmLMS
 #End Region
 
     Private Sub chkCourseImport_GotFocus(ByVal sender As Object, ByVal e As EventArgs) Handles chkCourseImport.GotFocus
-        ' This throws when the list has no items, because index 0 then does not exist.
-        chkCourseImport.SelectedIndex = 0
+        ' Index 0 exists only when the list has items.
+        If chkCourseImport.Items.Count > 0 Then
+            chkCourseImport.SelectedIndex = 0
+        End If
     End Sub
 
     Private Sub chkCourseImport_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles chkCourseImport.KeyDown
-        chkcourseImport_ChangeFlag()
+        ' Space toggles the selected item after this event, so the buttons are set for its checks
+        ' as they will be then; other keys leave the checks as they are.
+        If e.KeyCode = Keys.Space Then chkcourseImport_ChangeFlag()
         chkCourseImport_events()
-        chkcourseImport_ChangeFlag()
+        If e.KeyCode = Keys.Space Then chkcourseImport_ChangeFlag()
 
     End Sub
     Private Sub chkCourseImport_MouseDoubleClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles chkCourseImport.MouseDoubleClick
@@ -454,6 +459,7 @@ Partial Public Class frmLMS
             Dim b_todisplay As Boolean = True
             Dim strErrorcourselist As String = ""
             Dim LongDescription As String = ""
+            Dim iFailCount As Integer = 0
 
             ' With an empty list nothing happens and the form stays open.
             If chklstboxexportsession.Items.Count >= 1 Then
@@ -508,6 +514,7 @@ Partial Public Class frmLMS
                         ' nothing is sent for it.
                         If (LongDescription Is Nothing) Then
                             b_todisplay = False
+                            iFailCount += 1
                             If strErrorcourselist = "" Then
                                 strErrorcourselist = binderItem.Name
                             Else
@@ -533,6 +540,7 @@ Partial Public Class frmLMS
                                     Exit Sub
                                 Else
                                     b_todisplay = False
+                                    iFailCount += 1
                                     If strErrorcourselist = "" Then
                                         strErrorcourselist = binderItem.Name
                                     Else
@@ -556,9 +564,8 @@ Partial Public Class frmLMS
                 Else
                     If strErrorcourselist <> "" Then
 
-                        ' The failure count is the number of comma-separated names, so a session
-                        ' name that itself contains a comma adds more than one.
-                        num_errorcourse = strErrorcourselist.Split(","c).Count
+                        ' The failure count is the number of items that failed to export.
+                        num_errorcourse = iFailCount
                     End If
 
                     ' When every counted export failed, a general failure message is shown.
