@@ -70,7 +70,7 @@ Partial Public Class frmLMS
 
                 sbData = "<ExportData>"
                 sbData &= "<courseId>" & Trim(Data(0)) & "</courseId>"
-                sbData &= "<exportobject name=""" & SessionItem.Name & """ maxscore=""" & maxScore & """></exportobject>"
+                sbData &= "<exportobject name=""" & System.Security.SecurityElement.Escape(SessionItem.Name) & """ maxscore=""" & maxScore & """></exportobject>"
                 sbData &= "<participants>"
 
                 For iUser As Integer = 0 To oCourse.MasterList.Count - 1
@@ -101,9 +101,9 @@ Partial Public Class frmLMS
                     If licensedParticipants.ContainsKey(Participant.ID) AndAlso licensedParticipants(Participant.ID) Then
                         If Participant.DeviceCount > 0 Then
                             ' Only the first assigned device is exported.
-                            sbData = sbData & "<participant userid=""" & Participant.LmsId & """ deviceid=""" & Participant.Device(0) & """ score=""" & Score & """></participant>"
+                            sbData = sbData & "<participant userid=""" & System.Security.SecurityElement.Escape(Participant.LmsId) & """ deviceid=""" & Participant.Device(0) & """ score=""" & Score & """></participant>"
                         Else
-                            sbData = sbData & "<participant userid=""" & Participant.LmsId & """ score=""" & Score & """></participant>"
+                            sbData = sbData & "<participant userid=""" & System.Security.SecurityElement.Escape(Participant.LmsId) & """ score=""" & Score & """></participant>"
                         End If
                     End If
                 Next
@@ -112,7 +112,7 @@ Partial Public Class frmLMS
 
                 sbData = "<ExportData>"
                 sbData &= "<courseId>" & Trim(Data(0)) & "</courseId>"
-                sbData &= "<exportobject name=""" & SessionItem.Name & """ maxscore=""" & oSessionMetadata.TotalPoints & """></exportobject>"
+                sbData &= "<exportobject name=""" & System.Security.SecurityElement.Escape(SessionItem.Name) & """ maxscore=""" & oSessionMetadata.TotalPoints & """></exportobject>"
                 sbData &= "<participants>"
 
                 For iEntry As Integer = 0 To oSessionMetadata.GradeEntryCount - 1
@@ -128,13 +128,13 @@ Partial Public Class frmLMS
                             If licensedParticipants.ContainsKey(Participant.ID) AndAlso licensedParticipants(Participant.ID) Then
 
                                 If Participant.DeviceCount > 0 Then
-                                    sbData = sbData & "<participant userid=""" & Participant.LmsId & """ deviceid=""" & Participant.Device(0) & """ score=""" & Entry.Total & """></participant>"
+                                    sbData = sbData & "<participant userid=""" & System.Security.SecurityElement.Escape(Participant.LmsId) & """ deviceid=""" & Participant.Device(0) & """ score=""" & Entry.Total & """></participant>"
                                     ' The value recorded is the same score written for this
                                     ' participant, so UpdateGradeUploads stores what was sent.
                                     ' That is Total when a device is assigned and Score otherwise.
                                     uploadedScores.Add(Participant.ID, Entry.Total)
                                 Else
-                                    sbData = sbData & "<participant userid=""" & Participant.LmsId & """ score=""" & Entry.Score & """></participant>"
+                                    sbData = sbData & "<participant userid=""" & System.Security.SecurityElement.Escape(Participant.LmsId) & """ score=""" & Entry.Score & """></participant>"
                                     uploadedScores.Add(Participant.ID, Entry.Score)
                                 End If
 
@@ -558,7 +558,7 @@ Partial Public Class frmLMS
                 If cboLMS.SelectedItem.ToString = "Angel" And Data.Length = 2 Then
                     sbData &= "<lessonId>" & Trim(Data(1)) & "</lessonId>"
                 End If
-                sbData &= "<exportobject name=""" & oSessionMetadata.Name & """ maxscore=""" & oSessionMetadata.TotalPoints & """></exportobject>"
+                sbData &= "<exportobject name=""" & System.Security.SecurityElement.Escape(oSessionMetadata.Name) & """ maxscore=""" & oSessionMetadata.TotalPoints & """></exportobject>"
                 sbData &= "<participants>"
 
                 ' Loop through participant grade entries, find licensed participants, and compile xml data
@@ -576,7 +576,7 @@ Partial Public Class frmLMS
                                 ' Check if participant is licensed
                                 If licensedParticipants.ContainsKey(Participant.ID) AndAlso licensedParticipants(Participant.ID) Then
                                     Dim userIdentifier As String = Participant.LmsId
-                                    sbData = sbData & "<participant userid=""" & userIdentifier & """ score=""" & Entry.Total & """></participant>"
+                                    sbData = sbData & "<participant userid=""" & System.Security.SecurityElement.Escape(userIdentifier) & """ score=""" & Entry.Total & """></participant>"
                                     uploadedScores.Add(Participant.ID, Entry.Total)
                                 End If
                             End If
@@ -600,13 +600,13 @@ Partial Public Class frmLMS
                 If cboLMS.SelectedItem.ToString = "Angel" And Data.Length = 2 Then
                     sbData &= "<lessonId>" & Trim(Data(1)) & "</lessonId>"
                 End If
-                sbData &= "<exportobject name=""" & SessionItem.Name & """ maxscore=""" & _maxpoints & """></exportobject>"
+                sbData &= "<exportobject name=""" & System.Security.SecurityElement.Escape(SessionItem.Name) & """ maxscore=""" & _maxpoints & """></exportobject>"
                 sbData &= "<participants>"
 
                 For iUser As Integer = 0 To rows - 1
 
                     User = dsTemp.Tables(0).Rows(iUser).Item(0).ToString
-                    sbData = sbData & "<participant userid=""" & User & """ score=""" & dsTemp.Tables(0).Rows(iUser).Item(cols - 1) & """></participant>"
+                    sbData = sbData & "<participant userid=""" & System.Security.SecurityElement.Escape(User) & """ score=""" & dsTemp.Tables(0).Rows(iUser).Item(cols - 1) & """></participant>"
 
                 Next
 
