@@ -598,6 +598,7 @@ Partial Public Class frmLMS
             Else
                 res = False
             End If
+            myWebResp.Close()
         Catch ex As Exception
             res = False
         End Try
