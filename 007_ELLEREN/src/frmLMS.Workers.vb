@@ -192,20 +192,24 @@ Partial Public Class frmLMS
 								req.KeepAlive = False
 								req.ServicePoint.Expect100Continue = False
 								Dim res As WebResponse = req.GetResponse()
-								Dim strm As Stream = res.GetResponseStream()
-								Dim result As String = New IO.StreamReader(strm).ReadToEnd
-								Dim ser As New JavaScriptSerializer
-								Dim myobj As ReturnData = ser.Deserialize(Of ReturnData)(result)
+								Dim strm As Stream = Nothing
+								Try
+									strm = res.GetResponseStream()
+									Dim result As String = New IO.StreamReader(strm).ReadToEnd
+									Dim ser As New JavaScriptSerializer
+									Dim myobj As ReturnData = ser.Deserialize(Of ReturnData)(result)
 
-								If myobj IsNot Nothing Then
-									oDescriptor.UserName = myobj.user("id").ToString
-									oDescriptor.Password = myobj.access_token.ToString
-									Me.Invoke(New DelegateAfterAuthentication(AddressOf Afterauthentication))
-								Else
-									loadImage.Visible = False
-								End If
-								strm.Close()
-								res.Close()
+									If myobj IsNot Nothing Then
+										oDescriptor.UserName = myobj.user("id").ToString
+										oDescriptor.Password = myobj.access_token.ToString
+										Me.Invoke(New DelegateAfterAuthentication(AddressOf Afterauthentication))
+									Else
+										loadImage.Visible = False
+									End If
+									Finally
+									If strm IsNot Nothing Then strm.Close()
+									res.Close()
+								End Try
 								Return
 							End If
 						End If
@@ -408,7 +412,7 @@ Partial Public Class frmLMS
 				Dim CourseidArr As String() = Split(_CourseID, "(")
 				Dim courseNameArr As String() = Split(_CourseName, "(")
 				If Not String.IsNullOrEmpty(CourseidArr(0).ToString) OrElse Not String.IsNullOrEmpty(inst) Then
-					form.objPartList = form.objILMSService.getParticipantList(lms, inst.ToString, CourseidArr(0).ToString, Trim(courseNameArr(0).ToString))
+					form.objPartList = form.objILMSService.getParticipantList(lms, inst, CourseidArr(0).ToString, Trim(courseNameArr(0).ToString))
 					ok = True
 				End If
 			Catch ex As LMSException
