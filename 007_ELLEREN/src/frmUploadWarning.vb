@@ -99,6 +99,7 @@ Friend Class frmUploadWarning
 
     Private Sub ClipboardCopy()
         Dim output As String = Nothing
+        Me.Invoke(New MethodInvoker(Sub()
         If pnlUnregistered.Visible Then
             output = lblUnregisteredWarning.Text & vbNewLine & String.Join(vbNewLine, GetStringArray(lstUnregisteredDetails.Items).ToArray())
         End If
@@ -109,6 +110,7 @@ Friend Class frmUploadWarning
             output = output & lblUnlicensedWarning.Text & vbNewLine & String.Join(vbNewLine, GetStringArray(lstUnlicensedDetails.Items).ToArray())
         End If
 
+        End Sub))
         Clipboard.SetText(output)
     End Sub
 End Class
