@@ -277,7 +277,7 @@ Public Class TTImportTKY
                                 oMatchingQ.Match(i).UnsetOverride()
                             Else
                                 oMQuestion.Answers(iAnswer).ValueType = TTValueType.Correct
-                                oMQuestion.Answers(i).UnsetPoints()
+                                oMQuestion.Answers(iAnswer).UnsetPoints()
                             End If
                         End If
                         i += 1
@@ -432,7 +432,7 @@ Public Class TTImportTKY
                 Next
 
             Case Else
-                Stop
+                If System.Diagnostics.Debugger.IsAttached Then Stop
         End Select
     End Sub
 

@@ -363,7 +363,7 @@ Public Class TTImportTKZ
                                 oIMC.Match(i).UnsetOverride()
                             Else
                                 oMC.Answers(j).ValueType = TTValueType.Correct
-                                oMC.Answers(i).UnsetPoints()
+                                oMC.Answers(j).UnsetPoints()
                             End If
                         End If
                     Next
@@ -503,7 +503,7 @@ Public Class TTImportTKZ
                 Next
 
             Case Else
-                Stop
+                If System.Diagnostics.Debugger.IsAttached Then Stop
         End Select
     End Sub
     Protected Sub LoadAttribute(ByVal oAttr As System.Xml.XmlNode)
