@@ -426,7 +426,7 @@ Public Class TTImportTPZ
             Case "topic", "alias", "ppt"
 
             Case Else
-                Debugger.Break()
+                If Debugger.IsAttached Then Debugger.Break()
         End Select
 
     End Sub
