@@ -48,7 +48,8 @@ Public Class TTImportTQZ
                             Case "Essay"
                                 oQuestion = oSession.AddQuestion(TTQuestionType.Essay)
                             Case Else
-                                ' Do nothing
+                                ' Skip unsupported question types
+                                Continue For
                         End Select
                         If oQuestion Is Nothing Then Continue For
                         ' Default to show results
