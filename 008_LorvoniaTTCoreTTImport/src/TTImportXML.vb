@@ -216,6 +216,12 @@ Public Class TTImportXML
             End Select
         Next
 
+        ' Make sure at least one question was imported
+        If IsNothing(oQuestion) Then
+            m_ErrorMessage = My.Resources.Localization.ErrorNoQuestions
+            Return False
+        End If
+
         Return True
     End Function
 
