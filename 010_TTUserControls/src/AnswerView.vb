@@ -159,9 +159,9 @@ Public Class AnswerView
         ' Items that were not scaled themselves are spaced using the recorded scale factor. For
         ' example, a 30-pixel item at index 2 with factor 1.5 gets a Top of 90.
         If (oAVItem.IsScaled) Then ''if answers not scaled, adjust the scaling of the table.
-            oAVItem.Top = oAVItem.Height * Index
+            oAVItem.Top = oAVItem.Height * Index + AutoScrollPosition.Y
         Else
-            oAVItem.Top = oAVItem.Height * Index * _scaleFactor.Height
+            oAVItem.Top = oAVItem.Height * Index * _scaleFactor.Height + AutoScrollPosition.Y
         End If
     End Sub
 
@@ -183,14 +183,21 @@ Public Class AnswerView
                 AddAnswerViewItem(oAnswer, i)
             Else
                 oAnswerViewItems(i).ShowAnswer(i, oAnswer)
-                oAnswerViewItems(i).Top = i * oAnswerViewItems(i).Height
+                oAnswerViewItems(i).Top = If(oAnswerViewItems(i).IsScaled, i * oAnswerViewItems(i).Height, i * oAnswerViewItems(i).Height * _scaleFactor.Height)
                 oAnswerViewItems(i).Width = Me.Width
             End If
             oAnswerViewItems(i).Redraw()
         Next
         While oAnswerViewItems.Count > _Question.AnswerCount
-            Controls.Remove(oAnswerViewItems(_Question.AnswerCount))
+            Dim oRemoved As AnswerViewItem = oAnswerViewItems(_Question.AnswerCount)
+            Controls.Remove(oRemoved)
+            RemoveHandler oRemoved.ButtonClick, AddressOf oAVItem_ButtonClick
+            RemoveHandler oRemoved.AnswerChanged, AddressOf oAVItem_AnswerChanged
+            RemoveHandler oRemoved.MouseDown, AddressOf oAVItem_MouseDown
+            RemoveHandler oRemoved.MouseUp, AddressOf oAVItem_MouseUp
+            RemoveHandler oRemoved.MouseMove, AddressOf oAVItem_MouseMove
             oAnswerViewItems.RemoveAt(_Question.AnswerCount)
+            oRemoved.Dispose()
         End While
         ResumeLayout()
         PerformLayout()
@@ -256,7 +263,7 @@ Public Class AnswerView
             ''pointer is within the width of the control
             If ptCurrentPosition.Y > ptBasePosition.Y AndAlso ptCurrentPosition.Y < ptBasePosition.Y + Height Then
                 ''pointer is within the top and bottom of the control
-                iSlot = Math.Floor((ptCurrentPosition.Y - ptBasePosition.Y) / (oAnswerViewItems(0).Height))
+                iSlot = Math.Floor((ptCurrentPosition.Y - ptBasePosition.Y - AutoScrollPosition.Y) / (oAnswerViewItems(0).Height))
                 For i = 0 To oAnswerViewItems.Count - 1
                     If i = iSlot Then
                         oCurrent = oAnswerViewItems(i)
@@ -317,7 +324,7 @@ Public Class AnswerView
                 ' the first item's height, so every item must be the same height. For example,
                 ' with 30-pixel items a pointer 75 pixels down gives slot 2. Values above or below
                 ' the list are held to the first or last slot.
-                iPosition = Math.Floor((Control.MousePosition.Y - ptBasePosition.Y) / (oAnswerViewItems(0).Height))
+                iPosition = Math.Floor((Control.MousePosition.Y - ptBasePosition.Y - AutoScrollPosition.Y) / (oAnswerViewItems(0).Height))
                 If iPosition < 0 Then
                     iPosition = 0
                 ElseIf iPosition >= oAnswerViewItems.Count Then
