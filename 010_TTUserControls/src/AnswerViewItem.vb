@@ -157,6 +157,7 @@ Partial Public Class AnswerViewItem : Inherits UserControl
     Private Sub txtAnswer_Validating(sender As Object, e As CancelEventArgs) Handles txtAnswer.Validating
         If txtAnswer.Modified = True Then
             txtAnswer.Modified = False
+            If txtAnswer.Text <> "" Then _Answer.Text = txtAnswer.Text
             RaiseEvent AnswerChanged(Me, _Answer)
         End If
     End Sub
@@ -362,7 +363,9 @@ Partial Public Class AnswerViewItem : Inherits UserControl
         ControlPaint.DrawBorder(e.Graphics, ClientRectangle, Color.Transparent, 0, ButtonBorderStyle.None, Color.FromArgb(169, 169, 169), 1, ButtonBorderStyle.Solid, Color.Transparent, 0, ButtonBorderStyle.None, Color.FromArgb(147, 147, 147), 1, ButtonBorderStyle.Solid)
 
         ' The bullet is drawn at a fixed offset of 9, 10 inside the row.
-        e.Graphics.DrawString(sBullet, New Drawing.Font(Me.Font.FontFamily, 10), New SolidBrush(Me.ForeColor), 9, 10)
+        Using oBulletFont As New Drawing.Font(Me.Font.FontFamily, 10), oBulletBrush As New SolidBrush(Me.ForeColor)
+            e.Graphics.DrawString(sBullet, oBulletFont, oBulletBrush, 9, 10)
+        End Using
         lgBrush.Dispose()
 
     End Sub
