@@ -191,6 +191,7 @@ Public Class MultiColumnListBox
     End Sub
 
     Private Sub MultiColumnListBox_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
+        Dim oldGraphics As Graphics = oGraphics
         oGraphics = e.Graphics
 
         Try
@@ -207,6 +208,7 @@ Public Class MultiColumnListBox
         Catch ex As Exception
 
         End Try
+        oGraphics = oldGraphics
     End Sub
 
 
@@ -234,6 +236,7 @@ Public Class MultiColumnListBox
 
         ' CreateGraphics needs a live control, so measuring is skipped after disposal.
         If Not Me.IsDisposed Then
+            If oGraphics IsNot Nothing Then oGraphics.Dispose()
             oGraphics = Me.CreateGraphics()
 
             ' Update the iMinCellWidth for FontResize
@@ -311,7 +314,7 @@ Public Class MultiColumnListBox
 
         UpdateScrollBar()
 
-        iStart = 0
+        iStart = verticalScrollbar.Value * iColumns
         iEnd = iStart + (iRows + 1) * iColumns
     End Sub
 
@@ -343,6 +346,7 @@ Public Class MultiColumnListBox
     ''' Redraws outside Paint: either the whole view, or only from the lowest changed index to iEnd.
     ''' </summary>
     Private Sub tmrRefresh_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrRefresh.Tick
+        If oGraphics IsNot Nothing Then oGraphics.Dispose()
         oGraphics = Me.CreateGraphics()
         If _fullRedraw Then
             For i As Integer = iStart To iEnd
