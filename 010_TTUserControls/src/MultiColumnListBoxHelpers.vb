@@ -120,7 +120,11 @@ Public Class MultiColumnListBoxHelpers
             Case AccessibleNavigation.Next, AccessibleNavigation.Down
                ' At either end of the list, the index falls out of range and GetChild returns
                ' Nothing, which ends navigation. Example: from item 0, Previous asks for index -1.
-               Return GetChild(child.ID + 1)
+               Dim nextId As Integer = child.ID
+               If (nextId < 0) Then
+                  Return Nothing
+               End If
+               Return GetChild(nextId + 1)
 
             Case AccessibleNavigation.Previous, AccessibleNavigation.Up
                Return GetChild(child.ID - 1)
