@@ -75,10 +75,14 @@ Friend Class SortableBindingList(Of T)
          _sortDirection = direction
          _sortProperty = prop
 
-         ' Orders by the comparer from the last Sort(IComparer) call; prop and direction are only
-         ' recorded. If that comparer is Nothing, Comparer(Of T).Default is used, which throws
-         ' when T is not comparable.
-         items.Sort(_sorter)
+         ' Orders by the value of prop in the requested direction. Without a property, the comparer
+         ' from the last Sort(IComparer) call is used.
+         If prop IsNot Nothing Then
+            Dim factor As Integer = If(direction = ListSortDirection.Descending, -1, 1)
+            items.Sort(Function(x As T, y As T) factor * System.Collections.Comparer.Default.Compare(prop.GetValue(x), prop.GetValue(y)))
+         Else
+            items.Sort(_sorter)
+         End If
          _isSorted = True
       Else
          _isSorted = False
@@ -121,7 +125,7 @@ Friend Class SortableBindingList(Of T)
    ''' </summary>
    ''' <param name="p_Comparer">IComparer implementation which is used for sorting.</param>
    Public Sub Sort(p_Comparer As IComparer(Of T))
-      ' Stored so that later sorts requested through binding reuse this comparer.
+      ' Stored so that later sorts requested through binding without a property reuse this comparer.
       _sorter = p_Comparer
 
       Dim origRaiseListChangedEvents As Boolean = Me.RaiseListChangedEvents
@@ -130,13 +134,14 @@ Friend Class SortableBindingList(Of T)
 
       Try
          ' Unlike ApplySortCore, this throws InvalidCastException when the wrapped list is not a
-         ' List(Of T). No ListChanged is raised afterwards, so bound controls are not told of the
-         ' new order.
+         ' List(Of T). A reset is raised afterwards, so bound controls are told of the new order.
          DirectCast(Me.Items, List(Of T)).Sort(p_Comparer)
       Finally
          ' Restores the caller's setting even if the comparer throws.
          Me.RaiseListChangedEvents = origRaiseListChangedEvents
       End Try
+
+      Me.ResetBindings()
    End Sub
 
    ''' <summary>
@@ -158,8 +163,8 @@ Friend Class SortableBindingList(Of T)
    ''' <remarks>Only one of the comparers can be not null.</remarks>
    Private Sub Sort(p_Comparer As IComparer(Of T), p_Comparison As Comparison(Of T))
       'First of all, we have to check whether the specified type is sortable.
-      If GetType(T).GetInterface(GetType(IComparable).Name) Is Nothing Then
-         ' Types that do not implement the non-generic IComparable are left unsorted, even when a
+      If p_Comparer Is Nothing AndAlso p_Comparison Is Nothing AndAlso GetType(T).GetInterface(GetType(IComparable).Name) Is Nothing Then
+         ' Types that do not implement the non-generic IComparable are left unsorted when no
          ' comparer or comparison is supplied.
          Return
       End If
@@ -178,6 +183,8 @@ Friend Class SortableBindingList(Of T)
       Finally
          Me.RaiseListChangedEvents = origRaiseListChangedEvents
       End Try
+
+      Me.ResetBindings()
    End Sub
 
 #End Region
