@@ -549,9 +549,16 @@ Partial Public Class TTQuestionSettings
     Private Sub AddPriorityRankingResponseWeights()
 
         Dim lbl As Label = lblResponseWeights
+        Dim oOldRows As New System.Collections.Generic.List(Of Control)
+        For Each c As Control In pnlResponseWeights.Controls
+            If c IsNot lbl Then oOldRows.Add(c)
+        Next
         ' Clear also removes the header label, so it is added back before the rows.
         pnlResponseWeights.Controls.Clear()
         pnlResponseWeights.Controls.Add(lbl)
+        For Each c As Control In oOldRows
+            DisposeResponseWeightRow(c)
+        Next
 
         Dim oPriorityRanking As PriorityRankingQuestion = CType(oQuestion.Base(), PriorityRankingQuestion)
 
@@ -625,6 +632,28 @@ Partial Public Class TTQuestionSettings
         fp.Left = 0
         fp.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
 
+    End Sub
+
+    Private Sub DisposeResponseWeightRow(ByVal row As Control)
+        Dim oFonts As New System.Collections.Generic.List(Of Font)
+        Dim oMenus As New System.Collections.Generic.List(Of ContextMenuStrip)
+        For Each c As Control In row.Controls
+            If TypeOf c Is Label Then oFonts.Add(c.Font)
+            Dim cbo As ComboBox = TryCast(c, ComboBox)
+            If cbo IsNot Nothing Then
+                RemoveHandler cbo.KeyPress, AddressOf cboResponseWeight_KeyPress
+                RemoveHandler cbo.SelectedIndexChanged, AddressOf ResponseWeightChanged
+                RemoveHandler cbo.LostFocus, AddressOf ResponseWeightChanged
+                If cbo.ContextMenuStrip IsNot Nothing Then oMenus.Add(cbo.ContextMenuStrip)
+            End If
+        Next
+        row.Dispose()
+        For Each f As Font In oFonts
+            f.Dispose()
+        Next
+        For Each m As ContextMenuStrip In oMenus
+            m.Dispose()
+        Next
     End Sub
 
     Private Sub SetPriorityRankingControls()
