@@ -182,7 +182,7 @@ Partial Public Class TTQuestionSettings
                     chkShowAdvancedScoring.Checked = False
                     ClearMatchingAdvancedPoints()
                 Else
-                    chkShowAdvancedScoring.Visible = False
+                    chkShowAdvancedScoring.Visible = True
                 End If
             End If
 
@@ -390,7 +390,7 @@ Partial Public Class TTQuestionSettings
 
     Private Sub btnConvert_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnConvert.Click
 
-        Dim MC As MultiChoiceQuestion = DirectCast(oQuestion, MultiChoiceQuestion)
+        Dim MC As MultiChoiceQuestion = DirectCast(oQuestion.Base, MultiChoiceQuestion)
         Dim groupName As String = Nothing
         ' Nothing changes unless the prompt returns OK.
         If CYVIRO.TTInputBox.ShowFormWithPrompt(My.Resources.Localization.ConvertToDemographic, My.Resources.Localization.ConvertToDemoWarning, My.Resources.Localization.ConvertToDemoPrompt, groupName, True, Me.ParentForm, Nothing, My.Resources.Localization.Convert, Nothing, 20, Nothing) = Windows.Forms.DialogResult.OK Then
