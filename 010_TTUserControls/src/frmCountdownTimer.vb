@@ -118,10 +118,10 @@ Friend Class frmCountdownTimer
 
     Private Sub MainForm_MouseDown(sender As Object, e As MouseEventArgs) Handles Me.MouseDown
         FormDrag = False
-        If e.Button = System.Windows.Forms.MouseButtons.Left AndAlso
-            TitleBar.IsVisible(e.X, e.Y) Then
-
-            FormDrag = True
+        If e.Button = System.Windows.Forms.MouseButtons.Left Then
+            Using rgnTitle As Region = TitleBar
+                FormDrag = rgnTitle.IsVisible(e.X, e.Y)
+            End Using
         End If
         If FormDrag Then
             ' Mouse capture is released first so Windows can treat the click as a press on the
