@@ -98,7 +98,11 @@ Public Class frmHelp
         ' this return Nothing.
         helpStream = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("TTUserControls." & kHelpDoc)
         ' helpFile names the section of the guide to open.
-        Return pdfViewer.LoadPDF(helpStream, helpFile)
+        Dim loaded As Boolean = pdfViewer.LoadPDF(helpStream, helpFile)
+        If Not loaded AndAlso helpStream IsNot Nothing Then
+            helpStream.Dispose()
+        End If
+        Return loaded
 
     End Function
 
@@ -112,6 +116,8 @@ Public Class frmHelp
             newForm.TopMost = True
             newForm.Show()
             newForm.TopMost = False
+        Else
+            newForm.Dispose()
         End If
     End Sub
 
