@@ -62,12 +62,13 @@ Friend Class LongPollingTransport
     End Function
 
     Public Function OpenConnection(url As Uri, cookies As List(Of Net.Cookie)) As Boolean Implements ITransport.OpenConnection
-        worker.RunWorkerAsync()
-
         Dim thisUrl As String = url.ToString
         webReader.Headers.Add("Cookie", MakeCookie(cookies))
+        webWriter.Headers.Add("Cookie", MakeCookie(cookies))
         webReader.BaseAddress = thisUrl
         webWriter.BaseAddress = thisUrl
+        worker.RunWorkerAsync()
+
         ' Waits up to 10 seconds, checking every 10 ms, for the worker to mark the link connected.
         Dim t As Date = Now.AddSeconds(10)
         While Not _isConnected
@@ -139,16 +140,26 @@ Friend Class LongPollingTransport
                 trackingId = webReader.ResponseHeaders("X-Atmosphere-tracking-id")
             Catch
             End Try
-            Dim s = e.Result
-            Dim dataLength As Integer = 0
-            ' Decodes only the bytes a single Read returns, at most 65536.
-            dataLength = s.Read(dataBuffer, 0, 65536)
-            Dim final As String = System.Text.Encoding.UTF8.GetString(dataBuffer, 0, dataLength)
+            Dim final As String
+            Using s = e.Result
+                Dim dataLength As Integer = 0
+                ' Reads the whole response in chunks of at most 65536 bytes, then decodes it.
+                Dim ms As New IO.MemoryStream
+                dataLength = s.Read(dataBuffer, 0, 65536)
+                While dataLength > 0
+                    ms.Write(dataBuffer, 0, dataLength)
+                    dataLength = s.Read(dataBuffer, 0, 65536)
+                End While
+                final = System.Text.Encoding.UTF8.GetString(ms.ToArray())
+            End Using
 
             RaiseEvent ReceivedMessage(final)
             ' Ends this request so IsBusy clears and the worker loop issues the next poll.
             webReader.CancelAsync()
             _lastMessage = Now
+        ElseIf e.Cancelled = False Then
+            _isConnected = False
+            RaiseEvent ConnectionDisruption(Me)
         End If
 
     End Sub
