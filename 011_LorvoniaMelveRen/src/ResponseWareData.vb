@@ -209,6 +209,7 @@ Public Class ResponseWareResult
             ret &= "Exception '" & currentException.Message & "' occured at:" & vbCrLf & currentException.StackTrace
             If (currentException.InnerException IsNot Nothing) Then
                 ret &= vbCrLf & "Caused by:" & vbCrLf & GetExceptionText(currentException.InnerException)
+                Exit Do
             End If
             currentException = currentException.InnerException
             If (currentException IsNot Nothing) Then
