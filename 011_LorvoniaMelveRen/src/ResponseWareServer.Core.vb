@@ -542,7 +542,9 @@ Partial Public Class ResponseWareServer
         _cookies.Add(cookie)
     End Sub
     Private Function GetCookies() As List(Of Cookie)
-        Dim cookies As String() = GetGlobalCookies.Split(";"c)
+        Dim globalCookies As String = GetGlobalCookies()
+        If globalCookies Is Nothing Then Return New List(Of Cookie)
+        Dim cookies As String() = globalCookies.Split(";"c)
         Dim cookieList As New List(Of Cookie)
         Dim instructorUri As New Uri(_instructorUrl)
         Try
