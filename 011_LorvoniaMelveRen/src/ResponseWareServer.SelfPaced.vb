@@ -15,6 +15,8 @@ Partial Public Class ResponseWareServer
         Implements ResponseWareSelfPaced.TestResponseCleared
     Private Event RecoverResponses As ResponseWareSelfPaced.RecoverResponsesEventHandler Implements ResponseWareSelfPaced.RecoverResponses
 
+    Private ReadOnly _paramQueueLock As New Object
+
     Private Sub RaiseParameterResponse(DeviceId As String, FieldId As String, Value As String)
         RaiseEvent ParameterResponse(DeviceId, FieldId, Value)
     End Sub
@@ -256,20 +258,26 @@ Partial Public Class ResponseWareServer
     Public Sub SendTextParameterRequest(DeviceId As String, FieldId As String, Text As String,
                                         Optional ErrorText As String = Nothing, Optional DefaultValue As String = Nothing) _
         Implements ResponseWareSelfPaced.SendTextParameterRequest
-        _parameterRequestQueue.Enqueue(CreateTextRequest(DeviceId, Text, FieldId, DefaultValue, ErrorText))
+        SyncLock _paramQueueLock
+            _parameterRequestQueue.Enqueue(CreateTextRequest(DeviceId, Text, FieldId, DefaultValue, ErrorText))
+        End SyncLock
     End Sub
 
     Public Sub SendNumericParameterRequest(DeviceId As String, FieldId As String, Text As String,
                                            Optional ErrorText As String = Nothing, Optional DefaultValue As String = Nothing) _
         Implements ResponseWareSelfPaced.SendNumericParameterRequest
-        _parameterRequestQueue.Enqueue(CreateNumericRequest(DeviceId, Text, FieldId, DefaultValue, ErrorText))
+        SyncLock _paramQueueLock
+            _parameterRequestQueue.Enqueue(CreateNumericRequest(DeviceId, Text, FieldId, DefaultValue, ErrorText))
+        End SyncLock
     End Sub
 
     Public Sub SendBooleanParameterRequest(DeviceId As String, FieldId As String, Text As String, AcceptText As String,
                                            RejectText As String, Optional ErrorText As String = Nothing,
                                            Optional DefaultValue As String = Nothing) _
         Implements ResponseWareSelfPaced.SendBooleanParameterRequest
-        _parameterRequestQueue.Enqueue(CreateBooleanRequest(DeviceId, Text, AcceptText, RejectText, FieldId, DefaultValue, ErrorText))
+        SyncLock _paramQueueLock
+            _parameterRequestQueue.Enqueue(CreateBooleanRequest(DeviceId, Text, AcceptText, RejectText, FieldId, DefaultValue, ErrorText))
+        End SyncLock
     End Sub
 
     Public Sub TestAssignment(DeviceId As String, VersionCode As String) Implements ResponseWareSelfPaced.TestAssignment
@@ -278,14 +286,18 @@ Partial Public Class ResponseWareServer
         ' requires at least one uploaded version, since Values(0) throws on an empty list.
         If VersionCode Is Nothing Then
             versionId = _testLookup.Values(0)
-            _testAssignmentQueue.Enqueue(New KeyValuePair(Of String, String)(DeviceId, versionId))
+            SyncLock _paramQueueLock
+                _testAssignmentQueue.Enqueue(New KeyValuePair(Of String, String)(DeviceId, versionId))
+            End SyncLock
             Return
         End If
 
         ' An unknown version code is ignored, and the device gets no assignment.
         If _testLookup.ContainsKey(VersionCode) Then
             versionId = _testLookup(VersionCode)
-            _testAssignmentQueue.Enqueue(New KeyValuePair(Of String, String)(DeviceId, versionId))
+            SyncLock _paramQueueLock
+                _testAssignmentQueue.Enqueue(New KeyValuePair(Of String, String)(DeviceId, versionId))
+            End SyncLock
         End If
     End Sub
 
@@ -301,19 +313,23 @@ Partial Public Class ResponseWareServer
                     Dim paramRequests As New RequestParamMessage(_sessionId)
                     ' At most 100 parameter requests go in one message. The rest wait for the next
                     ' pass.
-                    Do While _parameterRequestQueue.Count > 0 AndAlso paramRequests.requests.Count < 100
-                        paramRequests.AddRequest(_parameterRequestQueue.Dequeue)
-                    Loop
+                    SyncLock _paramQueueLock
+                        Do While _parameterRequestQueue.Count > 0 AndAlso paramRequests.requests.Count < 100
+                            paramRequests.AddRequest(_parameterRequestQueue.Dequeue)
+                        Loop
+                    End SyncLock
                     Dim err As ResponseWareException = handler.HandleMessage(paramRequests)
                     If err IsNot Nothing Then
                         ' On INVALID_STATE the batch is dropped. On any other failure the requests
                         ' go back to the end of the queue, behind any added meanwhile, and are
                         ' retried.
                         If err.FailureCode <> ErrorCodes.INVALID_STATE Then
-                            Do While paramRequests.requests.Count > 0
-                                _parameterRequestQueue.Enqueue(paramRequests.requests(0))
-                                paramRequests.requests.RemoveAt(0)
-                            Loop
+                            SyncLock _paramQueueLock
+                                Do While paramRequests.requests.Count > 0
+                                    _parameterRequestQueue.Enqueue(paramRequests.requests(0))
+                                    paramRequests.requests.RemoveAt(0)
+                                Loop
+                            End SyncLock
                         End If
                         paramRequests.Result = ResponseWareResult.CreateFailure(err.FailureCode, err)
                         If paramRequests.DisconnectOnFailure Then
@@ -343,10 +359,12 @@ Partial Public Class ResponseWareServer
                 If _testAssignmentQueue.Count > 0 AndAlso _contentQueue.Count = 0 Then
                     Dim assignment As New AssignTestMessage(_sessionId)
                     Dim howMany = 0
-                    Do While _testAssignmentQueue.Count > 0 AndAlso howMany < testAssignmentThrottle
-                        howMany += 1
-                        assignment.AddAssignment(_testAssignmentQueue.Dequeue)
-                    Loop
+                    SyncLock _paramQueueLock
+                        Do While _testAssignmentQueue.Count > 0 AndAlso howMany < testAssignmentThrottle
+                            howMany += 1
+                            assignment.AddAssignment(_testAssignmentQueue.Dequeue)
+                        Loop
+                    End SyncLock
 
                     Dim err As ResponseWareException = handler.HandleMessage(assignment)
                     If err IsNot Nothing Then
@@ -356,11 +374,13 @@ Partial Public Class ResponseWareServer
                         If testAssignmentThrottle < 1 Then testAssignmentThrottle = 1
                         ' Failed assignments are queued again one device at a time and retried
                         ' with the smaller batch size.
-                        For Each item In assignment.assignment
-                            For Each deviceID In item.deviceIds
-                                _testAssignmentQueue.Enqueue(New KeyValuePair(Of String, String)(deviceID, item.versionId))
+                        SyncLock _paramQueueLock
+                            For Each item In assignment.assignment
+                                For Each deviceID In item.deviceIds
+                                    _testAssignmentQueue.Enqueue(New KeyValuePair(Of String, String)(deviceID, item.versionId))
+                                Next
                             Next
-                        Next
+                        End SyncLock
 
                         assignment.Result = ResponseWareResult.CreateFailure(err.FailureCode, err)
 
@@ -495,6 +515,7 @@ Partial Public Class ResponseWareServer
     Private Sub ProcessTests(Tests As List(Of RWTestDefinition))
         _tests.Clear()
         _contentLookup.Clear()
+        _contentQueue.Clear()
         ' Every test is kept even when some of its questions are rejected. UploadTests drops the
         ' whole list in that case.
         For Each test In Tests
