@@ -180,14 +180,18 @@ Partial Public Class ResponseWareServer
                 ' This must run before SetupClients. SetupClients translates version ids
                 ' through _testReverseLookup, and an id missing from it throws, which ends up
                 ' as INVALID_RESPONSE.
-                BuildTestLookups(mappings)
+                recovery = BuildTestLookups(mappings)
 
                 possibleResponders = New List(Of String)
-                ' Fills possibleResponders with one device id per version assignment. These
-                ' are the devices whose stored answers are fetched below.
-                clientsResult = SetupClients(possibleResponders)
-                If Not clientsResult.Success Then
-                    result = clientsResult
+                If recovery <> ResponseWareSelfPaced.RecoveryResult.Success Then
+                    result = ResponseWareResult.CreateFailure(CType(ErrorCodes.SELF_PACED_SESSION + recovery, ErrorCodes), Nothing)
+                Else
+                    ' Fills possibleResponders with one device id per version assignment. These
+                    ' are the devices whose stored answers are fetched below.
+                    clientsResult = SetupClients(possibleResponders)
+                    If Not clientsResult.Success Then
+                        result = clientsResult
+                    End If
                 End If
 
                 If result.Success Then
@@ -208,7 +212,9 @@ Partial Public Class ResponseWareServer
 
                     ' If the connection fails, the session id is cleared here as well as in
                     ' the rollback below, and the channel object is discarded.
-                    If _atmosphere.Connect(New Uri(_webSocketUrl), _cookies) Then
+                    If recovery <> ResponseWareSelfPaced.RecoveryResult.Success Then
+                        result = ResponseWareResult.CreateFailure(CType(ErrorCodes.SELF_PACED_SESSION + recovery, ErrorCodes), Nothing)
+                    ElseIf _atmosphere.Connect(New Uri(_webSocketUrl), _cookies) Then
                         _orphanedId = Nothing
                         _messageWorker.RunWorkerAsync()
                         RefreshParticipants()
