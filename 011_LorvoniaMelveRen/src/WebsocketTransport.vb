@@ -37,7 +37,9 @@ Friend Class WebsocketTransport
     Private _lastMessage As DateTime = Now
     Public ReadOnly Property LastMessage As Date Implements ITransport.LastMessage
         Get
-            Return socket.LastActiveTime
+            Dim current As WebSocket4Net.WebSocket = socket
+            If current Is Nothing Then Return _lastMessage
+            Return current.LastActiveTime
         End Get
     End Property
     Private _trackingId As String = "0"
@@ -93,12 +95,20 @@ Friend Class WebsocketTransport
             While socket.State <> WebSocket4Net.WebSocketState.Closed AndAlso (Now - start).TotalMilliseconds < 5000
                 Threading.Thread.Sleep(1)
             End While
+            Dim oldSocket As WebSocket4Net.WebSocket = socket
             socket = Nothing
+            oldSocket.Dispose()
         End If
 
         Dim retry As Boolean = False
         Do
             retry = False
+
+            If socket IsNot Nothing Then
+                Dim previousSocket As WebSocket4Net.WebSocket = socket
+                socket = Nothing
+                previousSocket.Dispose()
+            End If
 
             socket = New WebSocket4Net.WebSocket(strUrl, "", Nothing, headers, Nothing, String.Empty, WebSocket4Net.WebSocketVersion.Rfc6455, Nothing)
 
@@ -128,12 +138,15 @@ Friend Class WebsocketTransport
             socket.Open()
 
             Dim expire As DateTime = DateTime.Now.AddMilliseconds(Timeout)
-            ' On timeout, socket is set to Nothing, which ends this wait and makes the method
-            ' return False.
-            While socket IsNot Nothing AndAlso socket.State = WebSocket4Net.WebSocketState.Connecting
+            ' On timeout, socket is disposed and set to Nothing, which ends this wait and makes the
+            ' method return False.
+            Dim connecting As WebSocket4Net.WebSocket = socket
+            While connecting IsNot Nothing AndAlso connecting.State = WebSocket4Net.WebSocketState.Connecting
                 Threading.Thread.Sleep(10)
                 If DateTime.Now > expire Then
                     socket = Nothing
+                    connecting.Dispose()
+                    connecting = Nothing
                     ResponseWareServer.RaiseLogEvent("Timed out waiting for connection", Nothing)
                 End If
             End While
@@ -178,7 +191,7 @@ Friend Class WebsocketTransport
     End Function
 
     Public Sub CloseConnection() Implements ITransport.CloseConnection
-        If socket.State = WebSocket4Net.WebSocketState.Open Then
+        If socket IsNot Nothing AndAlso socket.State = WebSocket4Net.WebSocketState.Open Then
             socket.Close()
             socket.EnableAutoSendPing = False
         End If
@@ -255,7 +268,9 @@ Friend Class WebsocketTransport
     Public Sub Abort() Implements ITransport.Abort
         ' Dropping the reference detaches the WithEvents handlers, so ConnectionDisruption is
         ' raised here once instead of by the socket.
+        Dim abortedSocket As WebSocket4Net.WebSocket = socket
         socket = Nothing
+        If abortedSocket IsNot Nothing Then abortedSocket.Dispose()
         RaiseEvent ConnectionDisruption(Me)
     End Sub
 
