@@ -29,6 +29,7 @@ Class WebsocketTransportII
     ''' whether to drop the link.
     ''' </summary>
     Private lastValidNetworkInfo As String = String.Empty
+    Private ReadOnly sendLock As New Object
 
     Public Event ConnectionDisruption(transport As ITransport) Implements ITransport.ConnectionDisruption
 
@@ -119,7 +120,7 @@ Class WebsocketTransportII
             ' finish. It is dropped afterwards whether or not it reached Closed.
             If socket.State <> WebSocketState.Aborted AndAlso socket.State <> WebSocketState.Closed AndAlso socket.State <> WebSocketState.None Then
                 If socket.State <> WebSocketState.CloseSent AndAlso socket.State <> WebSocketState.Closed Then
-                    socket.CloseAsync(WebSocketCloseStatus.Empty, "Closing", Nothing)
+                    socket.CloseAsync(WebSocketCloseStatus.Empty, Nothing, Nothing)
                 End If
                 Dim startTime As System.DateTime = DateAndTime.Now
                 While (socket.State <> WebSocketState.Closed)
@@ -129,7 +130,9 @@ Class WebsocketTransportII
                     End If
                     Thread.Sleep(1)
                 End While
+                Dim oldSocket As ClientWebSocket = socket
                 socket = Nothing
+                oldSocket.Dispose()
             End If
         End If
         ' A fresh ClientWebSocket is needed on every call, because a ClientWebSocket cannot
@@ -178,6 +181,7 @@ Class WebsocketTransportII
                 ' Cancelling aborts the pending ConnectAsync.
                 cancelTokenSource.Cancel()
                 cancelTokenSource = New CancellationTokenSource()
+                socket.Dispose()
                 socket = Nothing
                 Return False
             End If
@@ -256,23 +260,24 @@ Class WebsocketTransportII
         Dim receiveBufferSegment As ArraySegment(Of Byte) = New ArraySegment(Of Byte)(receiveBuffer)
         Dim cancel = cancelTokenSource.Token
         Dim sampleSocketStringBuilder As StringBuilder = New StringBuilder()
+        Dim loopSocket As ClientWebSocket = socket
 
-        While socket IsNot Nothing AndAlso socket.State = WebSocketState.Open
+        While loopSocket IsNot Nothing AndAlso loopSocket Is socket AndAlso loopSocket.State = WebSocketState.Open
             Dim receiveResult As WebSocketReceiveResult
             Try
                 Do
-                    Dim receiveTask = socket.ReceiveAsync(receiveBufferSegment, cancel)
+                    Dim receiveTask = loopSocket.ReceiveAsync(receiveBufferSegment, cancel)
 
                     receiveResult = Await receiveTask
                     Thread.Sleep(10)
                     ' A Close frame ends the loop and reports the disruption without disposing the
                     ' socket.
                     If (receiveResult.MessageType = WebSocketMessageType.Close) Then
-                        If socket IsNot Nothing Then
+                        If loopSocket Is socket Then
                             ResponseWareServer.RaiseLogEvent("Received Close from Server")
                             RaiseEvent ConnectionDisruption(Me)
-                            Exit Sub
                         End If
+                        Exit Sub
                     Else
                         sampleSocketStringBuilder.Append(Encoding.UTF8.GetString(receiveBuffer, 0, receiveResult.Count))
                     End If
@@ -285,34 +290,42 @@ Class WebsocketTransportII
             Catch ex As Exception
                 ResponseWareServer.RaiseErrorLogEvent("Exception fired during socket loop " & ex.Message, String.Join(vbCrLf, ex.StackTrace))
                 If (ex.InnerException IsNot Nothing AndAlso TypeOf (ex.InnerException) Is System.IO.IOException) Then
-                    If socket IsNot Nothing Then
+                    If loopSocket Is socket Then
                         If socket.State = WebSocketState.Open Then socket.Abort()
                         socket.Dispose()
                         socket = Nothing
+                        RaiseEvent ConnectionDisruption(Me)
                     End If
-                    RaiseEvent ConnectionDisruption(Me)
                     Exit Sub
                 End If
             End Try
         End While
         ' Reached once the socket is gone or no longer Open. Cleans up and reports a single
-        ' disruption.
-        If socket IsNot Nothing Then
+        ' disruption, unless the socket was already dropped or replaced elsewhere.
+        Dim ownsSocket As Boolean = loopSocket IsNot Nothing AndAlso loopSocket Is socket
+        If ownsSocket Then
             If socket.State = WebSocketState.Open Then socket.Abort()
             socket.Dispose()
             socket = Nothing
         End If
         ResponseWareServer.RaiseLogEvent("Exited Transport worker loop", "")
-        RaiseEvent ConnectionDisruption(Me)
+        If ownsSocket Then RaiseEvent ConnectionDisruption(Me)
     End Sub
 
 
     Public Sub SendMessage(data As String) Implements ITransport.SendMessage
         ' When not Open, the data is dropped without error. The method returns once the send has
-        ' started.
-        If socket Is Nothing OrElse socket.State <> WebSocketState.Open Then Exit Sub
-        Dim sendBuffer = New ArraySegment(Of Byte)(Encoding.UTF8.GetBytes(data))
-        socket.SendAsync(sendBuffer, WebSocketMessageType.Text, True, CancellationToken.None)
+        ' finished; a failed send is logged.
+        SyncLock sendLock
+            Dim ws As ClientWebSocket = socket
+            If ws Is Nothing OrElse ws.State <> WebSocketState.Open Then Exit Sub
+            Dim sendBuffer = New ArraySegment(Of Byte)(Encoding.UTF8.GetBytes(data))
+            Try
+                ws.SendAsync(sendBuffer, WebSocketMessageType.Text, True, CancellationToken.None).Wait()
+            Catch ex As Exception
+                ResponseWareServer.RaiseErrorLogEvent("Exception sending on socket " & ex.Message, ex.StackTrace)
+            End Try
+        End SyncLock
     End Sub
 
     ''' <summary>
@@ -335,6 +348,7 @@ Class WebsocketTransportII
         ResponseWareServer.RaiseLogEvent("Closing websocket")
         socket.CloseAsync(WebSocketCloseStatus.Empty, Nothing, CancellationToken.None).Wait(2000)
         ResponseWareServer.RaiseLogEvent("Closed websocket")
+        socket.Dispose()
         socket = Nothing
         RaiseEvent ConnectionDisruption(Me)
     End Sub
