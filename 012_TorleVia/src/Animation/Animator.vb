@@ -13,6 +13,7 @@ Namespace Animation
         Private FREQUENCY = 20
         Private animProperty As AnimatedProperty
         Private animStartTime As Date
+        Private pauseTime As Date
         Private animFrameRate As Long
         Private propStartValue As Long
         Private propDelta As Long
@@ -57,15 +58,20 @@ Namespace Animation
         Public Sub startAnimation()
             If Not isAnimating Then
                 isAnimating = True
-                animTimer = New Timer
-                animTimer.Interval = FREQUENCY
-                AddHandler animTimer.Tick, AddressOf animate
-                animStartTime = Now
-                animTimer.Start()
+                If animTimer Is Nothing Then
+                    animTimer = New Timer
+                    animTimer.Interval = FREQUENCY
+                    AddHandler animTimer.Tick, AddressOf animate
+                    animStartTime = Now
+                    animTimer.Start()
+                Else
+                    animStartTime = animStartTime + (Now - pauseTime)
+                End If
             End If
         End Sub
 
         Public Sub pauseAnimation()
+            If isAnimating Then pauseTime = Now
             isAnimating = False
         End Sub
 
@@ -76,7 +82,7 @@ Namespace Animation
         End Property
 
         Public Sub stopAnimation()
-            animTimer.Stop()
+            If animTimer IsNot Nothing Then animTimer.Stop()
             isAnimating = False
             animTimer = Nothing
             ' The swap comes after the end value is written, so the next start runs back the other
