@@ -213,7 +213,9 @@ Friend Class TPStyle
             Return oldImage
         Else
             ' Works on a copy, so the caller's image is not modified.
-            Return BitmapToHue2(New Bitmap(oldImage), Color.White)
+            Using copy As New Bitmap(oldImage)
+                Return BitmapToHue2(copy, Color.White)
+            End Using
         End If
     End Function
 
@@ -227,7 +229,9 @@ Friend Class TPStyle
         If oldImage Is Nothing Then
             Return oldImage
         Else
-            Return BitmapToHue2(New Bitmap(oldImage), Color.Black)
+            Using copy As New Bitmap(oldImage)
+                Return BitmapToHue2(copy, Color.Black)
+            End Using
         End If
     End Function
 
@@ -250,6 +254,7 @@ Friend Class TPStyle
     Public Sub StyleControl(ByRef targetControl As Object, Optional ByVal bgColor As Object = Nothing)
         ' An object that is not a Control fails this conversion at run time.
         Dim cntrl As Windows.Forms.Control = targetControl
+        Dim bDefaultBg As Boolean = bgColor Is Nothing
         If bgColor Is Nothing Then
             bgColor = FormBackColor
 
@@ -264,7 +269,7 @@ Friend Class TPStyle
             cntrl.BackColor = TextColor(cntrl.ForeColor)
         End If
 
-        If TypeOf cntrl Is TPTitleSeparator AndAlso bgColor Is Nothing Then
+        If TypeOf cntrl Is TPTitleSeparator AndAlso bDefaultBg Then
             cntrl.Font = New Font(cntrl.Font.FontFamily, 9.75!, FontStyle.Bold, cntrl.Font.Unit)
             If TextColor(FormBackColor) = Color.White Then
                 cntrl.ForeColor = LightenColor(FormBackColor, 90)
@@ -570,13 +575,13 @@ Friend Class TTNumericBox
     Private bValidateOnEnter As Boolean
     ''' <summary>
     ''' One-shot flag: the next OnTextChanged is swallowed, which skips validation and the
-    ''' TextChanged event. It is set on focus loss and cleared on focus gain or by that next change.
+    ''' TextChanged event. It is set on focus loss and cleared by that next change or once the revert is done.
     ''' </summary>
     Private bIgnoreChange As Boolean
 
     ''' <summary>
-    ''' Set when a sign key toggled the minus, so OnKeyPress raises TextChanged even though the key
-    ''' itself was handled.
+    ''' Set when a sign key toggles the minus and cleared once TextChanged is raised, so OnKeyPress
+    ''' raises TextChanged only if the toggle's own text change did not.
     ''' </summary>
     Private bRaiseTextChangeAnyway As Boolean
 
@@ -730,14 +735,15 @@ Friend Class TTNumericBox
             ValidateValue()
         End If
         MyBase.OnTextChanged(e)
+        bRaiseTextChangeAnyway = False
     End Sub
 
     Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
         ' Validation runs before the flag is set, so its own clamping still raises TextChanged
         ' normally.
         ValidateValue()
-        ' Meant to swallow only the revert assignment below. If no revert happens, the flag stays
-        ' set until focus returns.
+        ' Meant to swallow only the revert assignment below. The flag is cleared once the revert
+        ' is done.
         bIgnoreChange = True
 
         ' Text made only of "-", "." or "-." counts as blank here and is reverted.
@@ -755,6 +761,7 @@ Friend Class TTNumericBox
                     Text = CStr(0)
             End Select
         End If
+        bIgnoreChange = False
 
         MyBase.OnLostFocus(e)
     End Sub
@@ -808,6 +815,7 @@ Friend Class TTNumericBox
                 ' The key character itself is never inserted. With Minimum at 0 or above, sign
                 ' keys are dropped.
                 If dMin < 0 Then
+                    bRaiseTextChangeAnyway = True
                     If Not Text.StartsWith("-") Then
                         Text = Text.Insert(0, "-")
                         iStart += 1
@@ -815,8 +823,6 @@ Friend Class TTNumericBox
                         Text = Text.Remove(0, 1)
                         iStart -= 1
                     End If
-
-                    bRaiseTextChangeAnyway = True
 
                     ' -1 means the caret was at 0 when the minus was removed. The selection is
                     ' then left as the text assignment set it.
@@ -893,8 +899,7 @@ Friend Class TTNumericBox
 
     Private Sub TTNumericBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         ' Keys.Return and Keys.Enter are the same value. With ValidateOnEnter, Enter clamps and
-        ' reverts blank text as focus loss would, without moving focus, and sets the one-shot
-        ' ignore flag.
+        ' reverts blank text as focus loss would, without moving focus.
         If e.KeyCode = Keys.Return OrElse e.KeyCode = Keys.Enter Then
             If bValidateOnEnter Then
                 OnLostFocus(New EventArgs)

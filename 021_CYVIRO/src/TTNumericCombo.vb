@@ -154,6 +154,7 @@ Public Class TTNumericCombo
       ' Normalises numeric text through Val, e.g. "007" becomes "7".
       Me.Text = Val(Me.Text)
     End If
+    bIgnoreChange = False
     MyBase.OnLostFocus(e)
   End Sub
 

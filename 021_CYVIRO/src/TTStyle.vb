@@ -182,14 +182,18 @@ Public Class TTStyle
 
         ' The image is copied first, so the caller's image is left unchanged. Every pixel keeps
         ' its alpha but takes on the colour white.
-        Return BitmapToHue2(New Bitmap(oldImage), Color.White)
+        Using copy As New Bitmap(oldImage)
+            Return BitmapToHue2(copy, Color.White)
+        End Using
     End Function
 
     Public Shared Function DarkenImage(ByVal oldImage As Image) As Image
         If oldImage Is Nothing Then
             Return oldImage
         End If
-        Return BitmapToHue2(New Bitmap(oldImage), Color.Black)
+        Using copy As New Bitmap(oldImage)
+            Return BitmapToHue2(copy, Color.Black)
+        End Using
     End Function
 
     ' Accepts a ARGB value of a color and determines whether the background color is better served by a White or Black
