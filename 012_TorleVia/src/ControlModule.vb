@@ -351,9 +351,9 @@ Module ControlModule
             m_sCurrentFeedback = ""
         End If
 
+        Dim sName As String
         If Not m_oSession.IsAnonymous Then
             'look up the name associated with this dude.
-            Dim sName As String
             Dim oTemp As TTParticipant = m_oSession.ParticipantList.Participants(DeviceID)
             If Not oTemp Is Nothing AndAlso oTemp.Userinfo <> "" Then
                 sName = oTemp.Userinfo
@@ -361,8 +361,9 @@ Module ControlModule
                 sName = DisplayString(My.Resources.Localization.DeviceIdX, PublicMethods.LTrimZeros(DeviceID))
             End If
         Else
-            Dim sName As String = My.Resources.Localization.AnonymousDeviceId
+            sName = My.Resources.Localization.AnonymousDeviceId
         End If
+        m_sCurrentFeedback &= TimeStamp.ToString() & " " & sName & ": " & Feedback & vbCrLf
     End Sub
 
     Public Function ValidateString(ByVal sText As String) As String
