@@ -53,6 +53,7 @@ Namespace LMS.Common
                 Else
                     b_IsAlive = False
                 End If
+                If response IsNot Nothing Then response.Close()
 
             Catch ex As Exception
                 ' If we cannot create the request (say the siteURL is invalid or something
