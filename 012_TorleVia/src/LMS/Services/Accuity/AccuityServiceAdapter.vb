@@ -246,7 +246,9 @@ Namespace LMS.Services.Accuity
 
                 Case Else
                     ' Can't back up from anything else!
+                    Return False
             End Select
+            Return True
         End Function
 
         Public Overrides Sub updateGrades()
