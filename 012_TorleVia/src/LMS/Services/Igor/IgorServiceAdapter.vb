@@ -230,7 +230,7 @@ Namespace LMS.Services.Igor
 		End Sub
 
 		Public Overrides Sub StartTestImport()
-			RaiseDisplayStep(LMSStep.Acuity_SelectTest)
+			RaiseDisplayStep(LMSStep.Igor_SelectTest)
 		End Sub
 
 		Public Overrides Function StepBack() As Boolean
@@ -239,15 +239,19 @@ Namespace LMS.Services.Igor
 
 				Case LMSStep.SelectLMSTask
                     RaiseDisplayStep(LMSStep.SelectLMS)
+                    Return True
                 Case LMSStep.SelectCourse
 
 				Case LMSStep.UploadSessions
 
 				Case LMS.API.LMSStep.ExportTest
 					RaiseDisplayStep(LMSStep.SelectLMSTask)
+					Return True
                 Case LMS.API.LMSStep.Igor_SelectTest
                     RaiseDisplayStep(LMSStep.SelectLMSTask)
+                    Return True
 			End Select
+			Return False
 		End Function
 
 		Public Overrides Sub updateGrades()
