@@ -68,8 +68,9 @@ Friend Class TPLMSServiceConfiguration
             mConfig = New XmlDocument()
             ' The resource is looked up in the assembly that calls this constructor, which need
             ' not be the one holding this class.
-            Dim s As IO.Stream = Reflection.Assembly.GetCallingAssembly.GetManifestResourceStream("TorleVia.lms_properties_torlevia.xml")
-            mConfig.Load(s)
+            Using s As IO.Stream = Reflection.Assembly.GetCallingAssembly.GetManifestResourceStream("TorleVia.lms_properties_torlevia.xml")
+                mConfig.Load(s)
+            End Using
         End If
     End Sub
 
