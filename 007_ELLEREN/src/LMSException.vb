@@ -4,11 +4,7 @@ Public Class LMSException
     Public Enum Type As Integer
         LMSNotFound = 1
         LMSInstitutionNotFound = 2
-        ''' <summary>
-        ''' This has the same value as LMSInstitutionNotFound, so the two cannot be told apart
-        ''' by value.
-        ''' </summary>
-        LMSCoursesNotFound = LMSInstitutionNotFound
+        LMSCoursesNotFound = 8
         LMSLoginError = 3
         LMSIncorrectPasswordError = 31
         LMSGradebookError = 4

@@ -12,7 +12,7 @@ Friend Class LMSException
     Public Enum Type
         LMSNotFound = 1
         LMSInstitutionNotFound = 2
-        LMSCoursesNotFound = 2
+        LMSCoursesNotFound = 8
         LMSLoginError = 3
         LMSIncorrectPasswordError = 31
         LMSGradebookError = 4
