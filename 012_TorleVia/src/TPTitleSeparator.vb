@@ -87,6 +87,7 @@ Friend Class TPTitleSeparator
             line.Width = _LineThickness
             e.Graphics.DrawLine(line, ptLineStart, ptLineEnd)
             line.Dispose()
+            gradientBrush.Dispose()
         End If
     End Sub
 
