@@ -203,6 +203,7 @@ Public Class TestClient
             If Not assigned Then
                 If String.IsNullOrEmpty(UserId) Then
                     CreateParticipant()
+                    assigned = True
                 Else
                     ' reserve the one for this user ID if it is available
                     checkP = m_oSession.ParticipantList.FindParticipantByUserID(UserId)
@@ -229,6 +230,7 @@ Public Class TestClient
         ' unchanged.
         Version = CType(assignVersion, TTVersion)
         Commit()
+        bSuccess = assigned
         Return bSuccess
     End Function
 
