@@ -75,10 +75,10 @@ Public Class UILoadTest
           End If
         End If
         Dim oPart As TTParticipant = m_oSession.ParticipantList.CheckAddParticipant(e_DeviceID)
-        oPart.FirstName = e_FirstName
-        oPart.LastName = e_LastName
-        oPart.Userinfo = e_UserID
         If oPart IsNot Nothing Then
+          oPart.FirstName = e_FirstName
+          oPart.LastName = e_LastName
+          oPart.Userinfo = e_UserID
           bRequestVersion = False
           If oTestResponder.Version IsNot Nothing Then oTestResponder.Version.Code = 0
           m_ofrmMain.qParticipants.Enqueue(m_oSession.ParticipantList.Participants(ldeviceid))
