@@ -6,6 +6,7 @@ Public Class frmContentWarning
     Public Shared Sub DisplayDialog()
         Dim oForm As New frmContentWarning
         oForm.ShowDialog()
+        oForm.Dispose()
     End Sub
     Private Sub New()
         InitializeComponent()
