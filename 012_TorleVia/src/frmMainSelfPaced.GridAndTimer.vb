@@ -108,10 +108,9 @@ Partial Public Class frmMainSelfPaced
         oRow(2) = ValidateString(oPart.FirstName)
         oRow(3) = ValidateString(oPart.LastName)
         oRow(4) = ValidateString(oPart.Userinfo)
-        ' The position of the row in the table is used as a grid row index. The two match only
-        ' while the grid shows rows in table order. InitializeParticipantData clears
-        ' DefaultView.Sort. A row the grid does not show yet gets no tooltip.
-        Dim iIndex As Integer = ParticipantData.Rows.IndexOf(oRow)
+        ' The grid row bound to this table row is looked up, so the tooltip lands on the right
+        ' row in any sort order. A row the grid does not show yet gets no tooltip.
+        Dim iIndex As Integer = FindGridRowIndex(oRow)
         If iIndex < dgvParticipants.Rows.Count Then
             oRow(5) = GetReceivedStatusImage(oPart, dgvParticipants.Rows(iIndex))
         Else
@@ -123,6 +122,14 @@ Partial Public Class frmMainSelfPaced
         End If
 
     End Sub
+
+    Private Function FindGridRowIndex(oRow As DataRow) As Integer
+        For i As Integer = 0 To dgvParticipants.Rows.Count - 1
+            Dim oView As DataRowView = TryCast(dgvParticipants.Rows(i).DataBoundItem, DataRowView)
+            If oView IsNot Nothing AndAlso oView.Row Is oRow Then Return i
+        Next
+        Return dgvParticipants.Rows.Count
+    End Function
 
     Private Function CheckRemoveParticipant(oPart As TTParticipant) As Boolean
         If oPart.TestSubmitStatus = TTSubmitStatus.NoSubmit Then
@@ -253,6 +260,9 @@ Partial Public Class frmMainSelfPaced
                 imgbytesEmpty = stream.ToArray()
             End If
             Dim bytes() As Byte = imgbytesEmpty
+            If dRow IsNot Nothing Then
+                dRow.Cells(5).ToolTipText = ""
+            End If
             Return bytes
         End If
 
