@@ -196,6 +196,7 @@ Partial Public Class frmMainSelfPaced
                     'Nothing.
                 End Select
             End If
+            frmOLMS.Dispose()
             frmOLMS = Nothing
         End If
 
