@@ -16,9 +16,8 @@ Partial Public Class frmMainSelfPaced
 			offdSelectSession.Filter = "Session Files (*.tpzx)|*.tpzx"
 
 			If offdSelectSession.ShowDialog <> Windows.Forms.DialogResult.Cancel Then
-				Analytics.EndPollingSession(m_oSession)
-				Analytics.PollingSession.continued = True
 				ResetSession(False)
+				Analytics.PollingSession.continued = True
 				bResetSessionPrompt = False
 				' HasLoggedIn is cleared here, so login polling reopens below only if a call in
 				' between sets it again.

@@ -71,6 +71,7 @@ Partial Public Class frmMainSelfPaced
                         Dim oSaveDialog = New TTUserControls.frmUnsavedSession
                         oSaveDialog.Text = AKNAME
                         Dim oResult = oSaveDialog.ShowDialog(Me)
+                        oSaveDialog.Dispose()
                         If oResult = System.Windows.Forms.DialogResult.Cancel Then
                             Return False
                         ElseIf oResult = System.Windows.Forms.DialogResult.Yes Then
@@ -262,7 +263,6 @@ Partial Public Class frmMainSelfPaced
     Private Sub LoadTest(test As Lorvonia.TTSessionLibrary.TTSession, participantList As TTParticipantList)
         If Not CheckUnsavedData() Then Exit Sub
 
-        Call Turning.Repository.Analytics.EndPollingSession(m_oSession)
         'Reset the program
         ResetSession(False)
 
