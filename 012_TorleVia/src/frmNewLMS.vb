@@ -262,6 +262,7 @@ Friend Class frmNewLMS
 
         If oService.SupportsTask(LMSTask.ImportParticipantList) Then
             lstImportExport.Add(rdoImport)
+            rdoImport.Visible = True
             ' Clearing the check means btnPerformAction is only enabled by a fresh CheckedChanged
             ' from the user's choice.
             rdoImport.Checked = False
@@ -271,6 +272,7 @@ Friend Class frmNewLMS
 
         If oService.SupportsTask(LMSTask.ExportGrades) Then
             lstImportExport.Add(rdoExport)
+            rdoExport.Visible = True
             rdoExport.Checked = False
         Else
             rdoExport.Visible = False
@@ -279,6 +281,7 @@ Friend Class frmNewLMS
         If oService.SupportsTask(LMSTask.ImportTests) Then
             rdoSelectAssessment.Text = DisplayString(My.Resources.Localization.ImportPListAndXQList, oService.Name)
             lstImportExport.Add(rdoSelectAssessment)
+            rdoSelectAssessment.Visible = True
             rdoSelectAssessment.Checked = False
         Else
             rdoSelectAssessment.Visible = False
@@ -286,6 +289,7 @@ Friend Class frmNewLMS
 
         If oService.SupportsTask(LMSTask.ExportTests) Then
             lstImportExport.Add(rdoExportTest)
+            rdoExportTest.Visible = True
             rdoExportTest.Checked = False
         Else
             rdoExportTest.Visible = False
@@ -425,6 +429,7 @@ Friend Class frmNewLMS
             If oService.Institutions.Count = 0 Then
                 cboInstitution.Enabled = False
             Else
+                cboInstitution.Enabled = True
                 cboInstitution.DataSource = oService.Institutions
                 cboInstitution.DisplayMember = "Name"
                 cboInstitution.ValueMember = "Id"
@@ -443,7 +448,7 @@ Friend Class frmNewLMS
     Private Sub btnConnect_Click(sender As Object, e As EventArgs) Handles btnConnect.Click
         Try
             If Not oService.URL.StartsWith("http://", StringComparison.CurrentCultureIgnoreCase) AndAlso Not oService.URL.StartsWith("https://", StringComparison.CurrentCultureIgnoreCase) Then
-                oService.URL = "http://" & oService.URL
+                oService.URL = "https://" & oService.URL
             End If
             Dim test = New Uri(oService.URL)
         Catch ex As Exception
