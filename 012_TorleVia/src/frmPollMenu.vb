@@ -206,6 +206,7 @@ Public Class frmPollMenu
         If e.KeyCode = Keys.Enter Or e.KeyCode = Keys.Return Then
             HasLoggedIn = True
             bUserCommitted = True
+            SaveSettings()
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
         End If
@@ -246,7 +247,7 @@ Public Class frmPollMenu
         If chkRememberSelections.Checked Then
 
             If m_oSession.IsAnonymous = False Then
-                g_oSettings.UserIDLogin = cboUserID.SelectedIndex
+                g_oSettings.UserIDLogin = m_LocalSettings.UserIDLogin
             End If
 
             g_oSettings.TKTimeLimit = cboTimeLimit.SelectedIndex
