@@ -52,6 +52,11 @@ Public Class frmProgressMonitor
     ''' </summary>
     Private ParticipantStatus As New List(Of Integer)
     Private _scaleFactor As New SizeF(1.0F, 1.0F)
+    ''' <summary>
+    ''' Font with wide Unicode coverage for the question cells, created once and released when
+    ''' the form is disposed.
+    ''' </summary>
+    Private ReadOnly _questionCellFont As New Font("Arial Unicode MS", 8.25F)
 
     'These fallow along below. One set sets the flag, the other is referenced by the flag.
     Private bInitializingIndividualGrid As Boolean
@@ -486,6 +491,7 @@ Public Class frmProgressMonitor
         If oUpdateTimer IsNot Nothing Then
             oUpdateTimer.Stop()
         End If
+        _questionCellFont.Dispose()
     End Sub
 
     Private Sub frmProgressMonitor_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -533,6 +539,7 @@ Public Class frmProgressMonitor
             '           to respond to all Queued UI events from previous operations in a timely manner.
             Application.DoEvents()
         Catch ex As Exception
+            System.Diagnostics.Trace.TraceError(ex.ToString())
         End Try
     End Sub
 
@@ -591,7 +598,7 @@ Public Class frmProgressMonitor
 
             ' A font with wide Unicode coverage is needed for the check, X and circled slash
             ' characters.
-            e.CellStyle.Font = New Font("Arial Unicode MS", 8.25F)
+            e.CellStyle.Font = _questionCellFont
 
             ' The column 2 value of the row is used as the key into the participant list. A
             ' missing participant leaves the tooltip unchanged.
@@ -680,7 +687,7 @@ Public Class frmProgressMonitor
                     btnOverall.Selected = False
 
                     Me.MinimumSize = New Size(CInt(650 * Me._scaleFactor.Width), MinimumSize.Height * _scaleFactor.Height)
-                    Me.Height = 685 * Me._scaleFactor.Width
+                    Me.Height = 685 * Me._scaleFactor.Height
                     Me.Width = 950 * Me._scaleFactor.Width
 
                     pnlIndividual.BringToFront()
