@@ -5,9 +5,10 @@ Public Class frmQuestionSizeWarning
     ''' Entry point.
     ''' </summary>
     Public Shared Sub DisplayDialog(ByVal Session As Lorvonia.TTSessionLibrary.TTSession, ByVal questions As List(Of String))
-        Dim frmSelf As New frmQuestionSizeWarning(Session, questions)
-        ' Modal, so the caller waits until OK closes the dialog.
-        frmSelf.ShowDialog()
+        Using frmSelf As New frmQuestionSizeWarning(Session, questions)
+            ' Modal, so the caller waits until OK closes the dialog.
+            frmSelf.ShowDialog()
+        End Using
     End Sub
 
     Private _rejectedQuestions As New List(Of String)
