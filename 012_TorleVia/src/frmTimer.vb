@@ -53,9 +53,9 @@ Public Class frmTimer
     End Property
 
     Private Sub btnSet_Click(sender As Object, e As EventArgs) Handles btnSet.Click
-        If rdoDuration.Checked Then
-            ' Val gives 0 for empty boxes. A 0:00 duration equals New TimeSpan, so SetControls
-            ' will not treat it as a duration next time.
+        ' Val gives 0 for empty boxes. A 0:00 duration equals New TimeSpan, which SetControls
+        ' reads as unset, so it is saved as no timer.
+        If rdoDuration.Checked AndAlso New TimeSpan(CInt(Val(txtHours.Text)), CInt(Val(txtMinutes.Text)), 0) <> New TimeSpan Then
             oTempDuration = New TimeSpan(CInt(Val(txtHours.Text)), CInt(Val(txtMinutes.Text)), 0)
             ' These codes must match the Select Case in frmTimer_Load.
             m_LocalSettings.TimeLimit = 1
