@@ -42,6 +42,7 @@ Public Class frmValidateVersion
         Else
             strTitle = DisplayString(My.Resources.Localization.DeviceID_Paren, GetParticipantDeviceID(oParticipant))
         End If
+        Me.Text = String.Concat(Me.Text, " - ", strTitle)
 
         ' The item labels are added in session order and must end with the version code, which the
         ' selection handlers extract.
@@ -49,7 +50,7 @@ Public Class frmValidateVersion
             cboVersions.Items.Add(DisplayString(My.Resources.Localization.VersionColonNumber, oVersion.Code))
         Next
 
-        dgvResponses.Rows.Add(oParticipant.ResponseCount)
+        If oParticipant.ResponseCount > 0 Then dgvResponses.Rows.Add(oParticipant.ResponseCount)
         For i As Integer = 0 To oParticipant.ResponseCount - 1
             ' The first column shows the 1-based question number.
             dgvResponses.Rows(i).Cells(0).Value = (i + 1).ToString
