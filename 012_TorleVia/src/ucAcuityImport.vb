@@ -312,8 +312,8 @@ Friend Class ucAcuityImport
                 Next
                 If oSchools.Count = 1 Then
                     bAutoSettingCombo = True
-                    cboSchool.SelectedIndex = 1
                     oCurrentContainer = oContainer
+                    cboSchool.SelectedIndex = 1
                     bAutoSettingCombo = False
                 Else
                     If oSchools.Count > 1 Then
@@ -377,8 +377,8 @@ Friend Class ucAcuityImport
                 Next
                 If oClasses.Count = 1 Then
                     bAutoSettingCombo = True
-                    cboClass.SelectedIndex = 1
                     oCurrentContainer = oContainer
+                    cboClass.SelectedIndex = 1
                     bAutoSettingCombo = False
                 Else
                     If oClasses.Count > 1 Then
@@ -440,8 +440,8 @@ Friend Class ucAcuityImport
                 Next
                 If oSubjects.Count = 1 Then
                     bAutoSettingCombo = True
-                    cboSubject.SelectedIndex = 1
                     oCurrentContainer = oContainer
+                    cboSubject.SelectedIndex = 1
                     bAutoSettingCombo = False
                 Else
                     If oSubjects.Count > 1 Then
@@ -507,8 +507,8 @@ Friend Class ucAcuityImport
                 Next
                 If oAssessments.Count = 1 Then
                     bAutoSettingCombo = True
-                    cboAssessment.SelectedIndex = 1
                     oCurrentContainer = oContainer
+                    cboAssessment.SelectedIndex = 1
                     bAutoSettingCombo = False
                 Else
                     If oAssessments.Count > 1 Then
@@ -1101,7 +1101,6 @@ Friend Class ucAcuityImport
         Dim oList As New TTParticipantList
         ' The list is named after the assessment text shown in the combo.
         oList.Name = cboAssessment.Text
-        oList.AddHeader("firstname")
         oList.AddHeader("firstname")
         oList.AddHeader("lastname")
         oList.AddHeader("userid")
