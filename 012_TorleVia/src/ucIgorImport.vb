@@ -81,6 +81,9 @@ Class ucIgorImport
                 CYVIRO.TTMsgBox.ShowForm(NoDataWarning, MsgBoxStyle.OkOnly, My.Resources.Localization.NoDataAvailable, Nothing, "OK")
             End If
         Catch ex As Exception
+            combo.Items.Clear()
+            combo.Enabled = False
+            Throw
         End Try
     End Sub
 
@@ -91,6 +94,8 @@ Class ucIgorImport
                 cboTeacher_SelectedIndexChanged(cboTeacher, Nothing)
             Catch ex As Exception
                 CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ErrorLoadingData, MsgBoxStyle.OkOnly, AKNAME, Nothing, "OK")
+                cboTeacher.Items.Clear()
+                cboTeacher.Enabled = False
                 cboTeacher_SelectedIndexChanged(cboTeacher, Nothing)
             End Try
         Else
@@ -110,6 +115,8 @@ Class ucIgorImport
                 cboTCS_SelectedIndexChanged(cboTCS, Nothing)
             Catch ex As Exception
                 CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ErrorLoadingData, MsgBoxStyle.OkOnly, AKNAME, Nothing, "OK")
+                cboTCS.Items.Clear()
+                cboTCS.Enabled = False
                 cboTCS_SelectedIndexChanged(cboTeacher, Nothing)
             End Try
         Else
@@ -142,6 +149,8 @@ Class ucIgorImport
                 PopulateCombo(cboAssessment, _igor.WebService.GetAssessmentList(_igor.DistrictCode, CStr(cboTeacher.SelectedItem.Key), CStr(cboTerm.SelectedItem.Value), CStr(cboTCS.SelectedItem.Key)), "Assessment", My.Resources.Localization.SelectAssessment, My.Resources.Localization.NoAssessment)
             Catch ex As Exception
                 CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ErrorLoadingData, MsgBoxStyle.OkOnly, AKNAME, Nothing, "OK")
+                cboAssessment.Items.Clear()
+                cboAssessment.Enabled = False
                 cboAssessment_SelectedIndexChanged(cboTeacher, Nothing)
             End Try
         Else
