@@ -18,7 +18,7 @@ Imports System.Web
 ''' </summary>
 Module Common
     'Globals
-    Private Declare Function ShowWindow Lib "user32" Alias "ShowWindow" (ByVal hWnd As IntPtr, ByVal nCmdShow As Long) As Long
+    Private Declare Function ShowWindow Lib "user32" Alias "ShowWindow" (ByVal hWnd As IntPtr, ByVal nCmdShow As Integer) As Integer
     ''' <summary>
     ''' 9 is the Win32 SW_RESTORE command, which brings a minimized window back to its previous size
     ''' and position.
@@ -43,7 +43,7 @@ Module Common
     Friend ExecutionCommandLine As System.Collections.ObjectModel.ReadOnlyCollection(Of String)
     ''' <summary>
     ''' Starts the slide program for polling. Returns False when the executable cannot be found or
-    ''' chosen, or when a POWERPNT process is already running.
+    ''' chosen, when a POWERPNT process is already running, or when it fails to start.
     ''' </summary>
     Public Function LaunchPPT(Optional ByVal sQuestionList As String = Nothing, Optional ByVal oCourseInfo As TTCourseInfo = Nothing) As Boolean
         Dim sPPTPath As String = VallaNor.RegisterAddIn.GetPPTPath("")
@@ -118,6 +118,7 @@ Module Common
         If (localProcess.Length > 0) Then
             TTMsgBox.ShowForm(My.Resources.Localization.PowerPointAlreadyOpenPrompt, _
                 MsgBoxStyle.OkOnly, "DraleZa")
+            g_oPPTProcess_Exited(Nothing, EventArgs.Empty)
             Return False
         End If
         VallaNor.RegisterAddIn.EnableLoadBehavior()
@@ -144,11 +145,12 @@ Module Common
             End If
         End If
         Try
-            ' A failed Start is swallowed, so a True result only means a start was attempted. The
-            ' progress form and timer still run.
+            ' A failed Start restores the add-in key and returns False before the progress form
+            ' and timer are started.
             g_oPPTProcess.Start()
         Catch ex As Exception
-
+            g_oPPTProcess_Exited(g_oPPTProcess, EventArgs.Empty)
+            Return False
         End Try
         TPShowBar.DisplayProgressForm(My.Resources.Localization.OpeningPowerPointPolling)
         PPTTimeout = New Timer()
@@ -790,9 +792,8 @@ checkScheme:
             g_oSettings.InstallType = TCSettings.eInstallType.Install
             Repository.SetInstallPaths()    'sets the Master directory to grab whatever came with the installer
             ' The installer's "Question Lists" folder is moved into place only when the question
-            ' list folder is missing or has no top-level files. Files inside subfolders do not
-            ' count.
-            If (Not Directory.Exists(Repository.QuestionListDirectory) OrElse Directory.GetFiles(Repository.QuestionListDirectory).Length = 0) AndAlso Directory.Exists(Repository.MasterDirectory & "Question Lists") Then
+            ' list folder is missing or holds no files and no subfolders.
+            If (Not Directory.Exists(Repository.QuestionListDirectory) OrElse Directory.GetFileSystemEntries(Repository.QuestionListDirectory).Length = 0) AndAlso Directory.Exists(Repository.MasterDirectory & "Question Lists") Then
                 If Directory.Exists(Repository.QuestionListDirectory) Then
                     Directory.Delete(Repository.QuestionListDirectory)
                 End If
@@ -921,10 +922,10 @@ checkScheme:
                 PPTTimeout.Stop()
                 PPTTimeout.Dispose()
             End If
-            g_oSettings.Save()
             'Repository needs to be closed first so that the changes made to the settings (i.e recently accessed directories) are saved.
             Analytics.Terminate()
             Repository.Terminate()
+            g_oSettings.Save()
             ResponseDevices.Terminate()
             bCalledTerminate = True
         End If
@@ -1122,12 +1123,13 @@ checkScheme:
         PPTTimeout.Stop()
         If Not g_oPipeServer Is Nothing Then
             If Not g_oPipeServer.IsConnected Then
-                ' Setting the WithEvents field to Nothing detaches its Exited handler. After a
-                ' timeout, the add-in key restore in g_oPPTProcess_Exited no longer runs for this
-                ' process.
+                ' Setting the WithEvents field to Nothing detaches its Exited handler, so the
+                ' add-in key restore in g_oPPTProcess_Exited is run here before the field is
+                ' cleared.
                 If Not g_oPPTProcess.HasExited Then
                     GotKilled = True
                 End If
+                g_oPPTProcess_Exited(g_oPPTProcess, EventArgs.Empty)
                 g_oPPTProcess = Nothing
                 If (Not (g_frmMainNew) Is Nothing) AndAlso (Not (g_frmMainNew.IsDisposed)) Then g_frmMainNew.Show()
                 If GotKilled Then
