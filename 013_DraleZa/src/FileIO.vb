@@ -33,23 +33,32 @@ Module FileIO
 
             Dim oZip As New ZipFile
             oZip = ZipFile.Read(sFile)
-            For Each entry As ZipEntry In oZip
-                If entry.FileName = "TPSession.xml" Then
-                    SessionXMLMemStream = New MemoryStream
-                    entry.Extract(SessionXMLMemStream)
-                    SessionXMLMemStream.Seek(0, SeekOrigin.Begin)
-                    Exit For
-                End If
-            Next
+            Try
+                For Each entry As ZipEntry In oZip
+                    If entry.FileName = "TPSession.xml" Then
+                        SessionXMLMemStream = New MemoryStream
+                        entry.Extract(SessionXMLMemStream)
+                        SessionXMLMemStream.Seek(0, SeekOrigin.Begin)
+                        Exit For
+                    End If
+                Next
 
-            If SessionXMLMemStream IsNot Nothing Then
-                XMLDoc = New XmlDocument
-                ' With no resolver, the parser will not fetch external DTDs or entities named in
-                ' the file.
-                XMLDoc.XmlResolver = Nothing
-                XMLDoc.Load(SessionXMLMemStream)
-            End If
-            oZip.Dispose()
+                ' Screenshots and other media are extracted to WorkingPath. Entries that would land
+                ' outside it are skipped.
+                For Each entry As ZipEntry In oZip
+                    If entry.FileName <> "TPSession.xml" AndAlso IsInsideFolder(WorkingPath, entry.FileName) Then entry.Extract(WorkingPath)
+                Next
+
+                If SessionXMLMemStream IsNot Nothing Then
+                    XMLDoc = New XmlDocument
+                    ' With no resolver, the parser will not fetch external DTDs or entities named in
+                    ' the file.
+                    XMLDoc.XmlResolver = Nothing
+                    XMLDoc.Load(SessionXMLMemStream)
+                End If
+            Finally
+                oZip.Dispose()
+            End Try
         Else
             ' Any file that is not .tpz, including .tkz, is parsed as plain XML text.
             strXML = File.ReadAllText(sFile)
@@ -527,25 +536,28 @@ Module FileIO
                         ' Maybe it's a session file in disguise
                         Dim oZip As New ZipFile
                         oZip = ZipFile.Read(sFile)
-                        Dim memstream As MemoryStream
-                        For Each entry As ZipEntry In oZip
-                            If entry.FileName = "TPSession.xml" Then
-                                memstream = New MemoryStream
-                                entry.Extract(memstream)
-                                memstream.Seek(0, SeekOrigin.Begin)
-                                Exit For
+                        Try
+                            Dim memstream As MemoryStream
+                            For Each entry As ZipEntry In oZip
+                                If entry.FileName = "TPSession.xml" Then
+                                    memstream = New MemoryStream
+                                    entry.Extract(memstream)
+                                    memstream.Seek(0, SeekOrigin.Begin)
+                                    Exit For
+                                End If
+                            Next
+                            ' If the zip has no TPSession.xml, XMLDoc stays the empty document created
+                            ' above and is passed to LoadQuestionListXML.
+                            If memstream IsNot Nothing Then
+                                XMLDoc = New XmlDocument
+                                XMLDoc.XmlResolver = Nothing
+                                XMLDoc.Load(memstream)
+                                bLoadedFromSession = True
+                                DeleteIfExists(sWorkingDirectory & "TPSession.xml")
                             End If
-                        Next
-                        ' If the zip has no TPSession.xml, XMLDoc stays the empty document created
-                        ' above and is passed to LoadQuestionListXML.
-                        If memstream IsNot Nothing Then
-                            XMLDoc = New XmlDocument
-                            XMLDoc.XmlResolver = Nothing
-                            XMLDoc.Load(memstream)
-                            bLoadedFromSession = True
-                            DeleteIfExists(sWorkingDirectory & "TPSession.xml")
-                        End If
-                        oZip.Dispose()
+                        Finally
+                            oZip.Dispose()
+                        End Try
                     End Try
 
                     Dim TPQImport As TTImportTPQ = New TTImportTPQ
@@ -658,52 +670,55 @@ Module FileIO
         Dim XMLDoc As XmlDocument = Nothing
         Dim oZip As New ZipFile
         oZip = ZipFile.Read(sFile)
+        Try
 
-        ' QuestionData.xml is read into memory before the whole archive is extracted.
-        Dim SessionXMLMemStream As MemoryStream
-        For Each entry As ZipEntry In oZip
-            If entry.FileName = "QuestionData.xml" Then
-                SessionXMLMemStream = New MemoryStream
-                entry.Extract(SessionXMLMemStream)
-                SessionXMLMemStream.Seek(0, SeekOrigin.Begin)
-                Exit For
+            ' QuestionData.xml is read into memory before the whole archive is extracted.
+            Dim SessionXMLMemStream As MemoryStream
+            For Each entry As ZipEntry In oZip
+                If entry.FileName = "QuestionData.xml" Then
+                    SessionXMLMemStream = New MemoryStream
+                    entry.Extract(SessionXMLMemStream)
+                    SessionXMLMemStream.Seek(0, SeekOrigin.Begin)
+                    Exit For
+                End If
+            Next
+
+            ' Extract all to WorkingPath
+            If Not Directory.Exists(Directory.GetParent(WorkingPath).FullName) Then
+                Directory.CreateDirectory(Directory.GetParent(WorkingPath).FullName)
             End If
-        Next
+            For Each entry As ZipEntry In oZip
+                ' Entries that would land outside WorkingPath are skipped, not extracted.
+                If IsInsideFolder(WorkingPath, entry.FileName) Then entry.Extract(WorkingPath)
+            Next
 
-        ' Extract all to WorkingPath
-        If Not Directory.Exists(Directory.GetParent(WorkingPath).FullName) Then
-            Directory.CreateDirectory(Directory.GetParent(WorkingPath).FullName)
-        End If
-        For Each entry As ZipEntry In oZip
-            ' Entries that would land outside WorkingPath are skipped, not extracted.
-            If IsInsideFolder(WorkingPath, entry.FileName) Then entry.Extract(WorkingPath)
-        Next
+            If SessionXMLMemStream IsNot Nothing Then
+                'Process data into TTSession object
+                XMLDoc = New XmlDocument
+                XMLDoc.XmlResolver = Nothing
+                XMLDoc.Load(SessionXMLMemStream)
 
-        If SessionXMLMemStream IsNot Nothing Then
-            'Process data into TTSession object
-            XMLDoc = New XmlDocument
-            XMLDoc.XmlResolver = Nothing
-            XMLDoc.Load(SessionXMLMemStream)
-
-            Dim securefilenode As XmlElement = XMLDoc.SelectSingleNode("securefile")
-            If securefilenode IsNot Nothing Then
-                ' A securefile node without a type attribute throws here.
-                Dim importSourceName As String = securefilenode.Attributes("type").Value
-                ' Only this securefile type is decrypted. Any other type, or a missing securefile
-                ' node, leaves oSession Nothing.
-                Select Case importSourceName
-                    Case "DraleZa Question File"
-                        Dim tqzImport As New TTImportTQZ
-                        XMLDoc.LoadXml(tqzImport.DecryptSecureFile(securefilenode.InnerText))
-                        oSession = tqzImport.LoadQuestionListXML(XMLDoc)
-                End Select
+                Dim securefilenode As XmlElement = XMLDoc.SelectSingleNode("securefile")
+                If securefilenode IsNot Nothing Then
+                    ' A securefile node without a type attribute throws here.
+                    Dim importSourceName As String = securefilenode.Attributes("type").Value
+                    ' Only this securefile type is decrypted. Any other type, or a missing securefile
+                    ' node, leaves oSession Nothing.
+                    Select Case importSourceName
+                        Case "DraleZa Question File"
+                            Dim tqzImport As New TTImportTQZ
+                            XMLDoc.LoadXml(tqzImport.DecryptSecureFile(securefilenode.InnerText))
+                            oSession = tqzImport.LoadQuestionListXML(XMLDoc)
+                    End Select
+                End If
+                ' The extracted copy of QuestionData.xml is removed from the working folder. The rest
+                ' of the archive stays there.
+                DeleteIfExists(WorkingPath & "QuestionData.xml")
             End If
-            ' The extracted copy of QuestionData.xml is removed from the working folder. The rest
-            ' of the archive stays there.
-            DeleteIfExists(WorkingPath & "QuestionData.xml")
-        End If
 
-        oZip.Dispose()
+        Finally
+            oZip.Dispose()
+        End Try
         If oSession IsNot Nothing Then oSession.WorkingDirectory = WorkingPath
         Return oSession
 
