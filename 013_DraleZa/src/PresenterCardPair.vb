@@ -27,8 +27,8 @@ Public Class PresenterCardPair
 
         Me.lblPresCardPairDeviceId.Text = sDeviceId
 
-        ' Pair stays disabled until a real id is present. A cleared pairing is stored as the
-        ' placeholder text, so that text is checked as well.
+        ' Pair stays disabled until a real id is present. Older settings may hold the
+        ' placeholder text for a cleared pairing, so that text is checked as well.
         If sCurrentDeviceId Is String.Empty OrElse sCurrentDeviceId = kEmptyDeviceID Then
             btnPresPair.Enabled = False
         End If
@@ -81,8 +81,8 @@ Public Class PresenterCardPair
 
     Private Sub btnClearPairedDevice_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClearPairedDevice.Click
         Me.lblPresCardPairDeviceId.Text = kEmptyDeviceID
-        ' The placeholder text itself is saved, not an empty string.
-        SaveChanges(kEmptyDeviceID)
+        ' An empty string is saved; the placeholder text is only shown in the label.
+        SaveChanges(String.Empty)
         Me.Close()
     End Sub
 
