@@ -210,7 +210,11 @@ Module QuestionListImports
     Private Function UnzipFile(ByVal filename As String, ByVal workingPath As String) As Boolean
         Dim objZip As New ZipFile
         objZip = ZipFile.Read(filename)
-        objZip.ExtractAll(workingPath)
+        Try
+            objZip.ExtractAll(workingPath)
+        Finally
+            objZip.Dispose()
+        End Try
         Return True
     End Function
 
