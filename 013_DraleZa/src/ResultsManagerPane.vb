@@ -876,7 +876,6 @@ Friend Class ResultsManagerPane
     Private Sub DeleteParticipant(ByVal oPart As Lorvonia.TTSessionLibrary.TTParticipant)
         If CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.DeleteRemovedWarning, MsgBoxStyle.OkCancel, My.Resources.Localization.DeleteParticipant, Nothing, My.Resources.Localization._Delete) = DialogResult.Cancel Then Exit Sub
 
-        _ResultsManager.RemoveParticipant(oPart)
         ' Entries that came from a device are moved to unassigned rows before the participant is
         ' removed, so those responses stay in the results.
         For Each oGrade As TTGradeEntry In _ResultsManager._Course.GradeEntries(oPart)
