@@ -77,10 +77,12 @@ Partial Friend Class TTConnectionSettings
         chkEnableRemotePollSupport.Checked = settings.EnableRemotePoll
         txtRemotePollIP.Text = GetIPAddress()
         txtRemotePollPort.Text = settings.RemotePollPort
+        g_oSettings.RemotePollPort = settings.RemotePollPort
 
         chkEnableRemotePollMonitorSupport.Checked = settings.EnableRemotePollMonitor
         txtRemotePollMonitorIP.Text = GetIPAddress()
         txtRemotePollMonitorPort.Text = settings.RemotePollMonitorPort
+        g_oSettings.RemotePollMonitorPort = settings.RemotePollMonitorPort
 
         ' Lock state always comes from g_oSettings, not from the settings passed in, so restoring
         ' defaults never locks or unlocks the channels.
@@ -265,12 +267,16 @@ Partial Friend Class TTConnectionSettings
     End Sub
 
     Private Sub btnTestPolling_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTestPolling.Click
-        Dim fPollingTest As New TTUserControls.frmPollingTest
-        ' The test form receives polling data only while its modal dialog is open. The source is
-        ' reset to Nothing once it closes.
-        ResponseDevices.m_oResponseSource.SetPollingObject(fPollingTest)
-        fPollingTest.ShowDialog()
-        ResponseDevices.m_oResponseSource.SetPollingObject(Nothing)
+        Using fPollingTest As New TTUserControls.frmPollingTest
+            ' The test form receives polling data only while its modal dialog is open. The source is
+            ' reset to Nothing once it closes.
+            ResponseDevices.m_oResponseSource.SetPollingObject(fPollingTest)
+            Try
+                fPollingTest.ShowDialog()
+            Finally
+                ResponseDevices.m_oResponseSource.SetPollingObject(Nothing)
+            End Try
+        End Using
     End Sub
 
     Private Sub chkEnablePresenterWareSupport_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkEnablePresenterWareSupport.CheckedChanged
