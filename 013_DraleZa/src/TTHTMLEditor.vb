@@ -375,7 +375,7 @@ Public Class TTHTMLEditor
         For i As Integer = 0 To question.AnswerCount - 1
             If (question.Answers(i).ID.ToString() = answerId) Then
                 question.MoveAnswer(i, newIndex)
-                Return
+                Exit For
             End If
         Next
         RaiseEvent AnswersChanged()
@@ -589,7 +589,7 @@ Public Class TTHTMLEditor
         ' Entities are decoded only after tags are stripped, so a decoded < or > is not removed as
         ' a tag. &amp; is decoded after &lt; and &gt;, so "&amp;lt;" ends as the text "&lt;".
         data = Replace(data, "&gt;", ">")
-        data = Replace(data, "&apos;", ";")
+        data = Replace(data, "&apos;", "'")
         ' Replace &amp;
         data = Replace(data, "&amp;", "&")
         ' Replace &quot;
