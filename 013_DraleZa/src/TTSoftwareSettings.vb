@@ -307,13 +307,14 @@ Friend Class TTSoftwareSettings
                 strkey = (shortcutStr.Key - Keys.NumPad0).ToString()
             End If
         End If
-        Dim shortcutKeyForm = New frmShortCutKey(shortcutKeys, strkey, shortcutStr.CTRL, shortcutStr.SHIFT, shortcutStr.ALT)
+        Using shortcutKeyForm = New frmShortCutKey(shortcutKeys, strkey, shortcutStr.CTRL, shortcutStr.SHIFT, shortcutStr.ALT)
 
-        ' Only OK replaces the string. On cancel the copied-in value is written back unchanged.
-        If shortcutKeyForm.ShowDialog(Me) = DialogResult.OK Then
-            'Update the value
-            shortcutKeySetting = shortcutKeyForm.ShortcutString
-        End If
+            ' Only OK replaces the string. On cancel the copied-in value is written back unchanged.
+            If shortcutKeyForm.ShowDialog(Me) = DialogResult.OK Then
+                'Update the value
+                shortcutKeySetting = shortcutKeyForm.ShortcutString
+            End If
+        End Using
     End Sub
 
     ''' <summary>
