@@ -31,8 +31,9 @@ Public Class frmAbout
     End Sub
 
     Private Sub btnLicenseAgreement_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLicenseAgreement.Click
-        Dim eula As New CYVIRO.frmEULA(False)
-        eula.ShowDialog()
+        Using eula As New CYVIRO.frmEULA(False)
+            eula.ShowDialog()
+        End Using
     End Sub
 
     Private Sub llAlvaTra_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llAlvaTra.LinkClicked
@@ -44,7 +45,8 @@ Public Class frmAbout
     End Sub
 
     Private Sub btnAnalytics_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAnalytics.Click
-        Dim AnalyticsForm As New frmAnalytics
-        AnalyticsForm.ShowDialog()
+        Using AnalyticsForm As New frmAnalytics
+            AnalyticsForm.ShowDialog()
+        End Using
     End Sub
 End Class
