@@ -35,7 +35,7 @@ Public Class frmExportQuestionList
 
     Private Sub btnBrowse_Click(sender As System.Object, e As System.EventArgs) Handles btnBrowse.Click
         Dim FolderDialog As New FolderBrowserDialog
-        FolderDialog.ShowDialog()
+        If FolderDialog.ShowDialog() <> Windows.Forms.DialogResult.OK Then Return
 
         txtOutputDirectory.Text = FolderDialog.SelectedPath
     End Sub
@@ -94,6 +94,7 @@ RetryExport:
         Dim justFileNameOnly As String = Path.GetFileName(fileName)
         Dim DoSave As Boolean = False
         Dim folderToSaveTo As String
+        Dim backupPath As String = Nothing
 
         'check if file exists
         If File.Exists(fileName) Then
@@ -122,6 +123,8 @@ RetryExport:
             If File.Exists(folderToSaveTo & "\" & justFileNameOnly) Then
                 If CYVIRO.TTMsgBox.ShowForm(Common.DisplayString(My.Resources.Localization.FileExists_OverwritePrompt, folderToSaveTo & justFileNameOnly), MsgBoxStyle.YesNo, "DraleZa", Nothing, "OK") = DialogResult.Yes Then
                     DoSave = True
+                    backupPath = Path.GetTempFileName()
+                    File.Copy(folderToSaveTo & "\" & justFileNameOnly, backupPath, True)
                     File.Delete(folderToSaveTo & "\" & justFileNameOnly)
                 Else
                     ' Ignore tells the caller to skip this file and continue with the rest.
@@ -142,7 +145,15 @@ RetryExport:
                     Else
                         File.Copy(fileName, folderToSaveTo & "\" & justFileNameOnly)
                     End If
+                    If backupPath IsNot Nothing Then File.Delete(backupPath)
                 Catch ex As Exception
+                    If backupPath IsNot Nothing Then
+                        Try
+                            File.Copy(backupPath, folderToSaveTo & "\" & justFileNameOnly, True)
+                            File.Delete(backupPath)
+                        Catch
+                        End Try
+                    End If
                     Dim resp As New frmRetryDialog()
                     resp.Text = My.Resources.Localization.UnableToSave
                     Dim msg As String = Common.DisplayString(My.Resources.Localization.FailedExport_CheckPermissions, justFileNameOnly)
