@@ -281,7 +281,8 @@ Public Class frmMain
             _resultsManager.Name = "frmResultsManager"
         End If
 
-        PreShowFormOnTab(_resultsManager, Me.tpDataManager, True)
+        Dim bPlaceOnTab As Boolean = PreShowFormOnTab(_resultsManager, Me.tpDataManager, True)
+        If Not bPlaceOnTab AndAlso _currentChildFormMap(tpDataManager.Name) IsNot _resultsManager Then Return
 
         Dim lngTaskNumber As Integer = oProgressBar.StartProgress(My.Resources.Localization.LoadingResults, False, False)
         ' The results form stays disabled while the course loads under the progress display, and
@@ -290,7 +291,7 @@ Public Class frmMain
         _resultsManager.ShowCourse(oCourse)
         oProgressBar.StopProgress(lngTaskNumber)
 
-        PostShowFormOnTab(_resultsManager, tpDataManager)
+        If bPlaceOnTab Then PostShowFormOnTab(_resultsManager, tpDataManager)
         _resultsManager.Enabled = True
     End Sub
 
