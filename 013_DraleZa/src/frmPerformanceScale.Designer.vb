@@ -99,7 +99,7 @@ Partial Class frmPerformanceScale
         Me.btnDefaults.ButtonAlpha = 255
         Me.btnDefaults.CornerRadius = 7
         Me.btnDefaults.DefaultImageColor = CYVIRO.Common.DefaultImageColor.Red
-        Me.btnDefaults.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.btnDefaults.DialogResult = System.Windows.Forms.DialogResult.None
         Me.btnDefaults.DrawBGColor = False
         Me.btnDefaults.DropDownContextMenuStrip = Nothing
         Me.btnDefaults.Highlight = True
