@@ -45,8 +45,15 @@ Public Class frmPerformanceScale
         ' _ranges and _rangeControls are indexed together, so a removal must happen at the same
         ' index in both.
         _ranges.RemoveAt(index)
-        Me.Controls.Remove(_rangeControls.Item(index))
+        Dim oRemoved As ttcPerformanceRange = _rangeControls.Item(index)
+        Me.Controls.Remove(oRemoved)
         _rangeControls.RemoveAt(index)
+        ' The removed row may still be raising the event that led here, so it is disposed afterwards.
+        If Me.IsHandleCreated Then
+            Me.BeginInvoke(New MethodInvoker(AddressOf oRemoved.Dispose))
+        Else
+            oRemoved.Dispose()
+        End If
         ' Later rows move up one slot, so their index, name, position and maximum (the minimum of
         ' the row above) are reset.
         For i As Integer = index To _rangeControls.Count - 1
@@ -147,6 +154,7 @@ Public Class frmPerformanceScale
         Do While _ranges.Count > 0
             _ranges.RemoveAt(0)
             Me.Controls.Remove(_rangeControls.Item(0))
+            _rangeControls.Item(0).Dispose()
             _rangeControls.RemoveAt(0)
         Loop
 
