@@ -333,7 +333,7 @@ Public Class frmPollingManager
 
         Dim sExtension As String = IO.Path.GetExtension(_selectedQuestionList)
 
-        If sExtension <> POWER_POINT_EXTENSION AndAlso sExtension <> POWER_POINT_EXTENSION_97_TO_2003 Then
+        If Not String.Equals(sExtension, POWER_POINT_EXTENSION, StringComparison.OrdinalIgnoreCase) AndAlso Not String.Equals(sExtension, POWER_POINT_EXTENSION_97_TO_2003, StringComparison.OrdinalIgnoreCase) Then
             Return False
         End If
 
@@ -349,8 +349,13 @@ Public Class frmPollingManager
     ''' </summary>
     Private Sub DisplayReceivers()
         Dim nLeft As Integer = 0
+        Dim oOldLabels(pnlChannels.Controls.Count - 1) As Control
+        pnlChannels.Controls.CopyTo(oOldLabels, 0)
 
         pnlChannels.Controls.Clear()
+        For Each oOldLabel As Control In oOldLabels
+            oOldLabel.Dispose()
+        Next
         If _channelManager.IRReceivers.Count = 0 AndAlso _
            _channelManager.RFReceivers.Count = 0 Then
             Dim oNoReceiver As New Label
@@ -594,6 +599,7 @@ Public Class frmPollingManager
                 horizontalWidth = stringWidth
             End If
         Next
+        oGraphics.Dispose()
         oList.HorizontalExtent = horizontalWidth + 30 'adding some room for end of string...
     End Sub
 
@@ -700,7 +706,9 @@ Public Class frmPollingManager
         If sSplitString.Length = 2 Then
             e.Graphics.DrawString(sSplitString(0), oFont, Brushes.Black, New PointF(20.0F, 317.0F))
             iWidth = CInt(e.Graphics.MeasureString(sSplitString(0), oFont, 300, Drawing.StringFormat.GenericTypographic).Width) 'PowerPoint Polling 
-            e.Graphics.DrawString("®", New Font(Me.Font.FontFamily, 7, Drawing.FontStyle.Bold), Drawing.Brushes.Black, New PointF(20 + iWidth, 316.0F))
+            Using oSmallFont As New Font(Me.Font.FontFamily, 7, Drawing.FontStyle.Bold)
+                e.Graphics.DrawString("®", oSmallFont, Drawing.Brushes.Black, New PointF(20 + iWidth, 316.0F))
+            End Using
             e.Graphics.DrawString(sSplitString(1), oFont, Brushes.Black, New PointF(30 + iWidth, 317.0F)) 'Power Point Polling
         Else
             e.Graphics.DrawString(My.Resources.Localization.PowerPointPolling, oFont, Brushes.Black, New RectangleF(20.0F, 317.0F, 186.0F, 16.0F))
