@@ -333,7 +333,10 @@ Public Class frmPrintQuestionList
             MessageBox.Show(ex.Message)
             ' The list is cleared so a later attempt does not pick up files from this run.
             _pdfs.Clear()
+            _currentVersion = 0
             Return False
+        Finally
+            font.Dispose()
         End Try
         If Not outPdfFilePath = "" Then _pdfs.Add(outPdfFilePath)
         If cboVersions.SelectedItem = My.Resources.Localization.AllVersions Then
@@ -354,9 +357,9 @@ Public Class frmPrintQuestionList
     End Function
 
     Private Sub MergeQuestionListPDFs(Optional ByVal fileName As String = "MergedQuestionLists.pdf")
-        ' The merged file goes to the startup folder rather than the temp folder, so closing the
-        ' form does not delete it.
-        Dim fullFilePath As String = Path.Combine(Application.StartupPath, fileName)
+        ' The merged file goes to the user's temp root rather than the printing folder, so closing
+        ' the form does not delete it.
+        Dim fullFilePath As String = Path.Combine(Path.GetTempPath(), fileName)
 
         Dim merge As ExpertPdf.MergePdf.PDFMerge = New ExpertPdf.MergePdf.PDFMerge
         merge.LicenseKey = "YOUR-LICENSE-KEY"
