@@ -134,7 +134,7 @@ Module QuestionListImports
                         CYVIRO.TTMsgBox.ShowForm(Common.DisplayString(My.Resources.Localization.InvalidQTIFile, "QTI"), MsgBoxStyle.OkOnly, My.Resources.Localization.QuestionListImport, Nothing, "OK")
                         Return Nothing
                     End If
-                Case ".doc", ".docx"
+                Case ".doc", ".docx", ".docm"
                     filename = filename
                 Case Else
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.InvalidContentFile, MsgBoxStyle.OkOnly, My.Resources.Localization.QuestionListImport, Nothing, "OK")

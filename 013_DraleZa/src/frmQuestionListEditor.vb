@@ -648,6 +648,7 @@ Partial Public Class frmQuestionListEditor
         End If
 
         frmPrint.ShowDialog()
+        frmPrint.Dispose()
     End Sub
 
 #Region "Question Settings"
@@ -1022,7 +1023,7 @@ Partial Public Class frmQuestionListEditor
         oQList.ShowQuestionList(_activeQList, False)
         CheckQuestionListSize(iOldQuestionCount, iOldEssayCount, _questionList)
         ' The per-version check stops after the first warning so at most one message is shown.
-        If selectQuestions.chkApplyAllVersions.Checked = True Then
+        If selectQuestions.chkApplyAllVersions.Checked = True AndAlso selectQuestions.DialogResult = Windows.Forms.DialogResult.OK Then
             For m As Integer = 0 To _questionList.VersionCount - 1
                 If Not CheckQuestionListSize(iOldListCount(m), iOldEssayList(m), _questionList.Version(m)) Then
                     Exit For
@@ -1184,7 +1185,7 @@ Partial Public Class frmQuestionListEditor
     ''' current question.
     ''' </summary>
     Private Sub ToggleScreenshots(ByVal show As Boolean)
-        If show Then
+        If show AndAlso _currentBlade IsNot Nothing Then
             If IsNothing(_frmScreenshots) OrElse _frmScreenshots.IsDisposed Then
                 _frmScreenshots = New frmScreenshots(_activeQList.BaseSession)
                 AddHandler _frmScreenshots.FormClosed, AddressOf frmScreenshots_FormClosed
@@ -1322,7 +1323,7 @@ Partial Public Class frmQuestionListEditor
                     oSession = QuestionListImports.ImportQuestionPoint(frmOpenQL.FileName)
                 Case ".rtf"
                     oSession = QuestionListImports.ImportRTFFile(frmOpenQL.FileName)
-                Case ".doc", ".docx"
+                Case ".doc", ".docx", ".docm"
                     oSession = QuestionListImports.ImportFile(frmOpenQL.FileName)
                 Case ".zip"
                     oSession = QuestionListImports.ImportFile(frmOpenQL.FileName)
