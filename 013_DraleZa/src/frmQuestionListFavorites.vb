@@ -86,13 +86,15 @@ Public Class frmQuestionListFavorites
     End Sub
 
     Private Sub btnAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAdd.Click
-        _addedTemplates.Add(AddTemplate())
+        Dim added As TTQuestionListTemplate = AddTemplate()
+        If added IsNot Nothing Then _addedTemplates.Add(added)
     End Sub
 
     Private Sub txtTemplateName_KeyDown(ByVal sender As System.Object, _
                                         ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtTemplateName.KeyDown
         If e.KeyCode = Keys.Enter Then
-            _addedTemplates.Add(AddTemplate())
+            Dim added As TTQuestionListTemplate = AddTemplate()
+            If added IsNot Nothing Then _addedTemplates.Add(added)
         End If
     End Sub
 
@@ -156,10 +158,11 @@ Public Class frmQuestionListFavorites
                 _addedTemplates.Remove(CType(lbxTemplates.SelectedItems(i), TTQuestionListTemplate))
                 If (_addedTemplates.Count > 0) Then
                     ' After removing a template added here, the most recent remaining addition
-                    ' becomes the selection; otherwise the selection is left as it was.
+                    ' becomes the selection; otherwise the selection is left as it was unless removed.
                     _selectedTemplate = _addedTemplates(_addedTemplates.Count - 1)
                 End If
             End If
+            If (_selectedTemplate Is lbxTemplates.SelectedItems(i)) Then _selectedTemplate = Nothing
             _templates.Remove(lbxTemplates.SelectedItems(i))
             lbxTemplates.Items.Remove(lbxTemplates.SelectedItems(i))
         Next
