@@ -940,7 +940,7 @@ checkScheme:
             g_oSettings.QuestionTipNumber = 1
             Return
         End If
-        Dim nQuestionTips As Integer = Directory.GetFiles(Repository.QuestionTipsDirectory).Length
+        Dim nQuestionTips As Integer = Directory.GetFiles(Repository.QuestionTipsDirectory, "question*.html").Length
         g_oSettings.QuestionTipNumber += 1
         If g_oSettings.QuestionTipNumber > nQuestionTips Then   'looped through all question tips
             g_oSettings.QuestionTipNumber = 1

@@ -104,14 +104,14 @@ Public Class frmQuestionListView
 
         ' If there aren't any files in there, show that no tips are available
         Dim num As Integer = 0
-        num = Directory.GetFiles(Turning.Repository.Repository.QuestionTipsDirectory).Length
+        num = Directory.GetFiles(Turning.Repository.Repository.QuestionTipsDirectory, "question*.html").Length
         If num = 0 Then
             DisplayQuestionTipsNotFound()
             Return
         End If
 
         ' Tip numbers are 1-based and wrap within the file count: with 5 files, 6 becomes 1 and 0
-        ' becomes 5. The count covers every file in the folder, not only the question files.
+        ' becomes 5. The count covers only the question files, not other files in the folder.
         If questionTipNumber > num Then 'if we are on the last tip, start over at the first one
             questionTipNumber = 1
         ElseIf questionTipNumber < 1 Then 'if we are back to less than 1, go to the last one
@@ -159,6 +159,7 @@ Public Class frmQuestionListView
                 ShowOverview(filename)
             End If
         Else
+            _questionList = Nothing
             ShowFileNotFound()
         End If
         _currentSelected = CType(oTTDirectoryListing.SelectedItem, SelectionInfo)
@@ -204,13 +205,13 @@ Public Class frmQuestionListView
     ''' <param name="filename">The full path to the question list to delete</param>
     Private Sub oTTDirectoryList_DeleteQuestionList(ByVal filename As String)
         Try
-            ' Errors from the prompt or the recycle are swallowed, and the listing is refreshed
-            ' whatever happened.
+            ' Errors from the prompt or the recycle are shown to the user, and the listing is
+            ' refreshed whatever happened.
             If CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.QuestionList_DeleteConfirm, MsgBoxStyle.OkCancel, My.Resources.Localization.DeleteQuestionList, Nothing, My.Resources.Localization._Delete) = System.Windows.Forms.DialogResult.OK Then
                 Turning.Repository.Repository.RecycleFile(filename)
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
 
         oTTDirectoryListing.Update()
@@ -231,7 +232,7 @@ Public Class frmQuestionListView
                 Turning.Repository.Repository.RecycleDirectory(folderPath)
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
 
         oTTDirectoryListing.Update()
@@ -246,7 +247,7 @@ Public Class frmQuestionListView
                 Turning.Repository.Repository.RecycleFile(filename)
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
 
         oTTDirectoryListing.Update()
@@ -342,11 +343,13 @@ Public Class frmQuestionListView
             If child.IsDirectory Then
                 key = Replace(child.Path, Turning.Repository.Repository.QuestionListDirectory, "")  ' ADD A DIRECTORY NODE
                 frmShare.lvwQuestionLists.Groups.Add(key, key)
+                isSelectedItemChecked = isChecked
                 If selectedItem IsNot Nothing AndAlso selectedItem.Path = child.Path Then
-                    isChecked = True
+                    isSelectedItemChecked = True
                 End If
-                ' isChecked is ByVal, so setting it here never reaches the caller's loop.
-                DirectoryRecursion(child, frmShare, selectedItem, isChecked)
+                ' The flag for this directory is passed down without changing isChecked, so later
+                ' siblings keep the inherited value.
+                DirectoryRecursion(child, frmShare, selectedItem, isSelectedItemChecked)
             Else ' IF THE CURRENT SELECTIONINFO IN THE LIST IS A QUESTION LIST
                 Dim item As New ListViewItem 'create new list view item
                 key = Replace(child.ParentDirectory, Turning.Repository.Repository.QuestionListDirectory, "")  ' GET KEY DIRECTORY
@@ -680,7 +683,9 @@ Public Class frmQuestionListView
             oTTDirectoryListing_QuestionListSelected(_questionList.FileName)
             ' _questionList is read again here because the call above replaces it with the list
             ' freshly loaded from disk.
-            Common.g_frmMainNew.ShowQuestionListEditor(_questionList)
+            If _questionList IsNot Nothing Then
+                Common.g_frmMainNew.ShowQuestionListEditor(_questionList)
+            End If
         End If
     End Sub
     Private Sub mnuImportQuestionList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuImportQList.Click
@@ -851,6 +856,10 @@ Public Class frmQuestionListView
                 ' A dirty list is reloaded from its file, using its own working directory, before
                 ' it is redisplayed.
                 _questionList = Turning.Repository.Repository.LoadQuestionListFile(_questionList.FileName, _questionList.WorkingDirectory, True)
+                If _questionList Is Nothing Then
+                    ShowFileNotFound(True)
+                    Exit Sub
+                End If
             End If
             ' ShowOverview follows _currentOverview, so a question list overview restarts at the
             ' first question on every activation.
