@@ -549,7 +549,7 @@ Public Class frmMain
         Dim oform As frmSettings = New frmSettings
         oform.SelectedSection = frmSettings.SettingSection.SOFTWARE
         oform.ShowDialog()
-        oform = Nothing
+        oform.Dispose()
     End Sub
 
     Private Sub tcMain_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tcMain.SelectedIndexChanged

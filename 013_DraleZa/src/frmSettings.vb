@@ -46,6 +46,13 @@ Public Class frmSettings
         _isLoaded = True
     End Sub
 
+    Private Sub frmSettings_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        ' Section controls outside pnlMain are not disposed with the form, so they are released here.
+        For Each ctrl As UserControl In New UserControl() {_softwareSettings, _connectionSettings, _ppSettings, _awSettings, _spSettings}
+            If Not IsNothing(ctrl) Then ctrl.Dispose()
+        Next
+    End Sub
+
     ' -------------------------------------------------------------------------
     '                               Private Methods
     ' -------------------------------------------------------------------------
@@ -58,7 +65,7 @@ Public Class frmSettings
 
         Select Case section
             Case SettingSection.SOFTWARE
-                ' Only the control inside pnlMain is disposed along with the form, so any section
+                ' A section's control may already have been disposed, so any section
                 ' may need a new instance.
                 If IsNothing(_softwareSettings) OrElse _softwareSettings.IsDisposed Then _softwareSettings = New TTSoftwareSettings
                 _currentSettings = _softwareSettings
