@@ -16,6 +16,7 @@ Public Class frmStudentReportOptions
     ''' before InitiateReport is called.
     ''' </summary>
     Private _print As Boolean = False ' The report will print when it is finished if "_print = True", it will preview if "_print = False"
+    Private _reportRequested As Boolean = False
     Private _pdfViewer As frmPDFView
     Private _pdfPrinter As PdfViewer
     Private _tempDirectory As String
@@ -107,6 +108,7 @@ Public Class frmStudentReportOptions
     Private Sub frmStudentReportOptions_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         If Not IsNothing(_pdfViewer) Then _pdfViewer.Close()
         If Not IsNothing(_pdfPrinter) Then _pdfPrinter.Dispose()
+        _reportBrowser.Dispose()
         ' The whole temporary directory is deleted recursively, including any other files placed
         ' in it.
         If IO.Directory.Exists(_tempDirectory) Then IO.Directory.Delete(_tempDirectory, True)
@@ -163,11 +165,14 @@ Public Class frmStudentReportOptions
 
         ' This returns before the report exists; PDF creation and the print or preview step run
         ' from the DocumentCompleted handler.
+        _reportRequested = True
         reporter.InitiateReport(_reportBrowser, False)
 
     End Sub
 
     Private Sub m_ReportBrowser_DocumentCompleted(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles _reportBrowser.DocumentCompleted
+        If Not _reportRequested Then Return
+        _reportRequested = False
         If cboParticipantOption.SelectedIndex > 0 Then
             ' A single participant's report is titled with their name; the all-participants report
             ' takes the course name.
@@ -265,6 +270,8 @@ Public Class frmStudentReportOptions
             Dim outCome As String
             outCome = CYVIRO.TTMsgBox.ShowForm(ex.Message, MsgBoxStyle.OkOnly, "DraleZa", Nothing, "OK")
             Return False
+        Finally
+            bodyFont.Dispose()
         End Try
 
         Return True
