@@ -24,7 +24,7 @@ Public Class frmUpdateQuestionListPreferences
     ''' <remarks></remarks>
     Public ReadOnly Property IsChanged() As Boolean
         Get
-            ' True after Save with a question list, or after any apply-all click. False if Save
+            ' True after Save or any apply-all click with a question list. False if Save
             ' ran with no question list set.
             Return _isChanged
         End Get
@@ -242,6 +242,7 @@ Public Class frmUpdateQuestionListPreferences
     End Sub
 
     Private Sub btnApplyAllBulletFormat_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApplyAllBulletFormat.Click
+        If IsNothing(_questionList) Then Exit Sub
         ' Create a temporary question list template with the special case 
         ' settings to apply to all questions
         Dim template As New TTQuestionListTemplate
@@ -264,6 +265,7 @@ Public Class frmUpdateQuestionListPreferences
 
 
     Private Sub btnApplyAllCorrectPointVal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApplyAllCorrectPointVal.Click
+        If IsNothing(_questionList) Then Exit Sub
         ' Create a temporary question list template with the special case 
         ' settings to apply to all questions
         Dim template As New TTQuestionListTemplate
@@ -278,6 +280,7 @@ Public Class frmUpdateQuestionListPreferences
     End Sub
 
     Private Sub btnApplyAllIncorrectPointVal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApplyAllIncorrectPointVal.Click
+        If IsNothing(_questionList) Then Exit Sub
         ' Create a temporary question list template with the special case 
         ' settings to apply to all questions
         Dim template As New TTQuestionListTemplate
@@ -291,6 +294,7 @@ Public Class frmUpdateQuestionListPreferences
     End Sub
 
     Private Sub btnApplyAllShowResults_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApplyAllShowResults.Click
+        If IsNothing(_questionList) Then Exit Sub
         ' Create a temporary question list template with the special case 
         ' settings to apply to all questions
         Dim template As New TTQuestionListTemplate
@@ -304,6 +308,7 @@ Public Class frmUpdateQuestionListPreferences
     End Sub
 
     Private Sub btnApplyAllCountdownTimer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApplyAllCountdownTimer.Click
+        If IsNothing(_questionList) Then Exit Sub
         ' Create a temporary question list template with the special case 
         ' settings to apply to all questions
         Dim template As New TTQuestionListTemplate
@@ -316,6 +321,7 @@ Public Class frmUpdateQuestionListPreferences
     End Sub
 
     Private Sub btnApplyAllCountdownSeconds_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApplyAllCountdownSeconds.Click
+        If IsNothing(_questionList) Then Exit Sub
         ' Create a temporary question list template with the special case 
         ' settings to apply to all questions
         Dim template As New TTQuestionListTemplate
@@ -328,6 +334,7 @@ Public Class frmUpdateQuestionListPreferences
     End Sub
 
     Private Sub btnApplyAllCorrectAnswerIndicator_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApplyAllCorrectAnswerIndicator.Click
+        If IsNothing(_questionList) Then Exit Sub
 
         ' Create a temporary question list template with the special case 
         ' settings to apply to all questions
@@ -348,6 +355,7 @@ Public Class frmUpdateQuestionListPreferences
     End Sub
 
     Private Sub btnApplyAllResponseGrid_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApplyAllResponseGrid.Click
+        If IsNothing(_questionList) Then Exit Sub
 
         ' Create a temporary question list template with the special case 
         ' settings to apply to all questions
