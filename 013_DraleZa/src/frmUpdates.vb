@@ -30,6 +30,8 @@ Public Class frmUpdates
         Me.ClientSize = pnlCheckingUpdate.Size
     End Sub
 
+    Delegate Sub UpdateFoundDelegate(ByVal sender As Object, ByVal e As Kjs.AppLife.Update.Controller.UpdateFoundEventArgs)
+
     Delegate Sub ShowAvailableDelegate()
     Public Sub ShowAvailable()
         pnlCheckingUpdate.Visible = False
@@ -77,6 +79,10 @@ Public Class frmUpdates
             While _form._isCanceled = False AndAlso Now < lTimeTheTimeOut
                 Application.DoEvents()
             End While
+            If _form._isCanceled = False Then
+                _form.UpdateController1.CancelAsync()
+            End If
+            _form.Dispose()
         End If
 
         _form = New frmUpdates
@@ -89,8 +95,8 @@ Public Class frmUpdates
             ' uses another elevation type.
             _form.UpdateController1.ElevationType = CType(2, UpdateElevationType)
         End If
-        _form.UpdateController1.CheckForUpdateAsync()
         _form.CreateHandle()
+        _form.UpdateController1.CheckForUpdateAsync()
         _form.ShowMessage(My.Resources.Localization.CheckingUpdates)
     End Sub
 
@@ -134,6 +140,10 @@ Public Class frmUpdates
                 ShowMessage(My.Resources.Localization.Update_UpdateFail)
             End If
         Else
+            If Me.InvokeRequired Then
+                Me.BeginInvoke(New UpdateFoundDelegate(AddressOf UpdateController1_UpdateFound), sender, e)
+                Return
+            End If
             lblCurrentVersion.Text = DisplayString(My.Resources.Localization.CurrentVersionX, Application.ProductVersion)
             lblNewVersion.Text = DisplayString(My.Resources.Localization.NewVersionX, e.SelectedUpdate.Version.ToString)
             oDetails.DocumentText = e.SelectedUpdate.SimpleSummaryHtml
