@@ -163,9 +163,11 @@ Public Class frmVersionAdd
         Dim tmpCode As Integer
         Dim version As TTVersion
         Dim counter As Integer
-        ' OK is enabled only for non-blank text, so CInt always gets a value. "000" becomes 0 and
-        ' is rejected below.
-        tmpCode = CInt(Trim(txtCode.Text))
+        ' Text that is not a whole number in range is taken as 0. "000" also becomes 0, and both
+        ' are rejected below.
+        If Not Integer.TryParse(Trim(txtCode.Text), tmpCode) Then
+            tmpCode = 0
+        End If
         'check for invalid version codes
         If tmpCode = 0 Then
             CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.Version_OnlyZerosWarning, MsgBoxStyle.OkOnly, "DraleZa", Nothing, "OK")
