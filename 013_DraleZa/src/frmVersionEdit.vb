@@ -26,97 +26,102 @@ Public Class frmVersionEdit
     Public Shared Function Display(ByVal questionList As TTSessionLibrary.TTSession, _
                                    ByVal versionId As String) As System.Windows.Forms.DialogResult
 
-        Dim dialog As New frmVersionEdit
+        Using dialog As New frmVersionEdit
 
-        ' Store the question list
-        dialog._questionList = questionList
-        dialog.lblEditVersion.Text = Common.DisplayString(My.Resources.Localization.EditVersionX, versionId)
+            ' Store the question list
+            dialog._questionList = questionList
+            dialog.lblEditVersion.Text = Common.DisplayString(My.Resources.Localization.EditVersionX, versionId)
 
-        ' Initialize to show a list of the questions for the version
-        dialog.lstvVersionList.Items.Clear()
-        dialog.lstvVersionList.Columns.Clear()
-        dialog.lstvVersionList.Columns.Add(My.Resources.Localization.Text)
+            ' Initialize to show a list of the questions for the version
+            dialog.lstvVersionList.Items.Clear()
+            dialog.lstvVersionList.Columns.Clear()
+            dialog.lstvVersionList.Columns.Add(My.Resources.Localization.Text)
 
-        ' Make the column take the whole client width of the listview
-        With dialog.lstvVersionList.Columns(0)
-            ' Set from the width at this moment; the single column has its header hidden.
-            .Width = dialog.lstvVersionList.ClientSize.Width
-        End With
+            ' Make the column take the whole client width of the listview
+            With dialog.lstvVersionList.Columns(0)
+                ' Set from the width at this moment; the single column has its header hidden.
+                .Width = dialog.lstvVersionList.ClientSize.Width
+            End With
 
-        ' May be Nothing, in which case the version list starts empty and every session question
-        ' appears in the master list.
-        Dim version As TTSessionLibrary.TTVersion = questionList.Version(versionId)
+            ' May be Nothing, in which case the version list starts empty and every session question
+            ' appears in the master list.
+            Dim version As TTSessionLibrary.TTVersion = questionList.Version(versionId)
 
-        If version Is Nothing = False Then
+            If version Is Nothing = False Then
 
-            Dim i As Integer
-            For i = 0 To version.QuestionCount - 1
+                Dim i As Integer
+                For i = 0 To version.QuestionCount - 1
 
-                Dim strText As String = Common.ReplaceSpecialChars(version.Questions(i).Text)
+                    Dim strText As String = Common.ReplaceSpecialChars(version.Questions(i).Text)
 
-                If strText = "" Then
-                    strText = My.Resources.Localization.EnterQuestionText
-                End If
-
-                Dim lvi As System.Windows.Forms.ListViewItem = dialog.lstvVersionList.Items.Add(strText)
-
-                ' Items are identified only by this Guid, since the shown text may be the
-                ' placeholder or altered by ReplaceSpecialChars. A versioned question is matched
-                ' through its Base question's Guid, the same value the master list uses.
-                lvi.Tag = version.Questions(i).Base.GUID
-
-            Next i
-
-        End If
-
-        '
-        ' Populate a listview with the questions not included in the version
-        '
-        PopulateMasterList(dialog.lstvMasterList, dialog.lstvVersionList, dialog._questionList)
-
-        ' Display the form to the user
-        If dialog.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            ' Add/replace the version with the version containing all the questions desired
-
-            Dim versionNew As TTSessionLibrary.TTVersion = questionList.AddVersion("$$" & versionId)
-
-            ' The new version was built under "$$" & versionId while the old version is still read
-            ' in the loop below. ReplaceVersion then puts it in place under versionId.
-            Dim i As Integer
-            For i = 0 To dialog.lstvVersionList.Items.Count - 1
-                ' Add the questions to the new version
-
-                Dim tempGuidId As Guid = dialog.lstvVersionList.Items(i).Tag
-
-                ' The order of the version list becomes the order of the new version. A question
-                ' found in the old version is reused as that versioned question; otherwise the
-                ' master question is added. A Guid found in neither is skipped.
-                Dim questionFromVersion As TTSessionLibrary.TTVersionedQuestion = GetQuestionFromVersion(version, tempGuidId)
-
-                If questionFromVersion Is Nothing = False Then
-                    versionNew.AddQuestion(questionFromVersion)
-                Else
-                    ' The question did not come from the version parameter
-                    Dim questionFromMaster As TTSessionLibrary.TTQuestion = GetQuestionFromMasterList(questionList, tempGuidId)
-                    If questionFromMaster Is Nothing = False Then
-                        versionNew.AddQuestion(questionFromMaster)
+                    If strText = "" Then
+                        strText = My.Resources.Localization.EnterQuestionText
                     End If
+
+                    Dim lvi As System.Windows.Forms.ListViewItem = dialog.lstvVersionList.Items.Add(strText)
+
+                    ' Items are identified only by this Guid, since the shown text may be the
+                    ' placeholder or altered by ReplaceSpecialChars. A versioned question is matched
+                    ' through its Base question's Guid, the same value the master list uses.
+                    lvi.Tag = version.Questions(i).Base.GUID
+
+                Next i
+
+            End If
+
+            '
+            ' Populate a listview with the questions not included in the version
+            '
+            PopulateMasterList(dialog.lstvMasterList, dialog.lstvVersionList, dialog._questionList)
+
+            ' Display the form to the user
+            If dialog.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                ' Add/replace the version with the version containing all the questions desired
+
+                Dim versionNew As TTSessionLibrary.TTVersion = questionList.AddVersion("$$" & versionId)
+
+                ' The new version was built under "$$" & versionId while the old version is still read
+                ' in the loop below. ReplaceVersion then puts it in place under versionId.
+                Dim i As Integer
+                For i = 0 To dialog.lstvVersionList.Items.Count - 1
+                    ' Add the questions to the new version
+
+                    Dim tempGuidId As Guid = dialog.lstvVersionList.Items(i).Tag
+
+                    ' The order of the version list becomes the order of the new version. A question
+                    ' found in the old version is reused as that versioned question; otherwise the
+                    ' master question is added. A Guid found in neither is skipped.
+                    Dim questionFromVersion As TTSessionLibrary.TTVersionedQuestion = GetQuestionFromVersion(version, tempGuidId)
+
+                    If questionFromVersion Is Nothing = False Then
+                        versionNew.AddQuestion(questionFromVersion)
+                    Else
+                        ' The question did not come from the version parameter
+                        Dim questionFromMaster As TTSessionLibrary.TTQuestion = GetQuestionFromMasterList(questionList, tempGuidId)
+                        If questionFromMaster Is Nothing = False Then
+                            versionNew.AddQuestion(questionFromMaster)
+                        End If
+                    End If
+
+                Next
+
+                ' Now replace the old with the new; with no old version the new one takes its code
+                If version Is Nothing Then
+                    questionList.RenameVersion(versionNew, versionId)
+                Else
+                    questionList.ReplaceVersion(version, versionNew, versionId)
                 End If
 
-            Next
+                ' Make sure that the session gets saved
+                questionList.MakeDirty()
 
-            ' Now replace the old with the new
-            questionList.ReplaceVersion(version, versionNew, versionId)
+                ' Return the fact that the user selected OK
+                Return DialogResult.OK
+            End If
 
-            ' Make sure that the session gets saved
-            questionList.MakeDirty()
-
-            ' Return the fact that the user selected OK
-            Return DialogResult.OK
-        End If
-
-        ' Return results cancel
-        Return DialogResult.Cancel
+            ' Return results cancel
+            Return DialogResult.Cancel
+        End Using
     End Function
 
     ' List contains questions from other versions too
@@ -182,6 +187,10 @@ Public Class frmVersionEdit
     ''' <remarks></remarks>
     Private Shared Function GetQuestionFromVersion(ByVal version As TTSessionLibrary.TTVersion, ByVal id As Guid) As TTSessionLibrary.TTVersionedQuestion
 
+        If version Is Nothing Then
+            Return Nothing
+        End If
+
         Dim i As Integer
         For i = 0 To version.QuestionCount - 1
             If version.Questions(i).Base.GUID = id Then
@@ -212,6 +221,17 @@ Public Class frmVersionEdit
         ' Didn't find the question, so return null
         Return Nothing
     End Function
+
+    Private Sub frmVersionEdit_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If _imgAddRemove IsNot Nothing Then
+            _imgAddRemove.Dispose()
+            _imgAddRemove = Nothing
+        End If
+        If _imgUpDown IsNot Nothing Then
+            _imgUpDown.Dispose()
+            _imgUpDown = Nothing
+        End If
+    End Sub
 
     Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         ' Exit the dialog with the parent form
