@@ -12,33 +12,44 @@ Public Class frmVersionRename
     ''' </summary>
     Public Shared Sub Display(ByVal questionList As Lorvonia.TTSessionLibrary.TTSession)
         Dim oWnd As New frmVersionRename
+        Try
 
-        oWnd._questionList = questionList
+            oWnd._questionList = questionList
 
-        'Load our list.
-        oWnd.lstVersions.Items.Clear()
-        For Each version As Lorvonia.TTSessionLibrary.TTVersion In questionList.Versions
-            oWnd.lstVersions.Items.Add(version.Code)
-        Next
-
-        '***************************************************************************************************
-        'We now need to rename our array.
-        If oWnd.ShowDialog = Windows.Forms.DialogResult.OK Then
-            'Now rename them based on the new values in the listbox.
-            'In two loops so that we cannot have overlapping problems.
-            'In the first we simply use temp names.
-            For nIndex As Integer = 0 To questionList.VersionCount - 1
-                ' Every code first gets a temporary name like "$$0" or "$$1", so swapping codes 1
-                ' and 2 never renames a version onto a code another still holds. The edit box
-                ' accepts only digits, so an edited code cannot match a "$$" name.
-                questionList.RenameVersion(questionList.Version(nIndex), "$$" & nIndex.ToString)
+            'Load our list.
+            oWnd.lstVersions.Items.Clear()
+            For Each version As Lorvonia.TTSessionLibrary.TTVersion In questionList.Versions
+                oWnd.lstVersions.Items.Add(version.Code)
             Next
-            For nIndex As Integer = 0 To oWnd.lstVersions.Items.Count - 1
-                ' This relies on the list rows keeping the same order as questionList.Versions
-                ' from the load loop. Rows are only replaced, never added or removed.
-                questionList.RenameVersion(questionList.Version(nIndex), oWnd.lstVersions.Items(nIndex))
-            Next
-        End If
+
+            '***************************************************************************************************
+            'We now need to rename our array.
+            If oWnd.ShowDialog = Windows.Forms.DialogResult.OK Then
+                Dim bChanged As Boolean = False
+                Dim nRow As Integer = 0
+                For Each version As Lorvonia.TTSessionLibrary.TTVersion In questionList.Versions
+                    If version.Code.ToString <> oWnd.lstVersions.Items(nRow).ToString Then bChanged = True
+                    nRow += 1
+                Next
+                'Now rename them based on the new values in the listbox.
+                'In two loops so that we cannot have overlapping problems.
+                'In the first we simply use temp names.
+                For nIndex As Integer = 0 To questionList.VersionCount - 1
+                    ' Every code first gets a temporary name like "$$0" or "$$1", so swapping codes 1
+                    ' and 2 never renames a version onto a code another still holds. The edit box
+                    ' accepts only digits, so an edited code cannot match a "$$" name.
+                    questionList.RenameVersion(questionList.Version(nIndex), "$$" & nIndex.ToString)
+                Next
+                For nIndex As Integer = 0 To oWnd.lstVersions.Items.Count - 1
+                    ' This relies on the list rows keeping the same order as questionList.Versions
+                    ' from the load loop. Rows are only replaced, never added or removed.
+                    questionList.RenameVersion(questionList.Version(nIndex), oWnd.lstVersions.Items(nIndex))
+                Next
+                If bChanged Then questionList.MakeDirty()
+            End If
+            Finally
+                oWnd.Dispose()
+        End Try
 
     End Sub
 
@@ -114,7 +125,6 @@ Public Class frmVersionRename
 
         Next i
 
-        _questionList.MakeDirty()
         btnOK.Enabled = True
 
     End Sub
