@@ -132,6 +132,7 @@ Module Common
 
             System.IO.File.Copy(sSource, sPath & sFileName, True)
         Catch ex As System.IO.IOException
+            Return False
 
         Catch ex As Exception
             Throw
