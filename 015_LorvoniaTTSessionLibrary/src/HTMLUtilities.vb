@@ -53,6 +53,11 @@ Public Module HTMLUtilities
             output.Append(incoming.Substring(findTag, position - findTag))
             ' The first ">" after "<" ends the tag, even one inside a quoted attribute value.
             findTag = incoming.IndexOf(">", position, StringComparison.CurrentCultureIgnoreCase) + 1
+            If findTag = 0 Then
+                ' No closing ">", so the rest is copied as text after the loop.
+                findTag = position
+                Exit Do
+            End If
 
             Dim tag As New TagObject(incoming.Substring(position, findTag - position))
             ' Remove deletes the name case-insensitively from both the attributes and the style
@@ -76,12 +81,14 @@ Public Module HTMLUtilities
 
                 If Not String.IsNullOrEmpty(tempImage) Then
 
-                    ' src keeps the quote it was written with. The first character is taken as the
-                    ' delimiter, and the path is the text up to its next occurrence, so
-                    ' 'images/a.png' gives images/a.png.
+                    ' src keeps the quote it was written with. A quoted value's first character is
+                    ' taken as the delimiter, and the path is the text up to its next occurrence, so
+                    ' 'images/a.png' gives images/a.png. An unquoted value is the path itself.
                     Dim tempchar As String = tempImage.Substring(0, 1)
-                    Dim tempindex = tempImage.IndexOf(tempchar, 1, StringComparison.CurrentCultureIgnoreCase)
-                    tempImage = tempImage.Substring(1, tempindex - 1)
+                    If tempchar = """" OrElse tempchar = "'" Then
+                        Dim tempindex = tempImage.IndexOf(tempchar, 1, StringComparison.CurrentCultureIgnoreCase)
+                        tempImage = tempImage.Substring(1, tempindex - 1)
+                    End If
 
                     ' An image that exists only under currentSessionPath is passed to CopyFile
                     ' into workingPath, and the check below decides whether it is now present.
@@ -116,98 +123,102 @@ Public Module HTMLUtilities
                                 'Get the image to perform Aspect Radio resizing and the Max Image Allowance.
                                 '============================================================================
                                 Dim tempBitmapFile = New FileStream(workingPath & tempImage, FileMode.Open)
-                                ' GDI+ needs the source stream open for as long as the image is in
-                                ' use. That is why tempBitmapFile is closed only after bigImage
-                                ' has been disposed, on both branches below.
-                                bigImage = Bitmap.FromStream(tempBitmapFile, False, False)
+                                Try
+                                    ' GDI+ needs the source stream open for as long as the image is in
+                                    ' use. That is why tempBitmapFile is closed only after bigImage
+                                    ' has been disposed, on both branches below.
+                                    bigImage = Bitmap.FromStream(tempBitmapFile, False, False)
 
-                                ' Keeps the first run of digits plus any percent signs. "120px"
-                                ' gives "120", "50%" gives "50%", "12.5px" gives "12", and text
-                                ' without digits gives "".
-                                imageWidth = GetNumericValue(imageWidth)
-                                imageheight = GetNumericValue(imageheight)
+                                    ' Keeps the first run of digits plus any percent signs. "120px"
+                                    ' gives "120", "50%" gives "50%", "12.5px" gives "12", and text
+                                    ' without digits gives "".
+                                    imageWidth = GetNumericValue(imageWidth)
+                                    imageheight = GetNumericValue(imageheight)
 
-                                If String.IsNullOrEmpty(imageWidth) Then
-                                    If String.IsNullOrEmpty(imageheight) Then
-                                        imageWidth = bigImage.Width
+                                    If String.IsNullOrEmpty(imageWidth) Then
+                                        If String.IsNullOrEmpty(imageheight) Then
+                                            imageWidth = bigImage.Width
+                                        Else
+                                            ' A percentage is handed back to the browser as a CSS
+                                            ' height, and the bitmap keeps its natural pixel size.
+                                            If (imageheight.EndsWith("%")) Then
+                                                tag.SetStyle("height", imageheight)
+                                                imageWidth = bigImage.Width
+
+                                            Else
+                                                ' Width is derived from the given height and the
+                                                ' natural aspect ratio. For an 800x600 image with
+                                                ' height 300, the width is 800 * (300 / 600) = 400.
+                                                imageWidth = bigImage.Width * (imageheight / bigImage.Height)
+                                            End If
+                                        End If
+
                                     Else
-                                        ' A percentage is handed back to the browser as a CSS
-                                        ' height, and the bitmap keeps its natural pixel size.
-                                        If (imageheight.EndsWith("%")) Then
-                                            tag.SetStyle("height", imageheight)
+                                        If (imageWidth.EndsWith("%")) Then
+                                            tag.SetStyle("width", imageWidth)
                                             imageWidth = bigImage.Width
 
-                                        Else
-                                            ' Width is derived from the given height and the
-                                            ' natural aspect ratio. For an 800x600 image with
-                                            ' height 300, the width is 800 * (300 / 600) = 400.
-                                            imageWidth = bigImage.Width * (imageheight / bigImage.Height)
+                                        End If
+
+                                    End If
+
+                                    If String.IsNullOrEmpty(imageheight) Then
+                                        ' Height follows the width by the same ratio. For an 800x600
+                                        ' image at width 400, the height is 600 * (400 / 800) = 300.
+                                        imageheight = bigImage.Height * (imageWidth / bigImage.Width)
+                                    Else
+                                        If (imageheight.EndsWith("%")) Then
+                                            tag.SetStyle("height", imageheight)
+                                            imageheight = bigImage.Height
+
                                         End If
                                     End If
 
-                                Else
-                                    If (imageWidth.EndsWith("%")) Then
-                                        tag.SetStyle("width", imageWidth)
-                                        imageWidth = bigImage.Width
+                                    ' Area limit of 2,500,000 pixels. 1600x1500 (2,400,000) is
+                                    ' embedded, but 2000x1250 (exactly 2,500,000) is not. Any rejected
+                                    ' image sets imageTooLarge, and the exception is raised only after
+                                    ' every tag has been rewritten.
+                                    If (imageWidth * imageheight) < 2500000 Then
+                                        'This fixes the Aspect ratio squishing issue.
+                                        bigImage = ResizeImage(bigImage, CInt(imageWidth), CInt(imageheight))
 
-                                    End If
-
-                                End If
-
-                                If String.IsNullOrEmpty(imageheight) Then
-                                    ' Height follows the width by the same ratio. For an 800x600
-                                    ' image at width 400, the height is 600 * (400 / 800) = 300.
-                                    imageheight = bigImage.Height * (imageWidth / bigImage.Width)
-                                Else
-                                    If (imageheight.EndsWith("%")) Then
-                                        tag.SetStyle("height", imageheight)
-                                        imageheight = bigImage.Height
-
-                                    End If
-                                End If
-
-                                ' Area limit of 2,500,000 pixels. 1600x1500 (2,400,000) is
-                                ' embedded, but 2000x1250 (exactly 2,500,000) is not. Any rejected
-                                ' image sets imageTooLarge, and the exception is raised only after
-                                ' every tag has been rewritten.
-                                If (imageWidth * imageheight) < 2500000 Then
-                                    'This fixes the Aspect ratio squishing issue.
-                                    bigImage = ResizeImage(bigImage, CInt(imageWidth), CInt(imageheight))
-
-                                    Dim bitmapStream As New MemoryStream
+                                        Dim bitmapStream As New MemoryStream
 
 
-                                    ' This extension test is case-sensitive, so ".JPG" and ".jpeg"
-                                    ' files are re-encoded as PNG.
-                                    If tempImage.EndsWith(".jpg") Then
-                                        bigImage.Save(bitmapStream, Imaging.ImageFormat.Jpeg)
-                                        bitmapStream.Flush()
-                                        ' GetBuffer returns the whole backing array, which can be
-                                        ' longer than the data written. Passing Length limits the
-                                        ' encoding to the saved bytes only.
-                                        tempImage = """data:image/jpg;base64," & Convert.ToBase64String(bitmapStream.GetBuffer, 0, bitmapStream.Length) & """"
+                                        ' This extension test is case-sensitive, so ".JPG" and ".jpeg"
+                                        ' files are re-encoded as PNG.
+                                        If tempImage.EndsWith(".jpg") Then
+                                            bigImage.Save(bitmapStream, Imaging.ImageFormat.Jpeg)
+                                            bitmapStream.Flush()
+                                            ' GetBuffer returns the whole backing array, which can be
+                                            ' longer than the data written. Passing Length limits the
+                                            ' encoding to the saved bytes only.
+                                            tempImage = """data:image/jpg;base64," & Convert.ToBase64String(bitmapStream.GetBuffer, 0, bitmapStream.Length) & """"
+                                        Else
+                                            bigImage.Save(bitmapStream, Imaging.ImageFormat.Png)
+                                            bitmapStream.Flush()
+                                            tempImage = """data:image/png;base64," & Convert.ToBase64String(bitmapStream.GetBuffer, 0, bitmapStream.Length) & """"
+
+                                        End If
+
+                                        bitmapStream.Close()
+                                        bitmapStream.Dispose()
+
+                                        tag.SetAttribute("src", tempImage)
+                                        bigImage.Dispose()
+                                        tempBitmapFile.Close()
+                                        tempBitmapFile.Dispose()
                                     Else
-                                        bigImage.Save(bitmapStream, Imaging.ImageFormat.Png)
-                                        bitmapStream.Flush()
-                                        tempImage = """data:image/png;base64," & Convert.ToBase64String(bitmapStream.GetBuffer, 0, bitmapStream.Length) & """"
+                                        tempImage = """errorimage.png"""
+                                        bigImage.Dispose()
+                                        tempBitmapFile.Close()
+                                        tempBitmapFile.Dispose()
+                                        imageTooLarge = True
 
                                     End If
-
-                                    bitmapStream.Close()
-                                    bitmapStream.Dispose()
-
-                                    tag.SetAttribute("src", tempImage)
-                                    bigImage.Dispose()
-                                    tempBitmapFile.Close()
-                                    tempBitmapFile.Dispose()
-                                Else
-                                    tempImage = """errorimage.png"""
-                                    bigImage.Dispose()
-                                    tempBitmapFile.Close()
-                                    tempBitmapFile.Dispose()
-                                    imageTooLarge = True
-
-                                End If
+                                    Finally
+                                        tempBitmapFile.Dispose()
+                                End Try
                             End If
                         Else
                             Dim tempURI = New Uri(workingPath & tempImage)
@@ -251,6 +262,10 @@ Public Module HTMLUtilities
         Do While position >= 0
             output.Append(source.Substring(findTag, position - findTag))
             findTag = source.IndexOf(">", position, StringComparison.CurrentCultureIgnoreCase) + 1
+            If findTag = 0 Then
+                findTag = position
+                Exit Do
+            End If
 
             Dim tag As New TagObject(source.Substring(position, findTag - position))
             For Each key In classReplacements.Keys
@@ -290,6 +305,10 @@ Public Module HTMLUtilities
         Do While position >= 0
             output.Append(source.Substring(findTag, position - findTag))
             findTag = source.IndexOf(">", position, StringComparison.CurrentCultureIgnoreCase) + 1
+            If findTag = 0 Then
+                findTag = position
+                Exit Do
+            End If
 
             Dim tag As New TagObject(source.Substring(position, findTag - position))
             For Each key In classReplacements.Keys
@@ -297,8 +316,8 @@ Public Module HTMLUtilities
                     tag.RemoveClass(key)
 
                     For Each style In classReplacements(key)
-                        ' Dictionary.Add throws if the tag already has this style name.
-                        tag.Styles.Add(style.Key, style.Value)
+                        ' An inline style of the same name is kept, as it takes precedence over the class.
+                        If Not tag.Styles.ContainsKey(style.Key) Then tag.Styles.Add(style.Key, style.Value)
                     Next
                 End If
             Next
@@ -336,6 +355,10 @@ Public Module HTMLUtilities
         Do While position >= 0
             output.Append(source.Substring(findTag, position - findTag))
             findTag = source.IndexOf(">", position, StringComparison.CurrentCultureIgnoreCase) + 1
+            If findTag = 0 Then
+                findTag = position
+                Exit Do
+            End If
 
             Dim tag As New TagObject(source.Substring(position, findTag - position))
             If tag.Styles.ContainsKey("line-height") Then
@@ -389,6 +412,9 @@ Public Module HTMLUtilities
                     propName = Trim(html.Substring(position, current - position))
                     stage = ReadStage.PLAIN_PROPERTY_VALUE
                     position = current + 1
+                ElseIf stage = ReadStage.PROPERTY_NAME AndAlso Char.IsWhiteSpace(html.Chars(current - 1)) AndAlso Not Char.IsWhiteSpace(html.Chars(current)) Then
+                    ' A name after whitespace replaces a preceding valueless attribute.
+                    position = current
                 ElseIf stage = ReadStage.PLAIN_PROPERTY_VALUE AndAlso html.Chars(current) = "'" Then
                     stage = ReadStage.SINGLE_QUOTE_PROPERTY_VALUE
                 ElseIf stage = ReadStage.PLAIN_PROPERTY_VALUE AndAlso html.Chars(current) = """" Then
@@ -421,12 +447,11 @@ Public Module HTMLUtilities
                             ' are quotes.
                             For Each attributes In Split(propValue.Substring(1, propValue.Length - 2), ";")
                                 If Trim(attributes).Length > 0 Then
-                                    Dim attrib = attributes.Split(New Char() {":"c})
-                                    ' Only the text between the first and second colon becomes the
-                                    ' value. A repeated property or a declaration without a colon
-                                    ' throws, and the Catch drops the rest of that attribute's
-                                    ' declarations.
-                                    Styles.Add(Trim(attrib(0)), Trim(attrib(1)))
+                                    Dim attrib = attributes.Split(New Char() {":"c}, 2)
+                                    ' All the text after the first colon becomes the value. A
+                                    ' repeated property keeps its last value, and a declaration
+                                    ' without a colon is skipped.
+                                    If attrib.Length > 1 Then Styles(Trim(attrib(0))) = Trim(attrib(1))
                                 End If
                             Next
                         Catch ex As Exception
@@ -522,7 +547,7 @@ Public Module HTMLUtilities
                 value = Properties.Item(key)
                 pos = value.IndexOf("px", 0, StringComparison.CurrentCultureIgnoreCase)
                 If pos > 0 Then
-                    value = CDbl(value.Substring(0, pos - 1)) / 16 & "rem" & value.Substring(pos + 2)
+                    value = (Double.Parse(value.Substring(0, pos), System.Globalization.CultureInfo.InvariantCulture) / 12).ToString(System.Globalization.CultureInfo.InvariantCulture) & "rem" & value.Substring(pos + 2)
                     Properties.Item(key) = value
                 End If
             End If
@@ -534,9 +559,9 @@ Public Module HTMLUtilities
                 pos = value.IndexOf("px", 0, StringComparison.CurrentCultureIgnoreCase)
                 If pos > 0 Then
                     ' A pixel style becomes rem at 12px per rem. "18px" gives "1.5rem", and any
-                    ' text after "px" is kept, as in "1.5rem !important". CDbl is
-                    ' culture-sensitive and throws on a non-numeric prefix.
-                    value = CDbl(value.Substring(0, pos)) / 12 & "rem" & value.Substring(pos + 2)
+                    ' text after "px" is kept, as in "1.5rem !important". The number is read and
+                    ' written in the invariant culture, and a non-numeric prefix throws.
+                    value = (Double.Parse(value.Substring(0, pos), System.Globalization.CultureInfo.InvariantCulture) / 12).ToString(System.Globalization.CultureInfo.InvariantCulture) & "rem" & value.Substring(pos + 2)
                     Styles.Item(key) = value
                 End If
             End If
@@ -618,7 +643,7 @@ Public Module HTMLUtilities
             If stylesWritten = False And Styles.Count > 0 Then
                 builder.Append(" " & "style='")
                 For Each key In Styles.Keys
-                    builder.Append(key & ": " & Styles.Item(key) & ";")
+                    builder.Append(key & ": " & Replace(Styles.Item(key), "'", """") & ";")
                 Next
                 builder.Append("'")
                 stylesWritten = True
