@@ -130,11 +130,11 @@ Public Class HotSpotRectangle
             ' The attributes must be read while the reader is still on the rectangle element.
             ' The following Read moves past it, which relies on the self-closing form Save
             ' writes.
-            rectangle.Location = New PointF(CSng(srData.GetAttribute("left")), CSng(srData.GetAttribute("top")))
+            rectangle.Location = New PointF(HotSpotResponse.ParseCoordinate(srData.GetAttribute("left")), HotSpotResponse.ParseCoordinate(srData.GetAttribute("top")))
             ' Width and height are derived from the saved right and bottom edges. Example:
             ' left 10 and right 50 give a width of 40.
-            rectangle.Width = CSng(srData.GetAttribute("right")) - rectangle.Left
-            rectangle.Height = CSng(srData.GetAttribute("bottom")) - rectangle.Top
+            rectangle.Width = HotSpotResponse.ParseCoordinate(srData.GetAttribute("right")) - rectangle.Left
+            rectangle.Height = HotSpotResponse.ParseCoordinate(srData.GetAttribute("bottom")) - rectangle.Top
             srData.Read()
         Catch ex As Exception
         End Try

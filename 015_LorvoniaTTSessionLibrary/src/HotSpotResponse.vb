@@ -26,15 +26,21 @@ Public Class HotSpotResponse
     Public Sub SetPointResponse(response As String)
         Try
             Dim sa As String() = Split(response, "|")
-            ' CSng parses with the current culture. StoredResponse also formats with it, so the
-            ' "x|y" text round-trips within one culture.
-            Point = New PointF(CSng(sa(0)), CSng(sa(1)))
+            ' StoredResponse formats with the current culture. Parsing accepts either a dot or a
+            ' comma decimal separator, so the "x|y" text reads back across cultures.
+            Point = New PointF(ParseCoordinate(sa(0)), ParseCoordinate(sa(1)))
             Invalid = False
         Catch ex As Exception
             Invalid = True
             _invalidResponse = response
         End Try
     End Sub
+    Friend Shared Function ParseCoordinate(text As String) As Single
+        Dim value As Single
+        If Single.TryParse(text, NumberStyles.Float, _DefaultCulture, value) Then Return value
+        If Single.TryParse(text, NumberStyles.Float, _CommaCulture, value) Then Return value
+        Return CSng(text)
+    End Function
     Public ReadOnly Property PointResponse() As PointResponse
         Get
             ' Returns a new object on every read. DeviceId is Nothing when there is no responder.
