@@ -284,6 +284,38 @@ Public Class M2MQuestion
         Loop
         srData.Read()
     End Sub
+    Private Sub LoadTags(srData As XmlReader)
+        Dim sName As String = String.Empty
+        Dim iTime As Integer = 0
+        Dim sDescription As String = String.Empty
+
+        srData.Read()
+        EatWhiteSpace(srData)
+        Do Until srData.NodeType = Xml.XmlNodeType.EndElement AndAlso srData.Name = "tags"
+            Select Case srData.Name
+                Case "tag"
+                    If srData.NodeType = Xml.XmlNodeType.EndElement Then
+                        Dim oTag As New M2MTag(sName, iTime \ PeriodLength)
+                        oTag.Description = sDescription
+                        _tags.Add(oTag)
+                    End If
+                    sName = String.Empty
+                    iTime = 0
+                    sDescription = String.Empty
+                    srData.Read()
+                Case "name"
+                    sName = XMLUnEscape(ReadXMLString(srData))
+                Case "time"
+                    iTime = ReadXMLInteger(srData)
+                Case "description"
+                    sDescription = XMLUnEscape(ReadXMLString(srData))
+                Case Else
+                    DestroyUnknownNode(srData)
+            End Select
+            EatWhiteSpace(srData)
+        Loop
+        srData.Read()
+    End Sub
     Protected Overrides Function LoadChild(srData As XmlReader) As Boolean
         Select Case srData.Name
             Case "periodlength"
@@ -292,6 +324,11 @@ Public Class M2MQuestion
                 PeriodCount = ReadXMLInteger(srData)
             Case "responsehistory"
                 LoadM2MHistory(srData)
+            Case "m2mdata"
+                LegacyData = XMLUnEscape(ReadXMLString(srData))
+                IsLegacy = True
+            Case "tags"
+                LoadTags(srData)
             Case Else
                 MyBase.LoadChild(srData)
         End Select
