@@ -116,7 +116,7 @@ Public Class MultiChoiceQuestion
 
         If srdata.IsEmptyElement Then
             srdata.Read()
-            Return _files
+            Return results
         End If
 
         srdata.Read()
@@ -299,7 +299,9 @@ Public Class MultiChoiceQuestion
         ' Nothing.
         Dim oAnswer As TTAnswer = AddAnswer(sAnswer, valueType)
 
-        oAnswer.SetPoints(dPoints)
+        If oAnswer IsNot Nothing Then
+            oAnswer.SetPoints(dPoints)
+        End If
 
         Return oAnswer
     End Function
@@ -504,7 +506,12 @@ Public Class MultiChoiceQuestion
             For Each oResp As TTResponse In _responses.Values
                 ' Only the first key of each response is stored. The one-character string is
                 ' converted to the Integer key that AnswerLookup expects.
-                oResp.Responder.Participant.Header(tmp) = Me.AnswerLookup(oResp.Response.Substring(0, 1)).Text
+                If Not String.IsNullOrEmpty(oResp.Response) Then
+                    Dim oAns As TTAnswer = Me.AnswerLookup(oResp.Response.Substring(0, 1))
+                    If oAns IsNot Nothing Then
+                        oResp.Responder.Participant.Header(tmp) = oAns.Text
+                    End If
+                End If
             Next
         End If
 
@@ -932,7 +939,11 @@ Public Class MultiChoiceQuestion
             End If
         Next
         _highestResponse = -1
-        tr.Mean = totalValue / totalPoints
+        If totalPoints = 0 Then
+            tr.Mean = 0.0
+        Else
+            tr.Mean = totalValue / totalPoints
+        End If
         totalValue = 0.0
         For n = 0 To Valid.Length - 1
             If Answers IsNot Nothing AndAlso _answers.Count > n Then

@@ -419,10 +419,9 @@ Public Class NumericResponseQuestion
             End If
         Next
 
-        ' Calculate the basic statistics
-        oResult.Mean = dblMeanSum / dblTotalResponses
-        ' With no valid responses the mean above is 0 / 0, which gives NaN for Double rather than
-        ' an error.
+        ' Calculate the basic statistics. With no valid responses the mean stays 0, as the
+        ' variance below does.
+        If dblTotalResponses <> 0 Then oResult.Mean = dblMeanSum / dblTotalResponses
         dblMeanSum = 0
 
         ' calculate the median and the standard deviation

@@ -245,9 +245,8 @@ Public Class PriorityRankingQuestion
 
         _highestResponse = -1
 
-        ' With no weighted points this is 0/0 in Double arithmetic, which gives NaN rather than an
-        ' exception.
-        oResults.Mean = dResponseVariance / iTotalPoints
+        ' With no weighted points the mean stays 0, as the variance below does.
+        If iTotalPoints <> 0 Then oResults.Mean = dResponseVariance / iTotalPoints
         dResponseVariance = 0
 
         ' need to calc weighted responses in i
