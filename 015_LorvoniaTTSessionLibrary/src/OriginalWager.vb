@@ -32,10 +32,11 @@ Public Class OriginalWager
 
         ' The wager amount is computed once per device and cached, so rescoring reuses it even if
         ' earlier scores have since changed.
-        If _points.ContainsKey(oResponse.Responder.DeviceID) Then
-            dPoints = _points(oResponse.Responder.DeviceID)
+        Dim sDeviceID As String = PublicMethods.LTrimZeros(oResponse.Responder.DeviceID)
+        If _points.ContainsKey(sDeviceID) Then
+            dPoints = _points(sDeviceID)
         Else
-            If _wagers.ContainsKey(oResponse.Responder.DeviceID) Then
+            If _wagers.ContainsKey(sDeviceID) Then
                 'Sum up all the points up to this question
                 Dim tempQ As TTQuestion = _question.Parent.Question(iCount)
                 ' Walks the parent's questions in order up to this one, so this question must be
@@ -64,7 +65,7 @@ Public Class OriginalWager
                 End If
             End If
 
-            _points.Add(oResponse.Responder.DeviceID, dPoints)
+            _points.Add(sDeviceID, dPoints)
         End If
 
         If _question.ScoringInfo.SpeedScoring Then
