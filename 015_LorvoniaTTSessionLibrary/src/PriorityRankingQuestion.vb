@@ -258,7 +258,7 @@ Public Class PriorityRankingQuestion
             Else
                 r = New TTResult(CStr(i), GetBullet(i), 0)
             End If
-            r.ValueType = _answers(i).ValueType
+            If Answers IsNot Nothing AndAlso _answers.Count > i Then r.ValueType = _answers(i).ValueType
             ' This maps bullet index i to the response number used in the sums. With NUMERIC_ZERO
             ' it is i itself; otherwise it is i + 1, so the tenth bullet reads slot 10.
             If Me.BulletStyle = TTBulletStyle.NUMERIC_ZERO Then
