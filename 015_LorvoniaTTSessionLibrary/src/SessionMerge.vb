@@ -33,7 +33,7 @@ Public MustInherit Class SessionMerge
     ''' <summary>
     ''' Returns the device ID with a numeric suffix that grows per base ID. The first conflict on
     ''' "A1" yields "A1_2", the next "A1_3". The counter is keyed by the unsuffixed ID passed in,
-    ''' and the session argument is not consulted.
+    ''' and a suffixed ID already held by a responder or participant of the session is skipped.
     ''' </summary>
     Protected Function FindFreeDeviceID(ByVal session As TTSession, ByVal deviceId As String) As String
         Dim newDeviceId = deviceId
@@ -45,6 +45,10 @@ Public MustInherit Class SessionMerge
             newDeviceId = deviceId & "_2"
             takenDeviceIds.Add(deviceId, 2)
         End If
+        Do While session.Responder(newDeviceId) IsNot Nothing OrElse session.Participants(newDeviceId) IsNot Nothing
+            takenDeviceIds(deviceId) = takenDeviceIds(deviceId) + 1
+            newDeviceId = deviceId & "_" & takenDeviceIds(deviceId)
+        Loop
         Return newDeviceId
     End Function
     Protected Function DefaultFileName()
@@ -493,6 +497,13 @@ Public Class SessionMergeByQuestionAndParticipant
                                     usedDeviceIds.Add(sourceParticipant.Responder.DeviceID, sourceParticipant.Responder)
                                 End If
                                 idLookup(sourceParticipant.ID) = sourceParticipant.Responder
+                                If _merged.Responder(sourceParticipant.Responder.DeviceID) Is Nothing Then
+                                    _merged.AddResponder(sourceParticipant.Responder.DeviceID, sourceParticipant.Responder.FirstName, sourceParticipant.Responder.LastName, sourceParticipant.Responder.UserID, sourceParticipant.Responder.Email)
+                                End If
+                                responder = _merged.Responder(sourceParticipant.Responder.DeviceID)
+                                _merged.ParticipantList.FindParticipantByID(sourceParticipant.ID).AssignDeviceID(responder.DeviceID)
+                            Else
+                                responder = _merged.Responder(responder.DeviceID)
                             End If
                         End If
                     Else
@@ -545,6 +556,7 @@ Public Class SessionMergeByQuestionAndParticipant
                             If responder.ResponseCount = 0 AndAlso sourceParticipant.Responder.ResponseCount > 0 Then
                                 usedDeviceIds.Item(sourceParticipant.Responder.DeviceID) = sourceParticipant.Responder
                             End If
+                            responder = _merged.Responder(sourceParticipant.Responder.DeviceID)
                         End If
                     Else
                         'or if the deviceID was not asigned
