@@ -106,7 +106,8 @@ Public Class TTAnswer
         End Get
     End Property
     Public Sub AddFile(ByVal sFile As String)
-        If Not _files.Contains(Trim(sFile)) Then _files.Add(Replace(Trim(sFile), "\", "/"))
+        sFile = Replace(Trim(sFile), "\", "/")
+        If Not _files.Contains(sFile) Then _files.Add(sFile)
     End Sub
     Public Sub DeleteFile(ByVal sFile As String)
         ' Normalised the same way as AddFile, so a path given with either slash style matches.
@@ -159,6 +160,7 @@ Public Class TTAnswer
         Me.Text = oSource.Text
         Me.HTML = oSource.HTML
         _points = oSource._points
+        _isOverridden = oSource._isOverridden
         _valueType = oSource._valueType
 
         If _properties Is Nothing Then _properties = New SortedList(Of String, String)
