@@ -40,7 +40,7 @@ Public Class JoinedSessionEvent
         xWriter.WriteStartElement("parameters")
         ' The device type is always written, even when it is not one of the recognised values.
         XMLMethods.SimpleNode(xWriter, "parameter", Me._deviceType)
-        XMLMethods.ConditionalNode(xWriter, "parameter", Me._appVersion)
+        XMLMethods.SimpleNode(xWriter, "parameter", Me._appVersion)
         XMLMethods.ConditionalNode(xWriter, "parameter", Me._osVersion)
         xWriter.WriteEndElement()
         XMLMethods.SimpleNode(xWriter, "time", XMLMethods.WriteXMLDate(Me.TimeStamp))
