@@ -65,7 +65,8 @@ Public Class TTGradeEntry
                         _parent._deviceLookup.Add(_assignedDevice, Me)
                     Else
                         ' If the device is already keyed, the lookup is repointed to this entry.
-                        ' The other entry's own _assignedDevice is left unchanged.
+                        ' The other entry's own _assignedDevice is cleared.
+                        _parent._deviceLookup(_assignedDevice)._assignedDevice = String.Empty
                         _parent._deviceLookup(_assignedDevice) = Me
                         value = String.Empty
                     End If
@@ -482,16 +483,16 @@ Public Class TTGradeEntry
     ''' element.
     ''' </summary>
     Public Sub Load(srData As XmlReader)
-        ' An empty element carries no children to read. It is skipped before its participantid
+        ' GetAttribute returns Nothing when the attribute is absent, and the IsNullOrEmpty checks
+        ' elsewhere accept that.
+        _participantID = srData.GetAttribute("participantid")
+
+        ' An empty element carries no children to read. It is skipped after its participantid
         ' attribute is read.
         If srData.IsEmptyElement Then
             srData.Read()
             Exit Sub
         End If
-
-        ' GetAttribute returns Nothing when the attribute is absent, and the IsNullOrEmpty checks
-        ' elsewhere accept that.
-        _participantID = srData.GetAttribute("participantid")
 
         srData.Read()
 
