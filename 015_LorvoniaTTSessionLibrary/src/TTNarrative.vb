@@ -103,7 +103,7 @@ Public Class TTNarrative
       htmlText.Append("<span style='font-family: " & _session.Template.QuestionFont & ";")
       htmlText.Append(" font-size: " & _session.Template.QuestionFontSize & "px;'>")
     End If
-    If Not html Is Nothing Then
+    If Not String.IsNullOrEmpty(html) Then
       htmlText.Append(html)
     ElseIf Not text Is Nothing Then
       htmlText.Append(text)
