@@ -87,6 +87,8 @@ Public Class TTParticipant
             Dim iRight As Integer = 0
             Dim resp As TTResponse
 
+            If _responder Is Nothing Then Return 0
+
             For Each resp In Responses
                 ' Only graded, correct responses count, whichever question set they belong to.
                 If resp.Question.IsGraded AndAlso resp.State = TTValueType.Correct Then
@@ -963,7 +965,7 @@ Public Class TTParticipant
         Set(ByVal Value As String)
             REM if there was a previous ID, remove it from the lookup table
             If _id <> String.Empty Then
-                If Parent._participantIDLookup.ContainsKey(_id) Then
+                If Parent._participantIDLookup.ContainsKey(_id) AndAlso Parent._participantIDLookup(_id) Is Me Then
                     Parent._participantIDLookup.Remove(_id)
                 End If
             End If
@@ -994,7 +996,7 @@ Public Class TTParticipant
         ' lookup.
         Userinfo = ""
 
-        If Not _id Is Nothing AndAlso Parent._participantIDLookup.ContainsKey(_id) Then
+        If Not _id Is Nothing AndAlso Parent._participantIDLookup.ContainsKey(_id) AndAlso Parent._participantIDLookup(_id) Is Me Then
             Parent._participantIDLookup.Remove(_id)
         End If
 
