@@ -368,13 +368,16 @@ Public Class TTParticipantList
         ' Elements other than participantlist are skipped with ReadOuterXml, which consumes
         ' their whole subtree. A participantlist nested inside another element is therefore
         ' never reached.
-        While Not xReader.Name = "participantlist"
+        While Not xReader.Name = "participantlist" AndAlso Not xReader.EOF
             If (xReader.NodeType = XmlNodeType.Element) Then
                 xReader.ReadOuterXml()
             Else
                 xReader.Read()
             End If
         End While
+        If xReader.EOF Then
+            Return False
+        End If
         Return Load(xReader, "participantlist")
     End Function
     Public Function Load(srData As XmlReader, Optional sNodeName As String = "participantlist") As Boolean
@@ -384,66 +387,72 @@ Public Class TTParticipantList
         _autoList = False
 
         PublicMethods.SetCultureInfo()
+        Try
 
-        'Get the list header
-        While Not srData.Name = sNodeName
+            'Get the list header
+            While Not srData.Name = sNodeName AndAlso Not srData.EOF
+                srData.Read()
+            End While
+            If srData.EOF Then
+                Return False
+            End If
+
+            ' An empty root element yields False and loads nothing.
+            If srData.IsEmptyElement Then
+                srData.Read()
+                Return False
+            End If
+
+            ' GUID is a Guid structure, so Nothing here means Guid.Empty. A file without a guid
+            ' element leaves the list with an empty GUID, and Save then writes no guid element.
+            GUID = Nothing
+
+            'load the list header information
             srData.Read()
-        End While
+            While Not (srData.NodeType = XmlNodeType.EndElement AndAlso srData.Name = sNodeName)
+                Select Case srData.Name
+                    Case "ttxmlversion"
+                        OriginalVersion = ReadXMLString(srData)
+                    Case "auto"
+                        _autoList = ReadXMLBoolean(srData)
+                        ' Auto and anonymous lists carry no GUID. Clearing here also discards a
+                        ' guid element read earlier in the same file.
+                        GUID = Nothing
+                    Case "anonymous"
+                        _anonymousList = ReadXMLBoolean(srData)
+                        GUID = Nothing
+                    Case "guid"
+                        Dim sGUID As String = ReadXMLString(srData)
+                        If sGUID <> String.Empty Then
+                            GUID = New Guid(sGUID)
+                        End If
+                    Case "name"
+                        Name = ReadXMLString(srData)
+                    Case "created"
+                        CreationDate = ReadXMLDate(srData)
+                    Case "modified"
+                        ModifiedDate = ReadXMLDate(srData)
+                    Case "headers"
+                        LoadHeaders(srData)
+                    Case "lmssource"
+                        LMSSource = ReadXMLString(srData)
+                    Case "lmsurl"
+                        _lmsurl = ReadXMLString(srData)
+                    Case "participants"
+                        LoadParticipants(srData)
+                    Case Else
+                        ' Unknown elements are skipped whole, so files carrying extra elements
+                        ' still load.
+                        DestroyUnknownNode(srData)
+                End Select
 
-        ' An empty root element yields False and loads nothing.
-        If srData.IsEmptyElement Then
+                EatWhiteSpace(srData)
+
+            End While
             srData.Read()
-            Return False
-        End If
-
-        ' GUID is a Guid structure, so Nothing here means Guid.Empty. A file without a guid
-        ' element leaves the list with an empty GUID, and Save then writes no guid element.
-        GUID = Nothing
-
-        'load the list header information
-        srData.Read()
-        While Not (srData.NodeType = XmlNodeType.EndElement AndAlso srData.Name = sNodeName)
-            Select Case srData.Name
-                Case "ttxmlversion"
-                    OriginalVersion = ReadXMLString(srData)
-                Case "auto"
-                    _autoList = ReadXMLBoolean(srData)
-                    ' Auto and anonymous lists carry no GUID. Clearing here also discards a
-                    ' guid element read earlier in the same file.
-                    GUID = Nothing
-                Case "anonymous"
-                    _anonymousList = ReadXMLBoolean(srData)
-                    GUID = Nothing
-                Case "guid"
-                    Dim sGUID As String = ReadXMLString(srData)
-                    If sGUID <> String.Empty Then
-                        GUID = New Guid(sGUID)
-                    End If
-                Case "name"
-                    Name = ReadXMLString(srData)
-                Case "created"
-                    CreationDate = ReadXMLDate(srData)
-                Case "modified"
-                    ModifiedDate = ReadXMLDate(srData)
-                Case "headers"
-                    LoadHeaders(srData)
-                Case "lmssource"
-                    LMSSource = ReadXMLString(srData)
-                Case "lmsurl"
-                    _lmsurl = ReadXMLString(srData)
-                Case "participants"
-                    LoadParticipants(srData)
-                Case Else
-                    ' Unknown elements are skipped whole, so files carrying extra elements
-                    ' still load.
-                    DestroyUnknownNode(srData)
-            End Select
-
-            EatWhiteSpace(srData)
-
-        End While
-        srData.Read()
-        PublicMethods.RestoreCultureInfo()
+            Finally
+                PublicMethods.RestoreCultureInfo()
+        End Try
 
         ' Only auto and anonymous lists may lack a name. The check runs after
         ' RestoreCultureInfo, so throwing here leaves the culture restored.
@@ -454,7 +463,7 @@ Public Class TTParticipantList
         Return True
     End Function
     Private Sub LoadHeader(srData As XmlReader, headerName As String)
-        Dim th As TTParticipantHeader = AddHeader(headerName)
+        Dim th As TTParticipantHeader = If(AddHeader(headerName), Header(headerName))
 
         ' Missing attributes leave the header's defaults. SaveHeader writes them only when
         ' true.
@@ -743,6 +752,7 @@ Public Class TTParticipantList
             ' Anonymous lists end here, so their dates, headers and participants are not
             ' written.
             xWriter.WriteEndElement()
+            PublicMethods.RestoreCultureInfo()
             Exit Sub
         Else
             ' Guid.Empty counts as Nothing, so a list whose GUID was cleared by Load writes no
@@ -1297,8 +1307,11 @@ Public Class TTParticipantList
             Next
 
 
-            ' Reached only when no header is a group; a session is required here because
-            ' _session is not checked.
+            ' Reached only when no header is a group; without a session there are no
+            ' questions to check.
+            If _session Is Nothing Then
+                Return False
+            End If
             For iLoop As Integer = 0 To _session.QuestionCount - 1
                 If _session.Question(iLoop).GroupAssignment Then
                     Return True
