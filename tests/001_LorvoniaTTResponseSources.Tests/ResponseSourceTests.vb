@@ -151,6 +151,13 @@ Public Class ResponseSourceTests
     End Sub
 
     <Fact>
+    Public Sub LanguageMapsDecodeTheLastByteAsTheBaseMapDoes()
+        For Each lang In {"CZECH-CZ", "FRENCH-FR", "GERMAN-DE", "PORTUGUESE-BR", "SPANISH-ES"}
+            Assert.Equal(" ", DeviceLanguage.BuildString({255}, DeviceLanguage.GetXRMap(lang), 0, 1))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub ReceiverWithoutAValidLicenceIsReportedAndLeftOut()
         Dim errors As New List(Of String)
         Dim handler As TTResponseSource.ErrorMessageEventHandler = Sub(code As TTResponseSourceCodes, data As String, ByRef response As String) errors.Add(code.ToString() & "|" & data)
