@@ -105,4 +105,30 @@ Public Class NetworkTests
             pw.AcceptData = False
         End Try
     End Sub
+
+    <Fact>
+    Public Sub PresenterWareListenerTakesACommandThatStartsWithAnXmlDeclaration()
+        Dim pw = _rs.PresenterWare
+        Dim moved As New ManualResetEventSlim()
+        AddHandler pw.MoveForward, Sub() moved.Set()
+        pw.LocalPort = SourceFixture.FreePort()
+        pw.AcceptData = True
+        Try
+            Using client As New TcpClient()
+                Dim deadline = Date.Now.AddSeconds(5)
+                Do
+                    Try
+                        client.Connect(IPAddress.Loopback, pw.LocalPort)
+                    Catch ex As SocketException When Date.Now < deadline
+                        Thread.Sleep(50)
+                    End Try
+                Loop Until client.Connected
+                Dim command = Encoding.ASCII.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><moveforward />")
+                client.GetStream().Write(command, 0, command.Length)
+                Assert.True(moved.Wait(5000))
+            End Using
+        Finally
+            pw.AcceptData = False
+        End Try
+    End Sub
 End Class
