@@ -175,6 +175,37 @@ Public Class ShowbarTests
     End Sub
 
     <Fact>
+    Public Sub ResponseGrid_ClosedByTheUser_OpensAgainFromItsButton()
+        Using addin As New AddIn(fx)
+            Dim slide = ShowPollingSlide(addin, 1)
+            addin.Send(ClientMessages.ClientMessage_StartPolling, "Question", QuestionXml(slide, "Red", "Blue"), "SlideIndex", "1")
+            Assert.NotNull(addin.WaitFor(ServerMessages.Slide_ClosePollingPP))
+            Click(Function(bar) bar.tsbResponseGrid)
+            Assert.True(Shown(Function() PPTAddInShowbar.ResponseGrids.m_oGrid))
+            fx.OnUi(Function()
+                        PPTAddInShowbar.ResponseGrids.m_oGrid.Close()
+                        Return True
+                    End Function)
+            Click(Function(bar) bar.tsbResponseGrid)
+            Assert.True(Shown(Function() PPTAddInShowbar.ResponseGrids.m_oGrid))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TwelveResults_AreShownOnTwoPagesOfSix()
+        Using addin As New AddIn(fx)
+            ShowPollingSlide(addin, 1)
+            Dim results = New TTResults().GenerateResultsFor(Enumerable.Range(1, 12).Select(Function(i) "Word " & i).ToArray(), False)
+            Dim label = fx.OnUi(Function()
+                                    Dim bar = PPTAddInShowbar.ControlModule.m_ofrmMain
+                                    bar.SetPagedResults(New TTSession(TTSessionType.DraleZa).AddQuestion(TTQuestionType.ShortAnswer), results, 0)
+                                    Return bar.lblPage.Text
+                                End Function)
+            Assert.Equal("1 of 2", label)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnonymousButton_MakesThePolledQuestionAnonymous_AndTellsTheAddIn()
         Using addin As New AddIn(fx)
             Dim slide = ShowPollingSlide(addin, 1)
