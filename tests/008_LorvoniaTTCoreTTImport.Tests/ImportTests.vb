@@ -234,6 +234,7 @@ Public Class ImportTests
     <Theory>
     <InlineData("<other/>", "The file could not be read as a question list.")>
     <InlineData("<examview><question-bank-names><question-bank bank-id='1'/></question-bank-names></examview>", "The file holds no questions.")>
+    <InlineData("<examview><question-bank-names><question-bank bank-id='1'/></question-bank-names><question type='cr'><text>Explain.</text></question></examview>", "The file holds no questions.")>
     <InlineData("<examview><question-bank-names><question-bank bank-id='1'/></question-bank-names><question type='mc'><text>x</text></question></examview>", "The file holds a question without choices, which cannot be imported.")>
     Public Sub DatawiseXmlRejectsWithMessage(sXml As String, sMessage As String)
         Dim oImport As New TTImportXML()
