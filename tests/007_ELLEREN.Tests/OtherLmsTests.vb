@@ -29,6 +29,38 @@ Public Class OtherLmsTests
     End Sub
 
     <Fact>
+    Public Sub AngelPasswordWithMarkupSignsInAndImports()
+        Teacher.Password = "p&w<ann>"
+        Dim form As New frmLMS(frmLMS.LMSActionType.Download, New Settings())
+        Run(form, Once(Function() True, Sub()
+                                            SignInForm(form, "Angel", "ann", "p&w<ann>")
+                                            ImportAll(form)
+                                        End Sub))
+        Dim course As TTCourse = Imported("Biology")
+        Assert.Equal({"Berg", "Cole"}, course.MasterList.Participants.Select(Function(p) p.LastName).OrderBy(Function(n) n))
+    End Sub
+
+    <Fact>
+    Public Sub AngelSendsASessionWhoseNameHasAnAmpersand()
+        Dim course As TTCourse = LinkedCourse()
+        GradedSession(course, "Quiz & Review", "B2=1", "C3=2")
+        Dim form As New frmLMS(frmLMS.LMSActionType.UploadGrades, course, New Settings())
+        Run(form,
+            Once(Function() True, Sub() SignInForm(form, "Angel", "ann", "pw-ann")),
+            Once(Function() Find(Of CheckedListBox)(form, "chklstboxexportsession").Items.Count > 0,
+                 Sub()
+                     Dim list = Find(Of CheckedListBox)(form, "chklstboxexportsession")
+                     list.SetItemChecked(0, True)
+                     list.SelectedIndex = 0
+                     Click(form, "btnUpdateParticipant")
+                     Click(form, "btnExportSession")
+                 End Sub))
+        Dim quiz As LMSServers.LMSServer.Column = LmsCourse.Columns.Single()
+        Assert.Equal("Quiz & Review", quiz.Name)
+        Assert.Equal({"2=10", "3=0"}, quiz.Scores.Select(Function(s) s.Key & "=" & s.Value))
+    End Sub
+
+    <Fact>
     Public Sub BrightspaceWithoutBrowserSignInFallsBackToThePassword()
         Dim form As New frmLMS(frmLMS.LMSActionType.Download, New Settings())
         Run(form, Once(Function() True, Sub()
