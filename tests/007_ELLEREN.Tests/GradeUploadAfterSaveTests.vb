@@ -85,4 +85,20 @@ Public Class GradeUploadAfterSaveTests
         Assert.Equal({"t2"}, Lms.Gradebook.Single().Value("grades").Select(Function(g) CStr(g("turningId"))))
     End Sub
 
+    <Fact>
+    Public Sub AFailedTotalUploadKeepsItsColumnForTheNextTry()
+        Dim course As TTCourse = LinkedCourse()
+        GradedSession(course, "Quiz 1", "B2=1", "C3=2")
+        Assert.True(TurningGradeUpload.SilentTotalUpload(course, GradebookServer.TotalColumnEnum.Points))
+        Dim columnId As String = course.LMSProperty("points")
+        GradedSession(course, "Quiz 2", "B2=1", "C3=1")
+        TTConfig.GradebookUrl = Lms.Url & "/no-gradebook"
+
+        Assert.True(TurningGradeUpload.SilentTotalUpload(course, GradebookServer.TotalColumnEnum.Points))
+
+        Assert.NotNull(columnId)
+        Assert.Equal(columnId, course.LMSProperty("points"))
+        Assert.True(course.Info.TotalColumnRequiresUpload(GradebookServer.TotalColumnEnum.Points))
+    End Sub
+
 End Class
