@@ -261,4 +261,53 @@ Public Class ResponseWareServerTests
         Assert.Equal(ResponseWareSelfPaced.TestStatus.Ended, selfPaced.TestState)
     End Sub
 
+    <Fact>
+    Public Sub RejectedTestsLeaveNoContentForTheNextUpload()
+        Dim selfPaced As ResponseWareSelfPaced = _server
+        Dim session As StandInServer.Session = StartSession()
+        Dim tooLarge As New RWTestDefinition With {.name = "Big", .guid = "T0"}
+        tooLarge.AddQuestion(New RWMultipleChoiceQuestion With {.guid = "G0", .questionGuid = "Q0", .questionText = "Which?", .html = New String("x"c, 1048577)})
+        Dim test As New RWTestDefinition With {.name = "Quiz", .guid = "T1"}
+        test.AddQuestion(New RWMultipleChoiceQuestion With {.guid = "G1", .questionGuid = "Q1", .questionText = "Which?", .html = New String("x"c, 5000)})
+
+        Assert.True(selfPaced.PrepareTest("Quiz", Nothing, Nothing).Success)
+        selfPaced.UploadTests(New List(Of RWTestDefinition) From {tooLarge})
+        Assert.Equal(ResponseWareSelfPaced.TestUploadStatus.QuestionsTooLarge, selfPaced.TestUpload)
+        selfPaced.UploadTests(New List(Of RWTestDefinition) From {test})
+        Assert.True(WaitFor(Function() selfPaced.ReadyToStart))
+        Assert.Equal(1, selfPaced.TotalContentUploads)
+        Assert.Equal(1, session.ContentUploads)
+    End Sub
+
+    ' As after a restart of the program: the server still runs the self-paced test that the program then reclaims.
+    <Fact>
+    Public Sub SelfPacedRecoveryFailsWhenTheTestsCannotBeRebuilt()
+        Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
+        Dim session As New StandInServer.Session With {.Id = "654321", .Owner = _instructor, .State = "SELF_PACED_POLLING"}
+        session.Versions.Add(Newtonsoft.Json.Linq.JObject.Parse("{""guid"": ""T1"", ""versionId"": ""V1"", ""ids"": [""V1Q1""]}"))
+        _standIn.Sessions(session.Id) = session
+        Dim selfPaced As ResponseWareSelfPaced = _server
+        ' The program restores its state but reports that it cannot rebuild the tests.
+        Dim verifyState As ResponseWareSelfPaced.VerifyStateEventHandler = Sub(ByRef result As ResponseWareSelfPaced.RecoveryResult) result = ResponseWareSelfPaced.RecoveryResult.Success
+        Dim buildTests As ResponseWareSelfPaced.BuildTestsEventHandler =
+            Sub(tests As List(Of RWTestDefinition), ByRef result As ResponseWareSelfPaced.RecoveryResult)
+                Dim test As New RWTestDefinition With {.name = "Quiz", .guid = "T1"}
+                test.AddQuestion(New RWMultipleChoiceQuestion With {.guid = "G1", .questionGuid = "Q1", .questionText = "Which?"})
+                tests.Add(test)
+                result = ResponseWareSelfPaced.RecoveryResult.DoesNotMatch
+            End Sub
+        AddHandler selfPaced.VerifyState, verifyState
+        AddHandler selfPaced.BuildTests, buildTests
+        Try
+            Assert.True(_server.GetActiveSessions().Success)
+            Dim result As ResponseWareResult = _server.ReconnectSession(session.Id, _server.ActiveSessions.Find(Function(s) s.id = session.Id).webSocketUrl)
+            Assert.False(result.Success)
+            Assert.Equal(CType(ErrorCodes.SELF_PACED_SESSION + ResponseWareSelfPaced.RecoveryResult.DoesNotMatch, ErrorCodes), result.Failure)
+            Assert.False(_server.IsConnected)
+        Finally
+            RemoveHandler selfPaced.VerifyState, verifyState
+            RemoveHandler selfPaced.BuildTests, buildTests
+        End Try
+    End Sub
+
 End Class
