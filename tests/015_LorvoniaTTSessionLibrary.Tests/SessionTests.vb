@@ -158,6 +158,25 @@ Public Class SessionTests
     End Sub
 
     <Fact>
+    Public Sub ContinuousRatingTagsSurviveReload()
+        Dim s As New TTSession(TTSessionType.DraleZa)
+        Dim m = DirectCast(s.AddQuestion(TTQuestionType.M2M), M2MQuestion)
+        m.AddTag("Intro", 12)
+        m.FindTag("Intro").Description = "Opening"
+
+        Dim tag = Assert.Single(DirectCast(Reload(s).Question(0), M2MQuestion).Tags)
+
+        Assert.Equal("Intro", tag.Name)
+        Assert.Equal(12, tag.Period)
+        Assert.Equal("Opening", tag.Description)
+    End Sub
+
+    <Fact>
+    Public Sub NarrativeCleanUpKeepsTextWithAnUnclosedAngleBracket()
+        Assert.Equal("<p>Score</p> x < y", HTMLUtilities.HtmlCleanUp("<p>Score</p> x < y", "", False, False))
+    End Sub
+
+    <Fact>
     Public Sub ParticipantListLoadsSavesAndAssignsDevices()
         Dim pl = NamedList("P1:Ann:Lee:AA11", "P2:Bob:Ray:")
         Dim team = pl.AddGroupHeader("Team", True)
@@ -193,6 +212,11 @@ Public Class SessionTests
         Assert.True(bob.UnassignDeviceID())
         Assert.Null(back.Participants("AA11"))
         Assert.Equal(2, back.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ListedParticipantWithoutResponderHasNoCorrectAnswers()
+        Assert.Equal(0, NamedList("P1:Ann:Lee:AA11").FindParticipantByID("P1").TotalCorrect)
     End Sub
 
     <Fact>
@@ -274,6 +298,22 @@ Public Class SessionTests
         Assert.Equal(2, back.UpdateableScores)
         Assert.Equal({"week1"}, back.Tags.ToArray())
         Assert.False(back.IsDirty)
+    End Sub
+
+    <Fact>
+    Public Sub GradeEntryWithoutDeviceKeepsItsParticipant()
+        Dim s As New TTSession(TTSessionType.DraleZa)
+        s.ApplyParticipantList(NamedList("P1:Ann:Lee:A1", "P4:Dan:Kim:"))
+        Dim meta As New TTSessionMetaData
+        meta.Update(s)
+        Assert.NotNull(meta.GradeEntry("P4"))
+        Dim ms = meta.Save()
+        ms.Position = 0
+        Dim back As New TTSessionMetaData
+        Assert.True(back.LoadFile(ms))
+
+        Assert.Equal(2, back.GradeEntryCount)
+        Assert.Equal("", back.GradeEntry("P4").AssignedDevice)
     End Sub
 
     <Fact>
