@@ -84,6 +84,20 @@ Public Class DraleZaTests
     End Sub
 
     <Fact>
+    Public Sub ConnectionSettings_RestoreDefaults_ResetsTheStoredRemotePollPorts()
+        Using oDialog As New frmSettings
+            oDialog.Show()
+            oDialog.SelectedSection = frmSettings.SettingSection.CONNECTIONS
+            ' As when ports were typed earlier (their boxes store them on losing focus).
+            Common.g_oSettings.RemotePollPort = 3000
+            Common.g_oSettings.RemotePollMonitorPort = 3001
+            oDialog.pnlMain.Controls.OfType(Of TTConnectionSettings).Single().RestoreDefaults()
+            Assert.Equal(2048, Common.g_oSettings.RemotePollPort)
+            Assert.Equal(2049, Common.g_oSettings.RemotePollMonitorPort)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SettingsDialog_EverySectionsControlsCanBeReached()
         Using oDialog As New frmSettings
             oDialog.Show()
@@ -140,6 +154,48 @@ Public Class DraleZaTests
         Assert.Contains("<img alt='equation'", sResult)
         Dim oPng As String = Directory.GetFiles(Path.Combine(_dir, "images"), "*.png").Single()
         Assert.Equal({&H89, &H50, &H4E, &H47}, File.ReadAllBytes(oPng).Take(4).Select(Function(b) CInt(b)).ToArray())
+    End Sub
+
+    ''' <summary>An editor made without its browser, as above, holding oQuestion.</summary>
+    Private Shared Function EditorFor(ByVal oQuestion As ITTQuestion) As TTHTMLEditor
+        Dim oEditor As TTHTMLEditor = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(TTHTMLEditor)), TTHTMLEditor)
+        GetType(TTHTMLEditor).GetField("_question", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(oEditor, oQuestion)
+        Return oEditor
+    End Function
+
+    <Fact>
+    Public Sub HtmlEditor_MoveAnswer_TellsTheAnswersChanged()
+        Dim oSession As New TTSession(TTSessionType.QuestionList)
+        Dim oQuestion As MultiChoiceQuestion = CType(oSession.AddQuestion(TTQuestionType.SingleResponse), MultiChoiceQuestion)
+        Dim oRed As TTAnswer = oQuestion.AddAnswer("Red")
+        oQuestion.AddAnswer("Blue")
+        Dim oEditor As TTHTMLEditor = EditorFor(oQuestion)
+        Dim nChanged As Integer = 0
+        AddHandler oEditor.AnswersChanged, Sub() nChanged += 1
+        GetType(TTHTMLEditor).GetMethod("MoveAnswer", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oEditor, {oRed.ID.ToString(), 1})
+        Assert.Equal("Blue", oQuestion.Answers(0).Text)
+        Assert.Equal(1, nChanged)
+    End Sub
+
+    <Fact>
+    Public Sub HtmlEditor_PlainText_KeepsApostrophes()
+        Dim oStrip As MethodInfo = GetType(TTHTMLEditor).GetMethod("StripHTML", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Assert.Equal("It's blue", CStr(oStrip.Invoke(EditorFor(Nothing), {"<p>It&apos;s blue</p>"})))
+    End Sub
+
+    <Fact>
+    Public Sub LegacySession_ScreenshotsComeAlong()
+        Dim sSource As String = Path.Combine(_dir, "tpz")
+        Directory.CreateDirectory(Path.Combine(sSource, "Screenshots"))
+        File.WriteAllText(Path.Combine(sSource, "TPSession.xml"),
+            "<session id='6F9619FF-8B86-D011-B42D-00C04FC964FF' xmlversion='3' name='Week 1' application='TurningPoint' tpversion='4.2' simulated='false'>" &
+            "<questions><question type='Q' slideid='A1B2C3D4-0000-0000-0000-000000000001'><text>2 + 2?</text>" &
+            "<answers><answer value='incorrect'><text>3</text></answer><answer value='correct'><text>4</text></answer></answers></question></questions></session>")
+        File.WriteAllBytes(Path.Combine(sSource, "Screenshots", "A1B2C3D4000000000000000000000001.jpg"), {&HFF, &HD8, &HFF})
+        Dim sFile As String = Path.Combine(_dir, "Week 1.tpz")
+        IO.Compression.ZipFile.CreateFromDirectory(sSource, sFile)
+        Dim oSession As TTSession = DraleZa.FileIO.LoadSession(sFile, Repository.WorkingSessionPath)
+        Assert.True(oSession.ContainsScreenshots(oSession.Questions(0)))
     End Sub
     <Fact>
     Public Sub ResultsManager_GridHasParticipantsAndSessions()
