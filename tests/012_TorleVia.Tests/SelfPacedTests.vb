@@ -181,4 +181,23 @@ Public Class SelfPacedTests
             fx.Finish()
         End Try
     End Sub
+    <Fact>
+    Public Sub SortedGrid_StatusTooltipLandsOnTheSubmittersRow()
+        Dim form = fx.Start(SelfPacedFixture.QuestionList("Quiz9", "A"))
+        Try
+            Dim k1 As New Keypad(fx, "100061"), k2 As New Keypad(fx, "100062")
+            OpenTest(form, k1, k2)
+            ' The user sorts the grid by device ID, highest first: k2's row now shows above k1's.
+            fx.OnUi(Sub() form.dgvParticipants.Sort(form.dgvParticipants.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DataPropertyName = "DeviceID"),
+                                                    System.ComponentModel.ListSortDirection.Descending))
+            k1.Submit("1")
+            WaitSubmitted(k1)
+            Dim tip = Function(id As String) fx.OnUi(Function() form.dgvParticipants.Rows.Cast(Of DataGridViewRow).Single(
+                Function(r) CStr(CType(r.DataBoundItem, DataRowView)("DeviceId")) = id).Cells(5).ToolTipText)
+            Assert.True(SelfPacedFixture.WaitUntil(Function() tip(k1.Id) = TorleVia.My.Resources.Localization.TestReceived), "k1's row says received")
+            Assert.NotEqual(TorleVia.My.Resources.Localization.TestReceived, tip(k2.Id))
+        Finally
+            fx.Finish()
+        End Try
+    End Sub
 End Class
