@@ -197,4 +197,28 @@ Public Class IntegrationTests
             End Try
         End Using
     End Sub
+    <Fact>
+    Public Sub Igor_AssessmentsFailToLoadForANewTerm_TheEarlierAssessmentIsNotLeftReady()
+        Using lms = IgorServer()
+            lms.IgorDistricts(0).Terms.Add("Spring 2025")
+            Dim form = fx.Start(SelfPacedFixture.QuestionList("Quiz10", "A"))
+            Try
+                ' Two terms: the user picks Fall 2024, whose one assessment is selected and ready to import.
+                Dim dlg = SignIn(form, "IGOR", lms)
+                Perform(dlg, dlg.rdoSelectAssessment)
+                Dim cboTerm = dlg.IgorImportControl.cboTerm
+                Assert.True(SelfPacedFixture.WaitUntil(Function() fx.OnUi(Function() cboTerm.Items.Count) = 3), "terms listed")
+                fx.OnUi(Sub() cboTerm.SelectedIndex = 1)
+                Assert.True(fx.OnUi(Function() dlg.btnIgorImport.Enabled))
+                ' The server goes away; the assessments of Spring 2025 cannot be loaded.
+                lms.Dispose()
+                fx.Later(Sub() cboTerm.SelectedIndex = 2)
+                Assert.Equal("Error Loading Data", fx.AnswerMessage("OK"))
+                Assert.True(SelfPacedFixture.WaitUntil(Function() fx.OnUi(Function() Not dlg.btnIgorImport.Enabled AndAlso cboTerm.SelectedIndex = 2)), "import not ready")
+                CloseLeftOpen(dlg)
+            Finally
+                fx.Finish()
+            End Try
+        End Using
+    End Sub
 End Class
