@@ -124,8 +124,8 @@ Public Class NumericResponseQuestion
         If (_responses.ContainsKey(deviceID)) Then
             'Handle change of answer
             If (FirstResponseOnly) Then
-                'Record this response in the response history, but don't use it
-                'or change existing response.
+                'Drop this response: it is not recorded in the response history and
+                'doesn't change the existing response.
                 AddResponse = Nothing
             Else
                 ' The history entry is recorded even when the answer is empty or is later rejected
