@@ -134,7 +134,7 @@ Module QuestionListImports
                         CYVIRO.TTMsgBox.ShowForm(Common.DisplayString(My.Resources.Localization.InvalidQTIFile, "QTI"), MsgBoxStyle.OkOnly, My.Resources.Localization.QuestionListImport, Nothing, "OK")
                         Return Nothing
                     End If
-                Case ".doc", ".docx"
+                Case ".doc", ".docx", ".docm"
                     filename = filename
                 Case Else
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.InvalidContentFile, MsgBoxStyle.OkOnly, My.Resources.Localization.QuestionListImport, Nothing, "OK")
@@ -210,7 +210,11 @@ Module QuestionListImports
     Private Function UnzipFile(ByVal filename As String, ByVal workingPath As String) As Boolean
         Dim objZip As New ZipFile
         objZip = ZipFile.Read(filename)
-        objZip.ExtractAll(workingPath)
+        Try
+            objZip.ExtractAll(workingPath)
+        Finally
+            objZip.Dispose()
+        End Try
         Return True
     End Function
 

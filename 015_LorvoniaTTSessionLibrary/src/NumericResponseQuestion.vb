@@ -124,8 +124,8 @@ Public Class NumericResponseQuestion
         If (_responses.ContainsKey(deviceID)) Then
             'Handle change of answer
             If (FirstResponseOnly) Then
-                'Record this response in the response history, but don't use it
-                'or change existing response.
+                'Drop this response: it is not recorded in the response history and
+                'doesn't change the existing response.
                 AddResponse = Nothing
             Else
                 ' The history entry is recorded even when the answer is empty or is later rejected
@@ -419,10 +419,9 @@ Public Class NumericResponseQuestion
             End If
         Next
 
-        ' Calculate the basic statistics
-        oResult.Mean = dblMeanSum / dblTotalResponses
-        ' With no valid responses the mean above is 0 / 0, which gives NaN for Double rather than
-        ' an error.
+        ' Calculate the basic statistics. With no valid responses the mean stays 0, as the
+        ' variance below does.
+        If dblTotalResponses <> 0 Then oResult.Mean = dblMeanSum / dblTotalResponses
         dblMeanSum = 0
 
         ' calculate the median and the standard deviation

@@ -245,9 +245,8 @@ Public Class PriorityRankingQuestion
 
         _highestResponse = -1
 
-        ' With no weighted points this is 0/0 in Double arithmetic, which gives NaN rather than an
-        ' exception.
-        oResults.Mean = dResponseVariance / iTotalPoints
+        ' With no weighted points the mean stays 0, as the variance below does.
+        If iTotalPoints <> 0 Then oResults.Mean = dResponseVariance / iTotalPoints
         dResponseVariance = 0
 
         ' need to calc weighted responses in i
@@ -259,7 +258,7 @@ Public Class PriorityRankingQuestion
             Else
                 r = New TTResult(CStr(i), GetBullet(i), 0)
             End If
-            r.ValueType = _answers(i).ValueType
+            If Answers IsNot Nothing AndAlso _answers.Count > i Then r.ValueType = _answers(i).ValueType
             ' This maps bullet index i to the response number used in the sums. With NUMERIC_ZERO
             ' it is i itself; otherwise it is i + 1, so the tenth bullet reads slot 10.
             If Me.BulletStyle = TTBulletStyle.NUMERIC_ZERO Then
