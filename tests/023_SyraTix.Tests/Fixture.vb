@@ -209,6 +209,14 @@ Public MustInherit Class BarTestBase
         Return Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
     End Function
 
+    ''' <summary>
+    ''' True once the bar's Load has run to its end, where it sets the poll button's tip. Load pumps messages
+    ''' (ToggleShowbarInformation calls DoEvents) while the bar is already visible, so this timer can tick inside it.
+    ''' </summary>
+    Private Shared Function Loaded() As Boolean
+        Return Bar.ToolTip1.GetToolTip(Bar.btnPoll) <> ""
+    End Function
+
     Protected Shared ReadOnly Property Bar As frmMainAnyWhere
         Get
             Return AnywhereObject.MainForm
@@ -264,7 +272,7 @@ Public MustInherit Class BarTestBase
                                                 If AnywhereObject IsNot Nothing AndAlso Bar IsNot Nothing Then Bar.Close()
                                             End Sub
                     closer.Start()
-                ElseIf (busy = 0 OrElse Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Modal AndAlso f.Visible)) AndAlso index < all.Count AndAlso AnywhereObject IsNot Nothing AndAlso Bar IsNot Nothing AndAlso Bar.Visible AndAlso all(index).Cond() Then
+                ElseIf (busy = 0 OrElse Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Modal AndAlso f.Visible)) AndAlso index < all.Count AndAlso AnywhereObject IsNot Nothing AndAlso Bar IsNot Nothing AndAlso Bar.Visible AndAlso Loaded() AndAlso all(index).Cond() Then
                     ' The action runs from a timer of its own, so this one keeps ticking inside the dialogs it opens.
                     Dim act As Action = all(index).Act
                     index += 1
