@@ -206,7 +206,7 @@ Partial Public Class frmLMS
 									Else
 										loadImage.Visible = False
 									End If
-									Finally
+								Finally
 									If strm IsNot Nothing Then strm.Close()
 									res.Close()
 								End Try

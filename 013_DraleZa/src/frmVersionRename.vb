@@ -47,8 +47,8 @@ Public Class frmVersionRename
                 Next
                 If bChanged Then questionList.MakeDirty()
             End If
-            Finally
-                oWnd.Dispose()
+        Finally
+            oWnd.Dispose()
         End Try
 
     End Sub

@@ -450,8 +450,8 @@ Public Class TTParticipantList
 
             End While
             srData.Read()
-            Finally
-                PublicMethods.RestoreCultureInfo()
+        Finally
+            PublicMethods.RestoreCultureInfo()
         End Try
 
         ' Only auto and anonymous lists may lack a name. The check runs after

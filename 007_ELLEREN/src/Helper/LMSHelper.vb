@@ -165,8 +165,8 @@ Namespace Helper
                         End While
                     End While
                     Return session
-                    Finally
-                        XmlReader.Close()
+                Finally
+                    XmlReader.Close()
                 End Try
             Else
                 Return Nothing

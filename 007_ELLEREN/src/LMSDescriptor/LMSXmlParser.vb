@@ -99,8 +99,8 @@ Namespace LMSDescriptor
                     End If
                 End While
                 Return LmsArrayList
-                Finally
-                    XmlReader.Close()
+            Finally
+                XmlReader.Close()
             End Try
         End Function
     End Class
