@@ -539,7 +539,7 @@ Public Class frmProgressMonitor
             '           to respond to all Queued UI events from previous operations in a timely manner.
             Application.DoEvents()
         Catch ex As Exception
-            System.Diagnostics.Trace.TraceError(ex.ToString())
+            Repository.TTLog.LogMessage(Repository.TTLog.LogEventType.ErrorType, "oUpdateTimer_Tick", ex.ToString())
         End Try
     End Sub
 
