@@ -216,8 +216,8 @@ Public Module HTMLUtilities
                                         imageTooLarge = True
 
                                     End If
-                                    Finally
-                                        tempBitmapFile.Dispose()
+                                Finally
+                                    tempBitmapFile.Dispose()
                                 End Try
                             End If
                         Else
@@ -547,7 +547,7 @@ Public Module HTMLUtilities
                 value = Properties.Item(key)
                 pos = value.IndexOf("px", 0, StringComparison.CurrentCultureIgnoreCase)
                 If pos > 0 Then
-                    value = (Double.Parse(value.Substring(0, pos), System.Globalization.CultureInfo.InvariantCulture) / 12).ToString(System.Globalization.CultureInfo.InvariantCulture) & "rem" & value.Substring(pos + 2)
+                    value = PixelsToRem(value, pos)
                     Properties.Item(key) = value
                 End If
             End If
@@ -558,14 +558,20 @@ Public Module HTMLUtilities
                 value = Styles.Item(key)
                 pos = value.IndexOf("px", 0, StringComparison.CurrentCultureIgnoreCase)
                 If pos > 0 Then
-                    ' A pixel style becomes rem at 12px per rem. "18px" gives "1.5rem", and any
-                    ' text after "px" is kept, as in "1.5rem !important". The number is read and
-                    ' written in the invariant culture, and a non-numeric prefix throws.
-                    value = (Double.Parse(value.Substring(0, pos), System.Globalization.CultureInfo.InvariantCulture) / 12).ToString(System.Globalization.CultureInfo.InvariantCulture) & "rem" & value.Substring(pos + 2)
+                    value = PixelsToRem(value, pos)
                     Styles.Item(key) = value
                 End If
             End If
         End Sub
+
+        ''' <summary>
+        ''' A pixel size becomes rem at 12px per rem, pos being where "px" starts. "18px" gives "1.5rem", and any
+        ''' text after "px" is kept, as in "1.5rem !important". The number is read and written in the invariant
+        ''' culture, and a non-numeric prefix throws.
+        ''' </summary>
+        Private Shared Function PixelsToRem(value As String, pos As Integer) As String
+            Return (Double.Parse(value.Substring(0, pos), System.Globalization.CultureInfo.InvariantCulture) / 12).ToString(System.Globalization.CultureInfo.InvariantCulture) & "rem" & value.Substring(pos + 2)
+        End Function
 
         Public Function ReadStyle(name As String) As String
             Dim style As String = Nothing
