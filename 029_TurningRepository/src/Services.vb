@@ -109,12 +109,14 @@ Partial Public Module Repository
         End Sub
 
         Private Shared Sub Write(ByVal sType As String, ByVal sMessage As String, ByVal oDetails As Object)
-            If _file Is Nothing Then Return
+            ' Read once: Terminate on another thread may clear _file between the check and the write.
+            Dim sFile As String = _file
+            If sFile Is Nothing Then Return
             Dim line As String = Now.ToString("yyyy-MM-dd HH:mm:ss.fff") & vbTab & sType & vbTab & sMessage
             If oDetails IsNot Nothing Then line &= vbTab & oDetails.ToString.Replace(vbCrLf, " | ").Replace(vbLf, " | ")
             SyncLock _lock
                 Try
-                    File.AppendAllText(_file, line & Environment.NewLine)
+                    File.AppendAllText(sFile, line & Environment.NewLine)
                 Catch ex As IOException
                 End Try
             End SyncLock
