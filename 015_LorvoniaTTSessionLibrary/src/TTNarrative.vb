@@ -129,11 +129,10 @@ Public Class TTNarrative
 
 
   ''' <summary>
-  ''' Paths are trimmed and stored with forward slashes; the duplicate check uses the trimmed path
-  ''' as given.
+  ''' Paths are trimmed and stored with forward slashes; the duplicate check uses the same form.
   ''' </summary>
   Public Sub AddFile(sFile As String)
-    If Not _files.Contains(Trim(sFile)) Then
+    If Not _files.Contains(Replace(Trim(sFile), "\", "/")) Then
       _files.Add(Replace(Trim(sFile), "\", "/"))
     End If
   End Sub

@@ -264,8 +264,8 @@ Public MustInherit Class TTQuestion
                 If _group IsNot Nothing Then
                     _group._questions.Remove(Me)
                 End If
+                _group = value
                 If value IsNot Nothing Then
-                    _group = value
                     value._questions.Add(Me)
                 End If
                 NotifyPropertyChanged("Group")
@@ -721,14 +721,14 @@ Public MustInherit Class TTQuestion
         End If
     End Sub
     Public Sub AddFile(sFile As String)
-        ' The duplicate check compares the trimmed path before backslashes are replaced.
+        ' The duplicate check compares the trimmed path after backslashes are replaced.
         ' Stored paths always use forward slashes.
-        If Not _files.Contains(Trim(sFile)) Then
+        If Not _files.Contains(Replace(Trim(sFile), "\", "/")) Then
             _files.Add(Replace(Trim(sFile), "\", "/"))
         End If
     End Sub
     Public Sub AddRationaleFile(sFile As String)
-        If Not _filesRationale.Contains(Trim(sFile)) Then
+        If Not _filesRationale.Contains(Replace(Trim(sFile), "\", "/")) Then
             _filesRationale.Add(Replace(Trim(sFile), "\", "/"))
         End If
     End Sub
@@ -814,6 +814,7 @@ Public MustInherit Class TTQuestion
             Next
             If _group Is Nothing Then
                 oGro = Parent.AddGroup()
+                _group = oGro
                 wm = New IO.MemoryStream
                 xWriter = XmlWriter.Create(wm)
                 PublicMethods.SetCultureInfo()
@@ -1160,7 +1161,7 @@ Public MustInherit Class TTQuestion
                     ' rather than the Correct state.
                     If Not correctRespondersOnly OrElse Responses(i).Points > 0 Then
                         iSortValue(i) = Responses(i).Time
-                        strPartID(i) = Responses(i).Responder.DeviceID
+                        strPartID(i) = If(Anonymous, String.Empty, Responses(i).Responder.DeviceID)
                     Else
                         iSortValue(i) = Nothing
                         strPartID(i) = Nothing
