@@ -91,7 +91,7 @@ Public Class TTQuestionGroup
 
 #Region "AddFile"
     Public Sub AddFile(ByVal sFile As String)
-        If Not _files.Contains(Trim(sFile)) Then
+        If Not _files.Contains(Replace(Trim(sFile), "\", "/")) Then
             ' Stored paths are trimmed and use forward slashes.
             _files.Add(Replace(Trim(sFile), "\", "/"))
         End If
