@@ -259,7 +259,7 @@ Public Class TTRankingData
         Save(xmlWriter)
         xmlWriter.WriteEndDocument()
         xmlWriter.Flush()
-        Return Text.Encoding.UTF8.GetString(tStream.GetBuffer)
+        Return Text.Encoding.UTF8.GetString(tStream.ToArray)
     End Function
     ''' <summary>
     ''' Skips whole elements until it reaches rankingdata, then loads into this instance and returns
@@ -354,7 +354,7 @@ Public Class TTRankingItem
         Save(xmlWriter, oList)
         xmlWriter.WriteEndDocument()
         xmlWriter.Flush()
-        Return Text.Encoding.UTF8.GetString(tStream.GetBuffer)
+        Return Text.Encoding.UTF8.GetString(tStream.ToArray)
     End Function
     ''' <summary>
     ''' Expects the reader on the items start element. Non-item children are discarded. The final
