@@ -145,7 +145,7 @@ Public Class TTResults
                 oNewResults._highest = Nothing
             End If
 
-            oNewResults.PageSize = 6
+            oNewResults.PageSize = maximumResults
             oNewResults.Offset = newOffset
 
             ' Indexes past the end are skipped. For example, 10 results, offset 6 and maximum
@@ -169,7 +169,7 @@ Public Class TTResults
     Public Function ShowTopResults(maximumResults As Integer, includeOthers As Boolean) As TTResults
         Dim newResults As List(Of TTResult)
         Dim oResult As TTResult
-        Dim others As Integer
+        Dim others As Double
         Dim oNewResults As TTResults
 
         oNewResults = New TTResults
