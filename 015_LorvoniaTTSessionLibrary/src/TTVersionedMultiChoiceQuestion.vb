@@ -189,7 +189,7 @@ Public Class TTVersionedMultiChoiceQuestion
             Dim oMap(9) As Integer
             For i As Integer = 0 To 9
                 oMap(i) = -1
-                If i < _multichoiceBase.AnswerCount Then
+                If i < _answers.Count Then
 
                     Dim oAnswer = _answers(i)
 
@@ -278,7 +278,9 @@ Public Class TTVersionedMultiChoiceQuestion
     End Sub
 
     Public Overloads Function HasCorrectAnswer(Optional answerNumber As Integer = -1) As Boolean
-        Return _multichoiceBase.HasCorrectAnswer(-1)
+        ' answerNumber is a position in this version; the base counts in base order.
+        If answerNumber > -1 AndAlso answerNumber < _answerMap.Length Then answerNumber = _answerMap(answerNumber)
+        Return _multichoiceBase.HasCorrectAnswer(answerNumber)
     End Function
 
     Public ReadOnly Property HasAdvancedPoints As Boolean Implements ITTMultiChoiceQuestion.HasAdvancedPoints
