@@ -45,7 +45,7 @@ Public Class TTVersionedQuestion
         Set(ByVal Value As String)
             If _base.HTML <> Value Then
                 _base.HTML = Value
-                NotifyPropertyChanged("Text")
+                NotifyPropertyChanged("HTML")
             End If
         End Set
     End Property
@@ -57,7 +57,7 @@ Public Class TTVersionedQuestion
         Set(ByVal Value As String)
             If _base.HTMLRationale <> Value Then
                 _base.HTMLRationale = Value
-                NotifyPropertyChanged("Text")
+                NotifyPropertyChanged("HTMLRationale")
             End If
         End Set
     End Property
@@ -159,7 +159,9 @@ Public Class TTVersionedQuestion
     End Function
 
     Public Overridable Function RemoveResponse(ByVal deviceID As String) As Boolean
-        Return _base.RemoveResponse(deviceID)
+        Dim removed As Boolean = _base.RemoveResponse(deviceID)
+        _responses.Remove(deviceID)
+        Return removed
     End Function
 
 
