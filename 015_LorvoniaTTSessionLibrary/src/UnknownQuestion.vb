@@ -48,6 +48,10 @@ Public Class UnknownQuestion
     End Function
 
     Public Overrides Sub Load(srData As Xml.XmlReader)
+        If srData.IsEmptyElement Then
+            srData.Read()
+            Return
+        End If
         srData.Read()
         ' Loads children until the first end element or a node named like this question. The
         ' final Read moves past that node.
