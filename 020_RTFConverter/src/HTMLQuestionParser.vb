@@ -67,7 +67,7 @@ Module HTMLQuestionParser
             oQuestion.QuestionText = oQuestion.QuestionText.Remove(iPos, sText.Length + 2)
             ' In the HTML, the last occurrence is removed whether or not it starts a line.
             iPos = oQuestion.QuestionHTML.LastIndexOf(sText, StringComparison.CurrentCultureIgnoreCase)
-            oQuestion.QuestionHTML = oQuestion.QuestionHTML.Remove(iPos, sText.Length)
+            If iPos > -1 Then oQuestion.QuestionHTML = oQuestion.QuestionHTML.Remove(iPos, sText.Length)
             Return True
         End If
         Return False
@@ -110,8 +110,8 @@ Module HTMLQuestionParser
         PreChild.Id = Guid.NewGuid.ToString
 
         sPre = Parent.OuterHtml
-        sPre = sPre.Substring(1, sPre.IndexOf(PreChild.Id))
-        sPre = sPre.Substring(1, sPre.LastIndexOf("<") - 1)
+        sPre = sPre.Substring(0, sPre.IndexOf(PreChild.Id))
+        sPre = sPre.Substring(0, sPre.LastIndexOf("<"))
 
         ' Closes every element left open between PreChild and Parent so that the cut-off fragment
         ' stays balanced.
@@ -283,6 +283,15 @@ Module HTMLQuestionParser
             Catch ex As Exception
             End Try
         Next
+
+        If oPostAnswerElements.Count > 0 AndAlso iPropertyQuestionIndex < QuestionInfo.oQuestions.Count Then
+            Dim PostAnswerHTML As String = ""
+            For Each PostAnswerElement As HtmlElement In oPostAnswerElements
+                PostAnswerHTML &= PostAnswerElement.OuterHtml
+            Next
+            QuestionInfo.oQuestions(iPropertyQuestionIndex).RubricHTML = PostAnswerHTML
+            oPostAnswerElements.Clear()
+        End If
 
 #Region "Setup Last Question"
         If oQuestion IsNot Nothing Then
@@ -547,7 +556,7 @@ Module HTMLQuestionParser
         Do While iChild < oNode.Children.Count
             oChild = oNode.Children(iChild)
             If CleanNode(oChild) Then
-                oChild.OuterHtml = ""
+                If String.IsNullOrEmpty(Trim(oChild.InnerText)) Then oChild.OuterHtml = ""
                 Return True
             End If
             iChild += 1
