@@ -64,9 +64,9 @@ Class Question
 
         iEnd = InStr(iLast, sHTML, "src='images", CompareMethod.Text)
         While iEnd > 0
-            iLast = iEnd + 13
+            iLast = iEnd + 11
             iEnd = InStr(iLast, sHTML, "'")
-            sFilePath = sHTML.Substring(iLast, iEnd - iLast)
+            sFilePath = sHTML.Substring(iLast, iEnd - iLast - 1)
             oList.Add(sFilePath)
             iLast = iEnd
             iEnd = InStr(iLast, sHTML, "src='images", CompareMethod.Text)
