@@ -71,6 +71,7 @@ Module RTFDocumentParser
         ReportStatus(0, "Parsing RTF Document")
         ' we first need to parse and read the rtf file
         oRTFData = ParseRtf(sSourceFile)
+        If oRTFData Is Nothing Then Return Nothing
 
         If Cancel = True Then Return ""
 
@@ -115,20 +116,21 @@ Module RTFDocumentParser
             settings.SourceFile = sSourceFile
             ' ReadWrite sharing lets the file be read while another program still has it open for
             ' writing.
-            Dim streamRtf As New FileStream(sSourceFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-            Dim structureBuilder As New RtfParserListenerStructureBuilder
-            Dim parser As New RtfParser(New IRtfParserListener() {structureBuilder})
-            ' Data after the closing brace of the root group is skipped instead of failing the
-            ' parse.
-            parser.IgnoreContentAfterRootGroup = True
-            If Not (loggerRtf Is Nothing) Then parser.AddParserListener(loggerRtf)
+            Using streamRtf As New FileStream(sSourceFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+                Dim structureBuilder As New RtfParserListenerStructureBuilder
+                Dim parser As New RtfParser(New IRtfParserListener() {structureBuilder})
+                ' Data after the closing brace of the root group is skipped instead of failing the
+                ' parse.
+                parser.IgnoreContentAfterRootGroup = True
+                If Not (loggerRtf Is Nothing) Then parser.AddParserListener(loggerRtf)
 
-            parser.Parse(New RtfSource(streamRtf))
-            Return structureBuilder.StructureRoot
+                parser.Parse(New RtfSource(streamRtf))
+                Return structureBuilder.StructureRoot
+            End Using
         Catch ex As Exception
-            ' Any failure yields Nothing rather than an exception, so the next stage receives
-            ' Nothing.
+            ' Any failure yields Nothing rather than an exception, and Parse stops there.
             If Not (loggerRtf Is Nothing) Then loggerRtf.Dispose()
+            Console.WriteLine("error while parsing rtf: " & ex.Message)
             Return Nothing
         End Try
 
