@@ -89,7 +89,7 @@ Partial Friend Class frmMain
         oXML.Flush()
 
         ' Create RTFConverter folder in App Data folder
-        ' - Move the images into .\images
+        ' - Copy the images into .\images
         sPath = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
 
         If Directory.Exists(sPath & "\RTFConverter") Then Directory.Delete(sPath & "\RTFConverter", True)
@@ -97,7 +97,9 @@ Partial Friend Class frmMain
 
         sPath &= "\RTFConverter"
 
-        Directory.Move(RTFDocumentParser.ImageDirectory & "\images", sPath & "\images")
+        If Directory.Exists(RTFDocumentParser.ImageDirectory & "\images") Then
+            Microsoft.VisualBasic.FileIO.FileSystem.CopyDirectory(RTFDocumentParser.ImageDirectory & "\images", sPath & "\images")
+        End If
 
         cEnvelopeText = oCrypt.Encrypt(oSTR.ToString())
 
