@@ -31,7 +31,7 @@ Friend Class frmParser
             ' Set before loading the browser so that DocumentCompleted can clear it. The loop
             ' below keeps the worker alive until that happens.
             bWaiting = True
-            Me.oBrowser.DocumentText = HTML
+            Me.Invoke(New SetDocumentTextDelegate(AddressOf SetDocumentText), HTML)
             oWorker.ReportProgress(50)
             While bWaiting
                 Threading.Thread.Sleep(100)
@@ -77,6 +77,11 @@ Friend Class frmParser
     End Sub
     Private Delegate Sub ShowFailureDelegate()
 
+    Private Sub SetDocumentText(ByVal sHTML As String)
+        Me.oBrowser.DocumentText = sHTML
+    End Sub
+    Private Delegate Sub SetDocumentTextDelegate(ByVal sHTML As String)
+
     ''' <summary>
     ''' Both the failure path and the success path clear bWaiting, which ends the wait loop in
     ''' oWorker_DoWork.
@@ -85,6 +90,8 @@ Friend Class frmParser
         Dim oHTML As New Xml.XmlDocument
         If RTFDocumentParser.Cancel Then
             Me.Close()
+            bWaiting = False
+            Return
         End If
         Try
             HTMLQuestionParser.ParseHTML(oWorker, oBrowser.Document.Body)
