@@ -59,7 +59,7 @@ Public Class FindDialog
             Else
                 TTMsgBox.ShowForm(Common.DisplayString(My.Resources.Localization.CouldNotFind, findText), MsgBoxStyle.OkOnly, "", Nothing, "OK")
             End If
-        ElseIf searchText.SelectionStart = foundAt Then
+        ElseIf searchText.SelectionStart = foundAt AndAlso searchText.SelectionLength = findText.Length Then
             TTMsgBox.ShowForm(Common.DisplayString(My.Resources.Localization.NoMoreOccurrences, findText), MsgBoxStyle.OkOnly, "", Nothing, "OK")
         Else
             ' Back at the first recorded match, so every occurrence has been visited.
