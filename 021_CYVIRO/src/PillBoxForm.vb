@@ -59,7 +59,7 @@ Public Class PillBoxForm
     End Property
 
     <CategoryAttribute("Appearance")>
-    <DefaultValue(50)>
+    <DefaultValue(8)>
     <Description("Defines thw height of the PillBox.")>
     Public Property PillHeight() As Int32
         Get
@@ -298,7 +298,7 @@ Public Class PillBoxForm
     End Property
 
     <CategoryAttribute("Appearance")>
-    <DefaultValue(GetType(ContentAlignment), "MiddleCenter")>
+    <DefaultValue(GetType(ContentAlignment), "MiddleRight")>
     <Description("The alignment of the text that will be displayed in the face of the control.")>
     Public Property TextAlign() As ContentAlignment
         Get
@@ -378,7 +378,7 @@ Public Class PillBoxForm
         shadowRect.Y = shadowRect.Y + glossRect.Height - PillGradientOffset - 3
         shadowRect.Height = ClientRectangle.Height
         Dim glossPath = RoundRectangle(glossRect, 0, PillBoxFormCorners.All)
-        RoundRectangle(shadowRect, 0, PillBoxFormCorners.All)
+        RoundRectangle(shadowRect, 0, PillBoxFormCorners.All).Dispose()
 
         If Me.FillArea = True Then
             ' This overwrites the stored pill height while painting, so PillHeight later returns
@@ -388,6 +388,7 @@ Public Class PillBoxForm
         ' The pill is inset from the widened gloss rectangle, so a 362-wide client gives X 14, Y
         ' 14 and width 334.
         Dim pillRect As Rectangle = New Rectangle(glossRect.X + PillInset, glossRect.Y + PillInset, glossRect.Width - PillInset * 2, m_PillHeight)
+        contentRect = pillRect
         Dim pillPath As GraphicsPath = RoundRectangle(pillRect, CornerRadius, PillBoxFormCorners.All)
 
         Dim headerBrush As LinearGradientBrush = New LinearGradientBrush(ClientRectangle, BackColor, glossDarkColor, LinearGradientMode.Vertical)
@@ -413,9 +414,8 @@ Public Class PillBoxForm
 
                 pevent.Graphics.FillPath(headerBrush, RoundRectangle(ClientRectangle, 0, PillBoxFormCorners.All))
                 pevent.Graphics.FillPath(reflectdBrush, glossPath)
-                reflectdBrush.Dispose()
-                shadowBrush.Dispose()
             Else
+                headerBrush.Dispose()
 
                 ' DrawDarkGradient takes precedence over InvertDrawGradientFill; both apply only
                 ' when the gloss gradient is off.
@@ -429,8 +429,10 @@ Public Class PillBoxForm
                 End If
                 pevent.Graphics.FillPath(headerBrush, RoundRectangle(ClientRectangle, 0, PillBoxFormCorners.All))
             End If
-            headerBrush.Dispose()
         End If
+        headerBrush.Dispose()
+        reflectdBrush.Dispose()
+        shadowBrush.Dispose()
 
         Dim borderBrush As LinearGradientBrush = New LinearGradientBrush(ClientRectangle, borderColor, darkColor, LinearGradientMode.Vertical)
         ' The border brush takes whichever blend is current: the gloss profile when
@@ -438,6 +440,7 @@ Public Class PillBoxForm
         borderBrush.Blend = blend
         Dim borderPen As Pen = New Pen(borderBrush)
         borderBrush.Dispose()
+        borderPen.Dispose()
 
         ' The pill is only outlined; its inside keeps the background painted above.
         If (Me.DrawPill = True) Then
@@ -487,6 +490,10 @@ Public Class PillBoxForm
         Else
             pevent.Graphics.DrawString(Me.FormTitle, m_titleFont, s, layoutRectangle, drawFormat)
         End If
+        s.Dispose()
+        drawFormat.Dispose()
+        glossPath.Dispose()
+        pillPath.Dispose()
     End Sub
     ''' <summary>
     ''' The grip is drawn before the text, so text overlaps it where they meet; the title is drawn
@@ -516,6 +523,8 @@ Public Class PillBoxForm
         Else
             e.Graphics.DrawString(Me.FormTitle, m_titleFont, s, layoutRectangle, drawFormat)
         End If
+        s.Dispose()
+        drawFormat.Dispose()
         MyBase.OnPaint(e)
     End Sub
 
@@ -605,6 +614,7 @@ Public Class PillBoxForm
             ControlPaint.DrawStringDisabled(g, Me.Text, Me.Font, Me.BackColor, layoutRectangle, drawFormat)
         End If
         textBrush.Dispose()
+        f.Dispose()
     End Sub
     ''' <summary>
     ''' The grip image sits at the bottom of the content area, two pixels in from its right edge.
@@ -731,9 +741,14 @@ Public Class PillBoxForm
         Return Color.FromArgb(a, r, g, b)
     End Function
 
+    Private Function IsInResizeRegion(x As Integer, y As Integer) As Boolean
+        Using rgn As Region = ResizeRegion
+            Return rgn.IsVisible(x, y)
+        End Using
+    End Function
     Private Sub PillBoxForm_MouseDown(sender As Object, e As MouseEventArgs) Handles MyBase.MouseDown
         ' A drag starts only with the left button, on the grip, when Resizable is set.
-        If ((Not Me.Resizable) OrElse (e.Button <> Windows.Forms.MouseButtons.Left) OrElse (Not Me.ResizeRegion.IsVisible(e.X, e.Y))) Then
+        If ((Not Me.Resizable) OrElse (e.Button <> Windows.Forms.MouseButtons.Left) OrElse (Not IsInResizeRegion(e.X, e.Y))) Then
             Return
         End If
         m_Down = True
@@ -743,7 +758,7 @@ Public Class PillBoxForm
 
 
         ' The cursor is chosen on entry only; right-to-left uses the NE-SW diagonal.
-        If ((Not Resizable) OrElse (Not ResizeRegion.IsVisible(pos.X, pos.Y))) Then
+        If ((Not Resizable) OrElse (Not IsInResizeRegion(pos.X, pos.Y))) Then
             Me.Cursor = Cursors.Arrow
         Else
             If RightToLeft = Windows.Forms.RightToLeft.No Then
@@ -764,11 +779,11 @@ Public Class PillBoxForm
         If Not ((m_Down = False Or (Not Resizable))) Then
 
             ' The new width is the screen distance from the form's left edge to the pointer;
-            ' Location 100 and pointer 460 give 360. Right-to-left measures in the other
-            ' direction.
+            ' Location 100 and pointer 460 give 360. Right-to-left measures the same
+            ' way.
             Dim delta As Integer = MousePosition.X - Me.Location.X
             If RightToLeft <> Windows.Forms.RightToLeft.No Then
-                delta = Me.Location.X - MousePosition.X
+                delta = MousePosition.X - Me.Location.X
             End If
             Me.Width = delta
         End If
