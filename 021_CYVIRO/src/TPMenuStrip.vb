@@ -111,6 +111,8 @@ Public Class TPMenuStrip
 
             rect.Inflate(-1, -1)
         End While
+        path.Dispose()
+        highlightPath.Dispose()
 
     End Sub
 
