@@ -67,6 +67,7 @@ Partial Public Class TPResizableLabel
             ' does not repaint.
             If value <> Me.sText Then
                 Me.sText = value
+                If Trim(value) <> String.Empty Then Me.Visible = True
                 Me.Invalidate()
             End If
         End Set
@@ -188,6 +189,7 @@ Partial Public Class TPResizableLabel
             TempText = sTemplate
         End If
 
+        If Me.fontBrush IsNot Nothing Then Me.fontBrush.Dispose()
         Me.fontBrush = New SolidBrush(Me.oColor)
 
         If eAlignment = LabelTextAlignment.MiddleLeft Then
@@ -197,14 +199,14 @@ Partial Public Class TPResizableLabel
         End If
 
         'if the label is less than 80% of the available width or Height then grow the font
-        While (PlotSize.Width / Me.Width < 0.8 Or PlotSize.Height / Me.Height < 0.8)
+        While PlotSize.Width > 0 AndAlso (PlotSize.Width / Me.Width < 0.8 Or PlotSize.Height / Me.Height < 0.8)
             ' The new font is in points while Resize creates one in pixels. A 24 px font therefore
             ' becomes 25 pt here, about 33 px at 96 DPI.
             Me.oFont = New Font(Me.oFont.FontFamily, Me.oFont.Size + 1, Me.oFont.Style, GraphicsUnit.Point)
             PlotSize = e.Graphics.MeasureString(TempText, Me.oFont, New SizeF(1000, 1000))
         End While
         'if the label is greater than 100% of the available width then shrink the font
-        While (PlotSize.Width / Me.Width > 1.0! Or PlotSize.Height / Me.Height > 1.0!)
+        While Me.oFont.Size > 1 AndAlso (PlotSize.Width / Me.Width > 1.0! Or PlotSize.Height / Me.Height > 1.0!)
             Me.oFont = New Font(Me.oFont.FontFamily, Me.oFont.Size - 1, Me.oFont.Style, GraphicsUnit.Point)
             PlotSize = e.Graphics.MeasureString(TempText, Me.oFont, New SizeF(1000, 1000))
         End While
@@ -218,6 +220,7 @@ Partial Public Class TPResizableLabel
         Else
             e.Graphics.DrawString(Me.sText, Me.oFont, fontBrush, CType(CInt(Me.Width / 2 - 5), Single), CType(CInt(Me.Height / 2), Single), sf)
         End If
+        sf.Dispose()
     End Sub
 
 
