@@ -88,7 +88,7 @@ Partial Public Class TTButton
 
     Private m_CornerRadius As Integer = 7
     <Category("Appearance"), _
-    DefaultValue(8), _
+    DefaultValue(7), _
     Description("Defines the radius of the controls RoundedCorners.")> _
     Public Property CornerRadius As Integer
         Get
@@ -423,7 +423,7 @@ Description("The text for the button."), _
     End Property
 
     <Category("Behavior"), _
-    DefaultValue(GetType(DialogResult), "None"), _
+    DefaultValue(GetType(Image), Nothing), _
     Description("The image for the button.")> _
     Public Shadows Property Image As Image
         Get
@@ -431,6 +431,9 @@ Description("The text for the button."), _
         End Get
         Set(ByVal value As Image)
             ' Clearing the cached scaled copy forces it to be rebuilt at the next paint.
+            If _Image IsNot Nothing Then
+                _Image.Dispose()
+            End If
             _Image = Nothing
             btnImage = value
             Refresh()
@@ -769,6 +772,7 @@ Description("The text for the button."), _
         End If
 
         linBrush = New LinearGradientBrush(newRect, fontBr, brdrColor, LinearGradientMode.Vertical)
+        linBrush.Dispose()
 
         Dim ready As Boolean = False
 
@@ -784,6 +788,7 @@ Description("The text for the button."), _
         ' DrawImage and DrawText read contentRect during OnPaint, which runs after
         ' OnPaintBackground. Until the first paint it is an empty rectangle.
         contentRect = newRect
+        path.Dispose()
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
@@ -859,8 +864,10 @@ Description("The text for the button."), _
         End If
         Dim textColor As Brush = New SolidBrush(Color.White)
 
-        TurningControls.DrawingCommon.FillRoundedRectangle(pevent.Graphics, buttonRect, radius, New SolidBrush(fill), TurningControls.Corners.All)
-        TurningControls.DrawingCommon.DrawRoundedRectangle(pevent.Graphics, buttonRect, radius, New Pen(fill), TurningControls.Corners.All)
+        Using fillBrush As New SolidBrush(fill), fillPen As New Pen(fill)
+            TurningControls.DrawingCommon.FillRoundedRectangle(pevent.Graphics, buttonRect, radius, fillBrush, TurningControls.Corners.All)
+            TurningControls.DrawingCommon.DrawRoundedRectangle(pevent.Graphics, buttonRect, radius, fillPen, TurningControls.Corners.All)
+        End Using
 
         ' Draw text
         If Not String.IsNullOrEmpty(Text) Then
@@ -874,15 +881,19 @@ Description("The text for the button."), _
             painRect.Inflate(-4, -4)
             painRect.Offset(-1, -1)
             pevent.Graphics.DrawString(Text, f, textColor, painRect, TurningControls.Branding.ButtonStringFormat)
+            If f IsNot Font Then
+                f.Dispose()
+            End If
         End If
 
         ' Draw focus
-        If Focused Then
+        If Focused AndAlso ShowFocus Then
             ' Focus cue is inset by one DPI-scaled pixel and shrunk by four, so it sits inside the
             ' filled face.
             buttonRect = New Rectangle(buttonRect.Left + CInt(1 * dx), buttonRect.Top + CInt(1 * dy), buttonRect.Width - CInt(4 * dx), buttonRect.Height - CInt(4 * dy))
             ControlPaint.DrawFocusRectangle(pevent.Graphics, buttonRect, CType(textColor, SolidBrush).Color, Color.Black)
         End If
+        textColor.Dispose()
     End Sub
 
     Protected Overrides Sub OnParentBackColorChanged(ByVal e As EventArgs)
@@ -1089,8 +1100,12 @@ Description("The text for the button."), _
             g.DrawString(ButtonText, Me.Font, b, rec, sf)
         Else
             ' Disabled text uses GrayText lightened by 18%.
-            g.DrawString(ButtonText, Me.Font, New SolidBrush(LightenColor(b.Color, 18)), rec, sf)
+            Using grayBrush As New SolidBrush(LightenColor(b.Color, 18))
+                g.DrawString(ButtonText, Me.Font, grayBrush, rec, sf)
+            End Using
         End If
+        b.Dispose()
+        sf.Dispose()
     End Sub
 
     Private Sub DrawBorder(ByVal g As Graphics)
@@ -1131,6 +1146,7 @@ Description("The text for the button."), _
 
         outlineBrush.Dispose()
         outlinePen.Dispose()
+        path.Dispose()
     End Sub
 
     Private Sub DrawFocus(ByVal g As Graphics)
@@ -1141,7 +1157,7 @@ Description("The text for the button."), _
             If Toggleable Then
                 mustDraw = Selected OrElse ButtonState = CustomButtonState.Pressed
             Else
-                mustDraw = Focused OrElse ButtonState = CustomButtonState.Pressed
+                mustDraw = (Focused AndAlso ShowFocus) OrElse ButtonState = CustomButtonState.Pressed
             End If
 
             If mustDraw Then
@@ -1160,6 +1176,7 @@ Description("The text for the button."), _
                     rect = New Rectangle(lClientRect.X + 2, lClientRect.Y + 2, lClientRect.Width - 4, lClientRect.Height - 4)
                     path = RoundRectangle(rect, CornerRadius, RoundCorners)
                     g.DrawPath(pen, path)
+                    path.Dispose()
                     If Not ButtonState = CustomButtonState.Pressed Then
                         pen.Alignment = PenAlignment.Inset
                     End If
@@ -1175,6 +1192,7 @@ Description("The text for the button."), _
                 End If
                 ' The dotted cue is white on dark backgrounds (brightness below 0.5) and black
                 ' otherwise, so it stays visible.
+                pen.Dispose()
                 If bkCol.GetBrightness < 0.5 Then
                     pen = New Pen(Color.White)
                 Else
@@ -1192,11 +1210,13 @@ Description("The text for the button."), _
                     ' 2 pixels above the bottom, and is as long as the measured text.
                     Dim size As Integer = CInt(g.MeasureString(Me.ButtonText, Me.Font).Width)
                     Dim indent As Integer = 5
+                    path.Dispose()
                     path = New GraphicsPath()
                     path.AddLine(lClientRect.X + indent, lClientRect.Y + lClientRect.Height - 2, lClientRect.X + indent + size, lClientRect.Y + lClientRect.Height - 2)
                 End If
                 g.DrawPath(pen, path)
                 pen.Dispose()
+                path.Dispose()
             End If
         End If
     End Sub
