@@ -38,12 +38,12 @@ Public Class RoundCornersEditor
         listBox.BorderStyle = BorderStyle.None
         listBox.CheckOnClick = True
 
-        ' context.Instance must be a PillBoxForm. Item text must match the enum member names
-        ' exactly, because the checked items are parsed back with Enum.Parse below.
-        listBox.Items.Add("TopLeft", (CType(context.Instance, PillBoxForm).RoundCorners And PillBoxForm.PillBoxFormCorners.TopLeft) = PillBoxForm.PillBoxFormCorners.TopLeft)
-        listBox.Items.Add("TopRight", (CType(context.Instance, PillBoxForm).RoundCorners And PillBoxForm.PillBoxFormCorners.TopRight) = PillBoxForm.PillBoxFormCorners.TopRight)
-        listBox.Items.Add("BottomLeft", (CType(context.Instance, PillBoxForm).RoundCorners And PillBoxForm.PillBoxFormCorners.BottomLeft) = PillBoxForm.PillBoxFormCorners.BottomLeft)
-        listBox.Items.Add("BottomRight", (CType(context.Instance, PillBoxForm).RoundCorners And PillBoxForm.PillBoxFormCorners.BottomRight) = PillBoxForm.PillBoxFormCorners.BottomRight)
+        ' Initial checks are read from the corners value being edited. Item text must match the
+        ' enum member names exactly, because the checked items are parsed back with Enum.Parse below.
+        listBox.Items.Add("TopLeft", (CType(value, PillBoxForm.PillBoxFormCorners) And PillBoxForm.PillBoxFormCorners.TopLeft) = PillBoxForm.PillBoxFormCorners.TopLeft)
+        listBox.Items.Add("TopRight", (CType(value, PillBoxForm.PillBoxFormCorners) And PillBoxForm.PillBoxFormCorners.TopRight) = PillBoxForm.PillBoxFormCorners.TopRight)
+        listBox.Items.Add("BottomLeft", (CType(value, PillBoxForm.PillBoxFormCorners) And PillBoxForm.PillBoxFormCorners.BottomLeft) = PillBoxForm.PillBoxFormCorners.BottomLeft)
+        listBox.Items.Add("BottomRight", (CType(value, PillBoxForm.PillBoxFormCorners) And PillBoxForm.PillBoxFormCorners.BottomRight) = PillBoxForm.PillBoxFormCorners.BottomRight)
         ' Drop down the control. This will block until the control is closed.
         editorService.DropDownControl(listBox)
         ' Set the corners based on the selected items.

@@ -24,12 +24,11 @@ Public Class TTButtonRoundCornersEditor
         With l_CLB
           .BorderStyle = BorderStyle.None
           .CheckOnClick = True
-          ' Initial checks are read from the button being edited, so context.Instance must be a
-          ' TTButton.
-          .Items.Add("TopLeft", ((CType(context.Instance, TTButton).RoundCorners And Corners.TopLeft) = Corners.TopLeft))
-          .Items.Add("TopRight", ((CType(context.Instance, TTButton).RoundCorners And Corners.TopRight) = Corners.TopRight))
-          .Items.Add("BottomLeft", ((CType(context.Instance, TTButton).RoundCorners And Corners.BottomLeft) = Corners.BottomLeft))
-          .Items.Add("BottomRight", ((CType(context.Instance, TTButton).RoundCorners And Corners.BottomRight) = Corners.BottomRight))
+          ' Initial checks are read from the Corners value being edited.
+          .Items.Add("TopLeft", ((CType(value, Corners) And Corners.TopLeft) = Corners.TopLeft))
+          .Items.Add("TopRight", ((CType(value, Corners) And Corners.TopRight) = Corners.TopRight))
+          .Items.Add("BottomLeft", ((CType(value, Corners) And Corners.BottomLeft) = Corners.BottomLeft))
+          .Items.Add("BottomRight", ((CType(value, Corners) And Corners.BottomRight) = Corners.BottomRight))
         End With
         ' Blocks until the drop-down closes.
         l_IWFES.DropDownControl(l_CLB)
