@@ -125,7 +125,7 @@ Public Class TTColorPicker
 
     Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
         MyBase.OnKeyDown(e)
-        If e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Space Then OnClick(New EventArgs())
+        If Not e.Handled AndAlso (e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Space) Then OnClick(New EventArgs())
     End Sub
 
     Protected Overrides Sub OnClick(e As EventArgs)
@@ -148,6 +148,7 @@ Public Class TTColorPicker
     Private Sub TTColorPicker_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Space OrElse e.KeyCode = Keys.Return Then
             TTColorPicker_Click(sender, Nothing)
+            e.Handled = True
         End If
     End Sub
 
@@ -156,7 +157,9 @@ Public Class TTColorPicker
         ' a 3 px margin and a 34x14 swatch.
         Dim nBoxSize As Integer = CInt(Me.ClientRectangle.Height * 0.15)
 
-        e.Graphics.FillRectangle(New SolidBrush(Me.Color), New Rectangle(nBoxSize, nBoxSize, Me.ClientRectangle.Width - (2 * nBoxSize), Me.ClientRectangle.Height - (2 * nBoxSize)))
+        Using oBrush As New SolidBrush(Me.Color)
+            e.Graphics.FillRectangle(oBrush, New Rectangle(nBoxSize, nBoxSize, Me.ClientRectangle.Width - (2 * nBoxSize), Me.ClientRectangle.Height - (2 * nBoxSize)))
+        End Using
     End Sub
 
 
