@@ -208,22 +208,23 @@ Partial Public Class TTDataGridView
         If _sourceDragRowIndex >= 0 AndAlso
             _currentHoverRowIndex >= 0 AndAlso
             e.RowIndex = _currentHoverRowIndex Then
-            Dim rowSeparatorPen As New Pen(DefaultCellStyle.SelectionBackColor, 2)
-            If _hoveringTop Then
-                e.Graphics.DrawLine(rowSeparatorPen,
-                                    e.RowBounds.Left,
-                                    e.RowBounds.Top - 1,
-                                    e.RowBounds.Right,
-                                    e.RowBounds.Top - 1)
-            Else
-                ' With a 2-pixel pen the line sits one pixel above the row bottom, e.g. Bottom 120
-                ' draws at 119. The top marker is drawn on the last pixel line of the row above.
-                e.Graphics.DrawLine(rowSeparatorPen,
-                                    e.RowBounds.Left,
-                                    e.RowBounds.Bottom - rowSeparatorPen.Width + 1,
-                                    e.RowBounds.Right,
-                                    e.RowBounds.Bottom - rowSeparatorPen.Width + 1)
-            End If
+            Using rowSeparatorPen As New Pen(DefaultCellStyle.SelectionBackColor, 2)
+                If _hoveringTop Then
+                    e.Graphics.DrawLine(rowSeparatorPen,
+                                        e.RowBounds.Left,
+                                        e.RowBounds.Top - 1,
+                                        e.RowBounds.Right,
+                                        e.RowBounds.Top - 1)
+                Else
+                    ' With a 2-pixel pen the line sits one pixel above the row bottom, e.g. Bottom 120
+                    ' draws at 119. The top marker is drawn on the last pixel line of the row above.
+                    e.Graphics.DrawLine(rowSeparatorPen,
+                                        e.RowBounds.Left,
+                                        e.RowBounds.Bottom - rowSeparatorPen.Width + 1,
+                                        e.RowBounds.Right,
+                                        e.RowBounds.Bottom - rowSeparatorPen.Width + 1)
+                End If
+            End Using
         End If
     End Sub
 
