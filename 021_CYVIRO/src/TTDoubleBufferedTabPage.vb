@@ -68,7 +68,9 @@ Public Class TTDoubleBufferedTabPage
     Public Sub TakePicture()
         ' A non-empty BackgroundImage is what makes OnControlAdded animate, so call this before
         ' adding the new control.
+        Dim oldImage As Image = Me.BackgroundImage
         Me.BackgroundImage = FormCapture(Me)
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
     End Sub
 
@@ -123,6 +125,7 @@ Public Class TTDoubleBufferedTabPage
         _Transition.Padding = New Padding(0, basePadding, 0, 0)
         _Transition.Dock = DockStyle.Fill
         _Transition.Invalidate(True)
+        If _TransitionImage IsNot Nothing Then _TransitionImage.Dispose()
         _TransitionImage = Nothing
         ' Removal is cleared here, so every left-hand slide needs it set again.
         _Removal = False
@@ -131,7 +134,7 @@ Public Class TTDoubleBufferedTabPage
     Private Sub SetBlackout(ByVal Blackout As Boolean)
         Dim Panels() As Control
         Dim Panel As System.Windows.Forms.Panel
-        Panels = _Transition.Controls.Find("*_pnlBlackout", True)
+        Panels = FindBlackoutPanels(_Transition)
         For idx As Integer = 0 To Panels.Length - 1
             Panel = TryCast(Panels(idx), System.Windows.Forms.Panel)
             If Panel IsNot Nothing Then
@@ -139,6 +142,15 @@ Public Class TTDoubleBufferedTabPage
             End If
         Next
     End Sub
+
+    Private Function FindBlackoutPanels(ByVal parent As Control) As Control()
+        Dim found As New System.Collections.Generic.List(Of Control)
+        For Each child As Control In parent.Controls
+            If child.Name.EndsWith("_pnlBlackout", StringComparison.OrdinalIgnoreCase) Then found.Add(child)
+            found.AddRange(FindBlackoutPanels(child))
+        Next
+        Return found.ToArray()
+    End Function
 
     Private Sub _Timer_Tick(sender As Object, e As EventArgs) Handles _Timer.Tick
 
@@ -151,12 +163,12 @@ Public Class TTDoubleBufferedTabPage
                 _Timer.Stop()
             Else
                 If _TransitionImage IsNot Nothing Then
-                    With Me.CreateGraphics
+                    Using g As Graphics = Me.CreateGraphics
                         ' The snapshot's left part is drawn starting at the current position, so
                         ' it appears to slide left as the position shrinks.
-                        .DrawImage(_TransitionImage, New Rectangle(_TransitionPosition, 0, Me.ClientSize.Width - _TransitionPosition, Me.ClientSize.Height), New RectangleF(0, 0, Me.ClientSize.Width - _TransitionPosition, Me.ClientSize.Height), GraphicsUnit.Pixel)
+                        g.DrawImage(_TransitionImage, New Rectangle(_TransitionPosition, 0, Me.ClientSize.Width - _TransitionPosition, Me.ClientSize.Height), New RectangleF(0, 0, Me.ClientSize.Width - _TransitionPosition, Me.ClientSize.Height), GraphicsUnit.Pixel)
 
-                    End With
+                    End Using
 
                 End If
             End If
@@ -169,9 +181,9 @@ Public Class TTDoubleBufferedTabPage
                 _Timer.Stop()
             Else
                 If _TransitionImage IsNot Nothing Then
-                    With Me.CreateGraphics
-                        .DrawImage(_TransitionImage, New Rectangle(_TransitionPosition, 0, Me.ClientSize.Width - _TransitionPosition, Me.ClientSize.Height), New RectangleF(0, 0, Me.ClientSize.Width - _TransitionPosition, Me.ClientSize.Height), GraphicsUnit.Pixel)
-                    End With
+                    Using g As Graphics = Me.CreateGraphics
+                        g.DrawImage(_TransitionImage, New Rectangle(_TransitionPosition, 0, Me.ClientSize.Width - _TransitionPosition, Me.ClientSize.Height), New RectangleF(0, 0, Me.ClientSize.Width - _TransitionPosition, Me.ClientSize.Height), GraphicsUnit.Pixel)
+                    End Using
                 End If
             End If
 
