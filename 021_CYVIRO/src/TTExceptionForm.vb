@@ -13,7 +13,7 @@ Public Class TTExceptionForm
         oForm.lblError.Text = Message
         oForm.txtDetails.Text = RecursiveExceptionText(oEx, 0)
         Dim result = oForm.ShowDialog()
-        oForm.Close()
+        oForm.Dispose()
         ' Clearing the shared field lets the next call create a fresh form.
         oForm = Nothing
         Return result
@@ -33,7 +33,7 @@ Public Class TTExceptionForm
         oForm.btnContinue.Visible = False
         oForm.btnExit.Text = My.Resources.Localization._Ok
         Dim result = oForm.ShowDialog()
-        oForm.Close()
+        oForm.Dispose()
         oForm = Nothing
         Return result
     End Function
@@ -69,7 +69,7 @@ Public Class TTExceptionForm
         oForm.btnContinue.Visible = False
         oForm.btnExit.Text = My.Resources.Localization._Exit
         Dim result = oForm.ShowDialog()
-        oForm.Close()
+        oForm.Dispose()
         oForm = Nothing
         Return result
     End Function
