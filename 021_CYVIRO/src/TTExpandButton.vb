@@ -104,7 +104,7 @@ Public Class TTExpandButton
             If _expanded <> Value Then
                 _expanded = Value
                 UpdatePanelState()
-                Me.AccessibilityNotifyClients(AccessibleEvents.StateChange, 0)
+                Me.AccessibilityNotifyClients(AccessibleEvents.StateChange, -1)
                 RaiseEvent ExpandedChanged()
             End If
         End Set

@@ -137,6 +137,7 @@ Public Class TTExpandingPanel
         ' The end time is reset on every state change. Each timer tick measures the animation
         ' against this deadline.
         _TransitionEndTime = Now.AddMilliseconds(kTransitionTime)
+        SetTabStop(Me)
         If oButton.Expanded Then
             ' A hidden panel, or one without a transition, snaps straight to full height instead
             ' of animating.
@@ -246,6 +247,12 @@ Public Class TTExpandingPanel
         AddHandler e.Control.SizeChanged, AddressOf ControlSizeChanged
         AddHandler e.Control.VisibleChanged, AddressOf ControlVisibleChanged
         MyBase.OnControlAdded(e)
+    End Sub
+
+    Protected Overrides Sub OnControlRemoved(ByVal e As System.Windows.Forms.ControlEventArgs)
+        RemoveHandler e.Control.SizeChanged, AddressOf ControlSizeChanged
+        RemoveHandler e.Control.VisibleChanged, AddressOf ControlVisibleChanged
+        MyBase.OnControlRemoved(e)
     End Sub
 
     Private Sub TTExpandingPanel_SizeChanged(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.SizeChanged
@@ -387,7 +394,7 @@ Public Class TTExpandingPanel
                     RaiseEvent ExpandedChanged()
                     ' Accessibility clients are told to requery State, which reports Expanded or
                     ' Collapsed.
-                    MyBase.AccessibilityNotifyClients(AccessibleEvents.StateChange, 0)
+                    MyBase.AccessibilityNotifyClients(AccessibleEvents.StateChange, -1)
                 End If
             End Set
         End Property
