@@ -29,28 +29,39 @@ Public Class TTExpandingPanelLayout
             End If
         Next
 
-        ' Starting at the container width keeps the first control off the same-row branch, which
-        ' needs lastControl.
+        ' Starting at the container width, and the lastControl check below, keep the first control
+        ' off the same-row branch.
         x = container.width
 
         Dim lastControl As Control = Nothing
+        Dim rowTop = 0
+        Dim rowHeight = 0
+        Dim rowControls As New List(Of Control)
         For Each c As Control In otherControls
-            If c.Left > x Then
-                If lastControl.Height >= c.Height Then
-                    ' Centred on the taller previous control: heights 30 and 20 give an offset of
+            If lastControl IsNot Nothing AndAlso c.Left > x Then
+                If rowHeight >= c.Height Then
+                    ' Centred on the tallest control in the row: heights 30 and 20 give an offset of
                     ' 5.
-                    c.Top = lastControl.Top + (lastControl.Height - c.Height) / 2
+                    c.Top = rowTop + (rowHeight - c.Height) / 2
                     x = c.Left + c.Width
                 Else
-                    c.Top = controlHeight - Seperator - lastControl.Height
+                    c.Top = rowTop
+                    rowHeight = c.Height
                     controlHeight = c.Top + c.Height + Seperator
-                    lastControl.Top = c.Top + (c.Height - lastControl.Height) / 2
+                    For Each r As Control In rowControls
+                        r.Top = rowTop + (rowHeight - r.Height) / 2
+                    Next
+                    x = c.Left + c.Width
                 End If
             Else
+                rowTop = controlHeight
+                rowHeight = c.Height
+                rowControls.Clear()
                 c.Top = controlHeight
                 x = c.Left + c.Width
                 controlHeight += c.Height + Seperator
             End If
+            rowControls.Add(c)
             c.TabIndex = controlIndex
             controlIndex += 1
             lastControl = c
