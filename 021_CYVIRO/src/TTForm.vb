@@ -153,6 +153,7 @@ Public Class TTForm
                 mappedRect.Inflate(0, 1)
                 Dim path As Drawing2D.GraphicsPath = RoundRectangle(mappedRect, 0, TPFormCorners.All)
                 pevent.Graphics.DrawPath(TPEdgeColor, path)
+                path.Dispose()
                 TPEdgeColor.Dispose()
 
                 Exit Sub
@@ -216,6 +217,9 @@ Public Class TTForm
                 pevent.Graphics.FillPath(inner2, roundedBodyPath)
                 inner2.Dispose()
             Else
+                inner.Dispose()
+                inner2.Dispose()
+                outer.Dispose()
                 ' Without gloss there is a single vertical gradient, and DrawDarkGradient and
                 ' InvertDrawGradientFill pick its end colors.
                 If DrawDarkGradient Then
@@ -232,17 +236,28 @@ Public Class TTForm
                     End If
                 End If
 
-                pevent.Graphics.FillPath(outer, RoundRectangle(Me.ClientRectangle, 0, TPFormCorners.All))
+                Dim outer_path As Drawing2D.GraphicsPath = RoundRectangle(Me.ClientRectangle, 0, TPFormCorners.All)
+                pevent.Graphics.FillPath(outer, outer_path)
+                outer_path.Dispose()
 
 
             End If
+            outer.Dispose()
+            innerButtonBackup.Dispose()
+            body_path.Dispose()
+            roundedBodyPath.Dispose()
+            pill_path.Dispose()
             Dim brpen As Color = Drawing.Color.FromArgb(255, bottomGradientColor.R, bottomGradientColor.G, bottomGradientColor.B)
             ' The outline fades from white at the top to the darkened color at the bottom, using
             ' the same blend. It is drawn after the fills so it stays on top.
-            Dim Epath As Pen = New Pen(New Drawing2D.LinearGradientBrush(Me.ClientRectangle, Color.White, borderColor, Drawing2D.LinearGradientMode.Vertical) With {.Blend = bodyBlend}) With {.Width = 1}
+            Dim borderBrush As New Drawing2D.LinearGradientBrush(Me.ClientRectangle, Color.White, borderColor, Drawing2D.LinearGradientMode.Vertical) With {.Blend = bodyBlend}
+            Dim Epath As Pen = New Pen(borderBrush) With {.Width = 1}
             'Drawpath is very important.
-            pevent.Graphics.DrawPath(Epath, RoundRectangle(Me.ClientRectangle, 0, TPFormCorners.All))
+            Dim border_path As Drawing2D.GraphicsPath = RoundRectangle(Me.ClientRectangle, 0, TPFormCorners.All)
+            pevent.Graphics.DrawPath(Epath, border_path)
+            border_path.Dispose()
             Epath.Dispose()
+            borderBrush.Dispose()
         End If
     End Sub
     'This creates a rounded rectangle
