@@ -213,7 +213,7 @@ Public Class TTGradientPanel
 
     Private Sub PaintGradientBackground(ByVal e As PaintEventArgs, ByVal panelPath As System.Drawing.Drawing2D.GraphicsPath)
 
-        If Not m_UseGradient Then
+        If Not m_UseGradient OrElse Me.ClientRectangle.Width <= 0 OrElse Me.ClientRectangle.Height <= 0 Then
             Exit Sub
         End If
 
