@@ -175,7 +175,9 @@ Public Class TTGroupBox
         ' pen.
         e.Graphics.DrawPath(borderPen, path)
         If _DrawGradientBox = False Then
-            e.Graphics.FillPath(New SolidBrush(_BoxColor), path)
+            Using boxBrush As New SolidBrush(_BoxColor)
+                e.Graphics.FillPath(boxBrush, path)
+            End Using
         Else
             Dim fill As New Drawing2D.LinearGradientBrush(bounds, _GradientColor1, _GradientColor2, Drawing2D.LinearGradientMode.Vertical)
             Dim bodyBlend As New Drawing2D.Blend
@@ -184,6 +186,7 @@ Public Class TTGroupBox
 
             fill.Blend = bodyBlend
             e.Graphics.FillPath(fill, path)
+            fill.Dispose()
         End If
         ' The top line behind the title is redrawn in the box's back color, or in the parent's
         ' when the box is transparent, so the title appears to break the frame.
@@ -200,7 +203,12 @@ Public Class TTGroupBox
 
         ' The title is drawn last so nothing covers it. It is centered in its box and ends in an
         ' ellipsis when cut.
-        e.Graphics.DrawString(Text, Font, New SolidBrush(ForeColor), textBounds, formatting)
+        Using textBrush As New SolidBrush(ForeColor)
+            e.Graphics.DrawString(Text, Font, textBrush, textBounds, formatting)
+        End Using
+        path.Dispose()
+        borderPen.Dispose()
+        formatting.Dispose()
     End Sub
 
     ''' <summary>
