@@ -320,6 +320,8 @@ Public Class TTInputBox : Inherits TTForm
             lblPrompt.Left = (Me.ClientRectangle.Width - (lblPrompt.Width + 5 + txtInput.Width)) / 2
             txtInput.Left = CInt(lblPrompt.Left + lblPrompt.Width + 5 * _scaleFactor.Width)
         End If
+
+        Graphics.Dispose()
     End Sub
 
     Private Sub SetFormText()
