@@ -76,12 +76,12 @@ Partial Public Class TTLinkMsgBox
 #Region "Change to Links"
 
     Protected Sub ShowLinkText(ByVal prompt As String)
-        ' Padding the brackets with # makes Split return "<", the tag body and ">" as separate
+        ' Padding the brackets with a null character makes Split return "<", the tag body and ">" as separate
         ' parts.
-        prompt = prompt.Replace("<", "#<#") ' Change tags to ##
-        prompt = prompt.Replace(">", "#>#")
+        prompt = prompt.Replace("<", ControlChars.NullChar & "<" & ControlChars.NullChar) ' Pad tags with null characters
+        prompt = prompt.Replace(">", ControlChars.NullChar & ">" & ControlChars.NullChar)
 
-        Dim promptParts() As String = prompt.Split("#"c)
+        Dim promptParts() As String = prompt.Split(ControlChars.NullChar)
 
         Dim newPrompt = String.Empty
         Dim inTag = False
