@@ -13,8 +13,9 @@ Partial Public Class TTMessageBox
     ''' Displays the message box and returns the result.
     ''' </summary>
     Public Shared Function Display(details As TTMessageBoxDetails, owner As IWin32Window) As MsgBoxResult
-        Dim messageBox As New TTMessageBox(details)
-        Return CType(messageBox.ShowDialog(owner), MsgBoxResult)
+        Using messageBox As New TTMessageBox(details)
+            Return CType(messageBox.ShowDialog(owner), MsgBoxResult)
+        End Using
     End Function
 
 #End Region
