@@ -98,6 +98,7 @@ Public Class TTNumericBox
                 MyBase.Text = sPlaceholder
                 MyBase.ForeColor = Color.Gray
             Else
+                bPlaceholderValue = False
                 MyBase.ForeColor = Color.Black
             End If
         End Set
@@ -216,6 +217,7 @@ Public Class TTNumericBox
     Public Sub StampText(sText As String)
         bIgnoreChange = True
         Me.Text = sText
+        bIgnoreChange = False
     End Sub
 
     Public ReadOnly Property NoValue() As Boolean
@@ -249,6 +251,7 @@ Public Class TTNumericBox
         If Trim(MyBase.Text) = String.Empty AndAlso bRevertOnBlank Then
             bIgnoreChange = True
             MyBase.Text = sOriginal
+            bIgnoreChange = False
             MyBase.OnLostFocus(e)
             Exit Sub
         End If
@@ -291,8 +294,8 @@ Public Class TTNumericBox
     End Sub
 
     Protected Overrides Sub OnGotFocus(e As EventArgs)
-        ' Captured before the placeholder is cleared, and restored by RevertOnBlank.
-        sOriginal = MyBase.Text
+        ' Read through Text, so a shown placeholder is captured as blank, and restored by RevertOnBlank.
+        sOriginal = Me.Text
         If bPlaceholderValue Then
             bPlaceholderValue = False
             MyBase.Text = String.Empty
