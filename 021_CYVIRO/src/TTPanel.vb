@@ -43,7 +43,7 @@ Public Class TTPanel
     Dim m_DrawCustomBorder As Boolean = False
     Dim m_BorderColor As Color = Color.Gray
 
-    <Category("Appearance"), DefaultValue(50), Description("Defines thw height of the PillBox.")>
+    <Category("Appearance"), DefaultValue(8), Description("Defines thw height of the PillBox.")>
     Public Property PillHeight As Integer
         Get
             Return m_PillHeight
@@ -253,7 +253,7 @@ Public Class TTPanel
             End If
         End Set
     End Property
-    <Category("Appearance"), DefaultValue(GetType(ContentAlignment), "MiddleCenter"), Description("The alignment of the text that will be displayed in the face of the control.")>
+    <Category("Appearance"), DefaultValue(GetType(ContentAlignment), "MiddleRight"), Description("The alignment of the text that will be displayed in the face of the control.")>
     Public Property TextAlign As System.Drawing.ContentAlignment
         Get
             Return m_TextAlign
@@ -324,6 +324,7 @@ Public Class TTPanel
             If m_DrawCustomBorder Then
                 Dim p As New Pen(Me.m_BorderColor)
                 ControlPaint.DrawBorder(pevent.Graphics, Me.ClientRectangle, m_BorderColor, ButtonBorderStyle.Solid)
+                p.Dispose()
             End If
             Exit Sub
         End If
@@ -362,6 +363,7 @@ Public Class TTPanel
                 pevent.Graphics.DrawPath(borderP, topPath)
 
                 borderP.Dispose()
+                topPath.Dispose()
 
             Else
 
@@ -399,7 +401,7 @@ Public Class TTPanel
 
                 ' Measured from topRect, which starts at -1. For a width of 200 and an inset of
                 ' 15, the pill sits at (14, 14) and is 172 wide.
-                Dim pillBounds As New Rectangle(topRect.X + PillInset, topRect.Y + PillInset, topRect.Width - PillInset * 2, m_PillHeight)
+                Dim pillBounds As New Rectangle(topRect.X + PillInset, topRect.Y + PillInset, Math.Max(1, topRect.Width - PillInset * 2), Math.Max(1, m_PillHeight))
                 ' Holds the pill bounds from the last gradient paint. Only this branch updates it.
                 Me.PillRect = pillBounds
                 Dim pillPath As GraphicsPath = RoundRectangle(pillBounds, m_CornerRadius, TTFormCorners.All)
@@ -439,9 +441,12 @@ Public Class TTPanel
                     backGradientBrush.Blend = backColorsx
                     ' Later fills are drawn over earlier ones, so the order of these two calls
                     ' sets which gradient shows.
-                    pevent.Graphics.FillPath(backGradientBrush, RoundRectangle(ClientRectangle, 0, TTFormCorners.All))
                     pevent.Graphics.FillPath(topGradientBrush, path)
+                    Using clientPath As GraphicsPath = RoundRectangle(ClientRectangle, 0, TTFormCorners.All)
+                        pevent.Graphics.FillPath(backGradientBrush, clientPath)
+                    End Using
                 Else
+                    backGradientBrush.Dispose()
                     If (DrawDarkGradient) Then
                         If (InvertDrawGradientFill) Then
                             backGradientBrush = New LinearGradientBrush(Me.ClientRectangle, topColor, darkColor, LinearGradientMode.Vertical)
@@ -452,6 +457,7 @@ Public Class TTPanel
                         If (InvertDrawGradientFill) Then
                             backGradientBrush = New LinearGradientBrush(Me.ClientRectangle, darkColor, lightColor, LinearGradientMode.Vertical)
                             ' The inverted light style also swaps the pill outline gradient.
+                            pillGradientBrush.Dispose()
                             pillGradientBrush = New LinearGradientBrush(pillBounds, brightColor, midColor, LinearGradientMode.Vertical)
                         Else
 
@@ -459,7 +465,7 @@ Public Class TTPanel
                         End If
                     End If
                     pevent.Graphics.FillPath(topGradientBrush, path)
-                    pevent.Graphics.FillPath(backGradientBrush, RoundRectangle(topRect, 0, TTFormCorners.All))
+                    pevent.Graphics.FillPath(backGradientBrush, path)
                 End If
                 If (DrawPill = True) Then
                     Dim bPen As New Pen(pillGradientBrush)
@@ -492,10 +498,17 @@ Public Class TTPanel
                     Dim sP As Pen = New Pen(solidPillBrush)
                     sP.Width = 2
                     pevent.Graphics.DrawPath(sP, smallPillPath)
+                    sP.Dispose()
+                    smallPillPath.Dispose()
+                    solidPillBrush.Dispose()
                 End If
                 backGradientBrush.Dispose()
                 topGradientBrush.Dispose()
                 highlightGradientBrush.Dispose()
+                pillGradientBrush.Dispose()
+                pillPath.Dispose()
+                pathh.Dispose()
+                path.Dispose()
             End If
 
         End If
