@@ -82,7 +82,7 @@ Public Class TTPercentBox
       MyBase.OnKeyDown(e)
     ElseIf e.KeyCode = Windows.Forms.Keys.Home Then
       GoTo SetInvalidCharacter
-    ElseIf e.KeyCode = Windows.Forms.Keys.Back Then 'Used as though up key for general consistency between Percent and Numeric combo boxes
+    ElseIf e.KeyCode = Windows.Forms.Keys.PageUp Then 'Used as though up key for general consistency between Percent and Numeric combo boxes
       ' Val reads the leading number, e.g. "45" becomes "55".
       Me.Text = Val(Me.Text) + 10
       Me.SelectAll()
@@ -101,7 +101,7 @@ Public Class TTPercentBox
       Me.Text = Val(Me.Text) - 1
       Me.SelectAll()
     ElseIf e.KeyCode = Keys.Left Then
-      Me.Text = Val(Me.Text) + 10
+      Me.Text = Val(Me.Text) - 10
       Me.SelectAll()
     ElseIf e.KeyCode = Keys.Right Then
       Me.Text = Val(Me.Text) + 10
@@ -117,9 +117,11 @@ Public Class TTPercentBox
         Me.SelectionStart = 0
         Me.SelectionLength = 0
         Me.SelectedText = "-"
-      Else
-' Keys reaching here return without calling MyBase.OnKeyDown.
+      ElseIf e.KeyCode <> Windows.Forms.Keys.Back AndAlso Not (e.Control OrElse e.Alt) Then
+' Keys reaching here return without calling MyBase.OnKeyDown. Backspace and shortcuts held with
+' Ctrl or Alt are not suppressed; Home still moves the caret.
 SetInvalidCharacter:
+        If e.KeyCode <> Windows.Forms.Keys.Home Then e.SuppressKeyPress = True
       End If
     End If
   End Sub
