@@ -188,6 +188,8 @@ Partial Public Class TTSelectionBox
             InputWidthNeeded = lblPrompt.Width + 5 + cboInput.Width
         End If
 
+        g.Dispose()
+
         'Set the form width to the required input size
         If FormWidthNeeded > InputWidthNeeded Then
             If FormWidthNeeded > pnlButtons.Width Then
