@@ -118,6 +118,7 @@ Public Class TTSeparatorComboBox
             Pen.DashStyle = Me._SeparatorStyle
             ' The line is inset by SeparatorMargin at both ends.
             g.DrawLine(Pen, e.Bounds.Location.X + Me._SeparatorMargin, TopY, e.Bounds.Location.X + e.Bounds.Width - Me._SeparatorMargin, TopY)
+            Pen.Dispose()
             TopY += 1
         End If
 
@@ -133,6 +134,7 @@ Public Class TTSeparatorComboBox
         End If
 
         g.DrawString(Me.Items(e.Index).ToString(), e.Font, b, e.Bounds.Left, TopY + 1)
+        If b IsNot SystemBrushes.HighlightText Then b.Dispose()
 
         ' The base call raises DrawItem for subscribers after the custom drawing.
         MyBase.OnDrawItem(e)
