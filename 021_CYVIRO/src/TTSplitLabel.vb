@@ -62,29 +62,33 @@ Public Class TTSplitLabel
         WidthValues = (Me.Width * BalanceWidth) / 100
 
         If Not String.IsNullOrEmpty(_first & _second) Then
-            Dim FirstPartFmt As New StringFormat
-            FirstPartFmt.Alignment = StringAlignment.Far
-            FirstPartFmt.Trimming = StringTrimming.Character
-            e.Graphics.DrawString(_first, Me.Font, New SolidBrush(Me.ForeColor), New Rectangle(0, 0, CInt(WidthValues), Me.Height), FirstPartFmt)
-
-            FirstPartFmt.Alignment = StringAlignment.Near
-            ' The second part starts 5 pixels left of the split so the two parts sit close
-            ' together.
-            e.Graphics.DrawString(_second, Me.Font, New SolidBrush(Me.ForeColor), New Rectangle(CInt(WidthValues - 5), 0, (Me.Width - BalanceWidth), Me.Height), FirstPartFmt)
-        Else
-            ' Only the segment between the first and second " of " becomes the second part.
-            If Me.Text.Contains(" of ") Then
-                _first = Split(Me.Text, " of ")(0)
-                _second = " of " & Split(Me.Text, " of ")(1)
-                Dim FirstPartFmt As New StringFormat
+            Using FirstPartFmt As New StringFormat, TextBrush As New SolidBrush(Me.ForeColor)
                 FirstPartFmt.Alignment = StringAlignment.Far
                 FirstPartFmt.Trimming = StringTrimming.Character
-                e.Graphics.DrawString(_first, Me.Font, New SolidBrush(Me.ForeColor), New Rectangle(0, 0, CInt(WidthValues), Me.Height), FirstPartFmt)
+                e.Graphics.DrawString(_first, Me.Font, TextBrush, New Rectangle(0, 0, CInt(WidthValues), Me.Height), FirstPartFmt)
 
                 FirstPartFmt.Alignment = StringAlignment.Near
-                e.Graphics.DrawString(_second, Me.Font, New SolidBrush(Me.ForeColor), New Rectangle(CInt(WidthValues - 5), 0, (Me.Width - BalanceWidth), Me.Height), FirstPartFmt)
+                ' The second part starts 5 pixels left of the split so the two parts sit close
+                ' together.
+                e.Graphics.DrawString(_second, Me.Font, TextBrush, New Rectangle(CInt(WidthValues - 5), 0, Me.Width - CInt(WidthValues - 5), Me.Height), FirstPartFmt)
+            End Using
+        Else
+            ' Everything after the first " of " becomes the second part.
+            If Me.Text.Contains(" of ") Then
+                Dim FirstPart As String = Split(Me.Text, " of ", 2)(0)
+                Dim SecondPart As String = " of " & Split(Me.Text, " of ", 2)(1)
+                Using FirstPartFmt As New StringFormat, TextBrush As New SolidBrush(Me.ForeColor)
+                    FirstPartFmt.Alignment = StringAlignment.Far
+                    FirstPartFmt.Trimming = StringTrimming.Character
+                    e.Graphics.DrawString(FirstPart, Me.Font, TextBrush, New Rectangle(0, 0, CInt(WidthValues), Me.Height), FirstPartFmt)
+
+                    FirstPartFmt.Alignment = StringAlignment.Near
+                    e.Graphics.DrawString(SecondPart, Me.Font, TextBrush, New Rectangle(CInt(WidthValues - 5), 0, Me.Width - CInt(WidthValues - 5), Me.Height), FirstPartFmt)
+                End Using
             Else
-                e.Graphics.DrawString(_first, Me.Font, New SolidBrush(Me.ForeColor), New Rectangle(0, 0, Me.Width, Me.Height))
+                Using TextBrush As New SolidBrush(Me.ForeColor)
+                    e.Graphics.DrawString(Me.Text, Me.Font, TextBrush, New Rectangle(0, 0, Me.Width, Me.Height))
+                End Using
             End If
 
         End If
