@@ -15,7 +15,7 @@ Partial Public Class TTTitleSeparator
 
     <System.ComponentModel.Category("Appearance"), _
      System.ComponentModel.Description("Defines the thickness of the line that follows the title. Valid values between 0 and 20."), _
-     System.ComponentModel.DefaultValue(1)> _
+     System.ComponentModel.DefaultValue(1.0R)> _
     Public Property LineThickness() As Double
         Get
             Return _LineThickness
@@ -98,6 +98,7 @@ Partial Public Class TTTitleSeparator
                 ' Draw a line to the screen.
                 e.Graphics.DrawLine(myPen, pt1, pt2)
                 myPen.Dispose()
+                ol_Brush.Dispose()
             End If
         End If
     End Sub
