@@ -5,6 +5,7 @@ Public Class VisibleDependent
     Private WithEvents _MasterControl As CheckBox
     Private _Controls As New List(Of Control)
     Private _LastChecked As Boolean = False
+    Private _AppliedShift As Integer? = Nothing
 
     ''' <summary>
     ''' The starting check state is recorded so the first CheckedChanged is compared against it
@@ -35,6 +36,7 @@ Public Class VisibleDependent
                     oControl.Visible = _MasterControl.Checked
                     If iPos < oControl.Top Then iPos = oControl.Top
                 Next
+                _AppliedShift = iPos - _MasterControl.Top
                 For Each oControl In _Controls
                     If _Controls.Contains(oControl) Then
                         If oControl.Top > _MasterControl.Top Then oControl.Top += (iPos - _MasterControl.Top)
@@ -47,6 +49,7 @@ Public Class VisibleDependent
                     oControl.Visible = _MasterControl.Checked
                     If iPos < oControl.Top Then iPos = oControl.Top
                 Next
+                If _AppliedShift.HasValue Then iPos = _MasterControl.Top + _AppliedShift.Value
                 For Each oControl In _Controls
                     If _Controls.Contains(oControl) Then
                         If oControl.Top > _MasterControl.Top Then oControl.Top -= (iPos - _MasterControl.Top)
