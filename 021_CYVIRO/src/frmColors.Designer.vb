@@ -317,7 +317,7 @@ Partial Class frmColors
         Me.lblPalette13.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
         resources.ApplyResources(Me.lblPalette13, "lblPalette13")
         Me.lblPalette13.Name = "lblPalette13"
-        Me.lblPalette13.Tag = "50"
+        Me.lblPalette13.Tag = "14"
         '
         'lblPalette14
         '

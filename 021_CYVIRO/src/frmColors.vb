@@ -61,8 +61,7 @@ Public Class frmColors
 
     ''' <summary>
     ''' Returns the BackColor of the first control whose Tag equals index, in Controls order, or
-    ''' Gray when none matches, as for the default -1. Tag "50" is on two swatches, so 50 yields
-    ''' lblPalette20's color, since it is added before lblPalette13.
+    ''' Gray when none matches, as for the default -1.
     ''' </summary>
     Public Function GetColorFromIndex(index As Integer) As Color
         ' Every control on the form must be a Label, or this cast fails.
