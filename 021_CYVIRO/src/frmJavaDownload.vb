@@ -13,9 +13,10 @@ Public Class frmJavaDownload
     ''' Shows the notice modally with the given text and returns only after the user closes it.
     ''' </summary>
     Public Shared Sub Display(message As String)
-        Dim f As New frmJavaDownload
-        f.Message = message
-        f.ShowDialog()
+        Using f As New frmJavaDownload
+            f.Message = message
+            f.ShowDialog()
+        End Using
     End Sub
 
     Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles btnOK.Click
