@@ -383,8 +383,9 @@ Public Class frmPrintQuestionList
     End Sub
 
     Private Sub DisplayAdobeReaderPrompt()
-        Dim frmError As New CYVIRO.frmPDFErrorPrompt
-        frmError.ShowDialog()
+        Using frmError As New CYVIRO.frmPDFErrorPrompt
+            frmError.ShowDialog()
+        End Using
     End Sub
 
 #End Region

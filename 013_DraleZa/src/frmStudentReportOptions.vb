@@ -278,8 +278,9 @@ Public Class frmStudentReportOptions
     End Function
 
     Private Sub DisplayAdobeReaderPrompt()
-        Dim promptForm As New CYVIRO.frmPDFErrorPrompt()
-        promptForm.ShowDialog()
+        Using promptForm As New CYVIRO.frmPDFErrorPrompt()
+            promptForm.ShowDialog()
+        End Using
     End Sub
 
 

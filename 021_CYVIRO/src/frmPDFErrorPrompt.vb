@@ -1,7 +1,9 @@
 Public Class frmPDFErrorPrompt
     Public Shared Sub DisplayPrompt(Optional ByVal owner As IWin32Window = Nothing)
-        Dim frm As New frmPDFErrorPrompt()
-        frm.ShowDialog(owner)
+        Using frm As New frmPDFErrorPrompt()
+            frm.ShowDialog(owner)
+            If frm.pbIcon.Image IsNot Nothing Then frm.pbIcon.Image.Dispose()
+        End Using
     End Sub
 
     Private Sub frmPDFErrorPrompt_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
