@@ -184,11 +184,6 @@ Public Class frmProgress
                 End If
                 _DelayTimer.Interval = 1000
                 _DelayTimer.Start()
-
-                If _progressCallback IsNot Nothing Then
-                    _LaunchTimer.Interval = 10
-                    _LaunchTimer.Start()
-                End If
             Else
                 _DisplayTime = Now()
 
@@ -365,6 +360,8 @@ Public Class frmProgress
             Else
                 ' The delay timer is stopped before this point so it cannot tick again while
                 ' ShowDialog blocks here.
+                _LaunchTimer.Interval = 10
+                _LaunchTimer.Start()
                 Me.ShowDialog()
             End If
         End If
