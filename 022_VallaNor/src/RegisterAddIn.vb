@@ -107,7 +107,9 @@ Public Module RegisterAddIn
                     guidKey.SetValue("ThreadingModel", "Apartment", Microsoft.Win32.RegistryValueKind.String)
                     guidKey.Close()
                 End If
-                tpKey.CreateSubKey("ProgID").SetValue("", DRALEZA_CONNECT)
+                Using progIdKey As Microsoft.Win32.RegistryKey = tpKey.CreateSubKey("ProgID")
+                    progIdKey.SetValue("", DRALEZA_CONNECT)
+                End Using
                 tpKey.Close()
             End If
 
@@ -135,14 +137,17 @@ Public Module RegisterAddIn
                     guidKey.SetValue("RuntimeVersion", ttVersion, Microsoft.Win32.RegistryValueKind.String)
                     guidKey.Close()
                 End If
-                tpKey.CreateSubKey("ProgID").SetValue("", DRALEZA_TASKPANE)
+                Using progIdKey As Microsoft.Win32.RegistryKey = tpKey.CreateSubKey("ProgID")
+                    progIdKey.SetValue("", DRALEZA_TASKPANE)
+                End Using
                 tpKey.Close()
             End If
 
+        Catch mainException As Exception
+        Finally
             ' This method closes the key it was given, so callers pass a fresh base key and must
             ' not use it afterwards.
             mainKey.Close()
-        Catch mainException As Exception
         End Try
     End Sub
 
@@ -236,10 +241,11 @@ Public Module RegisterAddIn
         Try
             Dim regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\" & version & "\PowerPoint\Options", True)
             If (regKey IsNot Nothing) Then
-                If (regKey.GetValueNames().Contains("DisableBootToOfficeStart")) Then
+                If rememberedDisableStartScreen.ContainsKey(version) Then
+                    ' A version already in the list keeps the value recorded by the earlier call.
+                ElseIf (regKey.GetValueNames().Contains("DisableBootToOfficeStart")) Then
                     ' The old value is recorded before it is overwritten so that
-                    ' RestoreStartScreen can put it back. Add throws on a version already in the
-                    ' list, and the catch then skips the write below.
+                    ' RestoreStartScreen can put it back.
                     rememberedDisableStartScreen.Add(version, CType(regKey.GetValue("DisableBootToOfficeStart"), Integer))
                 Else
                     ' A missing value is remembered as 0, so a restore writes an explicit 0 rather
@@ -297,9 +303,8 @@ Public Module RegisterAddIn
     End Sub
 
     Public Sub DisableStartScreen()
-        ' Clearing first lets this run more than once per process without Add failing on a version
-        ' remembered earlier.
-        rememberedDisableStartScreen.Clear()
+        ' Versions remembered by an earlier call keep their original value until
+        ' RestoreStartScreen clears the list.
 
         InternalDisableStartScreen("15.0")
         InternalDisableStartScreen("16.0")
@@ -432,36 +437,48 @@ Public Module RegisterAddIn
         Try
             ' Passing True makes a missing entry throw, and the catch treats that as already
             ' cleared.
-            Dim regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.CurrentUser, Microsoft.Win32.RegistryView.Registry32).OpenSubKey("Software\Microsoft\Office\PowerPoint\Addins\", True)
-            If regKey IsNot Nothing Then
-                regKey.DeleteSubKeyTree(DRALEZA_CONNECT, True)
-            End If
+            Using baseKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.CurrentUser, Microsoft.Win32.RegistryView.Registry32)
+                Using regKey As Microsoft.Win32.RegistryKey = baseKey.OpenSubKey("Software\Microsoft\Office\PowerPoint\Addins\", True)
+                    If regKey IsNot Nothing Then
+                        regKey.DeleteSubKeyTree(DRALEZA_CONNECT, True)
+                    End If
+                End Using
+            End Using
         Catch x86Exception As Exception
         End Try
 
         Try
-            Dim regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.CurrentUser, Microsoft.Win32.RegistryView.Registry64).OpenSubKey("Software\Microsoft\Office\PowerPoint\Addins\", True)
-            If regKey IsNot Nothing Then
-                regKey.DeleteSubKeyTree(DRALEZA_CONNECT, True)
-            End If
+            Using baseKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.CurrentUser, Microsoft.Win32.RegistryView.Registry64)
+                Using regKey As Microsoft.Win32.RegistryKey = baseKey.OpenSubKey("Software\Microsoft\Office\PowerPoint\Addins\", True)
+                    If regKey IsNot Nothing Then
+                        regKey.DeleteSubKeyTree(DRALEZA_CONNECT, True)
+                    End If
+                End Using
+            End Using
         Catch x64Exception As Exception
         End Try
     End Sub
 
     Public Sub ClearLoadBehaviorForAllUsers()
         Try
-            Dim regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, Microsoft.Win32.RegistryView.Registry32).OpenSubKey("Software\Microsoft\Office\PowerPoint\Addins\", True)
-            If regKey IsNot Nothing Then
-                regKey.DeleteSubKeyTree(DRALEZA_CONNECT, True)
-            End If
+            Using baseKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, Microsoft.Win32.RegistryView.Registry32)
+                Using regKey As Microsoft.Win32.RegistryKey = baseKey.OpenSubKey("Software\Microsoft\Office\PowerPoint\Addins\", True)
+                    If regKey IsNot Nothing Then
+                        regKey.DeleteSubKeyTree(DRALEZA_CONNECT, True)
+                    End If
+                End Using
+            End Using
         Catch x86Exception As Exception
         End Try
 
         Try
-            Dim regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, Microsoft.Win32.RegistryView.Registry64).OpenSubKey("Software\Microsoft\Office\PowerPoint\Addins\", True)
-            If regKey IsNot Nothing Then
-                regKey.DeleteSubKeyTree(DRALEZA_CONNECT, True)
-            End If
+            Using baseKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, Microsoft.Win32.RegistryView.Registry64)
+                Using regKey As Microsoft.Win32.RegistryKey = baseKey.OpenSubKey("Software\Microsoft\Office\PowerPoint\Addins\", True)
+                    If regKey IsNot Nothing Then
+                        regKey.DeleteSubKeyTree(DRALEZA_CONNECT, True)
+                    End If
+                End Using
+            End Using
         Catch x64Exception As Exception
         End Try
     End Sub
