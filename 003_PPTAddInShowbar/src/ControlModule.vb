@@ -877,7 +877,7 @@ Module ControlModule
        Optional ByVal Title As String = "") As DialogResult
 
         If String.IsNullOrEmpty(Title) Then Title = My.Application.Info.ProductName
-        Return TPMessageBox(Prompt, Title, Buttons, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, Nothing)
+        Return TPMessageBox(Prompt & If(String.IsNullOrEmpty(Details), "", vbCrLf & vbCrLf & Details), Title, Buttons, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, Nothing)
 
     End Function
 

@@ -171,7 +171,7 @@ Module ControlModule
 
         If Not bShowing Then
             bShowing = True
-            DisplayWarning = CType(TPMessageBox(Prompt, Title, MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1), DialogResult)
+            DisplayWarning = CType(TPMessageBox(Prompt, Title, Buttons, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1), DialogResult)
             bShowing = False
         Else
             DisplayWarning = DialogResult.Cancel
@@ -192,7 +192,7 @@ Module ControlModule
                                  Optional ByVal Buttons As MessageBoxButtons = MessageBoxButtons.OK,
                                  Optional ByVal Title As String = APPNAME) As DialogResult
 
-        DisplayError = CType(TPMessageBox(Prompt, Title, Buttons, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1), DialogResult)
+        DisplayError = CType(TPMessageBox(Prompt & If(String.IsNullOrEmpty(Details), "", vbCrLf & vbCrLf & Details), Title, Buttons, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1), DialogResult)
 
 
     End Function
@@ -388,7 +388,7 @@ Module ControlModule
 
         Dim sData As Byte()
         Dim m As MemoryStream
-        Dim zip1 As ZipFile
+        Dim zip1 As ZipFile = Nothing
         Dim bAdded As Boolean = False
         ' Nothing is saved until a session exists and SetBackupFile has chosen a name. Any
         ' exception in the steps below is caught and ignored, so the caller gets no signal
@@ -420,7 +420,7 @@ Module ControlModule
             ' The loop walks backwards so that removing an entry does not shift the indices
             ' still to be visited. Zip entry names use forward slashes, which is why the
             ' prefix is "Screenshots/".
-            For I1 As Integer = zip1.Entries.Count - 1 To 1 Step -1
+            For I1 As Integer = zip1.Entries.Count - 1 To 0 Step -1
                 If zip1.Item(I1).FileName.StartsWith("Screenshots/") Then zip1.RemoveEntry(zip1.Item(I1))
             Next
             ' The name comes from SetBackupFile, so later saves overwrite the same backup
@@ -428,7 +428,7 @@ Module ControlModule
             zip1.Save(Repository.Repository.RepositoryBackupDirectory & m_BackupFile)
             zip1.Dispose()
         Catch ex As Exception
-
+            If zip1 IsNot Nothing Then zip1.Dispose()
         End Try
 
     End Sub
