@@ -14,6 +14,7 @@ Namespace MessagingForm
 #Region "Private Variables"
 
         Private oForm As frmMessaging
+        Private bReplaying As Boolean
 #End Region
 
 #Region "Public Events"
@@ -140,7 +141,7 @@ Namespace MessagingForm
                     sContentsRTF = "{\rtf1\ansi\ansicpg1252\deff0\deflang1036{\fonttbl{\f0\fnil\fcharset0 Tahoma;}} " & " \viewkind4\uc1\pard\f0\fs17\par " & " }" & " "
                 End If
 
-                sContentsRTF = sContentsRTF.Insert(sContentsRTF.Length - 3, TTUserFeedback.DisplayMessageRTF(oParticipant, TTUserFeedback.FeedbackDisplay.Name, CurrentTime, Message))
+                sContentsRTF = sContentsRTF.Insert(sContentsRTF.Length - 3, TTUserFeedback.DisplayMessageRTF(oParticipant, oDisplay, CurrentTime, Message))
 
                 oForm.txtMsgHistory.Rtf = sContentsRTF
                 oForm.txtMsgHistory.SelectionStart = oForm.txtMsgHistory.TextLength
@@ -148,9 +149,9 @@ Namespace MessagingForm
                 oForm.txtMsgHistory.ScrollToCaret()
             End If
 
-            ' Raised only while the window is hidden, so it signals feedback the presenter has not
-            ' seen.
-            If Not (oForm.Visible) Then
+            ' Raised only for new incoming entries while the window is hidden, so it signals
+            ' feedback the presenter has not seen.
+            If Not (oForm.Visible) AndAlso Sender <> "" AndAlso Not bReplaying Then
                 RaiseEvent NewFeedback()
             End If
         End Sub
@@ -174,20 +175,25 @@ Namespace MessagingForm
                 oForm.txtMsgHistory.Clear()
                 Dim sf As TTUserFeedback
 
-                For Each sf In m_oSession.UserFeedBack
+                bReplaying = True
+                Try
+                    For Each sf In m_oSession.UserFeedBack
 
-                    ' Entries with ID "P" are replayed as outgoing messages; entries with an empty
-                    ' ID are skipped.
-                    If sf.ID = "P" Then
-                        AddFeedback("", "", sf.Message)
+                        ' Entries with ID "P" are replayed as outgoing messages; entries with an empty
+                        ' ID are skipped.
+                        If sf.ID = "P" Then
+                            AddFeedback("", "", sf.Message)
 
-                    ElseIf sf.ID <> "" Then
+                        ElseIf sf.ID <> "" Then
 
-                        AddFeedback(sf.ID, "", sf.Message)
-                        iCount += 1
-                    End If
+                            AddFeedback(sf.ID, "", sf.Message)
+                            iCount += 1
+                        End If
 
-                Next
+                    Next
+                Finally
+                    bReplaying = False
+                End Try
 
                 Return (True)
             End If
