@@ -5,6 +5,7 @@ Public Class frmAnonymousQuestion
     Dim MDX As Integer
     Dim MDY As Integer
     Dim STARTPOS As Point
+    Dim DOWNLOC As Point
     ''' <summary>
     ''' Font size in points, starting at 36 and clamped to 24 to 96 by ChangeSize.
     ''' </summary>
@@ -148,6 +149,7 @@ Public Class frmAnonymousQuestion
     ''' Width 300). Clicks elsewhere do nothing.
     ''' </summary>
     Private Sub frmAnonymousQuestion_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseClick
+        If Me.Location <> DOWNLOC Then Exit Sub
         If e.Location.Y < 10 Then
             If e.Location.X < 10 Then
                 SetPosition(eTopOrBottom.Top, eLeftOrRight.Left)
@@ -173,6 +175,7 @@ Public Class frmAnonymousQuestion
     End Sub
 
     Private Sub frmAnonymousQuestion_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
+        DOWNLOC = Me.Location
         If e.Button = Windows.Forms.MouseButtons.Left Then
             MDX = e.X
             MDY = e.Y

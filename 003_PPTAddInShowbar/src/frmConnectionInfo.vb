@@ -8,6 +8,7 @@ Partial Public Class frmConnectionInfo
     Private MDX As Integer
     Private MDY As Integer
     Private STARTPOS As Point
+    Private DOWNLOC As Point
     Private bLocked As Boolean = False
     Public eVert As eTopOrBottom = eTopOrBottom.Ignore
     Public eHorz As eLeftOrRight = eLeftOrRight.Ignore
@@ -88,6 +89,7 @@ Partial Public Class frmConnectionInfo
     End Sub
 
     Private Sub frmLoginInfo_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseClick
+        If Me.Location <> DOWNLOC Then Exit Sub
         ' A click on one of the six 10 px grips docks the window to that corner or edge midpoint
         ' and saves the position. Clicks elsewhere do nothing.
         If e.Location.Y < 10 Then
@@ -142,6 +144,7 @@ Partial Public Class frmConnectionInfo
     End Sub
 
     Private Sub frmLoginInfo_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+        DOWNLOC = Me.Location
         If e.Button = Windows.Forms.MouseButtons.Left Then
             MDX = e.X
             MDY = e.Y

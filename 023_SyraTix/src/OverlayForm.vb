@@ -72,6 +72,7 @@ Partial Public Class OverlayForm
     Private MDX As Integer
     Private MDY As Integer
     Private STARTPOS As Point
+    Private DOWNLOC As Point
     Private bLocked As Boolean = False
     Private eVert As eTopOrBottom = eTopOrBottom.Ignore
     Private eHorz As eLeftOrRight = eLeftOrRight.Ignore
@@ -89,6 +90,7 @@ Partial Public Class OverlayForm
         End If
     End Sub
     Private Sub OverlayForm_MouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+        DOWNLOC = Me.Location
         If e.Button = Windows.Forms.MouseButtons.Left Then
             MDX = e.X
             MDY = e.Y
@@ -198,6 +200,7 @@ Partial Public Class OverlayForm
     ''' the top and bottom edges. The centre zone is strictly inside Width/2 ± 5.
     ''' </summary>
     Private Sub OverlayForm_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseClick
+        If Me.Location <> DOWNLOC Then Exit Sub
 
         If e.Location.Y < 10 Then
             If e.Location.X < 10 Then
@@ -286,6 +289,8 @@ Partial Public Class OverlayForm
             e.Graphics.FillRectangle(Brushes.DarkGray, CInt(Me.Width / 2 - 5), Me.Height - 12, 10, 10)
         End If
         e.Graphics.DrawString(Me.Message, usefont, Brushes.Black, CInt(Me.Width / 2 - 5), 10, sf)
+        usefont.Dispose()
+        sf.Dispose()
 
         If bReposition Then
             SetPosition(eVert, eHorz)
