@@ -191,10 +191,10 @@ Module ResponseDevices
         Dim iIndex As Integer
 
         bUseDefaultQuestion = True
-        m_bOnTheFlyTeamSlide = True
         If Not IsSessionReady() Then
             Exit Sub
         End If
+        m_bOnTheFlyTeamSlide = True
 
         ' The cast is valid because AddQuestion is asked for a multiple-choice question.
         ' EndPolling's trimming relies on the same type.
@@ -215,10 +215,10 @@ Module ResponseDevices
         Dim iIndex As Integer
 
         bUseDefaultQuestion = True
-        m_bOnTheFlyTeamSlide = True
         If Not IsSessionReady() Then
             Exit Sub
         End If
+        m_bOnTheFlyTeamSlide = True
 
         oQuestion = CType(ControlModule.m_oSession.AddQuestion(eQuestionType.MultipleChoice), MultiChoiceQuestion)
         oQuestion.BulletStyle = ControlModule.g_oSettings.DefaultBulletStyle
@@ -1218,8 +1218,8 @@ Module ResponseDevices
     Private Sub ReadSettings()
         m_oResponseSource.EnforceParticipantList = ControlModule.g_oSettings.EnforceParticipantList
         m_oResponseSource.InvalidResponseNotification = ControlModule.g_oSettings.InvalidResponseNotification
-        m_oResponseSource.AcceptUserData = Not ControlModule.m_oSession.Anonymous
         If Not ControlModule.m_oSession Is Nothing Then
+            m_oResponseSource.AcceptUserData = Not ControlModule.m_oSession.Anonymous
             ControlModule.m_oSession.AcceptNewDevices = Not m_oResponseSource.EnforceParticipantList
         End If
     End Sub
@@ -1605,6 +1605,8 @@ Module ResponseDevices
             oChild.SetAttribute("id", cpu_id)
             oXmlDoc.AppendChild(oChild)
 
+            objCol.Dispose()
+            oSearcher.Dispose()
             oSearcher = Nothing
             objCol = Nothing
             objMO = Nothing
