@@ -265,6 +265,7 @@ Public Class frmLoginInfo
         'Ensure that there is not just a space or nothing there
         If sMessage Is Nothing OrElse Trim(sMessage) = "" Then
             Me.Visible = False
+            Exit Sub
         Else
             Me.Visible = True
         End If
@@ -310,7 +311,9 @@ Public Class frmLoginInfo
         Do While sz.Width / Me.Width < 0.8
 
             If oFont.Size <= 28 Then
+                Dim oldFont As Font = oFont
                 oFont = New Font(oFont.FontFamily, oFont.Size + 1, oFont.Style, GraphicsUnit.Point)
+                oldFont.Dispose()
                 sz = e.Graphics.MeasureString(msgText, oFont, New System.Drawing.SizeF(1000, 1000))
             Else
                 Exit Do
@@ -318,7 +321,9 @@ Public Class frmLoginInfo
         Loop
         'Prevent too large a message
         Do While sz.Width / Me.Width > 0.9
+            Dim oldFont As Font = oFont
             oFont = New Font(oFont.FontFamily, oFont.Size - 1, oFont.Style, GraphicsUnit.Point)
+            oldFont.Dispose()
             sz = e.Graphics.MeasureString(msgText, oFont, New System.Drawing.SizeF(1000, 1000))
         Loop
 
@@ -343,7 +348,9 @@ Public Class frmLoginInfo
             borderRect.Y -= 1
             borderRect.Height += 1
         End If
-        e.Graphics.DrawRectangle(New Pen(Color.FromArgb(136, 136, 136)), borderRect)
+        Using borderPen As New Pen(Color.FromArgb(136, 136, 136))
+            e.Graphics.DrawRectangle(borderPen, borderRect)
+        End Using
 
     End Sub
 
@@ -502,11 +509,13 @@ Public Class frmLoginInfo
         Me.Left = AnywhereObject.MainForm.Left
         Me.Top = AnywhereObject.MainForm.Top + AnywhereObject.MainForm.Height
 
-        bDocked = True
+        If Not bDocked Then
+            oMin = MinimumSize
+            oMax = MaximumSize
+            oRevert = Size
+        End If
 
-        oMin = MinimumSize
-        oMax = MaximumSize
-        oRevert = Size
+        bDocked = True
         MaximumSize = Size
         MinimumSize = Size
         TopMost = True
