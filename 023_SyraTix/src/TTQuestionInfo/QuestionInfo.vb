@@ -36,7 +36,7 @@ Public Module QuestionInfo
 
     Public ReadOnly Property CurrentQuestion As String
         Get
-            If m_Questions Is Nothing Then
+            If m_Questions Is Nothing OrElse m_Questions.Count = 0 Then
                 Return ""
             Else
                 Return m_Questions(m_Index).Text
@@ -104,7 +104,7 @@ Public Module QuestionInfo
             ' If the list has shrunk, the index is clamped to the new last question, for example 5
             ' becomes 3 with 4 questions.
             If m_Index >= m_Questions.Count Then
-                m_Index = m_Questions.Count - 1
+                m_Index = Math.Max(0, m_Questions.Count - 1)
             End If
             AnywhereObject.MainForm.populateQuestionListCombo()
         End If
