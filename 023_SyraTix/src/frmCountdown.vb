@@ -10,6 +10,7 @@ Public Class frmCountdown
     Dim bMenuVisible As Boolean
     Dim bIsAnimating As Boolean
     Dim oForeColor As Color
+    Dim m_oLabelFont As Font
 
 #End Region
 
@@ -141,8 +142,10 @@ Public Class frmCountdown
     Dim FormDrag As Boolean = False
 
     Private Sub MainForm_MouseDown(sender As Object, e As MouseEventArgs) Handles Me.MouseDown
-        FormDrag = (e.Button = Windows.Forms.MouseButtons.Left _
-                    AndAlso TitleBar.IsVisible(e.X, e.Y))
+        Using oTitleBar As Region = TitleBar
+            FormDrag = (e.Button = Windows.Forms.MouseButtons.Left _
+                        AndAlso oTitleBar.IsVisible(e.X, e.Y))
+        End Using
         If (FormDrag) Then
             Capture = False
             ' Posting a caption hit to the window makes Windows run its own move loop, so the
@@ -209,7 +212,12 @@ Public Class frmCountdown
                     oFont = New Font(lblTime.Font.FontFamily, 40, lblTime.Font.Style)
                 End If
         End Select
-        lblTime.Font = oFont
+        If oFont IsNot Nothing Then
+            Dim oOldFont As Font = m_oLabelFont
+            lblTime.Font = oFont
+            m_oLabelFont = oFont
+            If oOldFont IsNot Nothing Then oOldFont.Dispose()
+        End If
     End Sub
 
     Private Sub frmCountdown_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles MyBase.Paint
@@ -219,16 +227,20 @@ Public Class frmCountdown
         Dim rectPaint As Rectangle = New Rectangle(Me.ClientRectangle.X, Me.ClientRectangle.Y + rectTitleBar.Height, Me.ClientRectangle.Width, Me.ClientRectangle.Height - rectTitleBar.Height)
         Dim rectBorder As Rectangle = New Rectangle(rectPaint.X, rectPaint.Y, rectPaint.Width - 1, rectPaint.Height - 1)
 
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(67, 67, 67)), rectTitleBar)
+        Using oTitleBrush As New SolidBrush(Color.FromArgb(67, 67, 67))
+            e.Graphics.FillRectangle(oTitleBrush, rectTitleBar)
+        End Using
 
-        Dim sf As New StringFormat()
-        sf.Alignment = StringAlignment.Near
-        sf.LineAlignment = StringAlignment.Center
-        e.Graphics.DrawString(Me.FormTitle, New Font(Me.Font, FontStyle.Bold), New SolidBrush(Color.FromArgb(190, 190, 190)), rectTitleBar, sf)
+        Using sf As New StringFormat(), oTitleFont As New Font(Me.Font, FontStyle.Bold), oTextBrush As New SolidBrush(Color.FromArgb(190, 190, 190))
+            sf.Alignment = StringAlignment.Near
+            sf.LineAlignment = StringAlignment.Center
+            e.Graphics.DrawString(Me.FormTitle, oTitleFont, oTextBrush, rectTitleBar, sf)
+        End Using
 
-        Dim lgbBackground As New LinearGradientBrush(New Point(rectPaint.X, rectPaint.Y), New Point(rectPaint.X, rectPaint.Y + rectPaint.Height), Color.FromArgb(215, 217, 215), Color.FromArgb(180, 180, 180))
-        e.Graphics.FillRectangle(lgbBackground, rectPaint)
-        e.Graphics.DrawRectangle(New Pen(Color.FromArgb(136, 136, 136)), rectBorder)
+        Using lgbBackground As New LinearGradientBrush(New Point(rectPaint.X, rectPaint.Y), New Point(rectPaint.X, rectPaint.Y + rectPaint.Height), Color.FromArgb(215, 217, 215), Color.FromArgb(180, 180, 180)), oBorderPen As New Pen(Color.FromArgb(136, 136, 136))
+            e.Graphics.FillRectangle(lgbBackground, rectPaint)
+            e.Graphics.DrawRectangle(oBorderPen, rectBorder)
+        End Using
     End Sub
 #End Region
 
