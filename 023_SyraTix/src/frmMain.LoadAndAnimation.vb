@@ -174,6 +174,7 @@ Partial Public Class frmMain
 
             Catch ex As Exception
                 ' set this back to none
+                ControlModule.m_oTest = Nothing
                 mnuSelectedQuestionList.Text = My.Resources.Localization.ListColon & " " & My.Resources.Localization.None
                 SetBlankQuestion()
             End Try
@@ -393,7 +394,7 @@ Partial Public Class frmMain
             initialHeight = Me.Height
             initialTop = Me.Top
             heightDelta = Me.Height - targetHeight
-            topDelta = Me.Height - targetTop
+            topDelta = Me.Top - targetTop
 
             ' Start the "collapse" animation.
             tCollapse.Start()
@@ -431,7 +432,7 @@ Partial Public Class frmMain
             ' Now Height
             ' Maintain the height and left and align the form to the bottom.
             hFrameRate = CLng((targetHeight - Me.Height) / tExpand.Interval)
-            targetTop = Me.Left - (targetHeight - startHeight)
+            targetTop = Me.Top - (targetHeight - startHeight)
             tFrameRate = CLng((targetTop - Me.Top) / tExpand.Interval)
 
             If animate Then

@@ -156,6 +156,7 @@ Partial Public Class frmMainAnyWhere
             Catch ex As Exception
                 ' Any failure while loading the list falls back to the same state as having no
                 ' list.
+                AnywhereObject.QuestionList = Nothing
                 mnuSelectedQuestionList.Text = My.Resources.Localization.ListColon & " " & My.Resources.Localization.None
                 SetBlankQuestion()
                 mnuChangeQuestionList.Text = My.Resources.Localization.LoadQuestionList
@@ -327,7 +328,7 @@ Partial Public Class frmMainAnyWhere
                     initialHeight = Me.Height
                     initialTop = Me.Top
                     heightDelta = Me.Height - (targetHeight)
-                    topDelta = Me.Height - (targetTop)
+                    topDelta = Me.Top - (targetTop)
 
                     tCollapse.Start()
 
@@ -357,7 +358,7 @@ Partial Public Class frmMainAnyWhere
                 lFrameRate = (targetLeft - Me.Left) / tExpand.Interval
 
                 hFrameRate = (targetHeight - Me.Height) / tExpand.Interval
-                targetTop = Me.Left - (targetHeight - h)
+                targetTop = Me.Top - (targetHeight - h)
                 tFrameRate = (targetTop - Me.Top) / tExpand.Interval
 
                 If animate Then

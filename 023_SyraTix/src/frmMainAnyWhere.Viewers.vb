@@ -325,6 +325,7 @@ Partial Public Class frmMainAnyWhere
             ' On any failure, the menus, panel and combo revert to the no-list state.
             TTLog.LogTrace(TTLog.LogEventType.Log, ex.Message, ex.StackTrace)
 
+            AnywhereObject.QuestionList = Nothing
             mnuSelectedQuestionList.Text = My.Resources.Localization.ListColon + " " + My.Resources.Localization.None
             SetBlankQuestion()
 
