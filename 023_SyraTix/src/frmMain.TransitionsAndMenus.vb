@@ -205,7 +205,7 @@ Partial Public Class frmMain
                 tTime = 0
                 hTime = 0
 
-                lStart = Now
+                hStart = Now
                 tMoveDown = New Timer
                 tMoveDown.Interval = kDOWN_TICK
 
@@ -511,7 +511,7 @@ Partial Public Class frmMain
                     End If
 
                     ' Response Grids
-                    If g_oSettings.AWResponseGrid Then
+                    If btnResponseGrid.Enabled AndAlso g_oSettings.AWResponseGrid Then
                         m_oSession.CurrentQuestion.ResponseGrid = g_oSettings.TPAWResponseGridType
                         ShowResponseGrid()
                     End If
@@ -566,12 +566,16 @@ Partial Public Class frmMain
             Call EndPolling(True)
         End If
 
+        Dim bUnsavedTimerWasOn As Boolean = oUnsavedDataTimer.Enabled
         oUnsavedDataTimer.Stop()
 
         ' When the user cancels here, nothing below runs, so the expanded state is saved only for
         ' a close that goes ahead.
         If Not CheckForUnsavedData() Then
             e.Cancel = True
+            If bUnsavedTimerWasOn Then
+                oUnsavedDataTimer.Start()
+            End If
             Exit Sub
         End If
 
