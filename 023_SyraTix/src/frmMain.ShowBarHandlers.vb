@@ -181,6 +181,7 @@ Partial Public Class frmMain
         End If
         If ResponseDevices.PollingAvailable = False Then
             DisplayWarning(My.Resources.Localization.NoResponseSourceWarning, MessageBoxButtons.OK, "DraleZa")
+            ofrmCustom.Dispose()
             Exit Sub
         End If
         If ofrmCustom.ShowDialog <> System.Windows.Forms.DialogResult.Cancel Then
@@ -218,6 +219,7 @@ Partial Public Class frmMain
                 End If
             End If
         End If
+        ofrmCustom.Dispose()
         ofrmCustom = Nothing
 
     End Sub
@@ -265,7 +267,11 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub MainForm_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-        FormDrag = (e.Button = Windows.Forms.MouseButtons.Left AndAlso TitleBar.IsVisible(e.X, e.Y))
+        Dim bInTitleBar As Boolean
+        Using oTitleBar As Region = TitleBar
+            bInTitleBar = oTitleBar.IsVisible(e.X, e.Y)
+        End Using
+        FormDrag = (e.Button = Windows.Forms.MouseButtons.Left AndAlso bInTitleBar)
 
         'The code below puts the forms non-client area into a dragging mode which allows the user
         'to plant the mouse cursor anywhere on the form and drag it while the left mouse button 
@@ -282,7 +288,7 @@ Partial Public Class frmMain
 
         ' Shift+Alt with a click inside the title bar flips the flat style instead of only
         ' dragging.
-        If TitleBar.IsVisible(e.X, e.Y) AndAlso My.Computer.Keyboard.ShiftKeyDown And My.Computer.Keyboard.AltKeyDown Then
+        If bInTitleBar AndAlso My.Computer.Keyboard.ShiftKeyDown And My.Computer.Keyboard.AltKeyDown Then
             tpStyle.FlatStyle = Not tpStyle.FlatStyle
         End If
 
@@ -297,10 +303,11 @@ Partial Public Class frmMain
     Private Function GetMouseDoubleClickSpeed() As Double
         Dim oRegKey As RegistryKey
         Dim strVal As String
-        oRegKey = Registry.CurrentUser.OpenSubKey("Control Panel\\Mouse", True)
+        oRegKey = Registry.CurrentUser.OpenSubKey("Control Panel\\Mouse", False)
         ' DoubleClickSpeed is stored as a string in milliseconds. CDbl throws if the value is not
         ' numeric.
         strVal = CStr(oRegKey.GetValue("DoubleClickSpeed"))
+        oRegKey.Close()
         Return CDbl(strVal)
     End Function
 
@@ -498,10 +505,11 @@ Partial Public Class frmMain
             btnTimer.Selected = Not btnTimer.Selected
         End If
 
-        ' A countdown form is created whenever none is held or the held one was disposed. It takes
+        ' A countdown form is created whenever the button is selected and none is held or the held
+        ' one was disposed. It takes
         ' the current question's time only when that question has its timer on and a time above
         ' zero, else 0.
-        If m_ofrmCountdown Is Nothing OrElse m_ofrmCountdown.IsDisposed Then
+        If btnTimer.Selected AndAlso (m_ofrmCountdown Is Nothing OrElse m_ofrmCountdown.IsDisposed) Then
             If Not m_oSession Is Nothing AndAlso Not m_oSession.CurrentQuestion Is Nothing AndAlso m_oSession.CurrentQuestion.CountdownTimer AndAlso m_oSession.CurrentQuestion.CountdownTime > 0 Then
                 m_ofrmCountdown = New frmCountdown(Me, m_oSession.CurrentQuestion.CountdownTime)
             Else
@@ -515,7 +523,7 @@ Partial Public Class frmMain
             Catch ex As Exception
             End Try
 
-        ElseIf btnTimer.Selected = False Then
+        ElseIf btnTimer.Selected = False AndAlso m_ofrmCountdown IsNot Nothing Then
             m_ofrmCountdown.Close()
             m_ofrmCountdown = Nothing
         End If
@@ -700,10 +708,13 @@ Partial Public Class frmMain
         Dim border As Rectangle = New Rectangle(brect.X, brect.Y, brect.Width - 1, brect.Height - 1)
 
         'title
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(67, 67, 67)), trect)
+        Dim oTitleBrush As New SolidBrush(Color.FromArgb(67, 67, 67))
+        e.Graphics.FillRectangle(oTitleBrush, trect)
+        oTitleBrush.Dispose()
 
         'get length of title text
-        Dim length As Integer = CInt(e.Graphics.MeasureString(FormTitle, New Font(Font, FontStyle.Bold)).Width)
+        Dim oBoldFont As New Font(Font, FontStyle.Bold)
+        Dim length As Integer = CInt(e.Graphics.MeasureString(FormTitle, oBoldFont).Width)
         'set width so as not to overlap minimize button
         trect.Width = CInt(trect.Width - (trect.Width - btnMinimize.Left) * (length / btnMinimize.Left))
         'center text on its new size
@@ -713,14 +724,21 @@ Partial Public Class frmMain
         ' trect was narrowed by (Width - btnMinimize.Left) * length / btnMinimize.Left. With width
         ' 300, the button at 250 and a title 100 wide, that is 300 - 50 * 0.4 = 280, so the
         ' centred title shifts left of the button.
-        e.Graphics.DrawString(FormTitle, New Font(Font, FontStyle.Bold), New SolidBrush(Color.FromArgb(190, 190, 190)), trect, str)
+        Dim oTextBrush As New SolidBrush(Color.FromArgb(190, 190, 190))
+        e.Graphics.DrawString(FormTitle, oBoldFont, oTextBrush, trect, str)
+        oTextBrush.Dispose()
+        oBoldFont.Dispose()
+        str.Dispose()
 
         'form background
         Dim lgb As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(New Point(brect.X, brect.Y), New Point(brect.X, brect.Y + brect.Height), Color.FromArgb(215, 217, 215), Color.FromArgb(180, 180, 180))
         e.Graphics.FillRectangle(lgb, brect)
+        lgb.Dispose()
 
         'form border
-        e.Graphics.DrawRectangle(New Pen(Color.FromArgb(136, 136, 136)), border)
+        Dim oBorderPen As New Pen(Color.FromArgb(136, 136, 136))
+        e.Graphics.DrawRectangle(oBorderPen, border)
+        oBorderPen.Dispose()
     End Sub
 
 #End Region
@@ -748,6 +766,7 @@ Partial Public Class frmMain
 
         If ResponseDevices.PollingAvailable = False Then
             DisplayWarning(My.Resources.Localization.NoResponseSourceWarning, MessageBoxButtons.OK, "DraleZa")
+            ofrmMultipleResponse.Dispose()
             Exit Sub
         End If
         If ofrmMultipleResponse.ShowDialog() <> System.Windows.Forms.DialogResult.Cancel Then
@@ -763,6 +782,7 @@ Partial Public Class frmMain
                 btnResponseGrid.Enabled = (m_Anonymous = False) AndAlso Not m_oSession.CurrentQuestion.Anonymous
             End If
         End If
+        ofrmMultipleResponse.Dispose()
 
 
     End Sub

@@ -79,6 +79,7 @@ Partial Public Class frmMainAnyWhere
             AnywhereObject.AnonymousToggle = ofrmCustom.Anonymous
             AnywhereObject.PollMultiChoiceQuestion(ofrmCustom.Title, Split(ofrmCustom.Body, vbCrLf))
         End If
+        ofrmCustom.Dispose()
     End Sub
 
     Private Sub btnInsertMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnInsertMenu.Click
