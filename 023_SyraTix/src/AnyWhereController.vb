@@ -622,6 +622,7 @@ Public Class AnyWhereController
         Dim frmUnsaved As New frmUnsavedSession
         frmUnsaved.Text = ApplicationName
         Dim oRes As DialogResult = frmUnsaved.ShowDialog(MainForm)
+        frmUnsaved.Dispose()
         If oRes = DialogResult.Yes Then
             ' An open question with no responses is removed so it is not stored as an empty result.
             If _session.CurrentQuestion IsNot Nothing AndAlso _session.CurrentQuestion.ResponseCount = 0 Then _session.CurrentQuestion.Remove()

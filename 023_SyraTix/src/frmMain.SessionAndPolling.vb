@@ -156,6 +156,7 @@ Partial Public Class frmMain
                 Dim frmUnsaved As New frmUnsavedSession
                 frmUnsaved.Text = "DraleZa"
                 Dim oRes As DialogResult = frmUnsaved.ShowDialog(Me)
+                frmUnsaved.Dispose()
 
                 If oRes = DialogResult.Yes Then
                     ' An open question with no responses is removed before saving so it is not
@@ -343,6 +344,7 @@ Partial Public Class frmMain
 
                 End If
 
+                If Not bmpCapture Is Nothing Then bmpCapture.Dispose()
                 bmpCapture = Nothing
 
             End If
@@ -462,8 +464,9 @@ Partial Public Class frmMain
             szCapture.Height = r.Height
             bmp = New Bitmap(r.Width, r.Height)
 
-            Dim g As Graphics = Graphics.FromImage(bmp)
-            g.CopyFromScreen(xMin, yMin, 0, 0, szCapture, CopyPixelOperation.SourceCopy)
+            Using g As Graphics = Graphics.FromImage(bmp)
+                g.CopyFromScreen(xMin, yMin, 0, 0, szCapture, CopyPixelOperation.SourceCopy)
+            End Using
 
             Return bmp
         Catch ex As Exception
