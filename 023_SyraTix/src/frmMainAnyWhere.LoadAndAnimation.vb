@@ -25,7 +25,7 @@ Partial Public Class frmMainAnyWhere
     Implements TTPollingController.ITTMessagingViewer
     Implements TTPollingController.ITTSessionViewer
 
-    'WndProc override to end polling on the reserved key combinations
+    'WndProc override to end polling when the system suspends or goes to standby
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         Select Case m.Msg
             ' Only this message number is handled here. Every other message goes straight to the
@@ -34,12 +34,12 @@ Partial Public Class frmMainAnyWhere
                 Dim key As IntPtr = m.WParam
 
                 If key = New IntPtr(4) OrElse key = New IntPtr(5) Then
-                    'ctrl+shift+1 or 2: exit poll
+                    'power broadcast suspend or standby: exit poll
                     EndPolling(False)
                 End If
         End Select
 
-        ' The base handler runs for every message, including the reserved keys, so ending the poll
+        ' The base handler runs for every message, including power broadcasts, so ending the poll
         ' does not swallow the message.
         MyBase.WndProc(m)
     End Sub
@@ -290,7 +290,6 @@ Partial Public Class frmMainAnyWhere
                     ' moves Left right by 126.
                     Me.Left += (w - targetWidth)
                     Me.Height = targetHeight
-                    Me.Top += (h - targetHeight)
                     lblResponseCount.Location = New System.Drawing.Point(33 * scaleFactor.Width, 28 * scaleFactor.Height)
                     lblResponseCount.Visible = True
                     'move the btnPoll to size and location
@@ -563,7 +562,7 @@ Partial Public Class frmMainAnyWhere
 
     Private Sub expandHeight(ByVal sender As Object, ByVal e As System.EventArgs)
         isAnimating = True
-        Dim elapsed = (Now - hStart).TotalMilliseconds
+        Dim elapsed = (Now - lStart).TotalMilliseconds
         If elapsed < 250 Then
             If tMoveDown Is Nothing Then
                 tMoveDown = New Windows.Forms.Timer
