@@ -37,10 +37,13 @@ Partial Public Class frmMainAnyWhere
         Dim recOutline As Rectangle = New Rectangle(recForm.X, recForm.Y, recForm.Width - 1, recForm.Height - 1)
 
         ' Titlebar Rectangle
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(67, 67, 67)), recTitlebar)
+        Using titlebarBrush As New SolidBrush(Color.FromArgb(67, 67, 67))
+            e.Graphics.FillRectangle(titlebarBrush, recTitlebar)
+        End Using
 
         ' Form Title
-        Dim formTitleSize As Integer = e.Graphics.MeasureString(FormTitle, New Font(Me.Font, FontStyle.Bold)).Width
+        Dim titleFont As New Font(Me.Font, FontStyle.Bold)
+        Dim formTitleSize As Integer = e.Graphics.MeasureString(FormTitle, titleFont).Width
         ' This narrows the title rectangle in proportion to the title width, which moves the
         ' centred text left. With a width of 400, btnMinimize.Left of 360 and a title 120 wide, it
         ' removes 40 * (120 / 360) = 13.3, leaving 387.
@@ -50,14 +53,20 @@ Partial Public Class frmMainAnyWhere
         titleFormat.Alignment = StringAlignment.Center
         titleFormat.LineAlignment = StringAlignment.Center
 
-        e.Graphics.DrawString(FormTitle, New Font(Me.Font, FontStyle.Bold), New SolidBrush(Color.FromArgb(190, 190, 190)), recTitlebar, titleFormat)
+        Using titleBrush As New SolidBrush(Color.FromArgb(190, 190, 190))
+            e.Graphics.DrawString(FormTitle, titleFont, titleBrush, recTitlebar, titleFormat)
+        End Using
+        titleFont.Dispose()
 
         ' Form Rectangle
         Dim lgb As New Drawing2D.LinearGradientBrush(New Point(recForm.X, recForm.Y), New Point(recForm.X, recForm.Y + recForm.Height), Color.FromArgb(215, 217, 215), Color.FromArgb(180, 180, 180))
         e.Graphics.FillRectangle(lgb, recForm)
+        lgb.Dispose()
 
         ' The outline is drawn after the gradient fill so the fill does not cover it.
-        e.Graphics.DrawRectangle(New Pen(Color.FromArgb(136, 136, 136)), recOutline)
+        Using outlinePen As New Pen(Color.FromArgb(136, 136, 136))
+            e.Graphics.DrawRectangle(outlinePen, recOutline)
+        End Using
     End Sub
 
     ''' <summary>
@@ -74,24 +83,25 @@ Partial Public Class frmMainAnyWhere
 
     Private Sub mnuMultipleResponse_Click(sender As Object, e As EventArgs) Handles mnuMultipleResponse.Click
 
-        Dim multResDialog = New frmMultipleResponseQuestion
+        Using multResDialog As New frmMultipleResponseQuestion
 
-        ' Readiness is checked before the dialog is shown, so no answers are collected when there
-        ' is no response source.
-        If Not AnywhereObject.IsReadyToPoll Then
-            'Warn them and exit if no response source
-            AnywhereObject.DisplayWarning(My.Resources.Localization.NoResponseSourceWarning, MessageBoxButtons.OK, "")
-            Return
-        End If
+            ' Readiness is checked before the dialog is shown, so no answers are collected when there
+            ' is no response source.
+            If Not AnywhereObject.IsReadyToPoll Then
+                'Warn them and exit if no response source
+                AnywhereObject.DisplayWarning(My.Resources.Localization.NoResponseSourceWarning, MessageBoxButtons.OK, "")
+                Return
+            End If
 
-        ' Cancel ends without polling, and any other result polls with the dialog's values.
-        If multResDialog.ShowDialog() = DialogResult.Cancel Then
-            Return
-        End If
+            ' Cancel ends without polling, and any other result polls with the dialog's values.
+            If multResDialog.ShowDialog() = DialogResult.Cancel Then
+                Return
+            End If
 
-        AnywhereObject.PollMultipleReponseQuestion(multResDialog.NumberOfAnswers,
-                                  multResDialog.ResponseLimit,
-                                  multResDialog.AllowDuplicates)
+            AnywhereObject.PollMultipleReponseQuestion(multResDialog.NumberOfAnswers,
+                                      multResDialog.ResponseLimit,
+                                      multResDialog.AllowDuplicates)
+        End Using
 
     End Sub
 
@@ -138,10 +148,11 @@ Partial Public Class frmMainAnyWhere
         Next
         mnuSaveAndUpload.Visible = foundLive     'If allowed, show the upload button
 
-        If (course IsNot Nothing) AndAlso DirectCast(course.OpenCourse, TTLiveCourse).IsActionSupported(TTCourse.Actions.PostGradesApi) Then
+        If (course IsNot Nothing) AndAlso TypeOf course.OpenCourse Is TTLiveCourse AndAlso DirectCast(course.OpenCourse, TTLiveCourse).IsActionSupported(TTCourse.Actions.PostGradesApi) Then
             'Enable the Upload button
 
             allowUpload = True
+            mnuSaveAndUpload.Enabled = True
             mnuSaveAndUpload.ToolTipText = My.Resources.Localization.UploadEnabledTooltip
 
         Else
