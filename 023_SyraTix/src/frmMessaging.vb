@@ -103,7 +103,7 @@ Public Class frmMessaging
     End Sub
     Public Sub InitializeParticipantInfo()
         Dim iIndex As Integer = 0
-        ' On a repeat call, keep the previous choice. Device ID is always present at index 0.
+        ' On a repeat call, keep the previous choice if it is still offered. Device ID is always present at index 0.
         If cboParticipantInformation.Items.Count > 0 Then
             iIndex = cboParticipantInformation.SelectedIndex
             cboParticipantInformation.Items.Clear()
@@ -118,6 +118,9 @@ Public Class frmMessaging
             If (m_oSession.ParticipantList.HeaderExists("userid")) Then
                 cboParticipantInformation.Items.Add(My.Resources.Localization.FieldUserData)
             End If
+        End If
+        If iIndex >= cboParticipantInformation.Items.Count Then
+            iIndex = 0
         End If
         cboParticipantInformation.SelectedIndex = iIndex
     End Sub
@@ -162,7 +165,9 @@ Public Class frmMessaging
     ''' </summary>
     Private Sub btnClearHistory_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnClearHistory.Click
         txtMsgHistory.Clear()
-        m_oSession.ResetUserFeedback()
+        If m_oSession IsNot Nothing Then
+            m_oSession.ResetUserFeedback()
+        End If
     End Sub
 
     ''' <summary>
@@ -179,6 +184,9 @@ Public Class frmMessaging
         ElseIf cboRecipient.SelectedIndex = cboRecipient.Items.Count - 1 AndAlso txtDevID.Text <> "" AndAlso txtMessage.Text <> "" Then
             Dim oParticipant As TTParticipant = Nothing
             Dim sSearchType As String = CStr(cboParticipantInformation.SelectedItem)
+            If m_oSession Is Nothing Then
+                Exit Sub
+            End If
             Select Case sSearchType
                 Case My.Resources.Localization.FieldDevID
                     oParticipant = m_oSession.ParticipantList.Participants(txtDevID.Text)
