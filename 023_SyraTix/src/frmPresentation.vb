@@ -125,7 +125,7 @@ Public Class frmPresentation
             sb.AppendLine(".TTQuestion  {")
             sb.AppendLine("font-family:  " & oFont.Name & ";")
             ' Uses the font size in points, so a 24-point font gives "font-size:  24pt;".
-            sb.AppendLine("font-size:  " & oFont.Size & "pt;")
+            sb.AppendLine("font-size:  " & oFont.Size.ToString(Globalization.CultureInfo.InvariantCulture) & "pt;")
 
             If oFont.Bold Then
                 sb.AppendLine("font-weight:  bold;")
@@ -151,7 +151,7 @@ Public Class frmPresentation
             sb.AppendLine(".TPAnswer {")
             sb.AppendLine("padding-left: 2%;")
             sb.AppendLine("font-family:  " & oAFont.Name & ";")
-            sb.AppendLine("font-size:  " & oAFont.Size & "pt;")
+            sb.AppendLine("font-size:  " & oAFont.Size.ToString(Globalization.CultureInfo.InvariantCulture) & "pt;")
 
             If oAFont.Bold Then
                 sb.AppendLine("font-weight:  bold;")
@@ -168,7 +168,7 @@ Public Class frmPresentation
 
             sb.AppendLine(".TPCorrectAnswerIndicator {")
             sb.AppendLine("font-family:  " & oAFont.Name & ";")
-            sb.AppendLine("font-size:  " & oAFont.Size & "pt;")
+            sb.AppendLine("font-size:  " & oAFont.Size.ToString(Globalization.CultureInfo.InvariantCulture) & "pt;")
             sb.AppendLine("font-weight: normal;")
             sb.AppendLine("font-style: normal;")
             sb.AppendLine("text-decoration: none;")
@@ -249,8 +249,9 @@ Public Class frmPresentation
 
     Private Sub frmPresentation_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
-        ' Closing, including by Escape, always becomes a hide, so the same instance stays
-        ' available to DisplayQuestion.
+        ' Closing, including by Escape, becomes a hide (except at Windows shutdown or application
+        ' exit), so the same instance stays available to DisplayQuestion.
+        If e.CloseReason = CloseReason.WindowsShutDown OrElse e.CloseReason = CloseReason.ApplicationExitCall Then Exit Sub
         Me.Hide()
 
         e.Cancel = True
