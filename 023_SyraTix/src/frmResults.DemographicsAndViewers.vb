@@ -301,7 +301,7 @@ Partial Public Class frmResults
         ' IndexOf gives -1 when the selected item is not in the menu, so nothing is selected in
         ' that case.
         If Not iSelectedDemographic = -1 Then
-            If (iSelectedDemographic = 1) Then
+            If (iSelectedDemographic <= 1) Then
                 iSelectedDemographic = cmsDemographics.Items.Count - 1
             Else
                 iSelectedDemographic -= 1
@@ -621,6 +621,7 @@ Partial Public Class frmResults
         frmWordCounts.ShowWordCounts(counts)
         ' Shown modally, so the results window waits until the word-count dialog is closed.
         frmWordCounts.ShowDialog()
+        frmWordCounts.Dispose()
     End Sub
 
     ''' <summary>
