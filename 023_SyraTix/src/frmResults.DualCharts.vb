@@ -102,7 +102,7 @@ Partial Public Class frmResults
         End If
 
         ' Runs after the labels are built. When both series are empty, nothing is drawn.
-        If dZ < 1 Then Exit Sub
+        If dZ < 1 Then oGraphPath.Dispose() : Exit Sub
 
         'Add check to make sure doesn't disappear
         If iWidth < 100 Then iWidth = 100
@@ -390,12 +390,12 @@ Partial Public Class frmResults
                 d1 = dMaxDataValue / m_oDivisor
                 d2 = dMaxDataValue2 / m_oDivisor2
 
-                If d1 > d2 Then
+                If d1 > d2 OrElse dMaxDataValue2 = 0 Then
                     dHeight_Multiplier = iHeight / dMaxDataValue
-                    dHeight_Multiplier2 = (iHeight * (d2 / d1)) / dMaxDataValue2
+                    If dMaxDataValue2 > 0 Then dHeight_Multiplier2 = (iHeight * (d2 / d1)) / dMaxDataValue2
                 Else
                     dHeight_Multiplier2 = iHeight / dMaxDataValue2
-                    dHeight_Multiplier = (iHeight * (d1 / d2)) / dMaxDataValue
+                    If dMaxDataValue > 0 Then dHeight_Multiplier = (iHeight * (d1 / d2)) / dMaxDataValue
                 End If
 
             End If
@@ -415,12 +415,15 @@ Partial Public Class frmResults
                     oGraphPath.AddLine(New Point(Me.pnlChart.Width - oZeroP.X, oZeroP.Y), New Point(Me.pnlChart.Width - oZeroP2.X, oZeroP2.Y))
                     Dim oPen As New Pen(Color.Black, 2)
                     e.Graphics.DrawPath(oPen, oGraphPath)
+                    oPen.Dispose()
                     Dim oSBrush As Brush = New SolidBrush(Color.LightGray)
                     e.Graphics.FillPath(oSBrush, oGraphPath)
+                    oSBrush.Dispose()
                 Else
                     oGraphPath.AddLine(oZeroP, New Point(Me.pnlChart.Width - (oZeroP.X + iGridWidth), oZeroP.Y)) 'line spanning to right hand side of area
                     Dim oPen As New Pen(Color.Black, 2)
                     e.Graphics.DrawPath(oPen, oGraphPath)
+                    oPen.Dispose()
                 End If
             Else
                 If bTopIsDataValue Then
@@ -429,12 +432,15 @@ Partial Public Class frmResults
                     oGraphPath.AddLine(oZeroP, oZeroP2)
                     Dim oPen As New Pen(Color.Black, 2)
                     e.Graphics.DrawPath(oPen, oGraphPath)
+                    oPen.Dispose()
                     Dim oSBrush As Brush = New SolidBrush(Color.LightGray)
                     e.Graphics.FillPath(oSBrush, oGraphPath)
+                    oSBrush.Dispose()
                 Else
                     oGraphPath.AddLine(oZeroP, New Point(oZeroP.X + iGridWidth, oZeroP.Y))
                     Dim oPen As New Pen(Color.Black, 2)
                     e.Graphics.DrawPath(oPen, oGraphPath)
+                    oPen.Dispose()
                 End If
 
             End If
@@ -568,6 +574,8 @@ Partial Public Class frmResults
                 End If
             End If
             oZeroP.Y = oZeroP.Y + oFirstPoint.Y
+            sfRotation.Dispose()
+            oDrawFormat3.Dispose()
         End If
         ' Value labels sit one label height above the bar top.
         oZeroP.Y = oZeroP.Y - dValueLabel_Height
@@ -581,7 +589,7 @@ Partial Public Class frmResults
                 If common.m_bRightToLeft Then
                     ' After mirroring, the measured text width is subtracted so the text ends at
                     ' the computed x.
-                    If i < sDataLabels.Length Then e.Graphics.DrawString(sDataLabels(i), oLabelFont, Brushes.Black, Me.pnlChart.Width - (oZeroP.X + i * 2 * dBar_Width + i * 2 * dBar_Spacing + dBar_Spacing + dYLabel_Space + 10) - e.Graphics.MeasureString(sDataLabels(i), oLabelFont).Width + dBar_Width, oZeroP.Y - (m_oElements(i) * dHeight_Multiplier) + yTranslationForAngle(fX, dBar_Width2) - 1)
+                    If i < sDataLabels.Length Then e.Graphics.DrawString(sDataLabels(i), oLabelFont, Brushes.Black, Me.pnlChart.Width - (oZeroP.X + i * 2 * dBar_Width + i * 2 * dBar_Spacing + dBar_Spacing + dYLabel_Space + 10) - e.Graphics.MeasureString(sDataLabels(i), oLabelFont).Width - dBar_Width, oZeroP.Y - (m_oElements(i) * dHeight_Multiplier) + yTranslationForAngle(fX, dBar_Width2) - 1)
                     If i < sDataLabels2.Length Then e.Graphics.DrawString(sDataLabels2(i), oLabelFont, Brushes.Black, Me.pnlChart.Width - (oZeroP.X + i * 2 * dBar_Width + i * 2 * dBar_Spacing + dBar_Spacing + dYLabel_Space + 10) - e.Graphics.MeasureString(sDataLabels2(i), oLabelFont).Width, oZeroP.Y - (m_oElements2(i) * dHeight_Multiplier2) + yTranslationForAngle(fX, dBar_Width2) - 1)
                 Else
                     If i < sDataLabels.Length Then e.Graphics.DrawString(sDataLabels(i), oLabelFont, Brushes.Black, oZeroP.X + i * 2 * dBar_Width + i * 2 * dBar_Spacing + dBar_Spacing + dYLabel_Space + 10 + dBar_Width, oZeroP.Y - (m_oElements(i) * dHeight_Multiplier) + yTranslationForAngle(fX, dBar_Width2) - 1)
@@ -589,6 +597,7 @@ Partial Public Class frmResults
                 End If
             End If
         Next
+        oGraphPath.Dispose()
 
     End Sub
 #End Region
