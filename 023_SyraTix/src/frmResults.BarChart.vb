@@ -521,12 +521,14 @@ Partial Public Class frmResults
 						e.Graphics.DrawPath(pNewPen, lpDPATH)
 						' Filling after drawing paints over the inner half of the 2 px
 						' outline. FillPath closes the open figure itself.
-						e.Graphics.FillPath(New SolidBrush(Color.LightGray), lpDPATH)
+						e.Graphics.FillPath(Brushes.LightGray, lpDPATH)
+						pNewPen.Dispose()
 					Else
 						lpDPATH.AddLine(pStart, New Point(CInt(pnlChart.Width - (pStart.X + nBarSeparation)), pStart.Y))
 
 						Dim pNewPen As New Pen(Color.Black, 2)
 						e.Graphics.DrawPath(pNewPen, lpDPATH)
+						pNewPen.Dispose()
 					End If
 				ElseIf bStacked Then
 					lpDPATH.AddLine(pStart, New Point(CInt(pStart.X + nBarSeparation), pStart.Y))
@@ -535,12 +537,14 @@ Partial Public Class frmResults
 
 					Dim pNewPen As New Pen(Color.Black, 2)
 					e.Graphics.DrawPath(pNewPen, lpDPATH)
-					e.Graphics.FillPath(New SolidBrush(Color.LightGray), lpDPATH)
+					e.Graphics.FillPath(Brushes.LightGray, lpDPATH)
+					pNewPen.Dispose()
 				Else
 					lpDPATH.AddLine(pStart, New Point(CInt(pStart.X + nBarSeparation), pStart.Y))
 
 					Dim pNewPen As New Pen(Color.Black, 2)
 					e.Graphics.DrawPath(pNewPen, lpDPATH)
+					pNewPen.Dispose()
 				End If
 			End If
 
@@ -679,6 +683,8 @@ Partial Public Class frmResults
 					End If
 				End If
 
+				xForm.Dispose()
+				nvSEngine.Dispose()
 				pStart.Y += oStartBarBase.Y
 			End If
 
@@ -689,10 +695,10 @@ Partial Public Class frmResults
 			If m_bEditMode = True Then
 				' lblChartToggle is shown only in edit mode.
 				lblChartToggle.Visible = True
+				' *** FONT APPLICABLE FOR WINDOWS 7 ONLY :: ARIAL UNICODE MS
+				nFont = New Font("Arial Unicode MS", CSng(CType(m_Settings, TTResponseGrids.iTTGridSettings).TPAWFontSize))
 				For nCounter3 = 0 To m - 1
 					If bFlip = True Then
-						' *** FONT APPLICABLE FOR WINDOWS 7 ONLY :: ARIAL UNICODE MS
-						nFont = New Font("Arial Unicode MS", CSng(CType(m_Settings, TTResponseGrids.iTTGridSettings).TPAWFontSize))
 						' For question types or value types not matched below, ch keeps its
 						' default null char.
 						Dim ch As Char
@@ -721,6 +727,7 @@ Partial Public Class frmResults
 						End If
 					End If
 				Next
+				nFont.Dispose()
 			Else
 				lblChartToggle.Visible = False
 				For nCounter3 = 0 To m - 1
@@ -734,6 +741,8 @@ Partial Public Class frmResults
 				Next
 			End If
 		End If
+
+		lpDPATH.Dispose()
 
 	End Sub
 
