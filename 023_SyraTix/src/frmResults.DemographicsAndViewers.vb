@@ -76,7 +76,7 @@ Partial Public Class frmResults
     End Sub
 
     Private Sub ClearLeaderBoardTable()
-        pnlLeaderBoard.Controls.Clear()
+        ClearLeaderBoard()
 
         Dim iRow As Integer = 0
         Dim iCol As Integer = 0

@@ -355,11 +355,12 @@ Partial Public Class frmResults
 
             End If
         Catch
+            lst = New TTParticipant() {}
         End Try
 
 
         If Not lst Is Nothing Then
-            pnlLeaderBoard.Controls.Clear()
+            ClearLeaderBoard()
             For iteration = 0 To 19 '--Do 20 iterations
                 ' After ten rows the row index wraps to 0 and the column base moves to 4 for the
                 ' second block.
@@ -564,7 +565,7 @@ Partial Public Class frmResults
             Parts = m_oQuestion.Base.GetFastestResponders(Me.m_Settings.DisplayCorrectRespondersOnly)
         End If
 
-        pnlLeaderBoard.Controls.Clear()
+        ClearLeaderBoard()
         For iteration = 0 To 19
             If r > 9 Then
                 r = 0
@@ -711,6 +712,13 @@ Partial Public Class frmResults
             End If
             r += 1
         Next iteration
+    End Sub
+
+    Private Sub ClearLeaderBoard()
+        For idx As Integer = pnlLeaderBoard.Controls.Count - 1 To 0 Step -1
+            pnlLeaderBoard.Controls(idx).Dispose()
+        Next
+        pnlLeaderBoard.Controls.Clear()
     End Sub
 
 #End Region
