@@ -1254,7 +1254,7 @@ Public Class Connect
         If HasData = True Then
 
 
-            If ParticpantListType = "anonymous" AndAlso LCase(selectedId) <> "anonymous" Then
+            If LCase(ParticpantListType) = "anonymous" AndAlso LCase(selectedId) <> "anonymous" Then
 
                 If CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.AnonymousPollingResetWarning, MsgBoxStyle.OkCancel, "", Nothing, My.Resources.Localization.ResetText) = System.Windows.Forms.DialogResult.Cancel Then
                     Common.g_oTPRibbon.InvalidateControl("ParticipantList")
@@ -1266,7 +1266,7 @@ Public Class Connect
                     End If
                 End If
 
-            ElseIf LCase(selectedId) = "anonymous" AndAlso ParticpantListType <> "anonymous" Then
+            ElseIf LCase(selectedId) = "anonymous" AndAlso LCase(ParticpantListType) <> "anonymous" Then
 
 
                 If CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.NonAnonymousPollingResetWarning, MsgBoxStyle.OkCancel, "", Nothing, "OK") = System.Windows.Forms.DialogResult.Cancel Then

@@ -396,6 +396,9 @@ Partial Public Module ControlModule
             oMsg = g_oPipeClient.GetData(oMsg, 2000)
             UpdateCourses(oMsg)
         Catch ex As Exception
+            If UpdateCoursesTimer IsNot Nothing Then
+                UpdateCoursesTimer.Enabled = True
+            End If
         End Try
     End Sub
 
@@ -407,9 +410,10 @@ Partial Public Module ControlModule
         TTLog.LogMessage(TTLog.LogEventType.ActionEvent, "Started")
         If (oMsg Is Nothing) OrElse (oMsg.Value("participantlisttype") = "") Then
             If UpdateCoursesTimer Is Nothing Then
-                ' System.Timers.Timer without a SynchronizingObject raises Elapsed on a
-                ' thread-pool thread, not on PowerPoint's UI thread.
+                ' With the pane as SynchronizingObject, Elapsed is marshalled onto PowerPoint's UI
+                ' thread instead of a thread-pool thread.
                 UpdateCoursesTimer = New Timer(1000)
+                UpdateCoursesTimer.SynchronizingObject = questionSettingsPane
             End If
             UpdateCoursesTimer.Enabled = True
             Exit Sub
@@ -674,7 +678,7 @@ Partial Public Module ControlModule
         If String.IsNullOrEmpty(Title) Then
             Title = My.Application.Info.ProductName
         End If
-        Return TPMessageBox(Prompt, Title, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+        Return TPMessageBox(Prompt, Title, Buttons, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
     End Function
 
     Public Function DisplayError(ByVal Prompt As String, Optional ByVal Details As String = "", Optional ByVal Buttons As MessageBoxButtons = MessageBoxButtons.OK, Optional ByVal Title As String = "") As System.Windows.Forms.DialogResult
@@ -1299,45 +1303,48 @@ Partial Public Module ControlModule
                 'If the following is not set then a poll is in process.  Repolling it will cause an error
                 If Not _InRepoll Then
                     _InRepoll = True
-                    If Not g_oCurrentShowTPSlide Is Nothing AndAlso g_oCurrentShowTPSlide.IsPollingSlide Then
-                        'respond as if user clicked reset on polling slide
-                        g_oCurrentShowTPSlide.ResetSlide()
-                        ' If the show closed during the reset, the core app is only told that it
-                        ' ended, and nothing is replayed.
-                        If PPApp.SlideShowWindows.Count = 0 Then
-                            'Just tell the client its gone away
-                            g_oPipeClient.SendMessage(g_oPipeClient.CreateMessage(Turning.TTNamedPipe.Messages.ClientMessages.SlideShowEnded))
-                        Else
-                            ' The next-slide handling is run again so the slide's timers start as
-                            ' for a fresh poll. GotoClick(0) then rewinds the slide's animations
-                            ' and one animation step is replayed.
-                            If PowerPointVersion >= POWERPOINT2007 Then
-                                'call handle SlideShowNextSlide so the timers are fired (timer needs to know it is a poll action)
-                                Try
-                                    g_oCurrentShowTPSlide.HandleSlideShowNextSlide()
-                                Catch ex As Exception
-
-                                End Try
-
-                                'jump back and step through 1 animation
-                                If PPApp.SlideShowWindows.Count > 0 Then
-                                    PPApp.SlideShowWindows(1).View.GotoClick(0)
-                                    g_oCurrentShowTPSlide.HandleNextAnimation()
-
-                                End If
+                    Try
+                        If Not g_oCurrentShowTPSlide Is Nothing AndAlso g_oCurrentShowTPSlide.IsPollingSlide Then
+                            'respond as if user clicked reset on polling slide
+                            g_oCurrentShowTPSlide.ResetSlide()
+                            ' If the show closed during the reset, the core app is only told that it
+                            ' ended, and nothing is replayed.
+                            If PPApp.SlideShowWindows.Count = 0 Then
+                                'Just tell the client its gone away
+                                g_oPipeClient.SendMessage(g_oPipeClient.CreateMessage(Turning.TTNamedPipe.Messages.ClientMessages.SlideShowEnded))
                             Else
-                                ' PowerPoint 2003 restarts the slide by jumping back to its own
-                                ' index with the reset flag instead.
-                                If PPApp.SlideShowWindows.Count > 0 Then
-                                    PPApp.SlideShowWindows(1).View.GotoSlide(g_oCurrentShowTPSlide.PowerPointSlide.SlideIndex, Microsoft.Office.Core.MsoTriState.msoTrue)
+                                ' The next-slide handling is run again so the slide's timers start as
+                                ' for a fresh poll. GotoClick(0) then rewinds the slide's animations
+                                ' and one animation step is replayed.
+                                If PowerPointVersion >= POWERPOINT2007 Then
+                                    'call handle SlideShowNextSlide so the timers are fired (timer needs to know it is a poll action)
+                                    Try
+                                        g_oCurrentShowTPSlide.HandleSlideShowNextSlide()
+                                    Catch ex As Exception
+
+                                    End Try
+
+                                    'jump back and step through 1 animation
+                                    If PPApp.SlideShowWindows.Count > 0 Then
+                                        PPApp.SlideShowWindows(1).View.GotoClick(0)
+                                        g_oCurrentShowTPSlide.HandleNextAnimation()
+
+                                    End If
+                                Else
+                                    ' PowerPoint 2003 restarts the slide by jumping back to its own
+                                    ' index with the reset flag instead.
+                                    If PPApp.SlideShowWindows.Count > 0 Then
+                                        PPApp.SlideShowWindows(1).View.GotoSlide(g_oCurrentShowTPSlide.PowerPointSlide.SlideIndex, Microsoft.Office.Core.MsoTriState.msoTrue)
+                                    End If
                                 End If
+
+
+
                             End If
-
-
-
                         End If
-                    End If
-                    _InRepoll = False
+                    Finally
+                        _InRepoll = False
+                    End Try
                 End If
             Case "TOGGLECHARTVALUE"
                 If Not _InRepoll AndAlso Not g_oCurrentShowTPSlide Is Nothing Then
@@ -1510,9 +1517,9 @@ Partial Public Module ControlModule
     End Sub
 
     Public Sub CreateNewParticipantList()
-        ' The reset runs only when the session has data and the list type is exactly "anonymous".
+        ' The reset runs only when the session has data and the list type is "anonymous", in any case.
         ' Cancelling, or a reset that is not confirmed, stops before the list dialog opens.
-        If HasData AndAlso ParticpantListType = "anonymous" Then
+        If HasData AndAlso String.Equals(ParticpantListType, "anonymous", StringComparison.OrdinalIgnoreCase) Then
             Dim rtn As DialogResult = CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.AnonymousPollingResetWarning, MsgBoxStyle.OkCancel, "", Nothing, My.Resources.Localization.ResetText)
             If rtn = DialogResult.Cancel Then
                 Exit Sub
