@@ -93,7 +93,7 @@ Module PowerPointInterface
         oArgsMessage = g_oPipeClient.CreateMessage(ClientMessages.DLG_ShowResponseWare)
         oMessage = g_oPipeClient.GetData(oArgsMessage, 2000)
         ' A zero handle means there is no window to bring to the front.
-        If CInt(oMessage.Value("Handle")) <> 0 Then
+        If oMessage IsNot Nothing AndAlso CInt(oMessage.Value("Handle")) <> 0 Then
             frmTPActivity.SetForegroundWindow(CInt(oMessage.Value("Handle")))
         End If
         If oMessage IsNot Nothing Then
@@ -236,6 +236,9 @@ Module PowerPointInterface
         Dim oStream As MemoryStream
 
         oSession = BuildQuestionListForStandards()
+        If oSession Is Nothing Then
+            Return
+        End If
 
         oMessage = g_oPipeClient.CreateMessage(ClientMessages.DLG_Standards)
         oMessage.Value("Session") = oSession.GetXMLString
