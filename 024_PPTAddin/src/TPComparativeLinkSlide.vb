@@ -113,8 +113,11 @@ Friend Class TPComparativeLinkSlide
             Else
                 _NumberFormat = TTTPSettings.DataValueFormat.ABS_COUNT
             End If
-            ShowResults()
-            _IsTogglingChartValue = False
+            Try
+                ShowResults()
+            Finally
+                _IsTogglingChartValue = False
+            End Try
         End If
     End Sub
 
@@ -174,8 +177,8 @@ Friend Class TPComparativeLinkSlide
         ' When the secondary slide is not found, the header keeps the primary question's
         ' answers.
         If Not oSecondary Is Nothing Then
-            If oPrimary.SlideType = PPTAddin.ITPSlide.TPSlideType.MultiChoiceSlide _
-                OrElse oPrimary.SlideType = PPTAddin.ITPSlide.TPSlideType.TrueFalse Then
+            If oSecondary.SlideType = PPTAddin.ITPSlide.TPSlideType.MultiChoiceSlide _
+                OrElse oSecondary.SlideType = PPTAddin.ITPSlide.TPSlideType.TrueFalse Then
                 oPrimaryQuestion = CType(oSecondary.Question, TTSessionLibrary.MultiChoiceQuestion)
             End If
         End If

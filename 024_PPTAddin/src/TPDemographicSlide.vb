@@ -165,8 +165,11 @@ Friend Class TPDemographicSlide
             Else
                 _NumberFormat = TTTPSettings.DataValueFormat.ABS_COUNT
             End If
-            ShowResults()
-            _IsTogglingChartValue = False
+            Try
+                ShowResults()
+            Finally
+                _IsTogglingChartValue = False
+            End Try
         End If
     End Sub
 

@@ -611,8 +611,11 @@ Partial Public MustInherit Class TPPollingSlide
                 Me._results = TTResults.Load(_slide.Tags("Results"))
             End If
 
-            ShowRawResults(_results)
-            _isTogglingChartValue = False
+            Try
+                ShowRawResults(_results)
+            Finally
+                _isTogglingChartValue = False
+            End Try
         End If
     End Sub
 

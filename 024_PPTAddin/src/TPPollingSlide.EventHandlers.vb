@@ -49,8 +49,11 @@ Partial Public MustInherit Class TPPollingSlide
             Else
                 _numberFormat = TTTPSettings.DataValueFormat.ABS_COUNT
             End If
-            ShowRawResults(_results)
-            _isTogglingChartValue = False
+            Try
+                ShowRawResults(_results)
+            Finally
+                _isTogglingChartValue = False
+            End Try
         End If
     End Sub
 #End Region
