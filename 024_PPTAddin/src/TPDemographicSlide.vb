@@ -145,9 +145,9 @@ Friend Class TPDemographicSlide
     End Property
 
     Public Overrides Function HasDependants(ids As System.Collections.Generic.SortedList(Of Guid, Guid)) As Object
-        ' Only the grouping slide is checked. For a participant-list grouping this tests
-        ' Guid.Empty.
-        Return ids.ContainsKey(_Demo.SlideGUID)
+        ' The source question slide must be in ids, and so must the grouping slide unless the
+        ' grouping is a participant list (Guid.Empty).
+        Return ids.ContainsKey(_Source) AndAlso (_Demo.SlideGUID = Guid.Empty OrElse ids.ContainsKey(_Demo.SlideGUID))
     End Function
 
     Public Overrides Sub ToggleChartValue()
