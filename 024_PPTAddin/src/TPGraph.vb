@@ -333,7 +333,7 @@ Public MustInherit Class TPGraph
                 ' This collects the values in row 2 from column 2 up to column 11 (ten answers).
                 ' It stops at the first empty cell.
                 For iCnt = 2 To 11
-                    If dataSheetGraph.Cells(2, iCnt).Value.ToString = "" Then Exit For
+                    If dataSheetGraph.Cells(2, iCnt).Value Is Nothing OrElse dataSheetGraph.Cells(2, iCnt).Value.ToString = "" Then Exit For
                     dBuf.Add(dataSheetGraph.Cells(2, iCnt).Value)
                 Next
                 Dim iCol As Integer = 2
