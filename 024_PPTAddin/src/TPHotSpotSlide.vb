@@ -47,7 +47,7 @@ Public Class TPHotSpotSlide
 
             If hotSpotImageShape Is Nothing Then
                 bNeedDemote = True
-            Else
+            ElseIf Not resultsImage Is Nothing Then
                 'since PP2010 will drop objects between groups make sure that results are on top of the image
                 resultsImage.Left = hotSpotImageShape.Left
                 resultsImage.Top = hotSpotImageShape.Top
@@ -72,7 +72,7 @@ Public Class TPHotSpotSlide
     ''' the sequence.
     ''' </summary>
     Public Overrides Sub HandleWindowSelectionChanged(ByRef Sel As PowerPoint.Selection)
-        If Not Sel Is Nothing AndAlso Sel.SlideRange.Count = 1 AndAlso Sel.SlideRange(1).SlideIndex = _slide.SlideIndex AndAlso Sel.Type = PowerPoint.PpSelectionType.ppSelectionShapes Then
+        If Not Sel Is Nothing AndAlso Sel.Type = PowerPoint.PpSelectionType.ppSelectionShapes AndAlso Sel.SlideRange.Count = 1 AndAlso Sel.SlideRange(1).SlideIndex = _slide.SlideIndex Then
             For Each shp As PowerPoint.Shape In Sel.ShapeRange
                 If shp.Name.StartsWith("TWHSIShape_") Then
                     Dim oIndicator As New HotSpotIndicator
@@ -213,9 +213,12 @@ Public Class TPHotSpotSlide
     Public Shared Function ValidateSize(imageFile As String) As HotSpotValidationError
         Dim oError As HotSpotValidationError = HotSpotValidationError.None
         Try
-            Dim newBitmap As Bitmap = HotSpotQuestion.CompressImage(New Bitmap(imageFile))
-            System.IO.Directory.CreateDirectory(ControlModule.m_OptionalPresentationPath)
-            newBitmap.Save(HOTSPOT_TEST_IMAGE, Imaging.ImageFormat.Jpeg)
+            Using sourceBitmap As New Bitmap(imageFile)
+                Using newBitmap As Bitmap = HotSpotQuestion.CompressImage(sourceBitmap)
+                    System.IO.Directory.CreateDirectory(ControlModule.m_OptionalPresentationPath)
+                    newBitmap.Save(HOTSPOT_TEST_IMAGE, Imaging.ImageFormat.Jpeg)
+                End Using
+            End Using
             Dim fileInfo = New System.IO.FileInfo(HOTSPOT_TEST_IMAGE)
             If fileInfo.Length > HotSpotQuestion.MAX_HOTSPOT_IMAGE_SIZE Then
                 oError = HotSpotValidationError.TooLarge
