@@ -113,10 +113,11 @@ Partial Public Class TPM2MGraph
                 ' Set Title
                 oChart.Axes(Microsoft.Office.Interop.Graph.XlAxisType.xlCategory).AxisTitle.Text = My.Resources.Localization.DurationColon & " " & seconds & " " & My.Resources.Localization.Seconds
 
-                ' If any step above throws, the exception is absorbed and CloseGraphChart is not
-                ' reached.
-                CloseGraphChart(oChart)
+                ' If any step above throws, the exception is absorbed and CloseGraphChart is still
+                ' reached in the Finally block.
             Catch ex As Exception
+            Finally
+                CloseGraphChart(oChart)
             End Try
         End If
     End Sub
@@ -132,11 +133,13 @@ Partial Public Class TPM2MGraph
 
         Dim values As Double() = New Double(str.Length - 1) {}
 
-        For c As Integer = 0 To str.Length - 1
-            values(c) = CDbl(str(c))
-        Next c
-
-        RestoreCulture()
+        Try
+            For c As Integer = 0 To str.Length - 1
+                values(c) = CDbl(str(c))
+            Next c
+        Finally
+            RestoreCulture()
+        End Try
 
         Return values
     End Function
