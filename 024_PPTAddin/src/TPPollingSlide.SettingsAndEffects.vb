@@ -41,8 +41,8 @@ Partial Public MustInherit Class TPPollingSlide
                             Case TTTPSettings.TPChartColorType.POWERPOINT_SCHEME
                                 shape.Tags.Add("ColorType", "SCHEME")
                             Case TTTPSettings.TPChartColorType.DEFINED
-                                shape.Tags.Add("ColorType", "DEFINED")
                                 shape.Tags.Add("DefinedColors", newColors(1))
+                                shape.Tags.Add("ColorType", "DEFINED")
                             Case TTTPSettings.TPChartColorType.CORRECT_INCORRECT
                                 shape.Tags.Add("ColorType", "CORRECTINCORRECT")
                         End Select
@@ -59,8 +59,8 @@ Partial Public MustInherit Class TPPollingSlide
                 Try
                     Common.SetCulture(Nothing)
                     If shape IsNot Nothing Then
-                        ' A value that is not an integer ends up in the empty Catch, so the
-                        ' setting is silently ignored and no refresh happens.
+                        ' A value that is not an integer ends up in the Catch, where it is
+                        ' logged, and no refresh happens.
                         _labelFormat = CType(CType(value, Integer), TTTPSettings.LabelFormat)
                         ' Label formats other than VALUES and BULLETS write no tag, but are
                         ' still stored in _labelFormat and trigger a refresh.
@@ -74,6 +74,7 @@ Partial Public MustInherit Class TPPollingSlide
                         RefreshResults()
                     End If
                 Catch ex As Exception
+                    TTLog.LogMessage(TTLog.LogEventType.ErrorEvent, "Exception: " & ex.Message, ex.StackTrace)
 
                 Finally
                     Common.RestoreCulture()
@@ -100,6 +101,7 @@ Partial Public MustInherit Class TPPollingSlide
                         RefreshResults()
                     End If
                 Catch ex As Exception
+                    TTLog.LogMessage(TTLog.LogEventType.ErrorEvent, "Exception: " & ex.Message, ex.StackTrace)
 
                 Finally
                     Common.RestoreCulture()
