@@ -205,7 +205,7 @@ Partial Public MustInherit Class TPPollingSlide
             ' pushed into the question.
             If _question.IsReadOnly Then
                 For Each answer As TTAnswer In choiceQuestion.Answers
-                    If strAnswers = Nothing Then
+                    If strAnswers Is Nothing Then
                         strAnswers = answer.Text
                     Else
                         strAnswers = strAnswers & vbCrLf & answer.Text
@@ -213,10 +213,10 @@ Partial Public MustInherit Class TPPollingSlide
                 Next
                 answerShape.TextFrame.TextRange.Text = strAnswers
             Else
-                ' The check ignores case. The cast requires the slide being edited to be a
+                ' The check ignores case. The cast requires this slide to be a
                 ' TPMultichoiceSlide.
                 If _slide.Tags("IsPictureSlide").ToUpper = "TRUE" Then
-                    CType(g_oCurrentEditTPSlide, TPMultichoiceSlide).UpdatePictureSlide(_slide)
+                    CType(Me, TPMultichoiceSlide).UpdatePictureSlide(_slide)
                 End If
 
                 Dim i As Integer
