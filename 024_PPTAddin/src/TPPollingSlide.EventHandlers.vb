@@ -516,6 +516,7 @@ Partial Public MustInherit Class TPPollingSlide
         Catch ex As Exception
             ' Any failure, including a missing image file, returns an empty string instead of
             ' throwing, so callers must handle "".
+            LogMessage(LogEventType.ErrorEvent, "Exception building slide image HTML", ex)
             Return ""
         End Try
 
