@@ -596,7 +596,6 @@ Partial Public MustInherit Class TPPollingSlide
                 Dim tableResults As PowerPoint.Table = shpResults.Table
                 tableResults.Cell(1, 1).Shape.TextFrame.TextRange.Text = My.Resources.Localization.Rank
                 tableResults.Cell(1, 2).Shape.TextFrame.TextRange.Text = My.Resources.Localization.Responses
-                tableResults.Cell(7, 2).Shape.TextFrame.TextRange.Text = My.Resources.Localization.Other
                 For index As Integer = 2 To tableResults.Rows.Count
                     ' Ranks are rewritten without any offset: row 2 shows "1".
                     tableResults.Cell(index, 1).Shape.TextFrame.TextRange.Text = CStr(index - 1)
@@ -604,6 +603,7 @@ Partial Public MustInherit Class TPPollingSlide
                     tableResults.Cell(index, 2).Shape.TextFrame.TextRange.Text = ""
                     tableResults.Cell(index, 2).Shape.TextFrame.TextRange.Font.Bold = MsoTriState.msoFalse
                 Next
+                tableResults.Cell(7, 2).Shape.TextFrame.TextRange.Text = My.Resources.Localization.Other
                 shpResults.Name = "TPResults"
             End If
         End If
