@@ -347,8 +347,8 @@ Friend Class TPRankingChartSlide
                 ' the series get default labels.
                 If PowerPointVersion > 9 Then
                     oSeries.DataLabels.Position = Graph.XlDataLabelPosition.xlLabelPositionCenter
-                    oSeries.DataLabels.ShowBubbleSize = True
-                    oSeries.DataLabels.ShowSeriesName = True
+                    oSeries.DataLabels.ShowBubbleSize = ShowBubbleSize
+                    oSeries.DataLabels.ShowSeriesName = ShowBubbleName
                     oSeries.DataLabels.showvalue = False
                 End If
             Next
