@@ -161,10 +161,10 @@ Public Class TPResponsesOnlyGraph : Inherits TPGraph
     '
     Private Sub UpdatePercentageText(ByVal results As TTResults, ByRef answersShape As PowerPoint.Shape, ByRef percentagesShape As PowerPoint.Shape, ByVal numberFormat As TTTPSettings.DataValueFormat)
         Dim individualResultText As String
-        Dim background As Bitmap
-        Dim f As Font
-        Dim g As Graphics
-        Dim format As StringFormat
+        Dim background As Bitmap = Nothing
+        Dim f As Font = Nothing
+        Dim g As Graphics = Nothing
+        Dim format As StringFormat = Nothing
         Dim rect As RectangleF
         Dim c As System.Drawing.Color
         Dim i As Integer
@@ -185,90 +185,102 @@ Public Class TPResponsesOnlyGraph : Inherits TPGraph
         End If
 
         'Generate result percentages text on image chart
-        background = New Bitmap(CInt(percentagesShape.Width), CInt(percentagesShape.Height), System.Drawing.Imaging.PixelFormat.Format32bppArgb)
-        ' One bitmap pixel stands for one shape point. The 0.75 font factor (72/96) keeps text at
-        ' 96 DPI the same size in those units. For example, 24 pt answer text becomes an 18 pt
-        ' font, which is 24 pixels tall.
-        background.SetResolution(96, 96)
+        Try
+            background = New Bitmap(CInt(percentagesShape.Width), CInt(percentagesShape.Height), System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+            ' One bitmap pixel stands for one shape point. The 0.75 font factor (72/96) keeps text at
+            ' 96 DPI the same size in those units. For example, 24 pt answer text becomes an 18 pt
+            ' font, which is 24 pixels tall.
+            background.SetResolution(96, 96)
 
-        f = New Font(answersShape.TextEffect.FontName, CSng(answersShape.TextEffect.FontSize * 0.75), System.Drawing.FontStyle.Regular)
+            f = New Font(answersShape.TextEffect.FontName, CSng(answersShape.TextEffect.FontSize * 0.75), System.Drawing.FontStyle.Regular)
 
-        g = Graphics.FromImage(background)
-        ' A transparent background lets only the figures show over the slide.
-        g.Clear(System.Drawing.Color.Transparent)
-        format = New StringFormat()
+            g = Graphics.FromImage(background)
+            ' A transparent background lets only the figures show over the slide.
+            g.Clear(System.Drawing.Color.Transparent)
+            format = New StringFormat()
 
-        ' A TextColor tag, stored as an ARGB integer, overrides the colour of the answer text.
-        If percentagesShape.Tags("TextColor") <> "" Then
-            c = System.Drawing.Color.FromArgb(CInt(percentagesShape.Tags("TextColor")))
-        Else
-            c = System.Drawing.Color.FromArgb(FixColor(answersShape.TextFrame.TextRange.Font.Color.RGB))
-        End If
+            ' A TextColor tag, stored as an ARGB integer, overrides the colour of the answer text.
+            If percentagesShape.Tags("TextColor") <> "" Then
+                c = System.Drawing.Color.FromArgb(CInt(percentagesShape.Tags("TextColor")))
+            Else
+                c = System.Drawing.Color.FromArgb(FixColor(answersShape.TextFrame.TextRange.Font.Color.RGB))
+            End If
 
-        ' Right alignment lines the figures up at the right edge. NoWrap keeps each figure on its
-        ' paragraph's single line.
-        format.FormatFlags = StringFormatFlags.NoWrap
-        format.Alignment = StringAlignment.Far
+            ' Right alignment lines the figures up at the right edge. NoWrap keeps each figure on its
+            ' paragraph's single line.
+            format.FormatFlags = StringFormatFlags.NoWrap
+            format.Alignment = StringAlignment.Far
 
-        'for CJK compatibility
-        format.LineAlignment = StringAlignment.Center
+            'for CJK compatibility
+            format.LineAlignment = StringAlignment.Center
 
-        g.TextRenderingHint = TextRenderingHint.AntiAlias
-        g.SmoothingMode = SmoothingMode.AntiAlias
-        g.InterpolationMode = InterpolationMode.HighQualityBicubic
-        g.PixelOffsetMode = PixelOffsetMode.HighQuality
+            g.TextRenderingHint = TextRenderingHint.AntiAlias
+            g.SmoothingMode = SmoothingMode.AntiAlias
+            g.InterpolationMode = InterpolationMode.HighQualityBicubic
+            g.PixelOffsetMode = PixelOffsetMode.HighQuality
 
-        ' The divisor follows the global setting. A zero count becomes 1, so no division by zero
-        ' occurs and empty results show 0. For example, 3 of 12 responders gives 100 * 3 / 12 =
-        ' 25, which is then formatted to the chosen decimal places.
-        Select Case g_oSettings.TPResponseDivisor
-            Case TTTPSettings.ResponseDivisor.PARTICIPANTS
-                count = results.Participants
+            ' The divisor follows the global setting. A zero count becomes 1, so no division by zero
+            ' occurs and empty results show 0. For example, 3 of 12 responders gives 100 * 3 / 12 =
+            ' 25, which is then formatted to the chosen decimal places.
+            Select Case g_oSettings.TPResponseDivisor
+                Case TTTPSettings.ResponseDivisor.PARTICIPANTS
+                    count = results.Participants
 
-            Case TTTPSettings.ResponseDivisor.RESPONSES
-                count = results.Responses
-            Case Else
-                count = results.Responders
-        End Select
-
-        If count = 0 Then
-            count = 1
-        End If
-
-        individualResultText = Nothing
-
-        ' Results are indexed by paragraph, so the results must have at least as many entries as
-        ' TPAnswers has paragraphs.
-        For i = 1 To answersShape.TextFrame.TextRange.Paragraphs(-1, -1).Count
-            Select Case numberFormat
-                Case TTTPSettings.DataValueFormat.ABS_COUNT
-                    individualResultText = CStr(results.Result(i - 1).Count)
-                Case TTTPSettings.DataValueFormat.PER_0_DEC
-                    individualResultText = Common.MyFormatNumber(100 * results.Result(i - 1).Count / count, 0) & "%"
-                Case TTTPSettings.DataValueFormat.PER_1_DEC
-                    individualResultText = Common.MyFormatNumber(100 * results.Result(i - 1).Count / count, 1) & "%"
-                Case TTTPSettings.DataValueFormat.PER_2_DEC
-                    individualResultText = Common.MyFormatNumber(100 * results.Result(i - 1).Count / count, 2) & "%"
+                Case TTTPSettings.ResponseDivisor.RESPONSES
+                    count = results.Responses
+                Case Else
+                    count = results.Responders
             End Select
 
-            'First try to draw the text with 20 points of buffer at the front. The idea is that the given percentages shape will'
-            'overlap the centreline between the answer bar and its' percentage bar
-            rect = New RectangleF(-20, answersShape.TextFrame.TextRange.Paragraphs(i, -1).BoundTop - answersShape.Top, CSng(background.Width + 20), CSng(answersShape.TextFrame.TextRange.Paragraphs(i, -1).BoundHeight / 0.75))
+            If count = 0 Then
+                count = 1
+            End If
 
-            g.DrawString(individualResultText, f, New SolidBrush(c), rect, format)
+            individualResultText = Nothing
 
-        Next
+            ' Results are indexed by paragraph, so the results must have at least as many entries as
+            ' TPAnswers has paragraphs.
+            For i = 1 To answersShape.TextFrame.TextRange.Paragraphs(-1, -1).Count
+                Select Case numberFormat
+                    Case TTTPSettings.DataValueFormat.ABS_COUNT
+                        individualResultText = CStr(results.Result(i - 1).Count)
+                    Case TTTPSettings.DataValueFormat.PER_0_DEC
+                        individualResultText = Common.MyFormatNumber(100 * results.Result(i - 1).Count / count, 0) & "%"
+                    Case TTTPSettings.DataValueFormat.PER_1_DEC
+                        individualResultText = Common.MyFormatNumber(100 * results.Result(i - 1).Count / count, 1) & "%"
+                    Case TTTPSettings.DataValueFormat.PER_2_DEC
+                        individualResultText = Common.MyFormatNumber(100 * results.Result(i - 1).Count / count, 2) & "%"
+                End Select
 
-        g.Save()
+                'First try to draw the text with 20 points of buffer at the front. The idea is that the given percentages shape will'
+                'overlap the centreline between the answer bar and its' percentage bar
+                rect = New RectangleF(-20, answersShape.TextFrame.TextRange.Paragraphs(i, -1).BoundTop - answersShape.Top, CSng(background.Width + 20), CSng(answersShape.TextFrame.TextRange.Paragraphs(i, -1).BoundHeight / 0.75))
 
-        ' A unique temp name per call keeps concurrent or repeated renders apart. The file is
-        ' needed only for the UserPicture call.
-        tempFile = System.IO.Path.GetTempPath() & Guid.NewGuid().ToString() & ".png"
+                Using brush As New SolidBrush(c)
+                    g.DrawString(individualResultText, f, brush, rect, format)
+                End Using
 
-        background.Save(tempFile, ImageFormat.Png)
+            Next
 
-        percentagesShape.Fill.UserPicture(tempFile)
-        File.Delete(tempFile)
+            g.Save()
+
+            ' A unique temp name per call keeps concurrent or repeated renders apart. The file is
+            ' needed only for the UserPicture call.
+            tempFile = System.IO.Path.GetTempPath() & Guid.NewGuid().ToString() & ".png"
+
+            background.Save(tempFile, ImageFormat.Png)
+
+            Try
+                percentagesShape.Fill.UserPicture(tempFile)
+            Finally
+                File.Delete(tempFile)
+            End Try
+        Finally
+            If g IsNot Nothing Then g.Dispose()
+            If format IsNot Nothing Then format.Dispose()
+            If f IsNot Nothing Then f.Dispose()
+            If background IsNot Nothing Then background.Dispose()
+        End Try
 
     End Sub
 End Class
