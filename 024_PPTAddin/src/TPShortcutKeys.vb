@@ -185,7 +185,7 @@ Module TPShortcutKeys
     Public Sub Dispose()
 
         m_oKeyStrokes.UnhookKeyboard()
-        m_oToggleNonResponseGrid.Remove()
+        If m_oToggleNonResponseGrid IsNot Nothing Then m_oToggleNonResponseGrid.Remove()
         m_oToggleResponseGrid.Remove()
         m_oCountdownPlayPause.Remove()
 
