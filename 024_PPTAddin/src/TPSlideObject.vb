@@ -54,6 +54,7 @@ Public MustInherit Class TPSlideObject
         End Try
         ' This runs even when the image could not be written, so the fill is made visible either
         ' way.
+        fallbackFont.Dispose()
         shape.Fill.Visible = MsoTriState.msoTrue
 
     End Sub
@@ -84,6 +85,7 @@ Public MustInherit Class TPSlideObject
             'unable to write image for this Shape
             TTLog.LogMessage(TTLog.LogEventType.ErrorEvent, ex.Message, ex.StackTrace.ToString)
         End Try
+        fallbackFont.Dispose()
         shape.Fill.Visible = MsoTriState.msoTrue
 
     End Sub
@@ -108,11 +110,16 @@ Public MustInherit Class TPSlideObject
         g.InterpolationMode = InterpolationMode.HighQualityBicubic
         g.PixelOffsetMode = PixelOffsetMode.HighQuality
 
-        g.DrawString(text, myFont, New SolidBrush(color), New RectangleF(0, 0, img.Width, img.Height), sf)
+        Using textBrush As New SolidBrush(color)
+            g.DrawString(text, myFont, textBrush, New RectangleF(0, 0, img.Width, img.Height), sf)
+        End Using
+        g.Dispose()
+        sf.Dispose()
 
         ' A GUID file name keeps separate calls from overwriting each other's temp image.
         Dim filePath As String = System.IO.Path.GetTempPath + Guid.NewGuid.ToString + ".png"
         img.Save(filePath, ImageFormat.Png)
+        img.Dispose()
 
         Return filePath
 
