@@ -688,6 +688,8 @@ Module TPSlides
             Next
 
 
+            If sCorrectAnswer.Length = 0 Then Return Nothing
+
             'Set correct answer
             iCorrect = CInt(Int(4 * Rnd()) + 1)
 
@@ -806,6 +808,7 @@ Module TPSlides
         End Try
 
         ' Result characters are always separated by single spaces.
+        If sReturn.Length = 0 Then Return sReturn
         Return sReturn.Substring(1)
     End Function
 
@@ -1780,6 +1783,7 @@ Module TPSlides
                                 Else
                                     tpPollingSlide.PopulateChart()
                                     ' A results tag that fails to load is ignored.
+                                    oResults = Nothing
                                     Try
                                         oResults = TTResults.Load(oTPSlide.PowerPointSlide.Tags.Item("Results"))
                                     Catch ex As Exception
@@ -1850,10 +1854,10 @@ Module TPSlides
                         oPPChart = GetShape(oTPSlide.PowerPointSlide, "TPChart")
                         ' The old chart is renamed before the replacement is added, so only the
                         ' new rectangle carries the name TPChart while both exist.
-                        oPPChart.Name = "__DELETE__"
 
 
                         If oPPChart IsNot Nothing Then
+                            oPPChart.Name = "__DELETE__"
                             'Special logic for textbox with timer to prevent loading out of Legacy files.
 
                             Dim newChartTextBox As POWERPOINT.Shape = oTPSlide.PowerPointSlide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, oPPChart.Left, oPPChart.Top, oPPChart.Width, oPPChart.Height)
@@ -1862,8 +1866,8 @@ Module TPSlides
                             For i As Integer = 1 To oPPChart.Tags.Count
                                 newChartTextBox.Tags.Add(oPPChart.Tags.Name(i), oPPChart.Tags.Value(i))
                             Next
+                            oPPChart.Delete()
                         End If
-                        oPPChart.Delete()
                         ' Only runs for chart slides, so the cast to TPChartSlide is valid here.
                         CType(oTPSlide, TPChartSlide).ResetSlide()
                     End If
