@@ -246,6 +246,8 @@ Public MustInherit Class TPStats
             ' On failure the error is only logged; the box is still finished, without a label
             ' picture.
             TTLog.LogMessage(TTLog.LogEventType.ErrorEvent, e.Message, e.StackTrace.ToString)
+        Finally
+            tmpFont.Dispose()
         End Try
 
         responseTextBox.Fill.Visible = MsoTriState.msoTrue
