@@ -333,11 +333,11 @@ Public Class TPTeamRacingBoard
                             ' The score box is on the bottom row and the name box sits just above
                             ' it.
                             thisShape = _slide.Shapes.AddTextbox(Core.MsoTextOrientation.msoTextOrientationHorizontal, iImageWidth, Common.PPApp.ActivePresentation.PageSetup.SlideHeight - iTextHeight, maxShapeWidth, iTextHeight)
-                            nameShape = _slide.Shapes.AddTextbox(Core.MsoTextOrientation.msoTextOrientationHorizontal, iImageWidth, Common.PPApp.ActivePresentation.PageSetup.SlideHeight - (2.0 * iTextHeight - iImageHeightMargin), maxShapeWidth, iTextHeight)
+                            nameShape = _slide.Shapes.AddTextbox(Core.MsoTextOrientation.msoTextOrientationHorizontal, iImageWidth, Common.PPApp.ActivePresentation.PageSetup.SlideHeight - (2.0 * iTextHeight + iImageHeightMargin), maxShapeWidth, iTextHeight)
                             imageShape = _slide.Shapes.AddPicture(sAnimatedImageFile, Core.MsoTriState.msoTrue, Core.MsoTriState.msoTrue, iImageWidth, totalHeight, maxShapeWidth, maxShapeHeight)
                         Else
                             thisShape = _slide.Shapes.AddTextbox(Core.MsoTextOrientation.msoTextOrientationHorizontal, iThisPage * iImageWidth + (iThisPage - 1) * maxShapeWidth, Common.PPApp.ActivePresentation.PageSetup.SlideHeight - iTextHeight, maxShapeWidth, iTextHeight)
-                            nameShape = _slide.Shapes.AddTextbox(Core.MsoTextOrientation.msoTextOrientationHorizontal, iThisPage * iImageWidth + (iThisPage - 1) * maxShapeWidth, Common.PPApp.ActivePresentation.PageSetup.SlideHeight - (2.0 * iTextHeight - iImageHeightMargin), maxShapeWidth, iTextHeight)
+                            nameShape = _slide.Shapes.AddTextbox(Core.MsoTextOrientation.msoTextOrientationHorizontal, iThisPage * iImageWidth + (iThisPage - 1) * maxShapeWidth, Common.PPApp.ActivePresentation.PageSetup.SlideHeight - (2.0 * iTextHeight + iImageHeightMargin), maxShapeWidth, iTextHeight)
                             imageShape = _slide.Shapes.AddPicture(sAnimatedImageFile, Core.MsoTriState.msoTrue, Core.MsoTriState.msoTrue, iThisPage * iImageWidth + (iThisPage - 1) * maxShapeWidth, totalHeight, maxShapeWidth, maxShapeHeight)
                         End If
 
