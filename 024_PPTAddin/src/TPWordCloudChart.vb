@@ -177,7 +177,9 @@ Public Class TPWordCloudChart
 			Dim oWordCloud As New TTWordCloud(CInt(currentShape.Width * 1.5), CInt(currentShape.Height * 1.5), GetSchemeColors())
 
 			Dim tmpImageFileName As String = IO.Path.Combine(m_OptionalPresentationPath, "wordcloud.png")
-			oWordCloud.GenerateWordCloudFromResults(results).Save(tmpImageFileName)
+			Using bmp = oWordCloud.GenerateWordCloudFromResults(results)
+				bmp.Save(tmpImageFileName)
+			End Using
 			currentShape.Fill.UserPicture(tmpImageFileName)
 			currentShape.Fill.Visible = Microsoft.Office.Core.MsoTriState.msoTrue
 
@@ -309,6 +311,7 @@ Public Class TPWordCloudChart
 		bg.MakeTransparent()
 
 		bg.Save(tmpImageFileName, System.Drawing.Imaging.ImageFormat.Png)
+		bg.Dispose()
 
 		ReplaceChart(currentShape, tmpImageFileName)
 		File.Delete(tmpImageFileName)
