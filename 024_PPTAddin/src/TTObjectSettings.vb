@@ -593,7 +593,7 @@ Public Class TTObjectSettings
     End Sub
 
     Private Sub cboChartValue_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboChartValue.SelectedIndexChanged
-        If m_oTPSlide.IsResultSlide Then
+        If Not bUpdating AndAlso m_oTPSlide.IsResultSlide Then
             Dim oTPSlide As ITPSlide = TryCast(m_oTPSlide, ITPSlide)
 
             If Not oTPSlide Is Nothing Then
@@ -660,7 +660,7 @@ Public Class TTObjectSettings
     End Sub
 
     Private Sub cpResponseOnlyColor_ColorChanged() Handles cpResponseOnlyColor.ColorChanged
-        If Not m_oTPChartShape Is Nothing Then
+        If Not bUpdating AndAlso Not m_oTPChartShape Is Nothing Then
             m_oTPChartShape.Tags.Add("TextColor", cpResponseOnlyColor.Color.ToArgb)
             ' Setting Checked raises chkResponseOnlyColor_CheckedChanged, which writes the tag
             ' again and repopulates the chart. So the chart is repopulated here only when the box
@@ -679,7 +679,7 @@ Public Class TTObjectSettings
     End Sub
 
     Private Sub chkResponseOnlyColor_CheckedChanged(sender As Object, e As EventArgs) Handles chkResponseOnlyColor.CheckedChanged
-        If Not m_oTPChartShape Is Nothing Then
+        If Not bUpdating AndAlso Not m_oTPChartShape Is Nothing Then
             If chkResponseOnlyColor.Checked = False Then
                 ' An empty TextColor means no special text color. SetControls reads "" as
                 ' unchecked.
@@ -739,20 +739,21 @@ Public Class TTObjectSettings
     End Sub
 
     Private Sub btnBrowseSound_Click(sender As Object, e As EventArgs) Handles btnBrowseSound.Click
-        Dim oFileDialog As New OpenFileDialog
+        Using oFileDialog As New OpenFileDialog
 
-        If Not (m_oTPCountdownShape Is Nothing) Then
-            oFileDialog.CheckFileExists = True
-            oFileDialog.Multiselect = False
-            ' The filter is the description, a bar, then the patterns the dialog matches.
-            oFileDialog.Filter = My.Resources.Localization.SoundFile & "(*.aiff; *.au; *.mid; *.midi; *.mp3; *.wav; *.wma)|*.aiff;*.au;*.mid;*.midi;*.mp3;*.wav;*.wma"
+            If Not (m_oTPCountdownShape Is Nothing) Then
+                oFileDialog.CheckFileExists = True
+                oFileDialog.Multiselect = False
+                ' The filter is the description, a bar, then the patterns the dialog matches.
+                oFileDialog.Filter = My.Resources.Localization.SoundFile & "(*.aiff; *.au; *.mid; *.midi; *.mp3; *.wav; *.wma)|*.aiff;*.au;*.mid;*.midi;*.mp3;*.wav;*.wma"
 
-            If oFileDialog.ShowDialog() = DialogResult.OK Then
-                txtCountdownSound.Text = oFileDialog.FileName
-                ' The full file path is stored, and SetControls shows it again from this tag.
-                m_oTPCountdownShape.Tags.Add("TPCountdownSound", oFileDialog.FileName)
+                If oFileDialog.ShowDialog() = DialogResult.OK Then
+                    txtCountdownSound.Text = oFileDialog.FileName
+                    ' The full file path is stored, and SetControls shows it again from this tag.
+                    m_oTPCountdownShape.Tags.Add("TPCountdownSound", oFileDialog.FileName)
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub tbCountdownSeconds_LostFocus(sender As Object, e As EventArgs) Handles tbCountdownSeconds.LostFocus
