@@ -332,7 +332,7 @@ Public Class TTTPSettings
 
     Public Sub ReflectionLoad(oRoot As Xml.XmlNode)
         ' The converters are created once and reused for every Font and Color element.
-        Dim oTypeConvert As TypeConverter = TypeDescriptor.GetConverter(New Font("Segoe UI", 16).GetType)
+        Dim oTypeConvert As TypeConverter = TypeDescriptor.GetConverter(GetType(Font))
         Dim oColorConvert As TypeConverter = TypeDescriptor.GetConverter(Color.White.GetType)
 
         Dim oTPColorsType As Type = Me.GetType
