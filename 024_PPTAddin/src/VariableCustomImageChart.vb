@@ -186,6 +186,8 @@ Public Class VariableCustomImageChart
             currentShape.Fill.UserPicture(strTempFile)
             File.Delete(strTempFile)
         Catch ex As Exception
+        Finally
+            If imgChart IsNot Nothing Then imgChart.Dispose()
         End Try
     End Sub
 
@@ -465,6 +467,7 @@ Public Class VariableCustomImageChart
         Dim bmp As New Bitmap(currentShape.Width, currentShape.Height, PixelFormat.Format32bppArgb)
         bmp.MakeTransparent()
         bmp.Save(strTempFile, ImageFormat.Png)
+        bmp.Dispose()
         ReplaceChart(currentShape, strTempFile)
         File.Delete(strTempFile)
     End Sub
@@ -570,9 +573,12 @@ Public Class VariableCustomImageChart
                         ' en-US. For example, "45%" gives 45 with responseCount 100.
                         If fields(col).EndsWith(Globalization.CultureInfo.CurrentCulture.NumberFormat.PercentSymbol) Then
                             SetCulture(New Globalization.CultureInfo("en-US"))
-                            x = Double.Parse(fields(col).Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.PercentSymbol, ""))
-                            subData(row - 1).responseCount = 100
-                            RestoreCulture()
+                            Try
+                                x = Double.Parse(fields(col).Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.PercentSymbol, ""))
+                                subData(row - 1).responseCount = 100
+                            Finally
+                                RestoreCulture()
+                            End Try
                         Else
                             ' Plain values are parsed by CDbl in the current culture.
                             x = Double.Parse(CDbl(fields(col)))
