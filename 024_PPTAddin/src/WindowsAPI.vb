@@ -59,7 +59,7 @@ Module WindowsAPI
 
     ' The window handle
     ' Should be GA_ROOT for this version
-    Public Declare Function GetAncestor Lib "user32" (ByVal hwnd As IntPtr, ByVal flags As Long) As IntPtr
+    Public Declare Function GetAncestor Lib "user32" (ByVal hwnd As IntPtr, ByVal flags As Integer) As IntPtr
 
     Public Declare Function GetForegroundWindow Lib "user32" () As IntPtr
 
@@ -168,6 +168,10 @@ Module WindowsAPI
 
     <DllImport("kernel32.dll", EntryPoint:="GetCurrentThread", SetLastError:=True)> _
     Public Function GetCurrentThread() As IntPtr
+    End Function
+
+    <DllImport("kernel32.dll", EntryPoint:="GetCurrentThreadId")> _
+    Private Function GetCurrentThreadId() As Integer
     End Function
 
     ''' <summary>
@@ -280,7 +284,7 @@ Module WindowsAPI
         ' Show is 5, which activates the window at its current size and position.
         Dim nCmdShowWindowCommands As UInt32 = ShowWindowCommands.Show
 
-        Dim lThisThreadID As IntPtr = GetCurrentThread()
+        Dim lThisThreadID As IntPtr = New IntPtr(GetCurrentThreadId())
         Dim lFore As IntPtr = GetForegroundWindow()
         Dim lPid As IntPtr
         Dim lForeThreadID As IntPtr = GetWindowThreadProcessId(lFore, lPid)
@@ -365,8 +369,9 @@ Module WindowsAPI
     Public Sub CaptureWindowToFile(ByVal handle As IntPtr, ByVal filename As String, ByVal format As ImageFormat)
         ' No screen is passed, so the whole window rectangle is captured. Only the format argument
         ' decides the encoding; the file name's extension is not consulted.
-        Dim img As Image = CaptureWindow(CType(handle, Long), Nothing)
-        img.Save(filename, format)
+        Using img As Image = CaptureWindow(CType(handle, Long), Nothing)
+            img.Save(filename, format)
+        End Using
     End Sub
 
     Private Function GetWindowRectOld(ByVal handle As IntPtr)
@@ -429,6 +434,8 @@ Module WindowsAPI
         Dim hDCwindow As IntPtr = GetWindowDC(CType(handle, IntPtr))
         Dim window As New RECT()
         window = GetWindowRectangle(CType(handle, IntPtr))
+        Dim full As New RECT()
+        GetWindowRect(CType(handle, IntPtr), full)
 
         Dim width As Integer = window.Width
         Dim height As Integer = window.Height
@@ -456,7 +463,7 @@ Module WindowsAPI
 
         ' CAPTUREBLT adds layered windows to the copy. Source 0,0 of a window DC is the outer
         ' top-left corner of the whole window, title bar and borders included.
-        Dim success As Boolean = BitBlt(hDCmemory, 0, 0, width, height, hDCwindow, 0, 0, SRCCOPY Or CAPTUREBLT)
+        Dim success As Boolean = BitBlt(hDCmemory, 0, 0, width, height, hDCwindow, window.Left - full.Left, window.Top - full.Top, SRCCOPY Or CAPTUREBLT)
 
         If success = False Then
             TTLog.LogMessage(TTLog.LogEventType.ErrorEvent, "BitBlt failed!", Err.LastDllError.ToString("x2"))
@@ -464,15 +471,19 @@ Module WindowsAPI
 
         ' FromHbitmap makes a GDI+ copy, so the GDI bitmap below can be released once this
         ' returns.
-        Dim img As Image = Image.FromHbitmap(hBMP)
-        ' Put the original bitmap back before deleting hBMP, because a bitmap still selected into
-        ' a DC should not be deleted.
-        SelectObject(hDCmemory, hOld)
-        DeleteObject(hBMP)
-        DeleteDC(hDCmemory)
-        ' GetWindowDC must be paired with ReleaseDC for the same window, and CreateCompatibleDC
-        ' with DeleteDC.
-        ReleaseDC(CType(handle, IntPtr), hDCwindow)
+        Dim img As Image
+        Try
+            img = Image.FromHbitmap(hBMP)
+        Finally
+            ' Put the original bitmap back before deleting hBMP, because a bitmap still selected into
+            ' a DC should not be deleted.
+            SelectObject(hDCmemory, hOld)
+            DeleteObject(hBMP)
+            DeleteDC(hDCmemory)
+            ' GetWindowDC must be paired with ReleaseDC for the same window, and CreateCompatibleDC
+            ' with DeleteDC.
+            ReleaseDC(CType(handle, IntPtr), hDCwindow)
+        End Try
         Return img
     End Function
 
