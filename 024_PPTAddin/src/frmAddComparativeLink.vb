@@ -18,6 +18,7 @@ Public Class frmAddComparativeLink
         End Set
     End Property
     Private _list As New List(Of TPPollingSlide)
+    Private _rebuilding As Boolean
 
     Public Sub New()
 
@@ -26,6 +27,7 @@ Public Class frmAddComparativeLink
 
         ' Add any initialization after the InitializeComponent() call.
         PopulateQuestionLists()
+        OK_Button.Enabled = False
     End Sub
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
@@ -81,6 +83,7 @@ Public Class frmAddComparativeLink
 
     Private Sub RebuildCombo(ByVal oCombo As ComboBox, ByVal ExcludedItem As TPPollingSlide)
         Dim oCurrent As TPPollingSlide = DirectCast(oCombo.SelectedItem, TPPollingSlide)
+        _rebuilding = True
         oCombo.Items.Clear()
         For i As Integer = 0 To _list.Count - 1
             ' Reference comparison. Leaving out the slide chosen in the other combo keeps the two
@@ -91,12 +94,14 @@ Public Class frmAddComparativeLink
         Next
         ' Restores the previous pick after the rebuild. If it was Nothing, the combo stays empty.
         oCombo.SelectedItem = oCurrent
+        _rebuilding = False
     End Sub
 
     Private Sub cboPrimary_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cboPrimary.SelectedIndexChanged
         ' RebuildCombo changes the other combo's selection, which raises that combo's handler.
         ' Rebuilding only when the selection really changed stops the two handlers from rebuilding
         ' each other endlessly.
+        If _rebuilding Then Return
         If Not Primary Is cboPrimary.SelectedItem Then
             RebuildCombo(cboSecondary, DirectCast(cboPrimary.SelectedItem, TPPollingSlide))
         End If
@@ -111,6 +116,7 @@ Public Class frmAddComparativeLink
     End Sub
 
     Private Sub cboSecondary_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboSecondary.SelectedIndexChanged
+        If _rebuilding Then Return
         If Not Secondary Is cboSecondary.SelectedItem Then
             RebuildCombo(cboPrimary, DirectCast(cboSecondary.SelectedItem, TPPollingSlide))
         End If
