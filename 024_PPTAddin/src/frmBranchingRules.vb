@@ -605,14 +605,15 @@ Friend Class frmBranchingRules
                     ' The default name is the new-rule prefix followed by the new row count. If
                     ' that name is taken, the highest number in use plus 1 is used instead.
                     ' Example: with "<prefix> 1" and "<prefix> 3" present, "<prefix> 3" is taken,
-                    ' so the new rule gets "<prefix> 4". The parse expects every existing name to
-                    ' be that prefix, a space and a number.
+                    ' so the new rule gets "<prefix> 4". Names that are not that prefix, a space
+                    ' and a number are skipped.
                     If m_acrtCurrent(iIndex).sName.Equals(My.Resources.Branching.Branch_NewRule & " " & CStr(iLastItem + 1)) Then
                         Dim iMax As Integer = 0
                         Dim iCIndex As Integer
+                        Dim iNum As Integer
                         For iCIndex = 0 To m_acrtCurrent.Length - 2
-                            If CInt(m_acrtCurrent(iCIndex).sName.Substring(My.Resources.Branching.Branch_NewRule.ToString.Length + 1)) > iMax Then
-                                iMax = CInt(m_acrtCurrent(iCIndex).sName.Substring(My.Resources.Branching.Branch_NewRule.ToString.Length + 1))
+                            If m_acrtCurrent(iCIndex).sName.StartsWith(My.Resources.Branching.Branch_NewRule & " ") AndAlso Integer.TryParse(m_acrtCurrent(iCIndex).sName.Substring(My.Resources.Branching.Branch_NewRule.ToString.Length + 1), iNum) AndAlso iNum > iMax Then
+                                iMax = iNum
                             End If
                         Next
                         m_acrtCurrent(iLastItem).sName = My.Resources.Branching.Branch_NewRule & " " & iMax + 1
@@ -745,7 +746,7 @@ Friend Class frmBranchingRules
     ''' <summary>
     ''' which 1 asks for a response count (up to six digits, at least 1), and which 2 for a
     ''' percentage (up to three digits, 1 to 100). Invalid entry reopens the dialog recursively.
-    ''' Each reopening replaces m_tbValue, so the final return reads the innermost dialog's text.
+    ''' Each reopening disposes the current dialog, and the reopened dialog's result is returned.
     ''' Returns 0 on cancel, including a cancel in a reopened dialog.
     ''' </summary>
     Private Function showValue(ByVal which As Integer) As Integer
@@ -808,6 +809,7 @@ Friend Class frmBranchingRules
         ' OK and Cancel carry their own DialogResult, so ShowDialog's result tells them apart.
         If m_frmValue.ShowDialog = DialogResult.Cancel Then
             m_tbValue.Text = Nothing
+            m_frmValue.Dispose()
 
             Return 0
         Else
@@ -818,36 +820,42 @@ Friend Class frmBranchingRules
                 Else
                     ControlModule.TPMessageBox(My.Resources.Branching.Branch_MsgContain1, My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, Nothing)
                 End If
-                showValue(which)
+                m_frmValue.Dispose()
+                Return showValue(which)
             ElseIf IsNumeric(m_tbValue.Text) Then
                 If which = 2 Then
                     If CInt(m_tbValue.Text) < 1 Or CInt(m_tbValue.Text) > 100 Then
                         ControlModule.TPMessageBox(My.Resources.Branching.Branch_MsgContain2, My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, Nothing)
-                        showValue(which)
+                        m_frmValue.Dispose()
+                        Return showValue(which)
                     End If
 
                 ElseIf which = 1 Then
                     If CInt(m_tbValue.Text) < 1 Then
                         ControlModule.TPMessageBox(My.Resources.Branching.Branch_MsgContain1, My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, Nothing)
-                        showValue(which)
+                        m_frmValue.Dispose()
+                        Return showValue(which)
                     End If
                 End If
 
             ElseIf which = 2 Then
                 ControlModule.TPMessageBox(My.Resources.Branching.Branch_MsgContain2, My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, Nothing)
-                showValue(which)
+                m_frmValue.Dispose()
+                Return showValue(which)
             ElseIf which = 1 Then
                 ControlModule.TPMessageBox(My.Resources.Branching.Branch_MsgContain1, My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, Nothing)
-                showValue(which)
+                m_frmValue.Dispose()
+                Return showValue(which)
             End If
 
-            ' An empty box, left by a cancelled reopening, gives 0, which the caller treats as
-            ' cancel.
+            ' An empty box gives 0, which the caller treats as cancel.
             If m_tbValue.Text = "" Then
                 m_tbValue.Text = 0
             End If
 
-            Return CInt(m_tbValue.Text)
+            Dim iResult As Integer = CInt(m_tbValue.Text)
+            m_frmValue.Dispose()
+            Return iResult
         End If
     End Function
 
@@ -906,6 +914,7 @@ Friend Class frmBranchingRules
             ' A name of only spaces is refused, and the old name is kept.
             If LTrim(m_tbName.Text) = "" Then
                 ControlModule.TPMessageBox(My.Resources.Branching.Branch_RenameBlank, "", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, Nothing)
+                m_frmRename.Dispose()
 
                 Exit Sub
             End If
@@ -915,6 +924,7 @@ Friend Class frmBranchingRules
                 m_acrtCurrent(m_iLastRule).sName = m_tbName.Text
             End If
         End If
+        m_frmRename.Dispose()
     End Sub
 
     Private Sub m_bNameOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -934,6 +944,8 @@ Friend Class frmBranchingRules
     Private Function compoundCondition(ByVal str As String, ByVal item As Integer) As Boolean
 
         m_iCondition = item
+        ' Kept so Cancel can put the condition back as it was.
+        m_crCurrent = m_acrtCurrent(m_iLastRule).oRule(item)
         m_frmCompound = New Form
         m_frmCompound.SuspendLayout()
         m_frmCompound.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
@@ -1113,6 +1125,7 @@ Friend Class frmBranchingRules
     Private Sub m_bCompoundCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' Clearing m_bClosing makes the Closing handler treat Cancel as abandoning the dialog,
         ' which removes a condition that was just added.
+        m_acrtCurrent(m_iLastRule).oRule(m_iCondition) = m_crCurrent
         m_bClosing = False
         m_frmCompound.Close()
         m_frmCompound.Dispose()
@@ -1249,7 +1262,7 @@ Friend Class frmBranchingRules
                 m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).sCompOp = 0
             End If
 
-            lvCBRules.Items(0).SubItems(7).Text = m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).sCompOp
+            lvCBRules.Items(m_iLastRule).SubItems(7).Text = m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).sCompOp
         ElseIf m_llCompound.Links(iLinkRef).Tag = "X-Value" Then
             ' Template 0 (percentage) asks for a value from 1 to 100, and template 1 (count) for
             ' at least 1. Other templates have no value field.
@@ -1265,7 +1278,7 @@ Friend Class frmBranchingRules
             End If
 
             m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).iValue = CInt(strReturn)
-            lvCBRules.Items(0).SubItems(6).Text = CStr(m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).iValue)
+            lvCBRules.Items(m_iLastRule).SubItems(6).Text = CStr(m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).iValue)
         ElseIf m_llCompound.Links(iLinkRef).Tag = "Answer-Value" Then
             strReturn = showAnswers()
             If strReturn = "Nothing" Or strReturn = Nothing Then
@@ -1280,7 +1293,7 @@ Friend Class frmBranchingRules
                 m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).sAnswer = Split(strReturn, " ")(0)
             End If
 
-            lvCBRules.Items(0).SubItems(5).Text = m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).sAnswer
+            lvCBRules.Items(m_iLastRule).SubItems(5).Text = m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).sAnswer
         End If
 
         If Not (strReturn = "Nothing" Or strReturn = Nothing) Then
@@ -1412,7 +1425,7 @@ Friend Class frmBranchingRules
                         Exit Sub
                     End If
                     m_acrtCurrent(m_iLastRule).iDestSlideID1 = CInt(Split(strReturn, " ")(0))
-                    lvCBRules.Items(0).SubItems(2).Text = m_acrtCurrent(m_iLastRule).iDestSlideID1
+                    lvCBRules.Items(m_iLastRule).SubItems(2).Text = m_acrtCurrent(m_iLastRule).iDestSlideID1
 
                 ElseIf m_llallone.Links(iLinkRef).Tag = "Next" Then
                     strReturn = showSlides()
@@ -1420,7 +1433,7 @@ Friend Class frmBranchingRules
                         Exit Sub
                     End If
                     m_acrtCurrent(m_iLastRule).iDestSlideID2 = CInt(Split(strReturn, " ")(0))
-                    lvCBRules.Items(0).SubItems(3).Text = m_acrtCurrent(m_iLastRule).iDestSlideID2
+                    lvCBRules.Items(m_iLastRule).SubItems(3).Text = m_acrtCurrent(m_iLastRule).iDestSlideID2
 
                 ElseIf m_llallone.Links(iLinkRef).Tag = "Condition" Then
                     ' The link still shows the bare condition label only when the condition has no
@@ -1937,6 +1950,8 @@ Friend Class frmBranchingRules
                     End If
                     m_crCurrent = Nothing
                     m_acrtCurrent = Nothing
+                    bAndRule.Enabled = False
+                    bOrRule.Enabled = False
                     emptyRules()
                     lvCBRules.Items(0).Selected = True
                 ElseIf lvCBRules.Items.Count > 1 Then
@@ -2216,7 +2231,9 @@ doneRuleLoading:
                 'For each condition
                 For iIndex = 0 To m_acrtCurrent(iCIndex).iCount - 1
                     If m_acrtCurrent(iCIndex).oRule(iIndex).iTemplateID <> -1 Then
-                        ValidateLastRule(iCIndex)
+                        If Not ValidateLastRule(iCIndex) Then
+                            Return False
+                        End If
                     Else
                         ControlModule.TPMessageBox(My.Resources.Branching.Branch_CompAll, My.Application.Info.ProductName, MessageBoxButtons.OK,
                                                          MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1, Nothing)
@@ -2242,8 +2259,8 @@ doneRuleLoading:
                 End If
 
             Next
-            ' The result reflects the last rule checked, unless the loop stopped at a destination
-            ' warning.
+            ' The result reflects the last rule checked, unless the check stopped at a row or
+            ' destination warning.
             Return rValid
         End If
         Return True
