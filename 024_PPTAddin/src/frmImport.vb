@@ -59,7 +59,7 @@ Public Class frmImport
                     ' With PowerPointVersion 11 or lower no strikethrough is applied; otherwise it
                     ' is set through TextFrame2 of the first selected shape.
                     If PowerPointVersion > POWERPOINT2003 Then
-                        PPApp.ActiveWindow.Selection.ShapeRange(1).TextFrame2.TextRange(Start, Length).Font.StrikeThrough = MsoTriState.msoTrue
+                        PPApp.ActiveWindow.Selection.ShapeRange(1).TextFrame2.TextRange(range.Start + Start - 1, Length).Font.StrikeThrough = MsoTriState.msoTrue
                     End If
                 Case EffectType.SUPERSCRIPT
                     PPApp.ActiveWindow.Selection.TextRange.Font.Superscript = MsoTriState.msoTrue
@@ -113,7 +113,11 @@ Public Class frmImport
                 'Load the question list using common QuestionList code
                 oQList = FileControl.LoadQuestionListFile(qlistfile, workingPath)
             Case ".TQZ"
-                oQList = LoadQuestionPointFile(qlistfile, workingPath)
+                ' A damaged archive leaves oQList Nothing, which is reported as an incompatible file.
+                Try
+                    oQList = LoadQuestionPointFile(qlistfile, workingPath)
+                Catch ex As Exception
+                End Try
             Case ".TPQ"
                 xmlText = File.ReadAllText(qlistfile)
                 doc = New XmlDocument()
@@ -124,24 +128,29 @@ Public Class frmImport
                     doc.LoadXml(xmlText)
                 Catch ex As Exception
                     zip = New ZipFile
-                    zip = ZipFile.Read(qlistfile)
-                    For Each e In zip
-                        If e.FileName = "TPSession.xml" Then
-                            entryStream = New MemoryStream()
-                            e.Extract(entryStream)
-                            entryStream.Seek(0, SeekOrigin.Begin)
-                            Exit For
+                    Try
+                        zip = ZipFile.Read(qlistfile)
+                        For Each e In zip
+                            If e.FileName = "TPSession.xml" Then
+                                entryStream = New MemoryStream()
+                                e.Extract(entryStream)
+                                entryStream.Seek(0, SeekOrigin.Begin)
+                                Exit For
+                            End If
+                        Next
+                        ' If the archive has no TPSession.xml, doc stays the empty document created
+                        ' above and goes to the plain loader.
+                        If Not entryStream Is Nothing Then
+                            doc = New System.Xml.XmlDocument
+                            doc.Load(entryStream)
+                            bIsInSessionFile = True
+                            DeleteIfExists(workingPath & "TPSession.xml")
                         End If
-                    Next
-                    ' If the archive has no TPSession.xml, doc stays the empty document created
-                    ' above and goes to the plain loader.
-                    If Not entryStream Is Nothing Then
-                        doc = New System.Xml.XmlDocument
-                        doc.Load(entryStream)
-                        bIsInSessionFile = True
-                        DeleteIfExists(workingPath & "TPSession.xml")
-                    End If
-                    zip.Dispose()
+                    Catch zipEx As Exception
+                        Exit Select
+                    Finally
+                        zip.Dispose()
+                    End Try
                 End Try
                 tpqIm = New TTImportTPQ()
                 If bIsInSessionFile = True Then
@@ -198,21 +207,24 @@ Public Class frmImport
                 Exit For
             End If
         Next
-        If Not entryStream Is Nothing Then
-            Dim doc As System.Xml.XmlDocument = New System.Xml.XmlDocument()
-            doc.Load(entryStream)
-            Dim secureFile As XmlElement = CType(doc.SelectSingleNode("securefile"), XmlElement)
-            If Not secureFile Is Nothing Then
-                Dim fileType As String = secureFile.Attributes("type").Value
-                If fileType = "DraleZa Question File" Then
-                    ' The decrypted text replaces the archive's document before loading.
-                    doc.LoadXml(tqzIm.DecryptSecureFile(secureFile.InnerText))
-                    oQList = tqzIm.LoadQuestionListXML(doc)
+        Try
+            If Not entryStream Is Nothing Then
+                Dim doc As System.Xml.XmlDocument = New System.Xml.XmlDocument()
+                doc.Load(entryStream)
+                Dim secureFile As XmlElement = CType(doc.SelectSingleNode("securefile"), XmlElement)
+                If Not secureFile Is Nothing Then
+                    Dim fileType As String = secureFile.Attributes("type").Value
+                    If fileType = "DraleZa Question File" Then
+                        ' The decrypted text replaces the archive's document before loading.
+                        doc.LoadXml(tqzIm.DecryptSecureFile(secureFile.InnerText))
+                        oQList = tqzIm.LoadQuestionListXML(doc)
+                    End If
                 End If
+                DeleteIfExists(workingPath & "QuestionData.xml")
             End If
-            DeleteIfExists(workingPath & "QuestionData.xml")
-        End If
-        zip.Dispose()
+        Finally
+            zip.Dispose()
+        End Try
         If Not oQList Is Nothing Then
             oQList.WorkingDirectory = workingPath
         End If
@@ -655,6 +667,10 @@ Public Class frmImport
 
     Public Sub UnsetBullets()
         If _bulletQueue.Count > 0 Then
+            For n As Integer = 1 To _bulletQueue.Count - 1
+                _bulletQueue.Enqueue(_bulletQueue.Dequeue())
+                _bulletIndex.Enqueue(_bulletIndex.Dequeue())
+            Next
             _currentBullets = _bulletQueue.Dequeue()
             _currentBulletIndex = _bulletIndex.Dequeue()
         Else
@@ -758,6 +774,8 @@ Public Class frmImport
                 ' Decoding the node's own XML turns entity references back into plain characters
                 ' before they reach the slide.
                 range.InsertAfter(DecodeXml(xmlNode.OuterXml))
+            Case XmlNodeType.Whitespace, XmlNodeType.SignificantWhitespace
+                range.InsertAfter(xmlNode.Value)
         End Select
     End Sub
 

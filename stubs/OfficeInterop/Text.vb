@@ -59,22 +59,29 @@ Namespace Microsoft.Office.Interop.PowerPoint
     Public Class TextRange
         Private ReadOnly frame As TextFrame
         Private ReadOnly unit As TextUnit
-        Private start, len As Integer
+        Private offset, len As Integer
 
         Friend Sub New(f As TextFrame, s As Integer, l As Integer, u As TextUnit)
             frame = f
-            start = s
+            offset = s
             len = If(l < 0, f.Text.Length - s, l)
             unit = u
         End Sub
 
+        ''' <summary>Position of the range's first character in the frame's text, counted from 1.</summary>
+        Public ReadOnly Property Start As Integer
+            Get
+                Return offset + 1
+            End Get
+        End Property
+
         Public Property Text As String
             Get
-                Return frame.Text.Substring(start, len)
+                Return frame.Text.Substring(offset, len)
             End Get
             Set(value As String)
                 value = value.Replace(vbCrLf, vbCr).Replace(vbLf, vbCr)
-                frame.Text = frame.Text.Remove(start, len).Insert(start, value)
+                frame.Text = frame.Text.Remove(offset, len).Insert(offset, value)
                 len = value.Length
             End Set
         End Property
@@ -104,19 +111,19 @@ Namespace Microsoft.Office.Interop.PowerPoint
             End Get
         End Property
 
-        ''' <summary>(start, length) pairs of each paragraph or character inside this range.</summary>
+        ''' <summary>(offset, length) pairs of each paragraph or character inside this range.</summary>
         Private Function Pieces(u As TextUnit) As List(Of Integer())
             Dim result As New List(Of Integer())
             If u = TextUnit.Characters Then
-                For i = start To start + len - 1
+                For i = offset To offset + len - 1
                     result.Add({i, 1})
                 Next
                 Return result
             End If
-            Dim s = start
-            Do While s < start + len
+            Dim s = offset
+            Do While s < offset + len
                 Dim e = frame.Text.IndexOf(ChrW(13), s)
-                e = If(e < 0 OrElse e >= start + len, start + len, e + 1)
+                e = If(e < 0 OrElse e >= offset + len, offset + len, e + 1)
                 result.Add({s, e - s})
                 s = e
             Loop
@@ -126,9 +133,9 @@ Namespace Microsoft.Office.Interop.PowerPoint
         ''' <summary>Both omitted: all of them; Start alone: that one; Start and Length: that many from Start.</summary>
         Private Function Part(u As TextUnit, first As Integer, count As Integer) As TextRange
             Dim p = Pieces(u)
-            If first < 0 Then Return New TextRange(frame, start, len, u)
+            If first < 0 Then Return New TextRange(frame, offset, len, u)
             If count < 0 Then count = 1
-            If first > p.Count Then Return New TextRange(frame, start + len, 0, u)
+            If first > p.Count Then Return New TextRange(frame, offset + len, 0, u)
             Dim last = Math.Min(first + count - 1, p.Count)
             Return New TextRange(frame, p(first - 1)(0), p(last - 1)(0) + p(last - 1)(1) - p(first - 1)(0), u)
         End Function
@@ -144,7 +151,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
         End Function
 
         Public Function InsertAfter(Optional NewText As String = "") As TextRange
-            Dim r As New TextRange(frame, start + len, 0, TextUnit.Whole)
+            Dim r As New TextRange(frame, offset + len, 0, TextUnit.Whole)
             r.Text = NewText
             len += r.Length
             Return r
@@ -162,7 +169,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
         ''' <summary>Bounds from the line position in the frame: one line per paragraph, 1.2 times the font size high.</summary>
         Private ReadOnly Property FirstLine As Integer
             Get
-                Return frame.Text.Substring(0, start).Count(Function(c) c = ChrW(13))
+                Return frame.Text.Substring(0, offset).Count(Function(c) c = ChrW(13))
             End Get
         End Property
         Public ReadOnly Property BoundLeft As Single
