@@ -53,6 +53,7 @@ Partial Public Class TTMessageControl
     Private _session As TTSession
     Private _updatingSelection As Boolean = False
     Private _sorting As Boolean = False
+    Private _copyBindingAdded As Boolean = False
 
     Public Event ShowAlert(ByVal message As String, ByVal title As String)
 
@@ -280,7 +281,10 @@ Partial Public Class TTMessageControl
 
     Private Sub TTMessageControl_GotFocus(sender As Object, e As RoutedEventArgs) Handles Me.GotFocus
         _currentRecipient.HasNewMessage = False
-        Me.CommandBindings.Add(New CommandBinding(ApplicationCommands.Copy, New ExecutedRoutedEventHandler(AddressOf CopyExecuted), New CanExecuteRoutedEventHandler(AddressOf CanCopy)))
+        If Not _copyBindingAdded Then
+            Me.CommandBindings.Add(New CommandBinding(ApplicationCommands.Copy, New ExecutedRoutedEventHandler(AddressOf CopyExecuted), New CanExecuteRoutedEventHandler(AddressOf CanCopy)))
+            _copyBindingAdded = True
+        End If
     End Sub
 
     ''' <summary>
@@ -839,7 +843,6 @@ Partial Public Class TTMessageControl
         _pList = If(_session Is Nothing, Nothing, _session.ParticipantList)
 
         If _pList IsNot Nothing Then
-            _pList = _session.ParticipantList
             For Each participant In _pList.Participants
                 Recipient.CreateWithParticipant(participant, Me)
             Next
