@@ -510,6 +510,7 @@ Public MustInherit Class BaseController
             End If
 
             _correctButtonPressCount = 0
+            _responsesReceived = 0
 
             Dim startTime As Date = Now
             _session.CurrentQuestion.StartTime = startTime
