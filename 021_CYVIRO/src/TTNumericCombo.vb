@@ -133,7 +133,8 @@ Public Class TTNumericCombo
       bIgnoreChange = False
       Exit Sub
     End If
-    If bValidateOnTextChange = True Then
+    ' While the user is typing, only the Maximum is enforced; the Minimum is applied on leaving.
+    If bValidateOnTextChange = True AndAlso (Not Me.Focused OrElse Val(Me.Text) > dMax) Then
       ValidateValue()
     End If
     MyBase.OnTextChanged(e)
@@ -152,7 +153,7 @@ Public Class TTNumericCombo
       Me.Text = String.Empty
     ElseIf IsNumeric(Me.Text) Then
       ' Normalises numeric text through Val, e.g. "007" becomes "7".
-      Me.Text = Val(Me.Text)
+      Me.Text = Val(Me.Text).ToString(System.Globalization.CultureInfo.InvariantCulture)
     End If
     bIgnoreChange = False
     MyBase.OnLostFocus(e)
