@@ -367,15 +367,13 @@ Friend Class TPStyle
             m_FlatStyle = Value
 
             If m_FlatStyle Then
-                ' Both styles use the square radius, so the round default lasts only until
-                ' FlatStyle is first assigned.
                 m_ShowbarCornerRadius = SB_SQUARE
                 m_LoginDarkGradient = True
                 m_ShowbarDrawGradient = False
                 m_ControlBackground = SystemColors.ActiveCaption
                 m_ControlForeground = Color.White
             Else
-                m_ShowbarCornerRadius = SB_SQUARE
+                m_ShowbarCornerRadius = SB_ROUND
                 m_LoginDarkGradient = False
                 m_ShowbarDrawGradient = True
                 m_ControlBackground = SystemColors.ControlLightLight

@@ -222,6 +222,7 @@ Public Class TTStyle
 
         control = CType(targetControl, Control)
 
+        Dim noBgColor As Boolean = bgColor Is Nothing
         If bgColor Is Nothing Then
             bgColor = FormBackColor
 
@@ -240,7 +241,7 @@ Public Class TTStyle
 
         ' special handling for the label used to separate sections in the UI
         If TypeOf control Is TTTitleSeparator Then
-            If bgColor Is Nothing Then
+            If noBgColor Then
                 control.Font = New Font(control.Font.FontFamily, 9.75F, FontStyle.Bold, control.Font.Unit)
                 If (TextColor(FormBackColor) = Color.White) Then
                     control.ForeColor = LightenColor(FormBackColor, 90)
@@ -326,7 +327,7 @@ Public Class TTStyle
                 m_ControlBackground = SystemColors.ActiveCaption
                 m_ControlForeground = Color.White
             Else
-                m_ShowbarCornerRadius = SB_SQUARE
+                m_ShowbarCornerRadius = SB_ROUND
                 m_LoginDarkGradient = False
                 m_ShowbarDrawGradient = True
                 m_ControlBackground = SystemColors.ControlLightLight
@@ -533,6 +534,12 @@ Public Class TTTaskPanePanel
         AddHandler e.Control.SizeChanged, AddressOf ControlSizeChanged
         AddHandler e.Control.VisibleChanged, AddressOf ControlVisibleChanged
         MyBase.OnControlAdded(e)
+    End Sub
+
+    Protected Overrides Sub OnControlRemoved(ByVal e As System.Windows.Forms.ControlEventArgs)
+        RemoveHandler e.Control.SizeChanged, AddressOf ControlSizeChanged
+        RemoveHandler e.Control.VisibleChanged, AddressOf ControlVisibleChanged
+        MyBase.OnControlRemoved(e)
     End Sub
 
 End Class
