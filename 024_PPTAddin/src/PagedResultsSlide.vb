@@ -58,10 +58,11 @@ Public MustInherit Class PagedResultsSlide
     Public Sub ShowPreviousResults()
         With _results
             Dim index As Integer = Me.ResultsIndex
-            ResultsIndex -= PageSize
-            If ResultsIndex < 0 Then
-                ResultsIndex = ((.Results.Count - 1) \ PageSize) * PageSize
+            index -= PageSize
+            If index < 0 Then
+                index = ((.Results.Count - 1) \ PageSize) * PageSize
             End If
+            ResultsIndex = index
             Call ShowResults(_results)
         End With
     End Sub
