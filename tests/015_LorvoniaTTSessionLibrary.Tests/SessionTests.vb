@@ -158,6 +158,30 @@ Public Class SessionTests
     End Sub
 
     <Fact>
+    Public Sub GroupedQuestionCopiesIntoASessionWithoutItsGroup()
+        Dim s As New TTSession(TTSessionType.QuestionList)
+        Dim mc = McQuestion(s, 1)
+        Dim g = s.AddGroup()
+        g.Name = "Part A"
+        mc.Group = g
+        Dim target As New TTSession(TTSessionType.QuestionList)
+
+        Dim copy = target.ExactCopyQuestion(mc)
+
+        Assert.Equal("Part A", Assert.Single(target.Groups).Name)
+        Assert.Same(target.Group(0), copy.Group)
+        Assert.Equal(1, target.Group(0).QuestionCount)
+    End Sub
+
+    <Fact>
+    Public Sub RankingItemsReloadFromTheirText()
+        Dim items As New List(Of TTRankingItem) From {New TTRankingItem("Cost", 1, 2, 3)}
+        Dim back = Assert.Single(TTRankingItem.LoadText(TTRankingItem.SaveText(items)))
+        Assert.Equal("Cost", back.Name)
+        Assert.Equal(2.0, back.Y)
+    End Sub
+
+    <Fact>
     Public Sub ContinuousRatingTagsSurviveReload()
         Dim s As New TTSession(TTSessionType.DraleZa)
         Dim m = DirectCast(s.AddQuestion(TTQuestionType.M2M), M2MQuestion)
@@ -265,6 +289,20 @@ Public Class SessionTests
         Dim mvp = TTResults.Load(s.GetTeamMVP(5, 0).Save())
         Assert.Equal({"Lee, Ann", "Fox, Cid"}, mvp.Results.Select(Function(r) r.Name).ToArray())
         Assert.Equal({"Red", "Blue"}, mvp.Results.Select(Function(r) r.SecondaryName).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub FastestRespondersOfAnAnonymousGradedQuestion()
+        Dim s As New TTSession(TTSessionType.DraleZa)
+        s.ApplyParticipantList(NamedList("P1:Ann:Lee:A1", "P2:Bob:Ray:B2"))
+        Dim q = DirectCast(s.AddQuestion(TTQuestionType.ShortAnswer), ShortAnswerQuestion)
+        q.ScoringInfo.KeywordValueType = TTValueType.Correct
+        q.AddKeyword("Paris")
+        q.AddResponse("A1", "Paris", T0.AddSeconds(5))
+        q.AddResponse("B2", "Paris", T0.AddSeconds(2))
+        q.Score()
+        q.MakeAnonymous()
+        Assert.Equal(2, q.GetFastestResponders().Count)
     End Sub
 
     <Fact>
