@@ -49,6 +49,11 @@ Public Class RTFConverterTests
     End Sub
 
     <Fact>
+    Public Sub ImagesAreFoundInSingleQuotedSources()
+        Assert.Equal({"img2.gif"}, Question.GetImages("<p>Look <img src='images\img2.gif'></p>").ToArray())
+    End Sub
+
+    <Fact>
     Public Sub LoadRtfOfNonRtfFileFails()
         Dim sFile As String = Path.Combine(Path.GetTempPath(), "notrtf.rtf")
         File.WriteAllText(sFile, "plain text")
