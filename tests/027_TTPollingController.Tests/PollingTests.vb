@@ -70,6 +70,19 @@ Public Class PollingTests
     End Sub
 
     <Fact>
+    Public Sub SecondQuestionCountsOnlyItsOwnResponses()
+        Start()
+        _c.StartPolling(Question("Red", "Blue"))
+        Press("1A2B3C", "1")
+        _c.EndPolling()
+        _c.StartPolling(Question("Red", "Blue"))
+        Press("4D5E6F", "2")
+
+        Assert.Equal(1, _c.ResponsesReceivedCount)
+        Assert.Equal(2, _c.TotalResponsesReceivedCount)
+    End Sub
+
+    <Fact>
     Public Sub EnforcedListRefusesOtherDevicesUnlessTheirUserIdIsAListedParticipantWithoutDevice()
         _fx.Settings.EnforceParticipantList = True
         Start()
