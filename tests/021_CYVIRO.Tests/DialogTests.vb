@@ -101,6 +101,24 @@ Public Class InputTests
     End Sub
 
     <Fact>
+    Public Sub FindNext_SelectsTheOnlyMatchAtTheCaret()
+        Dim told = 0
+        Using box As New TextBox With {.Text = "first question"}, tm As New Timer With {.Interval = 50}
+            AddHandler tm.Tick, Sub()
+                                    For Each msg In Application.OpenForms.OfType(Of CYVIRO.TTMessageBox)().ToList()
+                                        told += 1
+                                        msg.Close()
+                                    Next
+                                End Sub
+            tm.Start()
+            box.SelectionStart = 6
+            FindDialog.FindNext(box, "question", False, box.SelectionStart + 1)
+            Assert.Equal(0, told)
+            Assert.Equal("question", box.SelectedText)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SelectionBox_ReturnsThePickedValue()
         WhenShown(Of TTSelectionBox)(Sub(box)
                                          Find(Of ComboBox)(box, "cboInput").SelectedIndex = 1
