@@ -87,6 +87,28 @@ Public Class ControlTests
         End Using
     End Sub
 
+    Private Class ColorPickerUnderTest
+        Inherits TTColorPicker
+        Public Sub Press(key As Keys)
+            OnKeyDown(New KeyEventArgs(key))
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub ColorPicker_EnterOpensThePaletteOnce()
+        Dim palettes As New HashSet(Of frmColors)
+        Using f As New Form, picker As New ColorPickerUnderTest With {.UseLimitedColors = True}, tm As New Timer With {.Interval = 50}
+            f.Controls.Add(picker)
+            AddHandler tm.Tick, Sub()
+                                    Dim palette = Application.OpenForms.OfType(Of frmColors)().FirstOrDefault(Function(x) x.Visible)
+                                    If palette IsNot Nothing AndAlso palettes.Add(palette) Then UserClick(Find(Of Label)(palette, "lblPalette3"))
+                                End Sub
+            tm.Start()
+            picker.Press(Keys.Enter)
+        End Using
+        Assert.Equal(1, palettes.Count)
+    End Sub
+
     <Fact>
     Public Sub Style_ThemesControlsFromTheSharedInstance()
         Dim style = TTStyle.GetInstance()
