@@ -110,6 +110,13 @@ Public Class ControlTests
     End Sub
 
     <Fact>
+    Public Sub ResizableLabel_PaintsWhenNoFontFits()
+        Using lbl As New TPResizableLabel With {.Size = New Size(2, 1), .LabelText = "Results"}, bmp As New Bitmap(2, 1)
+            lbl.DrawToBitmap(bmp, New Rectangle(0, 0, 2, 1))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Style_ThemesControlsFromTheSharedInstance()
         Dim style = TTStyle.GetInstance()
         Assert.Same(style, TTStyle.GetInstance())
