@@ -24,11 +24,29 @@ Public Class ControlTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub NumericBox_ReadsBackANumberSetWhileThePlaceholderShows()
+        Using box As New TTNumericBox With {.PlaceHolderText = "Auto"}
+            box.Text = "5"
+            Assert.Equal("5", box.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NumericBox_StillClampsAfterStampingTheSameText()
+        Using box As New TTNumericBox With {.Maximum = 10, .Text = "5"}
+            box.StampText("5")
+            box.Text = "50"
+            Assert.Equal("10", box.Text)
+        End Using
+    End Sub
+
     Private Class PercentBoxUnderTest
         Inherits TTPercentBox
-        Public Sub Press(key As Keys)
-            OnKeyDown(New KeyEventArgs(key))
-        End Sub
+        Public Function Press(key As Keys) As KeyEventArgs
+            Press = New KeyEventArgs(key)
+            OnKeyDown(Press)
+        End Function
     End Class
 
     <Fact>
@@ -40,6 +58,19 @@ Public Class ControlTests
             Assert.Equal("36", box.Text)
             box.Text = ""
             Assert.Equal("0", box.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PercentBox_PageUpAndLeftStepByTenAndLettersAreKeptOut()
+        Using box As New PercentBoxUnderTest With {.Text = "45"}
+            box.Press(Keys.PageUp)
+            Assert.Equal("55", box.Text)
+            box.Press(Keys.Left)
+            Assert.Equal("45", box.Text)
+            Assert.False(box.Press(Keys.Back).SuppressKeyPress)
+            Assert.Equal("45", box.Text)
+            Assert.True(box.Press(Keys.A).SuppressKeyPress)
         End Using
     End Sub
 
@@ -115,6 +146,44 @@ Public Class ControlTests
             lbl.DrawToBitmap(bmp, New Rectangle(0, 0, 2, 1))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ExpandingPanelLayout_StartsARowWithAControlRightOfTheNarrowedPanel()
+        Using p As New Panel With {.Width = 100}
+            Dim c As New Label With {.Left = 150, .Height = 20}
+            p.Controls.Add(c)
+            Call New TTExpandingPanelLayout().Layout(p, Nothing)
+            Assert.Equal(0, c.Top)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExpandingPanelLayout_CentresARowOnItsTallestControl()
+        Using p As New Panel With {.Width = 400}
+            ' Laid out in reverse of Controls order: a, then b, then c.
+            Dim a As New Label With {.Left = 0, .Width = 50, .Height = 20}
+            Dim b As New Label With {.Left = 60, .Width = 30, .Height = 10}
+            Dim c As New Label With {.Left = 100, .Width = 30, .Height = 40}
+            p.Controls.AddRange({c, b, a})
+            Call New TTExpandingPanelLayout().Layout(p, Nothing)
+            Assert.Equal({10, 15, 0}, {a.Top, b.Top, c.Top})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GradientPanel_PaintsWhenItsHeightIsZero()
+        Using p As New GradientPanelUnderTest With {.UseGradient = True, .Size = New Size(100, 0)},
+              bmp As New Bitmap(100, 10), g = Graphics.FromImage(bmp)
+            p.PaintOn(g)
+        End Using
+    End Sub
+
+    Private Class GradientPanelUnderTest
+        Inherits TTGradientPanel
+        Public Sub PaintOn(g As Graphics)
+            OnPaint(New PaintEventArgs(g, ClientRectangle))
+        End Sub
+    End Class
 
     <Fact>
     Public Sub Style_ThemesControlsFromTheSharedInstance()
