@@ -43,6 +43,22 @@ Public Class MessageBoxTests
         Assert.Empty(Application.OpenForms.OfType(Of CYVIRO.TTMessageBox)())
     End Sub
 
+    <Fact>
+    Public Sub LinkMsgBox_KeepsNumberSignsAndLinksTheTaggedText()
+        Dim shown As String = Nothing
+        Dim link As LinkLabel.Link = Nothing
+        WhenShown(Of TTLinkMsgBox)(Sub(f)
+                                       Dim lbl = Find(Of LinkLabel)(f, "lblText")
+                                       shown = lbl.Text
+                                       link = lbl.Links(0)
+                                       Click(f, "OK_Button")
+                                   End Sub)
+        TTLinkMsgBox.ShowForm("Item #5 is on <a href=""http://example.com/5"">page 5</a>.", "Items")
+        Assert.Equal("Item #5 is on page 5.", shown)
+        Assert.Equal({14, 6}, {link.Start, link.Length})
+        Assert.Equal("http://example.com/5", link.LinkData)
+    End Sub
+
 End Class
 
 Public Class InputTests
