@@ -41,6 +41,41 @@ Public Class ControlTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub NumericCombo_LetsTheUserTypeUpToTheMinimumAndClampsOnLeaving()
+        Using f As New Form, combo As New TTNumericCombo With {.Minimum = 10, .Maximum = 100}, other As New TextBox
+            f.Controls.Add(combo)
+            f.Controls.Add(other)
+            f.Show()
+            combo.Focus()
+            combo.Text = "1"
+            combo.Text &= "5"
+            Assert.Equal("15", combo.Text)
+            combo.Text = "5"
+            other.Focus()
+            Assert.Equal("10", combo.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NumericCombo_KeepsTheFractionInACommaCulture()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Using f As New Form, combo As New TTNumericCombo With {.AllowDecimal = True}, other As New TextBox
+                f.Controls.Add(combo)
+                f.Controls.Add(other)
+                f.Show()
+                combo.Focus()
+                combo.Text = "12.5"
+                other.Focus()
+                Assert.Equal(12.5, combo.Value)
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
     Private Class PercentBoxUnderTest
         Inherits TTPercentBox
         Public Function Press(key As Keys) As KeyEventArgs
