@@ -40,10 +40,12 @@ Public Class NoticeTests
         Public Event UpdateProgressText(sText As String) Implements frmProgress.ProgressCallback.UpdateProgressText
         Public Event UpdateProgress(value As Integer) Implements frmProgress.ProgressCallback.UpdateProgress
         Public Seen As String
+        Public Shown As Boolean
         Public Sub Process() Implements frmProgress.ProgressCallback.Process
             RaiseEvent UpdateProgressText("Step 2 of 2")
             RaiseEvent UpdateProgress(100)
             Dim f = frmProgress.GetForm()
+            Shown = f.Visible
             Seen = Find(Of Label)(f, "lblProgressText").Text & "|" & Find(Of ProgressBar)(f, "PBar").Value
         End Sub
         Public Sub Cancel() Implements frmProgress.ProgressCallback.Cancel
@@ -60,6 +62,22 @@ Public Class NoticeTests
         progress.Dispose()
         Assert.Equal("Step 2 of 2|100", job.Seen)
         Assert.False(progress.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub Progress_DelayedRunsTheProcessOnceShownAndClosesAfterIt()
+        Dim job As New CountingJob
+        Dim progress = frmProgress.GetForm()
+        progress.ProgressProcess = job
+        Dim lock = progress.StartProgress("Exporting", True)
+        Dim started = Date.Now
+        While job.Seen Is Nothing AndAlso (Date.Now - started).TotalSeconds < 5
+            Application.DoEvents()
+        End While
+        progress.StopProgress(lock)
+        progress.Dispose()
+        Assert.True(job.Shown)
+        Assert.Equal("Step 2 of 2|100", job.Seen)
     End Sub
 
     <Fact>
