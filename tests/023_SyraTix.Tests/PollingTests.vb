@@ -73,6 +73,19 @@ Public Class PollingTests
     End Sub
 
     <Fact>
+    Public Sub QuestionListRefreshedAfterItsQuestionsAreRemovedHasNoCurrentQuestion()
+        Dim file = QuestionListFile("Emptied", "Best colour?")
+        Dim seen As New List(Of String)
+        RunBar(file, Repository.Auto,
+            [Do](Sub()
+                     AnywhereObject.QuestionList.Question(0).Remove()
+                     TTQuestionInfo.QuestionInfo.RefreshQuestions(AnywhereObject.QuestionList)
+                     seen.Add(TTQuestionInfo.QuestionInfo.Count & " [" & TTQuestionInfo.QuestionInfo.CurrentQuestion & "]")
+                 End Sub))
+        Assert.Equal({"0 []"}, seen)
+    End Sub
+
+    <Fact>
     Public Sub CustomShortAnswerNumericAndEssayQuestionsTakeTheirResponses()
         Dim seen As New List(Of String)
         RunBar("", Repository.Auto,
