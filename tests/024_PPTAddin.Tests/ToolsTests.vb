@@ -243,6 +243,14 @@ Public Class ToolsTests
     End Sub
 
     <Fact>
+    Public Sub ResetSlide_KeepsOtherInTheLastRowOfTheResultsTable()
+        NewPresentation(fx)
+        Dim s = Click(fx, "ShortAnswer")
+        fx.OnUI(Sub() TPSlides.LoadSlide(s, True).ResetSlide())
+        Assert.Equal(PPTAddin.My.Resources.Localization.Other, fx.OnUI(Function() s.Shapes("TPResults").Table.Cell(7, 2).Shape.TextFrame.TextRange.Text))
+    End Sub
+
+    <Fact>
     Public Sub Continue_OpensThePresentationsOfTheSessionContinued()
         Dim file = Path.Combine(Path.GetTempPath(), "continue024.pptx")
         fx.Replies(ClientMessages.INF_GetPolledFileList) = New Dictionary(Of String, String) From {
