@@ -150,6 +150,32 @@ Public Class ToolsTests
         fx.OnUI(Sub() frmImport.ImportQuestionList(file))
         Assert.Equal(before + 2, fx.OnUI(Function() fx.App.ActivePresentation.Slides.Count))
     End Sub
+
+    ''' <summary>Markup as the import writes it into a question's text box (the import's own step, called directly).</summary>
+    Private Function Rendered(ByVal html As String) As String
+        NewPresentation(fx)
+        Dim box = Click(fx, "MultipleChoice").Shapes("TPQuestion")
+        Return fx.OnUI(Function()
+                           Const all = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                           Using f As New frmImport()
+                               Dim doc = CType(GetType(frmImport).GetMethod("GenerateXHTML", all).Invoke(f, New Object() {html}), Xml.XmlDocument)
+                               box.TextFrame.TextRange.Text = ""
+                               GetType(frmImport).GetMethod("ParseHtml", all).Invoke(f, New Object() {doc.DocumentElement, box.TextFrame.TextRange, False})
+                           End Using
+                           Return box.TextFrame.TextRange.Text
+                       End Function)
+    End Function
+
+    <Fact>
+    Public Sub Import_KeepsTheSpaceBetweenFormattedWords()
+        Assert.Equal("Hello world", Rendered("<b>Hello</b> <i>world</i>"))
+    End Sub
+
+    <Fact>
+    Public Sub Import_ResumesTheEnclosingListAfterANestedOne()
+        ' After the innermost list ends, "d" goes on with the bullets of the list around it.
+        Assert.Contains(ChrW(8226) & " d", Rendered("<ol><li>a<ul><li>b<ol><li>c</li></ol></li><li>d</li></ul></li></ol>"))
+    End Sub
 #End Region
 
 #Region "Participants, Polling, Sessions, Preferences"
