@@ -25,7 +25,7 @@ Partial Public Class frmMainAnyWhere
     Implements TTPollingController.ITTMessagingViewer
     Implements TTPollingController.ITTSessionViewer
 
-    'WndProc override to end polling on the reserved key combinations
+    'WndProc override to end polling when the system suspends or goes to standby
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         Select Case m.Msg
             ' Only this message number is handled here. Every other message goes straight to the
@@ -34,12 +34,12 @@ Partial Public Class frmMainAnyWhere
                 Dim key As IntPtr = m.WParam
 
                 If key = New IntPtr(4) OrElse key = New IntPtr(5) Then
-                    'ctrl+shift+1 or 2: exit poll
+                    'power broadcast suspend or standby: exit poll
                     EndPolling(False)
                 End If
         End Select
 
-        ' The base handler runs for every message, including the reserved keys, so ending the poll
+        ' The base handler runs for every message, including power broadcasts, so ending the poll
         ' does not swallow the message.
         MyBase.WndProc(m)
     End Sub
@@ -156,6 +156,7 @@ Partial Public Class frmMainAnyWhere
             Catch ex As Exception
                 ' Any failure while loading the list falls back to the same state as having no
                 ' list.
+                AnywhereObject.QuestionList = Nothing
                 mnuSelectedQuestionList.Text = My.Resources.Localization.ListColon & " " & My.Resources.Localization.None
                 SetBlankQuestion()
                 mnuChangeQuestionList.Text = My.Resources.Localization.LoadQuestionList
@@ -289,7 +290,6 @@ Partial Public Class frmMainAnyWhere
                     ' moves Left right by 126.
                     Me.Left += (w - targetWidth)
                     Me.Height = targetHeight
-                    Me.Top += (h - targetHeight)
                     lblResponseCount.Location = New System.Drawing.Point(33 * scaleFactor.Width, 28 * scaleFactor.Height)
                     lblResponseCount.Visible = True
                     'move the btnPoll to size and location
@@ -327,7 +327,7 @@ Partial Public Class frmMainAnyWhere
                     initialHeight = Me.Height
                     initialTop = Me.Top
                     heightDelta = Me.Height - (targetHeight)
-                    topDelta = Me.Height - (targetTop)
+                    topDelta = Me.Top - (targetTop)
 
                     tCollapse.Start()
 
@@ -357,7 +357,7 @@ Partial Public Class frmMainAnyWhere
                 lFrameRate = (targetLeft - Me.Left) / tExpand.Interval
 
                 hFrameRate = (targetHeight - Me.Height) / tExpand.Interval
-                targetTop = Me.Left - (targetHeight - h)
+                targetTop = Me.Top - (targetHeight - h)
                 tFrameRate = (targetTop - Me.Top) / tExpand.Interval
 
                 If animate Then
@@ -562,7 +562,7 @@ Partial Public Class frmMainAnyWhere
 
     Private Sub expandHeight(ByVal sender As Object, ByVal e As System.EventArgs)
         isAnimating = True
-        Dim elapsed = (Now - hStart).TotalMilliseconds
+        Dim elapsed = (Now - lStart).TotalMilliseconds
         If elapsed < 250 Then
             If tMoveDown Is Nothing Then
                 tMoveDown = New Windows.Forms.Timer

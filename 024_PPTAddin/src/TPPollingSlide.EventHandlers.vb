@@ -49,8 +49,11 @@ Partial Public MustInherit Class TPPollingSlide
             Else
                 _numberFormat = TTTPSettings.DataValueFormat.ABS_COUNT
             End If
-            ShowRawResults(_results)
-            _isTogglingChartValue = False
+            Try
+                ShowRawResults(_results)
+            Finally
+                _isTogglingChartValue = False
+            End Try
         End If
     End Sub
 #End Region
@@ -513,6 +516,7 @@ Partial Public MustInherit Class TPPollingSlide
         Catch ex As Exception
             ' Any failure, including a missing image file, returns an empty string instead of
             ' throwing, so callers must handle "".
+            LogMessage(LogEventType.ErrorEvent, "Exception building slide image HTML", ex)
             Return ""
         End Try
 

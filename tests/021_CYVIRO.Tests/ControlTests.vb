@@ -24,11 +24,64 @@ Public Class ControlTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub NumericBox_ReadsBackANumberSetWhileThePlaceholderShows()
+        Using box As New TTNumericBox With {.PlaceHolderText = "Auto"}
+            box.Text = "5"
+            Assert.Equal("5", box.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NumericBox_StillClampsAfterStampingTheSameText()
+        Using box As New TTNumericBox With {.Maximum = 10, .Text = "5"}
+            box.StampText("5")
+            box.Text = "50"
+            Assert.Equal("10", box.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NumericCombo_LetsTheUserTypeUpToTheMinimumAndClampsOnLeaving()
+        Using f As New Form, combo As New TTNumericCombo With {.Minimum = 10, .Maximum = 100}, other As New TextBox
+            f.Controls.Add(combo)
+            f.Controls.Add(other)
+            f.Show()
+            combo.Focus()
+            combo.Text = "1"
+            combo.Text &= "5"
+            Assert.Equal("15", combo.Text)
+            combo.Text = "5"
+            other.Focus()
+            Assert.Equal("10", combo.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NumericCombo_KeepsTheFractionInACommaCulture()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Using f As New Form, combo As New TTNumericCombo With {.AllowDecimal = True}, other As New TextBox
+                f.Controls.Add(combo)
+                f.Controls.Add(other)
+                f.Show()
+                combo.Focus()
+                combo.Text = "12.5"
+                other.Focus()
+                Assert.Equal(12.5, combo.Value)
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
     Private Class PercentBoxUnderTest
         Inherits TTPercentBox
-        Public Sub Press(key As Keys)
-            OnKeyDown(New KeyEventArgs(key))
-        End Sub
+        Public Function Press(key As Keys) As KeyEventArgs
+            Press = New KeyEventArgs(key)
+            OnKeyDown(Press)
+        End Function
     End Class
 
     <Fact>
@@ -40,6 +93,19 @@ Public Class ControlTests
             Assert.Equal("36", box.Text)
             box.Text = ""
             Assert.Equal("0", box.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PercentBox_PageUpAndLeftStepByTenAndLettersAreKeptOut()
+        Using box As New PercentBoxUnderTest With {.Text = "45"}
+            box.Press(Keys.PageUp)
+            Assert.Equal("55", box.Text)
+            box.Press(Keys.Left)
+            Assert.Equal("45", box.Text)
+            Assert.False(box.Press(Keys.Back).SuppressKeyPress)
+            Assert.Equal("45", box.Text)
+            Assert.True(box.Press(Keys.A).SuppressKeyPress)
         End Using
     End Sub
 
@@ -86,6 +152,73 @@ Public Class ControlTests
             Assert.Equal(swatch.ToArgb(), TTColorPicker.GetColorValue(36))
         End Using
     End Sub
+
+    Private Class ColorPickerUnderTest
+        Inherits TTColorPicker
+        Public Sub Press(key As Keys)
+            OnKeyDown(New KeyEventArgs(key))
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub ColorPicker_EnterOpensThePaletteOnce()
+        Dim palettes As New HashSet(Of frmColors)
+        Using f As New Form, picker As New ColorPickerUnderTest With {.UseLimitedColors = True}, tm As New Timer With {.Interval = 50}
+            f.Controls.Add(picker)
+            AddHandler tm.Tick, Sub()
+                                    Dim palette = Application.OpenForms.OfType(Of frmColors)().FirstOrDefault(Function(x) x.Visible)
+                                    If palette IsNot Nothing AndAlso palettes.Add(palette) Then UserClick(Find(Of Label)(palette, "lblPalette3"))
+                                End Sub
+            tm.Start()
+            picker.Press(Keys.Enter)
+        End Using
+        Assert.Equal(1, palettes.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ResizableLabel_PaintsWhenNoFontFits()
+        Using lbl As New TPResizableLabel With {.Size = New Size(2, 1), .LabelText = "Results"}, bmp As New Bitmap(2, 1)
+            lbl.DrawToBitmap(bmp, New Rectangle(0, 0, 2, 1))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExpandingPanelLayout_StartsARowWithAControlRightOfTheNarrowedPanel()
+        Using p As New Panel With {.Width = 100}
+            Dim c As New Label With {.Left = 150, .Height = 20}
+            p.Controls.Add(c)
+            Call New TTExpandingPanelLayout().Layout(p, Nothing)
+            Assert.Equal(0, c.Top)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExpandingPanelLayout_CentresARowOnItsTallestControl()
+        Using p As New Panel With {.Width = 400}
+            ' Laid out in reverse of Controls order: a, then b, then c.
+            Dim a As New Label With {.Left = 0, .Width = 50, .Height = 20}
+            Dim b As New Label With {.Left = 60, .Width = 30, .Height = 10}
+            Dim c As New Label With {.Left = 100, .Width = 30, .Height = 40}
+            p.Controls.AddRange({c, b, a})
+            Call New TTExpandingPanelLayout().Layout(p, Nothing)
+            Assert.Equal({10, 15, 0}, {a.Top, b.Top, c.Top})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GradientPanel_PaintsWhenItsHeightIsZero()
+        Using p As New GradientPanelUnderTest With {.UseGradient = True, .Size = New Size(100, 0)},
+              bmp As New Bitmap(100, 10), g = Graphics.FromImage(bmp)
+            p.PaintOn(g)
+        End Using
+    End Sub
+
+    Private Class GradientPanelUnderTest
+        Inherits TTGradientPanel
+        Public Sub PaintOn(g As Graphics)
+            OnPaint(New PaintEventArgs(g, ClientRectangle))
+        End Sub
+    End Class
 
     <Fact>
     Public Sub Style_ThemesControlsFromTheSharedInstance()

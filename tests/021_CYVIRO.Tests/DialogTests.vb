@@ -43,6 +43,22 @@ Public Class MessageBoxTests
         Assert.Empty(Application.OpenForms.OfType(Of CYVIRO.TTMessageBox)())
     End Sub
 
+    <Fact>
+    Public Sub LinkMsgBox_KeepsNumberSignsAndLinksTheTaggedText()
+        Dim shown As String = Nothing
+        Dim link As LinkLabel.Link = Nothing
+        WhenShown(Of TTLinkMsgBox)(Sub(f)
+                                       Dim lbl = Find(Of LinkLabel)(f, "lblText")
+                                       shown = lbl.Text
+                                       link = lbl.Links(0)
+                                       Click(f, "OK_Button")
+                                   End Sub)
+        TTLinkMsgBox.ShowForm("Item #5 is on <a href=""http://example.com/5"">page 5</a>.", "Items")
+        Assert.Equal("Item #5 is on page 5.", shown)
+        Assert.Equal({14, 6}, {link.Start, link.Length})
+        Assert.Equal("http://example.com/5", link.LinkData)
+    End Sub
+
 End Class
 
 Public Class InputTests
@@ -98,6 +114,24 @@ Public Class InputTests
     Public Sub Prompt_ReportsWhichOfThreeButtonsWasClicked()
         WhenShown(Of TTPrompt)(Sub(p) ButtonWithText(p, "Merge").PerformClick())
         Assert.Equal(TTPrompt.ePromptResults.Button3, TTPrompt.ShowForm("The session exists.", "Save", "Replace", "Cancel", "Merge"))
+    End Sub
+
+    <Fact>
+    Public Sub FindNext_SelectsTheOnlyMatchAtTheCaret()
+        Dim told = 0
+        Using box As New TextBox With {.Text = "first question"}, tm As New Timer With {.Interval = 50}
+            AddHandler tm.Tick, Sub()
+                                    For Each msg In Application.OpenForms.OfType(Of CYVIRO.TTMessageBox)().ToList()
+                                        told += 1
+                                        msg.Close()
+                                    Next
+                                End Sub
+            tm.Start()
+            box.SelectionStart = 6
+            FindDialog.FindNext(box, "question", False, box.SelectionStart + 1)
+            Assert.Equal(0, told)
+            Assert.Equal("question", box.SelectedText)
+        End Using
     End Sub
 
     <Fact>
