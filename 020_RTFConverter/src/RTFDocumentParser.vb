@@ -170,8 +170,7 @@ Module RTFDocumentParser
             End If
 
             ' create interpreter instance
-            Dim document As IRtfDocument = RtfInterpreterTool.BuildDoc(rtfStructure, New IRtfInterpreterListener() {loggerInterpret, imageConverter})
-            Return document
+            Return RtfInterpreterTool.BuildDoc(rtfStructure, New IRtfInterpreterListener() {loggerInterpret, imageConverter})
         Catch ex As Exception
             If Not (loggerInterpret Is Nothing) Then loggerInterpret.Dispose()
             Console.WriteLine("error while interpreting rtf: " & ex.Message)
@@ -218,9 +217,7 @@ Module RTFDocumentParser
 
             ' perform the conversion
             Dim converter As RtfHtmlConverter = New RtfHtmlConverter(rtfDocument, convertSettings)
-            Dim text As String = converter.Convert()
-
-            Return text
+            Return converter.Convert()
         Catch ex As Exception
             Console.WriteLine("error while converting to html: " & ex.Message)
             Return Nothing
