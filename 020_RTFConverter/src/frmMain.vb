@@ -62,7 +62,7 @@ Partial Friend Class frmMain
         Dim oSTR As StringWriter
         Dim oXML As Xml.XmlTextWriter
         Dim oCrypt As AESEncryption
-        Dim cEnvelopeText As String
+        Dim sEncryptedText As String
         Dim oQuestionDoc As Xml.XmlDocument
         Dim sPath As String = ""
 
@@ -76,7 +76,7 @@ Partial Friend Class frmMain
         oSTR = New StringWriter()
         oXML = New Xml.XmlTextWriter(oSTR)
 
-        Dim oEnvelope As String = ""
+        Dim sEnvelope As String = ""
 
         oQuestionDoc = Common.SaveQuestionListDoc()
 
@@ -101,14 +101,14 @@ Partial Friend Class frmMain
             Microsoft.VisualBasic.FileIO.FileSystem.CopyDirectory(RTFDocumentParser.ImageDirectory & "\images", sPath & "\images")
         End If
 
-        cEnvelopeText = oCrypt.Encrypt(oSTR.ToString())
+        sEncryptedText = oCrypt.Encrypt(oSTR.ToString())
 
         ' Step 4: Create Envelope and save to Disk
-        oEnvelope = "<securefile type='DraleZa Question File' version='1.0'>"
-        oEnvelope &= cEnvelopeText
-        oEnvelope &= "</securefile>"
+        sEnvelope = "<securefile type='DraleZa Question File' version='1.0'>"
+        sEnvelope &= sEncryptedText
+        sEnvelope &= "</securefile>"
 
-        System.IO.File.WriteAllText(sPath & "\QuestionData.xml", oEnvelope)
+        System.IO.File.WriteAllText(sPath & "\QuestionData.xml", sEnvelope)
 
         ' Step 5: Zip File 
         Dim zPath As String
@@ -141,7 +141,7 @@ Partial Friend Class frmMain
         Dim sHTML As String = ""
         Dim oQ As Question
         Dim sAnswers As String
-        Dim cMatch As String
+        Dim sKey As String
 
         ' Nothing selected (e.g. while the list is being cleared)
         If cboQuestions.SelectedIndex < 0 Then Exit Sub
@@ -154,8 +154,8 @@ Partial Friend Class frmMain
         ' Build Answer For Display on Web Browser control
         sAnswers = "<table>"
 
-        For Each cMatch In oQ.Answers.Keys
-            sAnswers &= "<tr><td valign='middle'>" & cMatch & "</td><td valign='middle'>" & oQ.Answers(cMatch).AnswerHTML & "</td></tr>" & vbCrLf
+        For Each sKey In oQ.Answers.Keys
+            sAnswers &= "<tr><td valign='middle'>" & sKey & "</td><td valign='middle'>" & oQ.Answers(sKey).AnswerHTML & "</td></tr>" & vbCrLf
         Next
 
         sAnswers &= "</table>"
@@ -166,8 +166,8 @@ Partial Friend Class frmMain
 
         txtProperties.Clear()
 
-        For Each cMatch In QuestionInfo.oQuestions.Item(cboQuestions.SelectedIndex).Properties.Keys
-            txtProperties.AppendText(cMatch & " = " & QuestionInfo.oQuestions.Item(cboQuestions.SelectedIndex).Properties(cMatch) & vbCrLf)
+        For Each sKey In QuestionInfo.oQuestions.Item(cboQuestions.SelectedIndex).Properties.Keys
+            txtProperties.AppendText(sKey & " = " & QuestionInfo.oQuestions.Item(cboQuestions.SelectedIndex).Properties(sKey) & vbCrLf)
         Next
 
         oBrowser.DocumentText = sHTML
