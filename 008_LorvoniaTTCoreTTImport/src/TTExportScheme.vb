@@ -174,9 +174,9 @@ Public Class TTExportScheme
                     Case kAllExportFieldsRequired
                         ' Only the text "true" in any case gives True. Empty or any other text
                         ' gives False.
-                        m_AllExportFieldsRequired = (CType(childNode.InnerText, String).ToUpper() = "TRUE")
+                        m_AllExportFieldsRequired = (childNode.InnerText.ToUpper() = "TRUE")
                     Case kActiveParticipantsOnly
-                        m_ActiveParticipantsOnly = (CType(childNode.InnerText, String).ToUpper() = "TRUE")
+                        m_ActiveParticipantsOnly = (childNode.InnerText.ToUpper() = "TRUE")
                     Case kDelimiter
                         ' The kSpace and kTab tokens become a literal space and a tab
                         ' character. This lets whitespace delimiters be written in the XML.
@@ -208,7 +208,7 @@ Public Class TTExportScheme
                         'Parse the report Columns.
                         m_Columns.AddRange(ParseColumns(childNode).ToArray)
                     Case kHardcoded
-                        m_Hardcoded = ((Not IsNothing(childNode.InnerText)) AndAlso (CType(childNode.InnerText, String).ToUpper = "TRUE"))
+                        m_Hardcoded = ((Not IsNothing(childNode.InnerText)) AndAlso (childNode.InnerText.ToUpper = "TRUE"))
                 End Select
             Next childNode
         Catch ex As Exception

@@ -84,11 +84,11 @@ Public Class TTImportScheme
                         'Parse the report Columns.
                         m_Columns.AddRange(ParseColumns(childNode).ToArray)
                     Case kHardcoded
-                        m_Hardcoded = ((Not IsNothing(childNode.InnerText)) AndAlso (CType(childNode.InnerText, String).ToUpper = "TRUE"))
+                        m_Hardcoded = ((Not IsNothing(childNode.InnerText)) AndAlso (childNode.InnerText.ToUpper = "TRUE"))
                     Case kUseManualDeviceLookup
                         ' Manual device lookup is read only for import schemes. Any text other
                         ' than "true" in any case leaves it False.
-                        m_useManualDeviceLookup = ((Not IsNothing(childNode.InnerText)) AndAlso (CType(childNode.InnerText, String).ToUpper = "TRUE"))
+                        m_useManualDeviceLookup = ((Not IsNothing(childNode.InnerText)) AndAlso (childNode.InnerText.ToUpper = "TRUE"))
                 End Select
             Next childNode
         Catch ex As Exception

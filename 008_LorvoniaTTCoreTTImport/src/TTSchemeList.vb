@@ -58,7 +58,7 @@ Public Class TTSchemeList
         Dim strSchemePath As String = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) + "\Resources\Schemes"
         Try
             Dim directory As New System.IO.DirectoryInfo(strSchemePath)
-            Dim userDirectory As New System.IO.DirectoryInfo(CStr(Turning.Repository.Repository.SchemesDirectory))
+            Dim userDirectory As New System.IO.DirectoryInfo(Turning.Repository.Repository.SchemesDirectory)
 
             Dim files As New List(Of FileInfo)
             Dim name As String = Nothing
