@@ -33,14 +33,14 @@ Public Class TTImportTQZ
         oSession = New TTSession(TTSessionType.QuestionList)
 
         Dim oChildNode As XmlNode
-        Dim oQuestionNodes As XmlNode
-        Dim oQuestionGroupNodes As XmlNode
+        Dim oQuestionNode As XmlNode
+        Dim oQuestionGroupNode As XmlNode
         For Each oChildNode In oNode.ChildNodes
             Select Case oChildNode.Name
                 Case "questions"
-                    For Each oQuestionNodes In oChildNode.ChildNodes
+                    For Each oQuestionNode In oChildNode.ChildNodes
                         oQuestion = Nothing
-                        Select Case oQuestionNodes.Attributes("type").Value
+                        Select Case oQuestionNode.Attributes("type").Value
                             ' Create a multichoice question
                             Case "MultiChoice"
                                 oQuestion = oSession.AddQuestion(TTQuestionType.SingleResponse)
@@ -56,15 +56,15 @@ Public Class TTImportTQZ
                         If oQuestion.TPQuestionType <> TTQuestionType.Essay Then
                             oQuestion.ShowResults = True
                         End If
-                        LoadQuestion(oQuestionNodes)
+                        LoadQuestion(oQuestionNode)
                     Next
                 Case "questiongroups"
-                    For Each oQuestionGroupNodes In oChildNode.ChildNodes
-                        oQuestionGroup = FindQuestionGroup(oQuestionGroupNodes.Attributes("id").Value)
+                    For Each oQuestionGroupNode In oChildNode.ChildNodes
+                        oQuestionGroup = FindQuestionGroup(oQuestionGroupNode.Attributes("id").Value)
                         If oQuestionGroup Is Nothing Then
                             oQuestionGroup = oSession.AddGroup
                         End If
-                        LoadQuestionGroup(oQuestionGroupNodes)
+                        LoadQuestionGroup(oQuestionGroupNode)
                     Next
                 Case Else
                     ' Do nothing
@@ -98,18 +98,18 @@ Public Class TTImportTQZ
                 oQuestion.SourceID = PublicMethods.ShowGUID(New Guid(oAttr.Value))
             Case "bullettype"
                 If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
-                    Dim oAnswer As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
+                    Dim oMCQuestion As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
                     Select Case oAttr.Value
                         Case "A"
-                            oAnswer.BulletStyle = TTBulletStyle.ALPHA_UPPER
+                            oMCQuestion.BulletStyle = TTBulletStyle.ALPHA_UPPER
                         Case "0"
-                            oAnswer.BulletStyle = TTBulletStyle.NUMERIC
+                            oMCQuestion.BulletStyle = TTBulletStyle.NUMERIC
                         Case "1"
-                            oAnswer.BulletStyle = TTBulletStyle.NUMERIC_ZERO
+                            oMCQuestion.BulletStyle = TTBulletStyle.NUMERIC_ZERO
                         Case "a"
-                            oAnswer.BulletStyle = TTBulletStyle.ALPHA_LOWER
+                            oMCQuestion.BulletStyle = TTBulletStyle.ALPHA_LOWER
                         Case Else
-                            oAnswer.BulletStyle = TTBulletStyle.NUMERIC_ZERO
+                            oMCQuestion.BulletStyle = TTBulletStyle.NUMERIC_ZERO
                     End Select
                 End If
             Case "groupid"
