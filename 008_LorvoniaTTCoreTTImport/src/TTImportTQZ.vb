@@ -14,8 +14,7 @@ Public Class TTImportTQZ
     ' Decrypt the secure file
     Public Function DecryptSecureFile(ByVal secureFile As String) As String
         Dim cipher As New AESEncryption(kKEY, kIV)
-        Dim text As String = cipher.Decrypt(secureFile)
-        Return text
+        Return cipher.Decrypt(secureFile)
     End Function
 
     ' Load quesiton list XML
