@@ -33,20 +33,20 @@ Public Class TTImportRTF
         oSession = LoadConversionObject(oImportRTFData)
         If oSession IsNot Nothing AndAlso oSession.QuestionCount > 0 Then
             For Each oQuestion As TTQuestion In oSession.Questions
-                For Each strImageFilenames As String In oQuestion.Files
+                For Each sImageFilename As String In oQuestion.Files
                     ' Paths are joined by plain concatenation, so both working directories
                     ' must end with a separator. Only images that exist in the converter's
                     ' folder are moved.
-                    If File.Exists(oImportRTFData.WorkingDirectory & strImageFilenames) Then
+                    If File.Exists(oImportRTFData.WorkingDirectory & sImageFilename) Then
                         If (Directory.Exists(oSession.WorkingDirectory & "images") = False) Then
                             Directory.CreateDirectory(oSession.WorkingDirectory & "images")
                         End If
                         ' File.Move throws when the target exists, so an older copy is deleted
                         ' first.
-                        If (File.Exists(oSession.WorkingDirectory & strImageFilenames)) Then
-                            File.Delete(oSession.WorkingDirectory & strImageFilenames)
+                        If (File.Exists(oSession.WorkingDirectory & sImageFilename)) Then
+                            File.Delete(oSession.WorkingDirectory & sImageFilename)
                         End If
-                        File.Move(oImportRTFData.WorkingDirectory & strImageFilenames, oSession.WorkingDirectory & strImageFilenames)
+                        File.Move(oImportRTFData.WorkingDirectory & sImageFilename, oSession.WorkingDirectory & sImageFilename)
                     End If
                 Next
 
@@ -134,8 +134,8 @@ Public Class TTImportRTF
                     Case "NUMERIC"
                         Dim oQ As TTQuestion = oSession.AddQuestion(TTQuestionType.Numeric)
                         LoadQuestion(oQ, oData, I)
-                        Dim [oN] As NumericResponseQuestion = oQ
-                        With [oN]
+                        Dim oNR As NumericResponseQuestion = oQ
+                        With oNR
                             .NumericValueType = NumericResponseValueType.CorrectOnly
                             ' CDbl uses the current culture, and a non-numeric key throws into
                             ' the Catch.
