@@ -128,11 +128,11 @@ Public Class TTImportTKY
                     ' were keyed correct, they are switched to Incorrect.
                     If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                         'set true-false questions meeting requirements to true-false type
-                        Dim temp As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
-                        If temp.TrueFalse Then
-                            If temp.Answers(0).ValueType = TTValueType.Correct AndAlso temp.Answers(1).ValueType = TTValueType.Correct Then
-                                temp.Answers(0).ValueType = TTValueType.Incorrect
-                                temp.Answers(1).ValueType = TTValueType.Incorrect
+                        Dim oMCQuestion As MultiChoiceQuestion = CType(oQuestion, MultiChoiceQuestion)
+                        If oMCQuestion.TrueFalse Then
+                            If oMCQuestion.Answers(0).ValueType = TTValueType.Correct AndAlso oMCQuestion.Answers(1).ValueType = TTValueType.Correct Then
+                                oMCQuestion.Answers(0).ValueType = TTValueType.Incorrect
+                                oMCQuestion.Answers(1).ValueType = TTValueType.Incorrect
                             End If
                         End If
                     End If
@@ -372,22 +372,22 @@ Public Class TTImportTKY
 
                 For Each oNode As XmlNode In oChild.ChildNodes
                     Try
-                        Dim sStandardName As TTStandard
+                        Dim oStandard As TTStandard
                         ' Keywords that don't link to a standard place "na" in the id field, but still contains
                         ' an href online. This handles those.
                         If oNode.Attributes("id").Value.ToUpper() = "NA" Then
-                            sStandardName = New TTStandard("", oNode.InnerText, "", "")
+                            oStandard = New TTStandard("", oNode.InnerText, "", "")
                         Else
                             ' Otherwise, the id is read as a Guid
-                            Dim sGuid As New Guid(oNode.Attributes("id").Value)
+                            Dim oGuid As New Guid(oNode.Attributes("id").Value)
                             ' An all-zero Guid keeps its id but is given no source library.
-                            If sGuid = Guid.Empty Then
-                                sStandardName = New TTStandard(oNode.Attributes("id").Value, oNode.InnerText, "", "")
+                            If oGuid = Guid.Empty Then
+                                oStandard = New TTStandard(oNode.Attributes("id").Value, oNode.InnerText, "", "")
                             Else
-                                sStandardName = New TTStandard(oNode.Attributes("id").Value, oNode.InnerText, TTStandard.AcademicBenchmarks, "")
+                                oStandard = New TTStandard(oNode.Attributes("id").Value, oNode.InnerText, TTStandard.AcademicBenchmarks, "")
                             End If
                         End If
-                        oQuestion.Standards.Add(sStandardName)
+                        oQuestion.Standards.Add(oStandard)
                     Catch
                         ' If the id is not a valid Guid, it is an invalid standard and should be discarded.
                     End Try
@@ -615,28 +615,28 @@ Public Class TTImportTKY
                     oParticipant.Header(oNode.Attributes("name").Value) = oNode.InnerText
                 Case "initialpoints"
                     ' Since initial points defaults to zero, make sure it exists in the file before it's set.
-                    Dim intValue As Double
+                    Dim dPoints As Double
                     Try
                         ' Val reads only the leading number and returns 0 for text with none,
                         ' so "12abc" gives 12. The result is clamped to the range -10000 to
                         ' 10000, for example "25000" gives 10000.
-                        intValue = Val(oNode.InnerText)
-                        If intValue > 10000 Then
-                            intValue = 10000
-                        ElseIf intValue < -10000 Then
-                            intValue = -10000
+                        dPoints = Val(oNode.InnerText)
+                        If dPoints > 10000 Then
+                            dPoints = 10000
+                        ElseIf dPoints < -10000 Then
+                            dPoints = -10000
                         End If
                     Catch ex As Exception
-                        intValue = 0
+                        dPoints = 0
                     Finally
                         ' This runs whether or not parsing failed, so the header is always
                         ' written, with 0 as the fallback.
-                        Dim dField As Integer = Common.LookupFieldName(oNode.Name)
-                        oParticipant.Header(Common.GetFieldText(dField)) = CStr(intValue)
+                        Dim iField As Integer = Common.LookupFieldName(oNode.Name)
+                        oParticipant.Header(Common.GetFieldText(iField)) = CStr(dPoints)
                     End Try
                 Case Else
-                    Dim dField As Integer = Common.LookupFieldName(oNode.Name)
-                    oParticipant.Header(Common.GetFieldText(dField)) = oNode.InnerText
+                    Dim iField As Integer = Common.LookupFieldName(oNode.Name)
+                    oParticipant.Header(Common.GetFieldText(iField)) = oNode.InnerText
             End Select
 
         Next
