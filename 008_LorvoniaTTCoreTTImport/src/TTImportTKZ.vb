@@ -55,11 +55,11 @@ Public Class TTImportTKZ
 
             ' An empty or missing id gets a new Guid. An id that is not a Guid makes the
             ' constructor throw.
-            Dim sTemp As String = GetAttrValue(oSessNode.Attributes("id"))
-            If sTemp Is Nothing OrElse sTemp = "" Then
+            Dim sSessionID As String = GetAttrValue(oSessNode.Attributes("id"))
+            If sSessionID Is Nothing OrElse sSessionID = "" Then
                 oSession.SessionID = Guid.NewGuid
             Else
-                oSession.SessionID = New Guid(sTemp)
+                oSession.SessionID = New Guid(sSessionID)
             End If
 
             Dim Version As Integer = CInt(GetAttrValue(oSessNode.Attributes("xmlversion")))
@@ -75,11 +75,11 @@ Public Class TTImportTKZ
                 Select Case Node.Name
                     Case "participantlist"
                         oSession.Anonymous = False
-                        Dim tempplist As New TTParticipantList
+                        Dim oLoadedList As New TTParticipantList
                         ' This reads the first participantlist in the whole document, not only
                         ' this node. It returns Nothing when plistversion is missing.
-                        tempplist = LoadParticipantList(oDoc)
-                        oSession.ApplyParticipantList(tempplist)
+                        oLoadedList = LoadParticipantList(oDoc)
+                        oSession.ApplyParticipantList(oLoadedList)
                         Common.MoveUserInfoToResponder(oSession.ParticipantList)
                     Case "userfeedback"
                         ' Every child of userfeedback must be an element for the cast in this
@@ -280,7 +280,7 @@ Public Class TTImportTKZ
                 Dim oNum As NumericResponseQuestion
                 Dim oSA As ShortAnswerQuestion
                 Dim i, j, k As Integer
-                Dim sTemp, sMatch As String
+                Dim sAnswer, sMatch As String
                 If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
                     oMC = CType(Me.oQuestion, MultiChoiceQuestion)
                     ' Answers are reset only when the key has entries, so that only the listed
@@ -304,12 +304,12 @@ Public Class TTImportTKZ
                         oElement = CType(oChild.ChildNodes.Item(i), XmlElement)
                         ' determine which is Correct
                         j = -1
-                        sTemp = UCase(oElement.InnerText)
+                        sAnswer = UCase(oElement.InnerText)
                         ' Determine the correct answer based upon InnerText
                         '    It can be a (T)rue or (F)alse
                         '    A (1-9) type of numeric -- which for 1 - 9 is 1 - 1, 2 - 2, ..., but for 0 is 1 - 10
                         '    or (a-j) or (A-J) -- where A (or a) is the first answer
-                        Select Case sTemp
+                        Select Case sAnswer
                             ' "T" gives index 0 on every multiple-choice question, so on an
                             ' ordinary question it marks the first answer rather than being read
                             ' as a letter.
@@ -332,18 +332,18 @@ Public Class TTImportTKZ
                             Case Else
                                 ' Any other key text longer than one character marks nothing
                                 ' correct.
-                                If sTemp.Length = 1 Then
-                                    If IsNumeric(sTemp) Then
+                                If sAnswer.Length = 1 Then
+                                    If IsNumeric(sAnswer) Then
                                         ' A single digit counts with 0 as the tenth answer, so "1"
                                         ' gives index 0, "9" gives 8 and "0" gives 9.
-                                        j = (CInt(sTemp) + 9) Mod 10
+                                        j = (CInt(sAnswer) + 9) Mod 10
                                         oMC.BulletStyle = TTBulletStyle.NUMERIC
                                     Else
                                         ' Letters count from A, so "A" gives 0 and "J" gives 9. A
                                         ' letter beyond the answer count, or a character that
                                         ' sorts before "A", falls outside the range check below
                                         ' and is ignored.
-                                        j = AscW(sTemp(0)) - AscW("A"c)
+                                        j = AscW(sAnswer(0)) - AscW("A"c)
                                         oMC.BulletStyle = TTBulletStyle.ALPHA_UPPER
                                     End If
                                 Else
@@ -356,11 +356,11 @@ Public Class TTImportTKZ
                         ' last key entry.
                         If j >= 0 AndAlso j < oMC.AnswerCount Then
                             If oMC.TPQuestionType = TTQuestionType.Matching Then
-                                Dim oIMC As MatchingQuestion = CType(Me.oQuestion, MatchingQuestion)
+                                Dim oMatchingQ As MatchingQuestion = CType(Me.oQuestion, MatchingQuestion)
 
                                 sMatch = DisplayString(My.Resources.Localization.MatchText, CStr(i + 1))
-                                oIMC.SetMatch(i, sMatch, sMatch, oMC.Answers(j))
-                                oIMC.Match(i).UnsetOverride()
+                                oMatchingQ.SetMatch(i, sMatch, sMatch, oMC.Answers(j))
+                                oMatchingQ.Match(i).UnsetOverride()
                             Else
                                 oMC.Answers(j).ValueType = TTValueType.Correct
                                 oMC.Answers(j).UnsetPoints()
@@ -468,7 +468,7 @@ Public Class TTImportTKZ
                 For Each oRespNode As XmlNode In oChild.ChildNodes
                     Dim oResponse As TTResponse
                     Dim sAnswerValue As String
-                    Dim sResp As String = oRespNode.Attributes("id").Value
+                    Dim sVoterKey As String = oRespNode.Attributes("id").Value
                     ' Only exact uppercase TRUE, FALSE, T and F are matched here; anything else
                     ' goes through letter mapping.
                     If bIsTrueFalse Then
@@ -485,7 +485,7 @@ Public Class TTImportTKZ
                             sAnswerValue = GetAnswerIndex(sAnswerValue)
                         End If
 
-                        oResponse = oQuestion.AddResponse(sResp, sAnswerValue, ModifiedDate)
+                        oResponse = oQuestion.AddResponse(sVoterKey, sAnswerValue, ModifiedDate)
                     Else
                         ' If it is multiple choice change out letters to numbers
                         If oQuestion.BaseQuestionType = TTQuestionType.SingleResponse Then
@@ -495,7 +495,7 @@ Public Class TTImportTKZ
                         End If
 
 
-                        oResponse = oQuestion.AddResponse(sResp, sAnswerValue, ModifiedDate)
+                        oResponse = oQuestion.AddResponse(sVoterKey, sAnswerValue, ModifiedDate)
                     End If
                     If Not oResponse Is Nothing Then
                         oQuestion.Score(oResponse)
@@ -662,8 +662,8 @@ Public Class TTImportTKZ
                 Case "group"
                     ' Every group header gets the single choice "Yes". The checked attribute must
                     ' convert with CBool.
-                    Dim ggrief As TTParticipantHeader = oPartList.AddGroupHeader(oHeader.InnerText, CBool(oHeader.Attributes("checked").Value))
-                    ggrief.AddChoice("Yes")
+                    Dim oGroupHeader As TTParticipantHeader = oPartList.AddGroupHeader(oHeader.InnerText, CBool(oHeader.Attributes("checked").Value))
+                    oGroupHeader.AddChoice("Yes")
             End Select
         Next
 
