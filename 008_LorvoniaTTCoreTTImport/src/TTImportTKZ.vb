@@ -695,12 +695,12 @@ Public Class TTImportTKZ
                             dPoints = -10000
                         End If
                         ' Convert to PointsEarned
-                        oParticipant.Header(Common.GetFieldText(CType(Common.LookupFieldName(oChild.Name), TTStandardHeaders))) = CType(dPoints, String)
+                        oParticipant.Header(Common.GetFieldText(Common.LookupFieldName(oChild.Name))) = CType(dPoints, String)
                     Catch ex As Exception
-                        oParticipant.Header(Common.GetFieldText(CType(Common.LookupFieldName(oChild.Name), TTStandardHeaders))) = "0.0"
+                        oParticipant.Header(Common.GetFieldText(Common.LookupFieldName(oChild.Name))) = "0.0"
                     End Try
                 Case Else
-                    oParticipant.Header(Common.GetFieldText(CType(Common.LookupFieldName(oChild.Name), TTStandardHeaders))) = oChild.InnerText
+                    oParticipant.Header(Common.GetFieldText(Common.LookupFieldName(oChild.Name))) = oChild.InnerText
             End Select
         Next oChild
 
