@@ -603,26 +603,22 @@ Public Class TTImportTKZ
         ' A participantlist without plistversion yields Nothing.
         If GetAttrValue(oPLNode.Attributes("plistversion")) Is Nothing Then Return Nothing
 
-        Dim oHeaders As XmlElement
         Dim oPartsNode As XmlNode
         Dim oPartNode As XmlElement
-        Dim oP As TTParticipant
 
         For Each oPartsNode In oPLNode.ChildNodes
             Select Case oPartsNode.Name
                 Case "headeritems"
-                    oHeaders = CType(oPartsNode, XmlElement)
-                    LoadHeaders(oHeaders)
+                    LoadHeaders(CType(oPartsNode, XmlElement))
                 Case "participants"
                     For Each oPartNode In oPartsNode.ChildNodes
                         Dim sPartID As String = ""
                         If oPartNode.HasAttribute("id") Then
                             sPartID = oPartNode.Attributes("id").Value
                         End If
-                        oP = oPartList.AddParticipant()
                         ' LoadParticipant writes to the oParticipant field, so it has to be set
                         ' before the call.
-                        oParticipant = oP
+                        oParticipant = oPartList.AddParticipant()
                         LoadParticipant(oPartNode)
                     Next
             End Select
