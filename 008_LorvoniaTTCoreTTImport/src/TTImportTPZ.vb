@@ -65,11 +65,11 @@ Public Class TTImportTPZ
                 Case "participantlist"
                     oSession.Anonymous = False
 
-                    Dim oPartList As New TTParticipantList
+                    Dim oLoadedList As New TTParticipantList
                     ' This reads the first "participantlist" element anywhere in the document, not
                     ' this node. It returns Nothing when that element has no plistversion.
-                    oPartList = LoadParticipantList(oDoc)
-                    oSession.ApplyParticipantList(oPartList, Nothing, False)
+                    oLoadedList = LoadParticipantList(oDoc)
+                    oSession.ApplyParticipantList(oLoadedList, Nothing, False)
                     MoveUserInfoToResponder(oSession.ParticipantList)
 
                 Case "userfeedback"
@@ -170,9 +170,9 @@ Public Class TTImportTPZ
                                 ' Team and group-assignment questions drop every answer value and
                                 ' point, including those read from the file.
                                 If oMultiChq.Team OrElse oMultiChq.GroupAssignment Then
-                                    For Each s As TTAnswer In oMultiChq.Answers
-                                        s.UnsetPoints()
-                                        s.ValueType = TTValueType.NOValue
+                                    For Each oAnswer As TTAnswer In oMultiChq.Answers
+                                        oAnswer.UnsetPoints()
+                                        oAnswer.ValueType = TTValueType.NOValue
                                     Next
                                 End If
                             End If
@@ -340,8 +340,8 @@ Public Class TTImportTPZ
                             oStd = New TTStandard("", oNode.InnerText, "", "")
                         Else
 
-                            Dim sID As System.Guid = New System.Guid(oNode.Attributes("id").Value)
-                            If sID = System.Guid.Empty Then
+                            Dim oGuid As System.Guid = New System.Guid(oNode.Attributes("id").Value)
+                            If oGuid = System.Guid.Empty Then
                                 oStd = New TTStandard(oNode.Attributes("id").Value, oNode.InnerText, "", "")
                             Else
                                 oStd = New TTStandard(oNode.Attributes("id").Value, oNode.InnerText, TTStandard.AcademicBenchmarks, "")
@@ -389,7 +389,7 @@ Public Class TTImportTPZ
                     Dim sReply As String = ""
                     For Each oChildElementNode As XmlNode In oChild.ChildNodes
                         Dim oResponse As TTResponse
-                        Dim sValue As String = oChildElementNode.Attributes("id").Value
+                        Dim sVoterKey As String = oChildElementNode.Attributes("id").Value
                         sReply = oChildElementNode.InnerText
 
                         If oQuestion.TPQuestionType = TTQuestionType.MultiResponse OrElse oQuestion.TPQuestionType = TTQuestionType.PriorityRanking Then 'Multi Response, Priority Ranking
@@ -399,9 +399,9 @@ Public Class TTImportTPZ
                         End If
 
                         If oQuestion.Anonymous Then
-                            oResponse = oQuestion.AddResponse(sValue, sReply, ConvertTicks2Date(CLng(oChildElementNode.Attributes("time").Value)))
+                            oResponse = oQuestion.AddResponse(sVoterKey, sReply, ConvertTicks2Date(CLng(oChildElementNode.Attributes("time").Value)))
                         Else
-                            oResponse = oQuestion.AddResponse(sValue, sReply, ConvertTicks2Date(CLng(oChildElementNode.Attributes("time").Value)))
+                            oResponse = oQuestion.AddResponse(sVoterKey, sReply, ConvertTicks2Date(CLng(oChildElementNode.Attributes("time").Value)))
                         End If
 
                         ' Only responses that AddResponse returns are scored.
@@ -436,9 +436,9 @@ Public Class TTImportTPZ
         Select Case LCase(oAttr.Name)
             Case "id"
                 'Fix for a problem in TAW where suspended questions and alert questions have identical GUIDS
-                Dim n As System.Guid = New Guid(oAttr.Value)
-                If oQuestion.Parent.FindQuestionByID(n) Is Nothing Then
-                    oQuestion.GUID = n
+                Dim oGuid As System.Guid = New Guid(oAttr.Value)
+                If oQuestion.Parent.FindQuestionByID(oGuid) Is Nothing Then
+                    oQuestion.GUID = oGuid
                 Else
                     oQuestion.GUID = Guid.NewGuid
                 End If
@@ -496,12 +496,12 @@ Public Class TTImportTPZ
                     oMCQ.AllowDuplicates = Common.ReadBoolean(oAttr.Value)
                 End If
             Case "priorityweights"
-                Dim lWeights() As String = Split(oAttr.Value, ",")
+                Dim sWeights() As String = Split(oAttr.Value, ",")
                 ' This assumes a priority ranking question; for any other type the cast throws.
                 ' "5,3,1" sets weights 0 to 2 to 5, 3 and 1.
                 Dim oPR As PriorityRankingQuestion = CType(oQuestion, PriorityRankingQuestion)
-                For x As Integer = 0 To lWeights.Length - 1
-                    oPR.ResponseWeight(x) = CInt(lWeights(x))
+                For x As Integer = 0 To sWeights.Length - 1
+                    oPR.ResponseWeight(x) = CInt(sWeights(x))
                 Next
         End Select
     End Sub
@@ -637,21 +637,21 @@ Public Class TTImportTPZ
                     End If
 
                 Case "initialpoints"
-                    Dim iPts As Double
+                    Dim dPoints As Double
                     Try
-                        iPts = Val(oChildElementNode.InnerText)
+                        dPoints = Val(oChildElementNode.InnerText)
                         ' Points are clamped to the range -10000 to 10000, so 25000 becomes 10000.
                         ' Val reads leading digits only, so "12abc" gives 12 and "abc" gives 0.
-                        If iPts > 10000.0 Then
-                            iPts = 10000.0
-                        ElseIf iPts < -10000.0 Then
-                            iPts = -10000.0
+                        If dPoints > 10000.0 Then
+                            dPoints = 10000.0
+                        ElseIf dPoints < -10000.0 Then
+                            dPoints = -10000.0
                         End If
                     Catch xcp As Exception
-                        iPts = 0
+                        dPoints = 0
                     End Try
                     Dim iFld As Integer = LookupFieldName(oChildElementNode.Name)
-                    oParticipant.Header(GetFieldText(iFld)) = iPts
+                    oParticipant.Header(GetFieldText(iFld)) = dPoints
 
                 Case Else
                     Dim iFld As Integer = LookupFieldName(oChildElementNode.Name)
