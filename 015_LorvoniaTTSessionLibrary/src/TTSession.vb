@@ -48,16 +48,16 @@ Partial Public Class TTSession
     ''' </summary>
     Public Function GetParticipantLeaderboard(top As Integer, iParticipantDisplay As Integer) As TTResults
         Dim tempScores = New List(Of TTParticipant)
-        Dim temp As TTResults
+        Dim leaderboard As TTResults
         Dim tempResult As TTResult
         Dim counter As Integer = 1
-        temp = New TTResults
-        temp.Title = My.Resources.Localization.ParticipantLeaderboard
-        temp.IsCaseSensitive = False
+        leaderboard = New TTResults
+        leaderboard.Title = My.Resources.Localization.ParticipantLeaderboard
+        leaderboard.IsCaseSensitive = False
 
         tempScores.Clear()
-        For Each pTemp In _participantList.Participants
-            tempScores.Add(pTemp)
+        For Each rankedParticipant In _participantList.Participants
+            tempScores.Add(rankedParticipant)
         Next
 
         tempScores.Sort(New ParticipantScoreComparer)
@@ -70,19 +70,19 @@ Partial Public Class TTSession
         ' Result keys run 10001, 10002 and so on in rank order, so first place has the lowest
         ' key.
         counter = 10000
-        For Each pTemp In tempScores
+        For Each rankedParticipant In tempScores
             counter += 1
-            tempResult = New TTResult(pTemp.GrabDisplayString(iParticipantDisplay), Nothing, 0)
-            tempResult.Count = pTemp.RunningPoints
-            temp.AddResult(counter, tempResult)
+            tempResult = New TTResult(rankedParticipant.GrabDisplayString(iParticipantDisplay), Nothing, 0)
+            tempResult.Count = rankedParticipant.RunningPoints
+            leaderboard.AddResult(counter, tempResult)
         Next
 
 
-        temp.Participants = _participantList.Count
+        leaderboard.Participants = _participantList.Count
         ' Responders and Responses report the requested top, not the number of rows added.
-        temp.Responders = top
-        temp.Responses = top
-        Return (temp)
+        leaderboard.Responders = top
+        leaderboard.Responses = top
+        Return (leaderboard)
     End Function
 
     ''' <summary>
@@ -92,27 +92,27 @@ Partial Public Class TTSession
     ''' </summary>
     Public Function GetTeamMVP(top As Integer, iParticipantDisplay As Integer, Optional includePointsLessThanOne As Boolean = True) As TTResults
         Dim tempScores = New List(Of TTResult)
-        Dim temp As TTResults
+        Dim leaderboard As TTResults
         Dim tempResult As TTResult
 
 
         Dim tempTeams As Dictionary(Of String, TTTeam)
         Dim counter As Integer = 1
-        temp = New TTResults
-        temp.Title = My.Resources.Localization.TeamMVP
-        temp.IsCaseSensitive = False
+        leaderboard = New TTResults
+        leaderboard.Title = My.Resources.Localization.TeamMVP
+        leaderboard.IsCaseSensitive = False
 
         tempScores.Clear()
         ' BuildTeams creates fresh TTTeam objects on every call.
         tempTeams = BuildTeams()
-        Dim tempParticipant As TTParticipant
+        Dim teamMVP As TTParticipant
         For Each singleTeam In tempTeams.Values
-            tempParticipant = singleTeam.GetTeamMVP
-            If Not (tempParticipant Is Nothing) Then
-                If includePointsLessThanOne OrElse tempParticipant.RunningPoints >= 1 Then
-                    tempResult = New TTResult(tempParticipant.GrabDisplayString(iParticipantDisplay), Nothing, 0)
+            teamMVP = singleTeam.GetTeamMVP
+            If Not (teamMVP Is Nothing) Then
+                If includePointsLessThanOne OrElse teamMVP.RunningPoints >= 1 Then
+                    tempResult = New TTResult(teamMVP.GrabDisplayString(iParticipantDisplay), Nothing, 0)
                     tempResult.SecondaryName = singleTeam.TeamName
-                    tempResult.Count = tempParticipant.RunningPoints
+                    tempResult.Count = teamMVP.RunningPoints
                     tempScores.Add(tempResult)
                 End If
             End If
@@ -123,16 +123,16 @@ Partial Public Class TTSession
             tempScores.RemoveAt(top)
         End While
         counter = 10000
-        For Each pTemp In tempScores
+        For Each rankedResult In tempScores
             counter += 1
-            temp.AddResult(counter, pTemp)
+            leaderboard.AddResult(counter, rankedResult)
         Next
 
 
-        temp.Participants = tempTeams.Count
-        temp.Responders = tempTeams.Count
-        temp.Responses = tempTeams.Count
-        Return (temp)
+        leaderboard.Participants = tempTeams.Count
+        leaderboard.Responders = tempTeams.Count
+        leaderboard.Responses = tempTeams.Count
+        Return (leaderboard)
     End Function
 
     ''' <summary>
@@ -141,13 +141,13 @@ Partial Public Class TTSession
     ''' </summary>
     Public Function GetTeamLeaderboard(top As Integer, Optional includePointsLessThanOne As Boolean = True, Optional includeNonResponders As Boolean = False) As TTResults
         Dim tempScores = New List(Of TTTeam)
-        Dim temp As TTResults
+        Dim leaderboard As TTResults
         Dim tempResult As TTResult
         Dim tempTeams As Dictionary(Of String, TTTeam)
         Dim counter As Integer = 1
-        temp = New TTResults
-        temp.Title = My.Resources.Localization.TeamLeaderboard
-        temp.IsCaseSensitive = False
+        leaderboard = New TTResults
+        leaderboard.Title = My.Resources.Localization.TeamLeaderboard
+        leaderboard.IsCaseSensitive = False
 
         tempScores.Clear()
         tempTeams = BuildTeams()
@@ -157,28 +157,28 @@ Partial Public Class TTSession
 
         tempScores.Sort(New TeamScoreComparer(includeNonResponders))
         counter = 10000
-        For Each pTemp In tempScores
+        For Each rankedTeam In tempScores
             ' Scored with the same includeNonResponders flag as the sort, so row order matches
             ' the comparer.
-            Dim teamScore = pTemp.TeamScore(includeNonResponders)
+            Dim teamScore = rankedTeam.TeamScore(includeNonResponders)
             If includePointsLessThanOne OrElse teamScore >= 1 Then
                 counter += 1
-                tempResult = New TTResult(pTemp.TeamName, Nothing, 0)
+                tempResult = New TTResult(rankedTeam.TeamName, Nothing, 0)
                 tempResult.Count = teamScore
-                temp.AddResult(counter, tempResult)
+                leaderboard.AddResult(counter, tempResult)
                 ' The check follows the add, so a top of zero or less never matches and every
                 ' qualifying team is returned.
-                If temp.Results.Count = top Then
+                If leaderboard.Results.Count = top Then
                     Exit For
                 End If
             End If
         Next
 
 
-        temp.Participants = _participantList.Count
-        temp.Responders = top
-        temp.Responses = top
-        Return (temp)
+        leaderboard.Participants = _participantList.Count
+        leaderboard.Responders = top
+        leaderboard.Responses = top
+        Return (leaderboard)
     End Function
 #End Region
 
@@ -335,7 +335,7 @@ Partial Public Class TTSession
     ''' no such extra devices produce no group.
     ''' </summary>
     Public Function CreateMergingSuggestions(MasterList As TTParticipantList) As List(Of List(Of TTParticipant))
-        Dim temp As New List(Of List(Of TTParticipant))
+        Dim suggestions As New List(Of List(Of TTParticipant))
         For Each singleParticipant In MasterList.Participants
             Dim participant1 As TTParticipant = ParticipantList.FindParticipantByID(singleParticipant.ID)
             Dim singleList As List(Of TTParticipant) = Nothing
@@ -362,11 +362,11 @@ Partial Public Class TTSession
             End If
 
             If singleList IsNot Nothing Then
-                temp.Add(singleList)
+                suggestions.Add(singleList)
             End If
 
         Next
-        Return temp
+        Return suggestions
     End Function
 
     ''' <summary>
@@ -560,27 +560,27 @@ Partial Public Class TTSession
     ''' </summary>
     Public ReadOnly Property CalculatedPoints() As Double
         Get
-            Dim temp As Double = 0
+            Dim pointTotal As Double = 0
 
             If HasVersions = False Then
                 For Each singleQuestion In _questions
                     If (Not singleQuestion.Anonymous) Then
-                        temp += singleQuestion.MaxPoints
+                        pointTotal += singleQuestion.MaxPoints
                     End If
                 Next
-                Return temp
+                Return pointTotal
                 ' no versions
             Else
                 Dim max As Double = 0
                 For Each singleVersion In _versionList
-                    temp = 0
+                    pointTotal = 0
                     For Each versionedQuestion In singleVersion._questions
                         If Not versionedQuestion.Base.Anonymous Then
-                            temp += versionedQuestion.Base.MaxPoints
+                            pointTotal += versionedQuestion.Base.MaxPoints
                         End If
                     Next
-                    If max < temp Then
-                        max = temp
+                    If max < pointTotal Then
+                        max = pointTotal
                     End If
                 Next
                 Return (max)
@@ -643,11 +643,11 @@ Partial Public Class TTSession
     ''' </summary>
     Public ReadOnly Property HighestResponseCount() As Double
         Get
-            Dim temp As Integer = 0
+            Dim respondedCount As Integer = 0
             For Each singleParticipant In Participants
-                If singleParticipant.ResponseCount > 0 Then temp += 1
+                If singleParticipant.ResponseCount > 0 Then respondedCount += 1
             Next
-            Return temp
+            Return respondedCount
         End Get
     End Property
 #End Region
@@ -1070,7 +1070,7 @@ Partial Public Class TTSession
                     oTeam = New TTTeam(aName, Me)
 
                     For responseCounter = 0 To oQuestion.ResponseCount - 1
-                        Dim temp = oQuestion.Responses(responseCounter)
+                        Dim oResponse = oQuestion.Responses(responseCounter)
                         ' For one-based bullets the tenth answer is keyed as digit 0, so
                         ' answers one to ten map to digits 1-9 then 0. The check sits in the
                         ' response loop, but only its first pass changes anything.
@@ -1079,9 +1079,9 @@ Partial Public Class TTSession
                         End If
                         ' Each character of the response is one chosen digit. A non-digit
                         ' character makes CDbl throw InvalidCastException.
-                        For Each c In temp.Response
+                        For Each c In oResponse.Response
                             If CDbl(c.ToString) = currentNum Then
-                                oTeam.AddParticipant(temp.Responder.Participant)
+                                oTeam.AddParticipant(oResponse.Responder.Participant)
                             End If
                         Next
                     Next
@@ -1550,11 +1550,11 @@ Partial Public Class TTSession
         Try
             Dim saveData = Save()
             saveData.Position = 0
-            Dim temp As New TTSession(TTSessionType.Unknown)
-            temp.Load(saveData)
-            temp.WorkingDirectory = WorkingDirectory
-            temp.FileName = FileName
-            Return temp
+            Dim sessionCopy As New TTSession(TTSessionType.Unknown)
+            sessionCopy.Load(saveData)
+            sessionCopy.WorkingDirectory = WorkingDirectory
+            sessionCopy.FileName = FileName
+            Return sessionCopy
         Catch
             Return Nothing
         End Try
@@ -1567,7 +1567,7 @@ Partial Public Class TTSession
     ''' </summary>
     Public Function Save() As MemoryStream
 
-        Dim temp As New MemoryStream
+        Dim sessionStream As New MemoryStream
         Dim xWriter As XmlWriter
         Dim xSettings As New XmlWriterSettings
         PublicMethods.SetCultureInfo()
@@ -1577,7 +1577,7 @@ Partial Public Class TTSession
         ' NewLineHandling.None writes newline characters in content exactly as they are.
         xSettings.NewLineHandling = NewLineHandling.None
         xSettings.Encoding = System.Text.Encoding.UTF8
-        xWriter = XmlWriter.Create(temp, xSettings)
+        xWriter = XmlWriter.Create(sessionStream, xSettings)
         xWriter.WriteStartDocument()
         xWriter.WriteStartElement("session")
 
@@ -1599,7 +1599,7 @@ Partial Public Class TTSession
         xWriter.WriteEndDocument()
         xWriter.Flush()
         PublicMethods.RestoreCultureInfo()
-        Return temp
+        Return sessionStream
     End Function
 
 
