@@ -486,18 +486,18 @@ Public Class MultiChoiceQuestion
     Public Overrides Sub AddToParticipantList()
 
         If IncludeinParticipantList Then
-            Dim tmp As String = Me.GroupName
+            Dim sHeaderName As String = Me.GroupName
             ' With no group name, the question text is used as the participant header key.
-            If tmp Is Nothing OrElse tmp.Length = 0 Then
-                tmp = Me.Text
+            If sHeaderName Is Nothing OrElse sHeaderName.Length = 0 Then
+                sHeaderName = Me.Text
             End If
             Dim theHeader As TTParticipantHeader
 
-            If Not (Parent.ParticipantList.HeaderExists(tmp)) Then
-                theHeader = Parent.ParticipantList.AddGroupHeader(tmp, False)
+            If Not (Parent.ParticipantList.HeaderExists(sHeaderName)) Then
+                theHeader = Parent.ParticipantList.AddGroupHeader(sHeaderName, False)
             Else
 
-                theHeader = Parent.ParticipantList.Header(tmp)
+                theHeader = Parent.ParticipantList.Header(sHeaderName)
             End If
 
             For i As Integer = 0 To Me.AnswerCount - 1
@@ -509,7 +509,7 @@ Public Class MultiChoiceQuestion
                 If Not String.IsNullOrEmpty(oResp.Response) Then
                     Dim oAns As TTAnswer = Me.AnswerLookup(oResp.Response.Substring(0, 1))
                     If oAns IsNot Nothing Then
-                        oResp.Responder.Participant.Header(tmp) = oAns.Text
+                        oResp.Responder.Participant.Header(sHeaderName) = oAns.Text
                     End If
                 End If
             Next

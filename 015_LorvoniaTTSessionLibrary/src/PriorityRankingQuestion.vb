@@ -206,7 +206,7 @@ Public Class PriorityRankingQuestion
     Public Overrides Function GetResults(ByVal oList As ICollection(Of TTParticipant)) As TTResults
 
         ' put this at the beginning of other results calculations to restrict the list
-        Dim temp As List(Of TTResponse) = GetRestrictedResponseSet(oList)
+        Dim oResponseSet As List(Of TTResponse) = GetRestrictedResponseSet(oList)
 
         Dim iTotalPoints As Integer = 0
         Dim iTotalResponders As Integer = 0
@@ -224,7 +224,7 @@ Public Class PriorityRankingQuestion
 
         oResults.Title = Text
 
-        For Each Resp As TTResponse In temp
+        For Each Resp As TTResponse In oResponseSet
             iTotalResponders += Resp.VotingWeight
             For iR As Integer = 0 To Resp.Response.Length - 1
                 ' Val reads a leading number, so non-numeric text gives 0.

@@ -285,13 +285,13 @@ Public Class TTParticipantList
         ' past the end appends. With [A,B,C], MoveHeader(0,2) gives [B,C,A] and
         ' MoveHeader(2,0) gives [C,A,B]. An oldIndex outside the list throws from the List
         ' indexer.
-        Dim t = _headers(oldIndex)
-        If Not (t Is Nothing) Then
+        Dim movedHeader = _headers(oldIndex)
+        If Not (movedHeader Is Nothing) Then
             _headers.RemoveAt(oldIndex)
             If (newIndex >= 0 AndAlso newIndex < _headers.Count) Then
-                _headers.Insert(newIndex, t)
+                _headers.Insert(newIndex, movedHeader)
             Else
-                _headers.Add(t)
+                _headers.Add(movedHeader)
             End If
         End If
     End Sub

@@ -114,7 +114,7 @@ Public Class TTTeam
     ''' </summary>
     Public Function TeamScoreForQuestion(oQuestion As TTQuestion, Optional includeNonResponders As Boolean = False) As Double
         Dim oParticipant As TTParticipant
-        Dim temp As Double
+        Dim average As Double
         Dim total As Double
         Dim count As Integer
         Dim oResponse As TTResponse
@@ -132,12 +132,12 @@ Public Class TTTeam
                 End If
             Next
             If count > 0 Then
-                temp = total / count
+                average = total / count
             Else
-                temp = 0
+                average = 0
             End If
 
-            Return temp
+            Return average
         End If
 
         Return 0
