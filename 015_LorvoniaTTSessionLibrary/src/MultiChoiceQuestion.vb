@@ -359,9 +359,7 @@ Public Class MultiChoiceQuestion
             tv = TTValueType.NoValue
         End If
 
-        Dim ans As TTAnswer = AddAnswer(answerText, tv)
-
-        Return ans
+        Return AddAnswer(answerText, tv)
     End Function
 
     Public Sub RemoveAnswer(ByVal answerIndex As Integer)

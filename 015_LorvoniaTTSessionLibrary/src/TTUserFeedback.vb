@@ -76,8 +76,7 @@ Public Class TTUserFeedback
         End If
         ' Only the sender and the message are escaped. \b, \b0 and \line are literal RTF
         ' control words, and the time is inserted in its default string form.
-        Dim sResults = "\b (" & time & ") " & MakeRTFSafe(sFrom) & " \b0 \line " & MakeRTFSafe(message) & "\line \line "
-        Return sResults
+        Return "\b (" & time & ") " & MakeRTFSafe(sFrom) & " \b0 \line " & MakeRTFSafe(message) & "\line \line "
     End Function
 
     ''' <summary>
