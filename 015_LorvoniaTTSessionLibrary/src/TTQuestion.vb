@@ -776,23 +776,23 @@ Public MustInherit Class TTQuestion
         ' Copies by saving the source to XML in memory and loading it into this question. With
         ' bQuestionList set, start, end and elapsed times are not written, so they are not
         ' copied.
-        Dim wm As New IO.MemoryStream
-        Dim xWriter As XmlWriter = XmlWriter.Create(wm)
+        Dim copyStream As New IO.MemoryStream
+        Dim xWriter As XmlWriter = XmlWriter.Create(copyStream)
         Dim xReader As XmlReader
         PublicMethods.SetCultureInfo()
         xWriter.WriteStartDocument()
         oSource.Save(xWriter, True)
         xWriter.WriteEndDocument()
         xWriter.Close()
-        wm.Position = 0
-        xReader = XmlReader.Create(wm)
+        copyStream.Position = 0
+        xReader = XmlReader.Create(copyStream)
         ' The two reads step past the XML declaration onto the question's root element, where
         ' Load expects to start.
         xReader.Read()
         xReader.Read()
         Load(xReader)
         xReader.Close()
-        wm.Close()
+        copyStream.Close()
         ' Nothing for a Guid is Guid.Empty, so this means the source has a narrative.
         ' _narrativeGUID has just been loaded from the source, and the narrative is looked up
         ' in the source's session.
@@ -815,20 +815,20 @@ Public MustInherit Class TTQuestion
             If _group Is Nothing Then
                 oGro = Parent.AddGroup()
                 _group = oGro
-                wm = New IO.MemoryStream
-                xWriter = XmlWriter.Create(wm)
+                copyStream = New IO.MemoryStream
+                xWriter = XmlWriter.Create(copyStream)
                 PublicMethods.SetCultureInfo()
                 xWriter.WriteStartDocument()
                 oSource.Group.Save(xWriter, True)
                 xWriter.WriteEndDocument()
                 xWriter.Close()
-                wm.Position = 0
-                xReader = XmlReader.Create(wm)
+                copyStream.Position = 0
+                xReader = XmlReader.Create(copyStream)
                 xReader.Read()
                 xReader.Read()
                 oGro.Load(xReader)
                 xReader.Close()
-                wm.Close()
+                copyStream.Close()
             End If
             _group._questions.Add(Me)
 
@@ -841,13 +841,13 @@ Public MustInherit Class TTQuestion
 
     Public Sub MakeAnonymous()
         Dim iCount As Integer = 0
-        Dim sr As SortedList(Of String, TTResponse)
-        sr = _responses
+        Dim oldResponses As SortedList(Of String, TTResponse)
+        oldResponses = _responses
         ' Responses are re-keyed "AnonymousGarbage1", "AnonymousGarbage2" and so on, and
         ' unlinked from their responders. After this, response.Responder is Nothing, and the
         ' history is cleared so no device IDs remain.
         _responses = New SortedList(Of String, TTResponse)
-        For Each response In sr.Values
+        For Each response In oldResponses.Values
             If response.Responder IsNot Nothing Then
                 response.Responder._responses.Remove(Key)
             End If
@@ -855,7 +855,7 @@ Public MustInherit Class TTQuestion
             iCount += 1
             _responses.Add("AnonymousGarbage" & iCount, response)
         Next
-        sr.Clear()
+        oldResponses.Clear()
         _responseHistory.Clear()
         Anonymous = True
     End Sub
