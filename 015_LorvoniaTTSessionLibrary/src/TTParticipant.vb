@@ -377,53 +377,53 @@ Public Class TTParticipant
     'the display name of the participant, formatted with first name, last name
     Public ReadOnly Property FlippedDisplayName() As String
         Get
-            Dim sTemp As String = _firstName & " " & _lastName
+            Dim sName As String = _firstName & " " & _lastName
 
             ' " " appears only when both names are empty. The fallback is then the user id,
             ' the assigned device and the first registered device, and the result can still be
             ' empty.
-            If sTemp = " " Then
-                sTemp = _userId
-                If sTemp = String.Empty Then
-                    sTemp = AssignedDeviceID
-                    If sTemp = String.Empty Then
+            If sName = " " Then
+                sName = _userId
+                If sName = String.Empty Then
+                    sName = AssignedDeviceID
+                    If sName = String.Empty Then
                         If _deviceIDs.Count > 0 Then
-                            sTemp = _deviceIDs(0)
+                            sName = _deviceIDs(0)
                         End If
                     End If
                 End If
             Else
                 ' Trimming removes the separator when one name is missing. For example, "Ann "
                 ' becomes "Ann".
-                sTemp = sTemp.Trim(", ".ToCharArray)
+                sName = sName.Trim(", ".ToCharArray)
             End If
 
-            Return sTemp
+            Return sName
         End Get
     End Property
 
     'the display name of the participant, formatted with last name, first name
     Public ReadOnly Property DisplayName() As String
         Get
-            Dim sTemp As String = _lastName & ", " & _firstName
+            Dim sName As String = _lastName & ", " & _firstName
 
             ' For example, a last name of "Smith" with no first name gives "Smith, ", which
             ' the trim turns into "Smith".
-            If sTemp = ", " Then
-                sTemp = _userId
-                If sTemp = String.Empty Then
-                    sTemp = AssignedDeviceID
-                    If sTemp = String.Empty Then
+            If sName = ", " Then
+                sName = _userId
+                If sName = String.Empty Then
+                    sName = AssignedDeviceID
+                    If sName = String.Empty Then
                         If _deviceIDs.Count > 0 Then
-                            sTemp = _deviceIDs(0)
+                            sName = _deviceIDs(0)
                         End If
                     End If
                 End If
             Else
-                sTemp = sTemp.Trim(", ".ToCharArray)
+                sName = sName.Trim(", ".ToCharArray)
             End If
 
-            Return sTemp
+            Return sName
         End Get
     End Property
 
@@ -493,13 +493,13 @@ Public Class TTParticipant
         If (_assignedDeviceID IsNot Nothing AndAlso _assignedDeviceID <> String.Empty) AndAlso _assignedDeviceID <> sNewDeviceID Then
             Parent._participantDeviceLookup.Remove(_assignedDeviceID)
             _assignedDeviceID = String.Empty
-            Dim oTempResponder As TTResponder = _responder
+            Dim oOldResponder As TTResponder = _responder
             _responder = Nothing
             Parent.RaiseEventParticipantInfoChanged(Me)
 
-            If oTempResponder IsNot Nothing Then
+            If oOldResponder IsNot Nothing Then
 
-                Parent.AddParticipant(oTempResponder, True)
+                Parent.AddParticipant(oOldResponder, True)
 
             End If
 
@@ -640,9 +640,9 @@ Public Class TTParticipant
                         ' When only one sharer remains, that participant goes back to the
                         ' single lookup. When none remain, the entry is dropped.
                         If lstIDs.Count = 1 Then
-                            Dim miNewGuy As TTParticipant = lstIDs.Item(0)
+                            Dim oRemainingParticipant As TTParticipant = lstIDs.Item(0)
                             Parent._multiParticipantLookup.Remove(sId)
-                            Parent._participantDeviceLookup.Add(sId, miNewGuy)
+                            Parent._participantDeviceLookup.Add(sId, oRemainingParticipant)
                         ElseIf lstIDs.Count = 0 Then
                             Parent._multiParticipantLookup.Remove(sId)
                         End If
@@ -913,15 +913,15 @@ Public Class TTParticipant
                 ' can map to several participants.
                 If Parent._userIdLookup.ContainsKey(UCase(_userId)) Then
                     oLookup = Parent._userIdLookup(UCase(_userId))
-                    Dim iTemp As Integer = 0
-                    While iTemp < oLookup.Count
-                        If oLookup(iTemp) Is Me Then
-                            oLookup.RemoveAt(iTemp)
+                    Dim iPosition As Integer = 0
+                    While iPosition < oLookup.Count
+                        If oLookup(iPosition) Is Me Then
+                            oLookup.RemoveAt(iPosition)
                             ' Pushing the index past Count ends the loop after the first match
                             ' is removed.
-                            iTemp = oLookup.Count + 1
+                            iPosition = oLookup.Count + 1
                         Else
-                            iTemp += 1
+                            iPosition += 1
                         End If
                     End While
                     If oLookup.Count = 0 Then
@@ -1137,7 +1137,7 @@ Public Class TTParticipant
 
     'loads a participant from an xml data set
     Public Function Load(ByVal srData As XmlReader) As Boolean
-        Dim sTemp As String
+        Dim sValue As String
         Dim sAssignedDevice As String = Nothing
 
         ' An empty participant element is consumed and the participant is left unchanged.
@@ -1152,45 +1152,45 @@ Public Class TTParticipant
             Do Until (srData.NodeType = XmlNodeType.EndElement AndAlso srData.Name = "participant")
                 Select Case srData.Name
                     Case "participantid"
-                        sTemp = XMLMethods.ReadXMLString(srData)
-                        Me.ID = sTemp
+                        sValue = XMLMethods.ReadXMLString(srData)
+                        Me.ID = sValue
                     Case "assigneddevice"
-                        sTemp = XMLMethods.ReadXMLString(srData)
-                        sAssignedDevice = sTemp
+                        sValue = XMLMethods.ReadXMLString(srData)
+                        sAssignedDevice = sValue
                     Case "firstname"
-                        sTemp = XMLMethods.ReadXMLString(srData)
-                        Me.FirstName = sTemp
+                        sValue = XMLMethods.ReadXMLString(srData)
+                        Me.FirstName = sValue
                     Case "lastname"
-                        sTemp = XMLMethods.ReadXMLString(srData)
-                        Me.LastName = sTemp
+                        sValue = XMLMethods.ReadXMLString(srData)
+                        Me.LastName = sValue
                     Case "devices"
                         srData.Read()
                     Case "deviceid", "device"
-                        sTemp = XMLMethods.ReadXMLString(srData)
-                        Me.Register(sTemp)
+                        sValue = XMLMethods.ReadXMLString(srData)
+                        Me.Register(sValue)
                     Case "userid"
-                        sTemp = XMLMethods.ReadXMLString(srData)
-                        Me.Userinfo = sTemp
+                        sValue = XMLMethods.ReadXMLString(srData)
+                        Me.Userinfo = sValue
                     Case "email"
-                        sTemp = XMLMethods.ReadXMLString(srData)
-                        Me.Email = sTemp
+                        sValue = XMLMethods.ReadXMLString(srData)
+                        Me.Email = sValue
                     Case "votingweight"
                         ' The integer passes through a String and back. VotingWeight still
                         ' ignores values of 0 or less.
-                        sTemp = XMLMethods.ReadXMLInteger(srData)
-                        Me.VotingWeight = sTemp
+                        sValue = XMLMethods.ReadXMLInteger(srData)
+                        Me.VotingWeight = sValue
                     Case "initialpoints"
-                        sTemp = XMLMethods.ReadXMLDouble(srData)
-                        Me.InitialPoints = sTemp
+                        sValue = XMLMethods.ReadXMLDouble(srData)
+                        Me.InitialPoints = sValue
                     Case "turningid"
-                        sTemp = XMLMethods.ReadXMLString(srData)
-                        Me.Header("turningid") = sTemp
+                        sValue = XMLMethods.ReadXMLString(srData)
+                        Me.Header("turningid") = sValue
                     Case "lmsid"
-                        sTemp = XMLMethods.ReadXMLString(srData)
-                        Me.LmsId = sTemp
+                        sValue = XMLMethods.ReadXMLString(srData)
+                        Me.LmsId = sValue
                     Case "lmsusername"
-                        sTemp = XMLMethods.ReadXMLString(srData)
-                        Me.Header("lmsusername") = sTemp
+                        sValue = XMLMethods.ReadXMLString(srData)
+                        Me.Header("lmsusername") = sValue
                     Case "activelicense"
                         Me.IsParticipantLicensed = XMLMethods.ReadXMLBoolean(srData)
                     Case "licenseexpiration"
@@ -1229,7 +1229,7 @@ Public Class TTParticipant
 
     'loads a participant header from an xml data set
     Private Sub LoadHeader(ByVal srData As XmlReader, ByVal sType As String)
-        Dim sTemp As String
+        Dim sValue As String
         Dim sHeader As String = String.Empty
 
         srData.Read()
@@ -1248,9 +1248,9 @@ Public Class TTParticipant
                     End If
 
                 Case "text"
-                    sTemp = XMLMethods.ReadXMLString(srData)
+                    sValue = XMLMethods.ReadXMLString(srData)
 
-                    Me.Header(sHeader) = sTemp
+                    Me.Header(sHeader) = sValue
 
                 Case Else
                     XMLMethods.DestroyUnknownNode(srData)
