@@ -987,9 +987,9 @@ Partial Public Class TTSession
     Private Sub GetDemographicsFromParticipantList(ByRef oList As List(Of TTDemographic))
         For Each singleHeader In ParticipantList.Headers
             If singleHeader.Group Then
-                Dim tempDemograhpic = TTDemographic.MakeDemographic(ParticipantList.Participants, singleHeader)
-                tempDemograhpic.DisplayName = Common.DisplayString(My.Resources.Localization.ParticipantListDemographicSpecifier, tempDemograhpic.Name)
-                oList.Add(tempDemograhpic)
+                Dim headerDemographic = TTDemographic.MakeDemographic(ParticipantList.Participants, singleHeader)
+                headerDemographic.DisplayName = Common.DisplayString(My.Resources.Localization.ParticipantListDemographicSpecifier, headerDemographic.Name)
+                oList.Add(headerDemographic)
             End If
         Next
     End Sub
@@ -1432,11 +1432,11 @@ Partial Public Class TTSession
     End Function
 
     Public Function CopyQuestionListSource() As SortedList(Of String, String)
-        Dim tempQLS As New SortedList(Of String, String)
+        Dim sourcesCopy As New SortedList(Of String, String)
         For Each sourceKey In _questionListSource.Keys
-            tempQLS.Add(sourceKey, _questionListSource.Item(sourceKey))
+            sourcesCopy.Add(sourceKey, _questionListSource.Item(sourceKey))
         Next
-        Return tempQLS
+        Return sourcesCopy
     End Function
 
     ''' <summary>
