@@ -38,16 +38,16 @@ Public Class OriginalWager
         Else
             If _wagers.ContainsKey(sDeviceID) Then
                 'Sum up all the points up to this question
-                Dim tempQ As TTQuestion = _question.Parent.Question(iCount)
+                Dim oEarlierQuestion As TTQuestion = _question.Parent.Question(iCount)
                 ' Walks the parent's questions in order up to this one, so this question must be
                 ' in its parent's list.
-                While tempQ IsNot _question
+                While oEarlierQuestion IsNot _question
                     iCount += 1
-                    Dim tempR As TTResponse = oResponse.Responder.Responses(tempQ.Key)
-                    If tempR IsNot Nothing Then
-                        dPoints += tempR.Points
+                    Dim oEarlierResponse As TTResponse = oResponse.Responder.Responses(oEarlierQuestion.Key)
+                    If oEarlierResponse IsNot Nothing Then
+                        dPoints += oEarlierResponse.Points
                     End If
-                    tempQ = _question.Parent.Question(iCount)
+                    oEarlierQuestion = _question.Parent.Question(iCount)
                 End While
                 ' Only a positive running total is at stake. Zero or negative totals, and states
                 ' other than correct or incorrect, give 0. With 40 earlier points and a wager of

@@ -163,9 +163,9 @@ Public Class TTParticipantList
                     Next
 
                 Else
-                    Dim nHdr As TTParticipantHeader = AddHeader(oHeader.Name)
-                    nHdr.IsHidden = oHeader.IsHidden
-                    nHdr.IsReadOnly = oHeader.IsReadOnly
+                    Dim oNewHeader As TTParticipantHeader = AddHeader(oHeader.Name)
+                    oNewHeader.IsHidden = oHeader.IsHidden
+                    oNewHeader.IsReadOnly = oHeader.IsReadOnly
                 End If
             Else
                 ' When both are group headers, the choices are merged and the team flag can
@@ -468,13 +468,13 @@ Public Class TTParticipantList
         ' Missing attributes leave the header's defaults. SaveHeader writes them only when
         ' true.
         If srData.HasAttributes Then
-            Dim sTemp = srData.GetAttribute("readonly")
-            If Not String.IsNullOrEmpty(sTemp) Then
-                th.IsReadOnly = CBool(sTemp)
+            Dim sAttribute = srData.GetAttribute("readonly")
+            If Not String.IsNullOrEmpty(sAttribute) Then
+                th.IsReadOnly = CBool(sAttribute)
             End If
-            sTemp = srData.GetAttribute("hidden")
-            If Not String.IsNullOrEmpty(sTemp) Then
-                th.IsHidden = CBool(sTemp)
+            sAttribute = srData.GetAttribute("hidden")
+            If Not String.IsNullOrEmpty(sAttribute) Then
+                th.IsHidden = CBool(sAttribute)
             End If
         End If
 
