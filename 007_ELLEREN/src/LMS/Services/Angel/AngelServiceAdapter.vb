@@ -96,25 +96,25 @@ Namespace LMS.Services.Angel
                     End If
                 End If
             Catch ex As Exception
-                Dim tempLoginFailedMessage As String
+                Dim loginFailedMessage As String
                 If ex.Message.Contains("Internet not available") Then
-                    tempLoginFailedMessage = My.Resources.Localization.LMSServices_UnableConnect
+                    loginFailedMessage = My.Resources.Localization.LMSServices_UnableConnect
                 ElseIf ex.Message.Contains("Invalid URI") Then
-                    tempLoginFailedMessage = My.Resources.Localization.LOGIN_FAILED
+                    loginFailedMessage = My.Resources.Localization.LOGIN_FAILED
                 ElseIf ex.Message.Contains("HTTP status 404") Then
-                    tempLoginFailedMessage = My.Resources.Localization.LOGIN_FAILED
+                    loginFailedMessage = My.Resources.Localization.LOGIN_FAILED
                 ElseIf ex.Message.Contains("remote name could not be resolved") Then
-                    tempLoginFailedMessage = My.Resources.Localization.LOGIN_FAILED
+                    loginFailedMessage = My.Resources.Localization.LOGIN_FAILED
                 ElseIf ex.Message.Contains("Property file could not be loaded") Then
-                    tempLoginFailedMessage = Language.DisplayString(My.Resources.Localization.LMSServices_BBPropertiesNotSet, "Angel", My.Application.Info.ProductName)
+                    loginFailedMessage = Language.DisplayString(My.Resources.Localization.LMSServices_BBPropertiesNotSet, "Angel", My.Application.Info.ProductName)
                 ElseIf ex.Message.Contains("loader constraints violated when linking") Then
-                    tempLoginFailedMessage = My.Resources.Localization.LMSServices_BBLoaderConstraints
+                    loginFailedMessage = My.Resources.Localization.LMSServices_BBLoaderConstraints
                 Else
-                    tempLoginFailedMessage = My.Resources.Localization.LOGIN_FAILED
+                    loginFailedMessage = My.Resources.Localization.LOGIN_FAILED
                 End If
                 ' Every failure, whatever its cause, leaves as an LMSLoginError carrying the
                 ' original exception.
-                Throw New LMSException(tempLoginFailedMessage, ex, LMSException.Type.LMSLoginError)
+                Throw New LMSException(loginFailedMessage, ex, LMSException.Type.LMSLoginError)
             End Try
             Return result
         End Function
@@ -167,17 +167,17 @@ Namespace LMS.Services.Angel
                     Next
                 End If
             Catch ex As Exception
-                Dim tempErrorMessage As String
+                Dim errorMessage As String
                 ' Any message not matched below keeps this default.
-                tempErrorMessage = My.Resources.Localization.LMSServices_UnableConnect
+                errorMessage = My.Resources.Localization.LMSServices_UnableConnect
                 If ex.Message.Contains("Internet not available") Then
-                    tempErrorMessage = My.Resources.Localization.LMSServices_UnableConnect
+                    errorMessage = My.Resources.Localization.LMSServices_UnableConnect
                 ElseIf ex.Message.Contains("Property file could not be loaded") Then
-                    tempErrorMessage = Language.DisplayString(My.Resources.Localization.LMSServices_BBPropertiesNotSet, "Angel", My.Application.Info.ProductName)
+                    errorMessage = Language.DisplayString(My.Resources.Localization.LMSServices_BBPropertiesNotSet, "Angel", My.Application.Info.ProductName)
                 ElseIf ex.Message.Contains("loader constraints violated when linking") Then
-                    tempErrorMessage = My.Resources.Localization.LMSServices_BBLoaderConstraints
+                    errorMessage = My.Resources.Localization.LMSServices_BBLoaderConstraints
                 End If
-                Throw New LMSException(tempErrorMessage, ex, LMSException.Type.LMSInstitutionNotFound)
+                Throw New LMSException(errorMessage, ex, LMSException.Type.LMSInstitutionNotFound)
             End Try
             Return institutions
         End Function

@@ -150,11 +150,11 @@ Public Class BlackboardServiceAdapter
         ' LoadXml is outside the Try, so a malformed reply surfaces as XmlException, not
         ' LMSException.
         loginXml.LoadXml(returnData)
-        Dim valdiSelection = CType(loginXml.SelectSingleNode("/DraleZa_BB/ValidUser"), XmlElement)
+        Dim validUserElement = CType(loginXml.SelectSingleNode("/DraleZa_BB/ValidUser"), XmlElement)
 
-        If valdiSelection Is Nothing Then
+        If validUserElement Is Nothing Then
             Return False
-        ElseIf valdiSelection.InnerText = "true" Then
+        ElseIf validUserElement.InnerText = "true" Then
             Return True
         End If
 
@@ -325,10 +325,10 @@ Public Class BlackboardServiceAdapter
                 devices = instNode.SelectSingleNode("Device_Id").InnerText
                 instId = instNode.SelectSingleNode("BB_User_Id").InnerText
 
-                Dim pp As TTParticipant = partList.AddParticipant
-                pp.FirstName = firstname
-                pp.LastName = lastname
-                pp.LmsId = instId
+                Dim newParticipant As TTParticipant = partList.AddParticipant
+                newParticipant.FirstName = firstname
+                newParticipant.LastName = lastname
+                newParticipant.LmsId = instId
                 ' Ids are not trimmed, so "A1, B2" registers "A1" and " B2". An empty Device_Id
                 ' splits into one empty string, which is still registered.
                 regdevices = Split(devices, ",")
@@ -339,7 +339,7 @@ Public Class BlackboardServiceAdapter
                     numdevices = 10
                 End If
                 For d As Integer = 0 To numdevices - 1
-                    pp.Register(regdevices(d))
+                    newParticipant.Register(regdevices(d))
                 Next
             End If
 

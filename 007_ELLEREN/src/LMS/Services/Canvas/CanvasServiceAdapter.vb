@@ -311,17 +311,17 @@ Public Class CanvasServiceAdapter
     Private Function getCanvasService() As Canvas
         ' Relative path added to host. For example, host "h" gives
         ' "h/CanvasRegistrationSystem/services/...". A host ending in "/" gives a double slash.
-        Dim tmpServerString As String = "/CanvasRegistrationSystem/services/canvasSync.canvasSyncHttpSoap11Endpoint/"
+        Dim servicePath As String = "/CanvasRegistrationSystem/services/canvasSync.canvasSyncHttpSoap11Endpoint/"
 
         'if host contains the full service path do not append anything.
         If Not host Is Nothing AndAlso host.EndsWith("canvasSyncHttpSoap11Endpoint/") Then
-            tmpServerString = ""
+            servicePath = ""
         End If
 
         If _Service Is Nothing Then
-            _Service = New Canvas(host + tmpServerString)
+            _Service = New Canvas(host + servicePath)
         Else
-            _Service.Url = host + tmpServerString
+            _Service.Url = host + servicePath
         End If
 
         Return _Service

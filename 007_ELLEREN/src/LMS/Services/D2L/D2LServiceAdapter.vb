@@ -315,15 +315,15 @@ Partial Public Class D2LServiceAdapter
     ''' a dot makes Remove throw, and the input comes back unchanged.
     ''' </summary>
     Private Function GetPListNameFromFilename(ByVal sFilename As String) As String
-        Dim tmpstring As String = sFilename
+        Dim sName As String = sFilename
         Try
-            tmpstring = tmpstring.Substring((tmpstring.LastIndexOf("\") + 1))
-            tmpstring = tmpstring.Remove((tmpstring.LastIndexOf(".")))
+            sName = sName.Substring((sName.LastIndexOf("\") + 1))
+            sName = sName.Remove((sName.LastIndexOf(".")))
         Catch
             Return sFilename
         End Try
 
-        Return tmpstring
+        Return sName
     End Function
 
     Public Function ExportSessionData(ByVal lmsType As LMSDescriptor.LMSDescriptor, ByVal strxmlsessiondata As String) As String Implements ILMSServiceAdapter.ExportSessionData

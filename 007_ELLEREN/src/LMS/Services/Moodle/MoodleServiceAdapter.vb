@@ -95,10 +95,10 @@ Namespace LMS.Services.Moodle
         End Function
 
         Public Function getInstitutions(lmsType As LMSDescriptor.LMSDescriptor) As List(Of ILMSInstitution) Implements ILMSServiceAdapter.getInstitutions
-            Dim institutuions As New List(Of ILMSInstitution)
-            Dim DefaultInstitutuion As New LMSInstitution("Default", "Default")
-            institutuions.Add(DefaultInstitutuion)
-            Return institutuions
+            Dim institutions As New List(Of ILMSInstitution)
+            Dim defaultInstitution As New LMSInstitution("Default", "Default")
+            institutions.Add(defaultInstitution)
+            Return institutions
         End Function
 
         Public Function GetCourse(lmsType As LMSDescriptor.LMSDescriptor, institutionid As String) As List(Of ILMSCourse) Implements ILMSServiceAdapter.GetCourse
@@ -183,14 +183,14 @@ Namespace LMS.Services.Moodle
         End Function
 
         Private Function GetPListNameFromFilename(sFilename As String) As String
-            Dim tempName As String = sFilename
+            Dim sName As String = sFilename
             Try
-                tempName = tempName.Substring(tempName.LastIndexOf("\") + 1)
-                tempName = tempName.Remove(tempName.LastIndexOf("."))
+                sName = sName.Substring(sName.LastIndexOf("\") + 1)
+                sName = sName.Remove(sName.LastIndexOf("."))
             Catch
                 Return (sFilename)
             End Try
-            Return (tempName)
+            Return (sName)
         End Function
 
         Public Function ExportSessionData(lmsType As LMSDescriptor.LMSDescriptor, strxmlsessiondata As String) As String Implements ILMSServiceAdapter.ExportSessionData

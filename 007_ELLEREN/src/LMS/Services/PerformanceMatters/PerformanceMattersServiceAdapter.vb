@@ -204,15 +204,15 @@ Namespace LMS.Services.PerformanceMatters
                 Dim name As String
                 Dim type As String
 
-                Dim tmpInstitution As LMS.API.LMSInstitution = Nothing
+                Dim institution As LMS.API.LMSInstitution = Nothing
 
                 For Each building As Xml.XmlNode In buildings
                     id = building.SelectSingleNode("buildingId").InnerText
                     name = building.SelectSingleNode("buildingName").InnerText
                     type = building.SelectSingleNode("buildingType").InnerText
-                    tmpInstitution = New LMS.API.LMSInstitution(id, name)
-                    tmpInstitution.Type = type
-                    m_Institutions.Add(tmpInstitution)
+                    institution = New LMS.API.LMSInstitution(id, name)
+                    institution.Type = type
+                    m_Institutions.Add(institution)
                 Next
 
             Catch web As System.Net.WebException
@@ -256,19 +256,19 @@ Namespace LMS.Services.PerformanceMatters
                 Dim id As String
                 Dim bid As String
                 Dim name As String
-                Dim sc As String
-                Dim tmpCourse As LMS.API.LMSCourse = Nothing
+                Dim studentCount As String
+                Dim course As LMS.API.LMSCourse = Nothing
 
                 For Each c As System.Xml.XmlNode In classes
                     id = c.SelectSingleNode("classId").InnerText
                     bid = c.SelectSingleNode("buildingId").InnerText
                     name = c.SelectSingleNode("className").InnerText
                     ' StudentCount holds the text the service returns, without conversion.
-                    sc = c.SelectSingleNode("studentCount").InnerText
-                    tmpCourse = New LMS.API.LMSCourse(id, name)
-                    tmpCourse.BuildingId = bid
-                    tmpCourse.StudentCount = sc
-                    courses.Add(tmpCourse)
+                    studentCount = c.SelectSingleNode("studentCount").InnerText
+                    course = New LMS.API.LMSCourse(id, name)
+                    course.BuildingId = bid
+                    course.StudentCount = studentCount
+                    courses.Add(course)
 
                 Next
 

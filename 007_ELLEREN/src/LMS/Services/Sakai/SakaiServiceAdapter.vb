@@ -174,10 +174,10 @@ Public Class SakaiServiceAdapter
 
 		Dim xmlSessionDoc As New XmlDocument()  'XML Document for session information
 
-		Dim doc As XmlNodeList
+		Dim instituteNodes As XmlNodeList
 		Dim iname, iid As String
 
-		Dim temp As System.Collections.IEnumerator
+		Dim instituteEnumerator As System.Collections.IEnumerator
 
 		Try
 			result = getSakaiService.getInstitutionList(lmsType.UserName, lmsType.Password)
@@ -185,17 +185,17 @@ Public Class SakaiServiceAdapter
 
 			' No institute nodes gives an empty list, not an error. A missing instituteid or
 			' institutename child fails on InnerText and is reported as UnableGetInst.
-			doc = xmlSessionDoc.SelectNodes("/response/responsedata/institutions/institute")
+			instituteNodes = xmlSessionDoc.SelectNodes("/response/responsedata/institutions/institute")
 
-			temp = doc.GetEnumerator
+			instituteEnumerator = instituteNodes.GetEnumerator
 			Dim elem As XmlElement
 
-			Do While (temp.MoveNext)
-				elem = temp.Current
+			Do While (instituteEnumerator.MoveNext)
+				elem = instituteEnumerator.Current
 				iid = elem.SelectSingleNode("instituteid").InnerText
 				iname = elem.SelectSingleNode("institutename").InnerText
-				Dim tempInst = New ELLEREN.LMS.API.LMSInstitution(iid, iname)
-				instList.Add(tempInst)
+				Dim institution = New ELLEREN.LMS.API.LMSInstitution(iid, iname)
+				instList.Add(institution)
 			Loop
 
 		Catch exnet As WebException
@@ -223,25 +223,25 @@ Public Class SakaiServiceAdapter
 		Dim lstCrCourse As New List(Of ILMSCourse)
 		Dim result As String = ""
 		Dim xmlSessionDoc As New XmlDocument()  'XML Document for session information
-		Dim doc As XmlNodeList
+		Dim courseNodes As XmlNodeList
 		Dim iid, iname As String
-		Dim temp As System.Collections.IEnumerator
+		Dim courseEnumerator As System.Collections.IEnumerator
 
 		Try
 			result = getSakaiService.getCourseList(lmsType.UserName, lmsType.Password)
 
 			xmlSessionDoc.LoadXml(result)
 
-			doc = xmlSessionDoc.SelectNodes("/response/responsedata/courses/course")
+			courseNodes = xmlSessionDoc.SelectNodes("/response/responsedata/courses/course")
 
-			temp = doc.GetEnumerator
+			courseEnumerator = courseNodes.GetEnumerator
 			Dim elem As XmlElement
-			Do While (temp.MoveNext)
-				elem = temp.Current
+			Do While (courseEnumerator.MoveNext)
+				elem = courseEnumerator.Current
 				iid = elem.SelectSingleNode("courseid").InnerText
 				iname = elem.SelectSingleNode("coursename").InnerText
-				Dim tempCourse = New ELLEREN.LMS.API.LMSCourse(iid, iname)
-				lstCrCourse.Add(tempCourse)
+				Dim course = New ELLEREN.LMS.API.LMSCourse(iid, iname)
+				lstCrCourse.Add(course)
 			Loop
 
 		Catch exnet As WebException
@@ -299,15 +299,15 @@ Public Class SakaiServiceAdapter
 		participantListFromLMS.AddHeader("lmsid")
 
 
-		Dim temp = memberNodes.GetEnumerator
+		Dim memberEnumerator = memberNodes.GetEnumerator
 		Dim fname, lname, lmsid As String
 		Dim clickerID As String
 		Dim SplitString() As String
 		Dim iNumOfClickers As Integer = 0
 
-		While (temp.MoveNext)
+		While (memberEnumerator.MoveNext)
 
-			root = temp.Current
+			root = memberEnumerator.Current
 
 			Dim parentNode = (root.SelectSingleNode("participantdetails"))
 
