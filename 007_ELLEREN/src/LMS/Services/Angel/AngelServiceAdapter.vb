@@ -493,8 +493,7 @@ Namespace LMS.Services.Angel
             oRDoc.LoadXml(response)
             ' This takes the text of the first element with that name. If the element is absent or
             ' empty, this throws instead of returning Nothing.
-            Dim oRNode As String = oRDoc.GetElementsByTagName(tagname).Item(0).FirstChild.Value
-            Return oRNode
+            Return oRDoc.GetElementsByTagName(tagname).Item(0).FirstChild.Value
         End Function
 
         Public Function GetLDAPData(lmsType As LMSDescriptor.LMSDescriptor) As Hashtable Implements ELLEREN.LMSServiceAdapter.ILMSServiceAdapter.GetLDAPData
