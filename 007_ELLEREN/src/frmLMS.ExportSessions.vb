@@ -559,7 +559,7 @@ Partial Public Class frmLMS
 
                 If b_todisplay = True Then
 
-                    TTMsgBox.ShowForm(Language.DisplayString(My.Resources.Localization.EXPORT_SESSION_SUCCESSFUL, My.Application.Info.ProductName, CStr(chkExportSessioncount), CType(cboLMS.SelectedItem.ToString, String)), MsgBoxStyle.Information, My.Application.Info.ProductName, Nothing, "OK")
+                    TTMsgBox.ShowForm(Language.DisplayString(My.Resources.Localization.EXPORT_SESSION_SUCCESSFUL, My.Application.Info.ProductName, CStr(chkExportSessioncount), cboLMS.SelectedItem.ToString), MsgBoxStyle.Information, My.Application.Info.ProductName, Nothing, "OK")
                     ExportControlsEnableDisable(True)
                 Else
                     If strErrorcourselist <> "" Then
