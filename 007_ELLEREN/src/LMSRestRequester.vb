@@ -208,8 +208,8 @@ Friend Module LMSRestRequester
         End Sub
 
         Private Function ExtractDomainFromURL(myUri As Uri) As String
-            Dim tmp As Net.IPAddress = Nothing
-            If Net.IPAddress.TryParse(myUri.Host, tmp) Then
+            Dim hostAddress As Net.IPAddress = Nothing
+            If Net.IPAddress.TryParse(myUri.Host, hostAddress) Then
                 Return myUri.Host
             ElseIf Not myUri.Host.Contains(".") Then
                 Return myUri.Host

@@ -79,24 +79,24 @@ Public Class LorviLorServiceAdapter
 
             participants.Sort(New ParticipantInfoComparer)
             For Each participant In participants
-                Dim parti As Lorvonia.TTSessionLibrary.TTParticipant = participList.AddParticipant
+                Dim newParticipant As Lorvonia.TTSessionLibrary.TTParticipant = participList.AddParticipant
                 If participant.responseCards IsNot Nothing Then
                     participant.responseCards.Sort(System.StringComparer.CurrentCultureIgnoreCase)
                     For Each register In participant.responseCards
-                        If register IsNot Nothing Then parti.Register(register)
+                        If register IsNot Nothing Then newParticipant.Register(register)
                     Next
 
                 End If
-                If participant.responseWareId IsNot Nothing Then parti.Register(participant.responseWareId)
+                If participant.responseWareId IsNot Nothing Then newParticipant.Register(participant.responseWareId)
 
-                parti.Header("turningid") = participant.id
+                newParticipant.Header("turningid") = participant.id
 
-                parti.FirstName = participant.firstName
-                parti.LastName = participant.lastName
-                parti.Email = participant.email
-                parti.Userinfo = participant.customId
+                newParticipant.FirstName = participant.firstName
+                newParticipant.LastName = participant.lastName
+                newParticipant.Email = participant.email
+                newParticipant.Userinfo = participant.customId
 
-                parti.IsParticipantLicensed = participant.isLicensed
+                newParticipant.IsParticipantLicensed = participant.isLicensed
 
 
             Next

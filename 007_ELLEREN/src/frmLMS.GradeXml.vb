@@ -232,7 +232,7 @@ Partial Public Class frmLMS
             Dim question As ITTQuestion = Nothing
             Dim PMQuestionType As String = Nothing
             Dim mcq As ITTMultiChoiceQuestion = Nothing
-            Dim xq As NumericResponseQuestion = Nothing
+            Dim nrq As NumericResponseQuestion = Nothing
             Dim sa As ShortAnswerQuestion = Nothing
             Dim ResponsesNode As XmlNode = xmlDocument.CreateElement("responses")
             Dim ResponseNode As XmlNode = Nothing
@@ -243,7 +243,7 @@ Partial Public Class frmLMS
                 question = session.Question(i)
                 If Not IsValidPMQuestion(question) Then : Continue For : End If
 
-                ' mcq, xq and sa are set here and read by the answers block below. Both blocks
+                ' mcq, nrq and sa are set here and read by the answers block below. Both blocks
                 ' switch on the same type, and IsValidPMQuestion admits only these three types, so
                 ' the variable the answers block needs is always assigned for the current
                 ' question.
@@ -258,7 +258,7 @@ Partial Public Class frmLMS
                             PMQuestionType = "TF"
                         End If
                     Case TTQuestionType.Numeric
-                        xq = CType(question, NumericResponseQuestion)
+                        nrq = CType(question, NumericResponseQuestion)
                         PMQuestionType = "GR"
                     Case TTQuestionType.ShortAnswer
                         sa = CType(question, ShortAnswerQuestion)
@@ -336,9 +336,9 @@ Partial Public Class frmLMS
                         Next
                     Case TTQuestionType.Numeric
                         AnswerNode = AppendNode(AnswersRootNode, "answer")
-                        AppendNode(AnswerNode, "answerNumber", xq.AcceptableValue.ToString())
+                        AppendNode(AnswerNode, "answerNumber", nrq.AcceptableValue.ToString())
                         AppendNode(AnswerNode, "answerType", "numeric")
-                        AppendNode(AnswerNode, "correctValue", xq.ScoringInfo.Correct.ToString())
+                        AppendNode(AnswerNode, "correctValue", nrq.ScoringInfo.Correct.ToString())
                     Case TTQuestionType.ShortAnswer
                         AnswerNode = AppendNode(AnswersRootNode, "answer")
                         ' IsValidPMQuestion allows exactly one keyword and requires it to be
@@ -349,17 +349,17 @@ Partial Public Class frmLMS
                 End Select
 
                 Dim response As TTResponse = Nothing
-                For Each pp As TTParticipant In session.Participants
+                For Each participant As TTParticipant In session.Participants
                     ' This is the same filter as IsValidPMParticipant, so every response written
                     ' belongs to a student listed under students.
-                    If pp.ResponseCount < 1 OrElse String.IsNullOrEmpty(pp.Userinfo) OrElse String.IsNullOrEmpty(pp.Header("lmsid")) Then : Continue For : End If
+                    If participant.ResponseCount < 1 OrElse String.IsNullOrEmpty(participant.Userinfo) OrElse String.IsNullOrEmpty(participant.Header("lmsid")) Then : Continue For : End If
                     ' Responses are keyed by assigned device. Participants with no response to
                     ' this question are skipped.
-                    response = question.Base.Responses(pp.AssignedDeviceID)
+                    response = question.Base.Responses(participant.AssignedDeviceID)
                     If IsNothing(response) Then : Continue For : End If
 
                     ResponseNode = AppendNode(ResponsesNode, "response")
-                    AppendNode(ResponseNode, "responseStudentCode", pp.Userinfo)
+                    AppendNode(ResponseNode, "responseStudentCode", participant.Userinfo)
                     AppendNode(ResponseNode, "responseQuestionNumber", (question.Base.Index + 1).ToString())
                     AppendNode(ResponseNode, "pointsEarned", response.Points.ToString())
                     ' Only the first value of the response's answers is sent.
@@ -370,13 +370,13 @@ Partial Public Class frmLMS
             'Create students node
             Dim studentsRootNode As XmlNode = AppendNode(DocRootNode, "students")
             Dim studentNode As XmlNode = Nothing
-            For Each par As TTParticipant In session.Participants
-                If Not IsValidPMParticipant(par) Then : Continue For : End If
+            For Each participant As TTParticipant In session.Participants
+                If Not IsValidPMParticipant(participant) Then : Continue For : End If
                 studentNode = AppendNode(studentsRootNode, "student")
-                AppendNode(studentNode, "PMStudentId", par.Header("lmsid"))
-                AppendNode(studentNode, "studentCode", par.Userinfo)
-                AppendNode(studentNode, "firstName", par.FirstName)
-                AppendNode(studentNode, "lastName", par.LastName)
+                AppendNode(studentNode, "PMStudentId", participant.Header("lmsid"))
+                AppendNode(studentNode, "studentCode", participant.Userinfo)
+                AppendNode(studentNode, "firstName", participant.FirstName)
+                AppendNode(studentNode, "lastName", participant.LastName)
             Next
 
             ' The responses element was created detached at the start and is attached only here.
@@ -588,11 +588,11 @@ Partial Public Class frmLMS
 
                 ' Course totals come from CalculatePoints: the first column is the user id, the
                 ' last column is the score, and maxscore uses _maxpoints.
-                Dim dsTemp As New DataSet
+                Dim dsPoints As New DataSet
                 Dim User As String
-                dsTemp = CalculatePoints(SessionItem)
-                Dim rows As Integer = dsTemp.Tables(0).Rows.Count
-                Dim cols As Integer = dsTemp.Tables(0).Columns.Count
+                dsPoints = CalculatePoints(SessionItem)
+                Dim rows As Integer = dsPoints.Tables(0).Rows.Count
+                Dim cols As Integer = dsPoints.Tables(0).Columns.Count
 
                 sbData = "<ExportData>"
                 sbData &= "<courseId>" & Trim(Data(0)) & "</courseId>"
@@ -605,8 +605,8 @@ Partial Public Class frmLMS
 
                 For iUser As Integer = 0 To rows - 1
 
-                    User = dsTemp.Tables(0).Rows(iUser).Item(0).ToString
-                    sbData = sbData & "<participant userid=""" & System.Security.SecurityElement.Escape(User) & """ score=""" & dsTemp.Tables(0).Rows(iUser).Item(cols - 1) & """></participant>"
+                    User = dsPoints.Tables(0).Rows(iUser).Item(0).ToString
+                    sbData = sbData & "<participant userid=""" & System.Security.SecurityElement.Escape(User) & """ score=""" & dsPoints.Tables(0).Rows(iUser).Item(cols - 1) & """></participant>"
 
                 Next
 

@@ -391,14 +391,14 @@ Partial Public Class frmLMS
     ''' original input is returned unchanged.
     ''' </summary>
     Private Function GetPListNameFromFilename(sFilename As String) As String
-        Dim sTemp As String = sFilename
+        Dim sName As String = sFilename
         Try
-            sTemp = sTemp.Substring(sTemp.LastIndexOf("\") + 1)
-            sTemp = sTemp.Remove(sTemp.LastIndexOf("."))
+            sName = sName.Substring(sName.LastIndexOf("\") + 1)
+            sName = sName.Remove(sName.LastIndexOf("."))
         Catch
             Return sFilename
         End Try
-        Return sTemp
+        Return sName
     End Function
 
     ''' <summary>

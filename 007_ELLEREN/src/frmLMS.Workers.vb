@@ -197,11 +197,11 @@ Partial Public Class frmLMS
 									strm = res.GetResponseStream()
 									Dim result As String = New IO.StreamReader(strm).ReadToEnd
 									Dim ser As New JavaScriptSerializer
-									Dim myobj As ReturnData = ser.Deserialize(Of ReturnData)(result)
+									Dim authData As ReturnData = ser.Deserialize(Of ReturnData)(result)
 
-									If myobj IsNot Nothing Then
-										oDescriptor.UserName = myobj.user("id").ToString
-										oDescriptor.Password = myobj.access_token.ToString
+									If authData IsNot Nothing Then
+										oDescriptor.UserName = authData.user("id").ToString
+										oDescriptor.Password = authData.access_token.ToString
 										Me.Invoke(New DelegateAfterAuthentication(AddressOf Afterauthentication))
 									Else
 										loadImage.Visible = False

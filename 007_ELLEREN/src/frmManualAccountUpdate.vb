@@ -85,12 +85,12 @@ Public Class frmManualAccountUpdate
 
     Private Sub btnUpdate_Click(sender As System.Object, e As System.EventArgs) Handles btnUpdate.Click
         ' Working on a copy leaves the master list untouched if the lookup fails or finds nobody.
-        Dim tempList As TTParticipantList = _course.MasterList.MakeCopy(False)
+        Dim listCopy As TTParticipantList = _course.MasterList.MakeCopy(False)
 
         lblError.Visible = False
-        If UpdateLMSParticipantWithRegServerInfo(tempList, txtUrl.Text) Then
+        If UpdateLMSParticipantWithRegServerInfo(listCopy, txtUrl.Text) Then
             Dim count As Integer = 0
-            count = _course.UpdateParticipantListFromLockedLMS(tempList)
+            count = _course.UpdateParticipantListFromLockedLMS(listCopy)
 
             If count = 0 Then
                 CYVIRO.TTMsgBox.ShowForm(Language.DisplayString(My.Resources.Localization.Update_Participant_Success, count), MsgBoxStyle.OkOnly, My.Resources.Localization.UpdateCompleted)

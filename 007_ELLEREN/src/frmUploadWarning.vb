@@ -87,14 +87,14 @@ Friend Class frmUploadWarning
     End Sub
 
     Private Function GetStringArray(items As ListBox.ObjectCollection) As List(Of String)
-        Dim sa As New List(Of String)
+        Dim lines As New List(Of String)
 
         For Each item In items
             ' Items hold the DisplayName strings added in the constructor.
-            sa.Add(item)
+            lines.Add(item)
         Next
 
-        Return sa
+        Return lines
     End Function
 
     Private Sub ClipboardCopy()

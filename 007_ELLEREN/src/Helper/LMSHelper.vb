@@ -86,22 +86,22 @@ Namespace Helper
         ''' <param name="SessionName">The Session name.</param>
         Public Sub SaveExportSessionInfo(ByVal CourseName As String, ByVal SessionName As String)
             ' Each call overwrites TTPSessions.xml. A Nothing encoding writes UTF-8.
-            Dim xTw1 As New Xml.XmlTextWriter(GetXMlPathforUserInfo("TTPSessions.xml"), Nothing)
-            xTw1.WriteStartDocument()
-            xTw1.WriteComment("Xml file for Saving the Information while exporting session to the LMS")
-            xTw1.WriteStartElement("TP_LMS")
-            xTw1.WriteStartElement("", "Session_Info", "")
-            xTw1.WriteStartElement("Session_Settings", "")
-            xTw1.WriteStartElement("CourseName", "")
-            xTw1.WriteString(CourseName)
-            xTw1.WriteEndElement()
-            xTw1.WriteStartElement("SessionName", "")
-            xTw1.WriteString(SessionName)
-            xTw1.WriteEndElement()
+            Dim xmlWriter As New Xml.XmlTextWriter(GetXMlPathforUserInfo("TTPSessions.xml"), Nothing)
+            xmlWriter.WriteStartDocument()
+            xmlWriter.WriteComment("Xml file for Saving the Information while exporting session to the LMS")
+            xmlWriter.WriteStartElement("TP_LMS")
+            xmlWriter.WriteStartElement("", "Session_Info", "")
+            xmlWriter.WriteStartElement("Session_Settings", "")
+            xmlWriter.WriteStartElement("CourseName", "")
+            xmlWriter.WriteString(CourseName)
+            xmlWriter.WriteEndElement()
+            xmlWriter.WriteStartElement("SessionName", "")
+            xmlWriter.WriteString(SessionName)
+            xmlWriter.WriteEndElement()
             ' This closes the three elements still open (Session_Settings, Session_Info and
             ' TP_LMS). getsessionsvalue reads back exactly this layout.
-            xTw1.WriteEndDocument()
-            xTw1.Close()
+            xmlWriter.WriteEndDocument()
+            xmlWriter.Close()
         End Sub
 
         ''' <summary>
