@@ -109,9 +109,9 @@ Partial Public Class frmMainAnyWhere
         btnTimer.Enabled = False
 
         'set up menu rendering
-        Dim rndr As New CYVIRO.TPMenuRenderer
-        mnuMain.Renderer = rndr
-        mnuStartPollingContainer.Renderer = rndr
+        Dim menuRenderer As New CYVIRO.TPMenuRenderer
+        mnuMain.Renderer = menuRenderer
+        mnuStartPollingContainer.Renderer = menuRenderer
 
         'display connection information
         If _ShowbarInfoEnabled Then

@@ -59,9 +59,9 @@ Partial Public Class frmMainAnyWhere
         titleFont.Dispose()
 
         ' Form Rectangle
-        Dim lgb As New Drawing2D.LinearGradientBrush(New Point(recForm.X, recForm.Y), New Point(recForm.X, recForm.Y + recForm.Height), Color.FromArgb(215, 217, 215), Color.FromArgb(180, 180, 180))
-        e.Graphics.FillRectangle(lgb, recForm)
-        lgb.Dispose()
+        Dim formBrush As New Drawing2D.LinearGradientBrush(New Point(recForm.X, recForm.Y), New Point(recForm.X, recForm.Y + recForm.Height), Color.FromArgb(215, 217, 215), Color.FromArgb(180, 180, 180))
+        e.Graphics.FillRectangle(formBrush, recForm)
+        formBrush.Dispose()
 
         ' The outline is drawn after the gradient fill so the fill does not cover it.
         Using outlinePen As New Pen(Color.FromArgb(136, 136, 136))

@@ -272,9 +272,9 @@ Partial Public Class frmResults
 
 			Dim nCounter3 As Integer
 			For nCounter3 = 0 To m - 1										' ** GATHER EXTREMES TO BUILD SAFETY BLANKETS
-				Dim sTestLabel1 As String = m_oAxisLabels(nCounter3)
+				Dim sAxisLabel As String = m_oAxisLabels(nCounter3)
 
-				nSizeOfLabel = e.Graphics.MeasureString(sTestLabel1, nFont)
+				nSizeOfLabel = e.Graphics.MeasureString(sAxisLabel, nFont)
 
 				If nSizeOfLabel.Width > nSizeOfLabelX Then
 					nSizeOfLabelX = nSizeOfLabel.Width

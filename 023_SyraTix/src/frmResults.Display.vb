@@ -623,7 +623,7 @@ Partial Public Class frmResults
         cboLink.Items.Add(oDefault)
         cboLink.DisplayMember = "Text"
         cboLink.ValueMember = "Question"
-        Dim oRet As MyComboItem
+        Dim oItem As MyComboItem
         Dim oDefaultToSelect As MyComboItem = Nothing
 
         For i As Integer = 0 To oQuestion.Base.Parent.QuestionCount - 1
@@ -639,13 +639,13 @@ Partial Public Class frmResults
                     If sLabel = "" Then
                         sLabel = oCurrentQuestion.EmptyQuestionText
                     End If
-                    oRet = New MyComboItem(sLabel, oCurrentQuestion)
-                    cboLink.Items.Add(oRet)
+                    oItem = New MyComboItem(sLabel, oCurrentQuestion)
+                    cboLink.Items.Add(oItem)
                     ' LastState still holds the previously shown question here, because UpdateData
                     ' records the new one only after this method returns. A saved link is
                     ' therefore restored only when the same question is loaded again.
                     If m_oQuestion Is LastState.oLastQuestion AndAlso oCurrentQuestion Is LastState.oLinkedQuestion Then
-                        oDefaultToSelect = oRet
+                        oDefaultToSelect = oItem
                     End If
                 End If
             End If

@@ -223,13 +223,13 @@ Partial Public Class frmResults
             ' The first rotated label would start left of the origin. Spacing is recomputed from
             ' the overshoot and floored at 0, and the width freed is moved into the origin's x.
             If oZeroP.X + dSpacing + dBar_Spacing < 0 And dBar_Spacing > 0 Then
-                Dim dTempBar As Double = dBar_Spacing
+                Dim dOldBar_Spacing As Double = dBar_Spacing
                 dBar_Spacing = ((iWidth - (dZ * 2 * dBar_Width)) + dSpacing + dBar_Spacing) / (dZ * 2)
                 If dBar_Spacing < 0 Then dBar_Spacing = 0 'Shouldn't have a negative space between bars
 
                 'calculate new width of box
-                iWidth = iWidth - (dZ * 2) * (dTempBar - dBar_Spacing)
-                oZeroP.X = oZeroP.X + (dZ * 2) * (dTempBar - dBar_Spacing)
+                iWidth = iWidth - (dZ * 2) * (dOldBar_Spacing - dBar_Spacing)
+                oZeroP.X = oZeroP.X + (dZ * 2) * (dOldBar_Spacing - dBar_Spacing)
             End If
 
             ' If moving the origin was not enough, labels are narrowed further until they start at
@@ -355,16 +355,16 @@ Partial Public Class frmResults
 
         End If
 
-        Dim hi As Integer
+        Dim iExtraCategories As Integer
         If dZ > 1 Then
-            hi = dZ - 1
+            iExtraCategories = dZ - 1
         Else
-            hi = 0
+            iExtraCategories = 0
         End If
 
         ' This equals 2 * dZ * (bar + spacing) for any dZ of 1 or more. Example: 4 categories, 80
         ' bars, 20 spacing gives 640 + 40 + 120 = 800.
-        Dim iGridWidth As Double = dBar_Width * 2 * dZ + dBar_Spacing * 2 + (hi * 2) * dBar_Spacing
+        Dim iGridWidth As Double = dBar_Width * 2 * dZ + dBar_Spacing * 2 + (iExtraCategories * 2) * dBar_Spacing
         If bTopIsDataValue Then
             iHeight = iHeight - Math.Abs(yTranslationForAngle(fX, dBar_Width2) + 2)
         Else
@@ -508,15 +508,15 @@ Partial Public Class frmResults
                 oZeroP.Y = oZeroP.Y - oFirstPoint.Y
             End If
 
-            Dim oDrawFormat3 As System.Drawing.StringFormat
+            Dim oLabelFormat As System.Drawing.StringFormat
             If common.m_bRightToLeft Then
-                oDrawFormat3 = New System.Drawing.StringFormat(StringFormatFlags.DirectionRightToLeft)
-                oDrawFormat3.Alignment = StringAlignment.Far
-                oDrawFormat3.LineAlignment = StringAlignment.Near
+                oLabelFormat = New System.Drawing.StringFormat(StringFormatFlags.DirectionRightToLeft)
+                oLabelFormat.Alignment = StringAlignment.Far
+                oLabelFormat.LineAlignment = StringAlignment.Near
             Else
-                oDrawFormat3 = New System.Drawing.StringFormat(StringFormatFlags.NoWrap)
-                oDrawFormat3.Alignment = StringAlignment.Far
-                oDrawFormat3.LineAlignment = StringAlignment.Near
+                oLabelFormat = New System.Drawing.StringFormat(StringFormatFlags.NoWrap)
+                oLabelFormat.Alignment = StringAlignment.Far
+                oLabelFormat.LineAlignment = StringAlignment.Near
             End If
 
             If bTopIsDataValue Then
@@ -528,7 +528,7 @@ Partial Public Class frmResults
                         oGraphPath.Reset()
                         sfRotation.Reset()
                         Dim oRect As New RectangleF(Me.pnlChart.Width - (oZeroP.X + i * 2 * dBar_Width + i * 2 * dBar_Spacing + dBar_Spacing + dSpacing + dXLabel_Space), oZeroP.Y + oFirstPoint.Y, dLabel_Width, dLabel_Height)
-                        oGraphPath.AddString(m_oAxisLabels(i), oLabelFont.FontFamily, oLabelFont.Style, oLabelFont.Size, oRect, oDrawFormat3)
+                        oGraphPath.AddString(m_oAxisLabels(i), oLabelFont.FontFamily, oLabelFont.Style, oLabelFont.Size, oRect, oLabelFormat)
                         ' Right-to-left labels turn +45 degrees around their anchor, and
                         ' left-to-right labels turn -45 degrees.
                         sfRotation.RotateAt(45, New Point(Me.pnlChart.Width - (oZeroP.X + i * 2 * dBar_Width + i * 2 * dBar_Spacing + dBar_Spacing + dSpacing + dXLabel_Space), oZeroP.Y + oFirstPoint.Y))
@@ -540,7 +540,7 @@ Partial Public Class frmResults
                         oGraphPath.Reset()
                         sfRotation.Reset()
                         Dim oRect As New RectangleF(oZeroP.X + i * 2 * dBar_Width + i * 2 * dBar_Spacing + dBar_Spacing + dSpacing + dXLabel_Space, oZeroP.Y, dLabel_Width, dLabel_Height)
-                        oGraphPath.AddString(m_oAxisLabels(i), oLabelFont.FontFamily, oLabelFont.Style, oLabelFont.Size, oRect, oDrawFormat3)
+                        oGraphPath.AddString(m_oAxisLabels(i), oLabelFont.FontFamily, oLabelFont.Style, oLabelFont.Size, oRect, oLabelFormat)
                         sfRotation.RotateAt(-45, New Point(oZeroP.X + i * 2 * dBar_Width + i * 2 * dBar_Spacing + dBar_Spacing + dSpacing + dXLabel_Space, oZeroP.Y))
                         oGraphPath.Transform(sfRotation)
                         e.Graphics.FillPath(Brushes.Black, oGraphPath)
@@ -555,7 +555,7 @@ Partial Public Class frmResults
 
                         ' Without the TH style, labels get half the padded height.
                         Dim oRect As New RectangleF(Me.pnlChart.Width - (oZeroP.X + i * 2 * dBar_Width + i * 2 * dBar_Spacing + dBar_Spacing + dSpacing + dXLabel_Space), oZeroP.Y + oFirstPoint.Y, dLabel_Width, dLabel_Height / 2)
-                        oGraphPath.AddString(m_oAxisLabels(i), oLabelFont.FontFamily, oLabelFont.Style, oLabelFont.Size, oRect, oDrawFormat3)
+                        oGraphPath.AddString(m_oAxisLabels(i), oLabelFont.FontFamily, oLabelFont.Style, oLabelFont.Size, oRect, oLabelFormat)
                         sfRotation.RotateAt(45, New Point(Me.pnlChart.Width - (oZeroP.X + i * 2 * dBar_Width + i * 2 * dBar_Spacing + dBar_Spacing + dSpacing + dXLabel_Space), oZeroP.Y + oFirstPoint.Y))
                         oGraphPath.Transform(sfRotation)
                         e.Graphics.FillPath(Brushes.Black, oGraphPath)
@@ -565,7 +565,7 @@ Partial Public Class frmResults
                         oGraphPath.Reset()
                         sfRotation.Reset()
                         Dim oRect As New RectangleF(oZeroP.X + i * 2 * dBar_Width + i * 2 * dBar_Spacing + dBar_Spacing + dSpacing + dXLabel_Space, oZeroP.Y, dLabel_Width, dLabel_Height / 2)
-                        oGraphPath.AddString(m_oAxisLabels(i), oLabelFont.FontFamily, oLabelFont.Style, oLabelFont.Size, oRect, oDrawFormat3)
+                        oGraphPath.AddString(m_oAxisLabels(i), oLabelFont.FontFamily, oLabelFont.Style, oLabelFont.Size, oRect, oLabelFormat)
                         sfRotation.RotateAt(-45, New Point(oZeroP.X + i * 2 * dBar_Width + i * 2 * dBar_Spacing + dBar_Spacing + dSpacing + dXLabel_Space, oZeroP.Y))
                         oGraphPath.Transform(sfRotation)
 
@@ -575,7 +575,7 @@ Partial Public Class frmResults
             End If
             oZeroP.Y = oZeroP.Y + oFirstPoint.Y
             sfRotation.Dispose()
-            oDrawFormat3.Dispose()
+            oLabelFormat.Dispose()
         End If
         ' Value labels sit one label height above the bar top.
         oZeroP.Y = oZeroP.Y - dValueLabel_Height

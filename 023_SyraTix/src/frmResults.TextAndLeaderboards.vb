@@ -332,7 +332,7 @@ Partial Public Class frmResults
         Dim i As Integer
         Dim iteration As Integer = 0
 
-        Dim p_objResponse As TTResponse = Nothing
+        Dim oResponse As TTResponse = Nothing
         ' Records use of this view in the session analytics.
         Turning.Repository.Analytics.PollingSession.used_participant_leaderboard = True
         ' get Participant list
@@ -391,9 +391,9 @@ Partial Public Class frmResults
                                     ' participant's response to the current question, looked up by
                                     ' device ID. A participant with no response leaves the text
                                     ' empty.
-                                    p_objResponse = AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.Responses(lst(iteration).AssignedDeviceID)
-                                    If Not IsNothing(p_objResponse) Then
-                                        lblLeader.Text = p_objResponse.Points.ToString("#.##")
+                                    oResponse = AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.Responses(lst(iteration).AssignedDeviceID)
+                                    If Not IsNothing(oResponse) Then
+                                        lblLeader.Text = oResponse.Points.ToString("#.##")
                                     End If
                             End Select
                             ' "#.##" formats zero as an empty string, and a missing response also
@@ -477,9 +477,9 @@ Partial Public Class frmResults
                                 Case iTTTPAWSettings.TTScoreCalculation.SESSION
                                     lblLeader.Text = lst(iteration).TotalPoints.ToString("#.##")
                                 Case iTTTPAWSettings.TTScoreCalculation.LAST_QUESTION
-                                    p_objResponse = AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.Responses(lst(iteration).AssignedDeviceID)
-                                    If Not IsNothing(p_objResponse) Then
-                                        lblLeader.Text = p_objResponse.Points.ToString("#.##")
+                                    oResponse = AnyWhereControllerModule.AnywhereObject.CurrentSession.CurrentQuestion.Responses(lst(iteration).AssignedDeviceID)
+                                    If Not IsNothing(oResponse) Then
+                                        lblLeader.Text = oResponse.Points.ToString("#.##")
                                     End If
                             End Select
                             If lblLeader.Text Is String.Empty Then lblLeader.Text = 0

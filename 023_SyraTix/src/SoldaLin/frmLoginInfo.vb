@@ -295,11 +295,11 @@ Public Class frmLoginInfo
         ' sizes are pinned first, because they would otherwise block the new size.
         If finalSizeY <> Me.Height Then
             If bDocked Then
-                Dim tmpsize As Size = Me.Size
-                tmpsize.Height = finalSizeY
-                Me.MaximumSize = tmpsize
-                Me.MinimumSize = tmpsize
-                Me.Size = tmpsize
+                Dim dockedSize As Size = Me.Size
+                dockedSize.Height = finalSizeY
+                Me.MaximumSize = dockedSize
+                Me.MinimumSize = dockedSize
+                Me.Size = dockedSize
             Else
                 Me.Height = finalSizeY
             End If
