@@ -664,7 +664,7 @@ Partial Public Class frmResults
 						For nCounter3 = 0 To m - 1
 							lpDPATH.Reset()                                                                 ' ** RESET PATH SO THAT IT DOES NOT RUN AMOK
 							xForm.Reset()                                                                   ' ** RESET FORM SO THAT IT DOES NOT RUN AMOK
-							rect = New RectangleF(CSng(pnlChart.Width - (pStart.X - (nBarWidth * 0.5) + (nCounter3 * nBarWidth) + (nCounter3 * 2) * nXSpacing + nXSpacing + nExtrapolatedBarWidth + nStaggeredHorizontalSpacing)), CSng(pStart.Y + oStartBarBase.Y), CSng(nSizeOfLabelX), CSng(nSizeOfLabelY / 2))   ' *** MM-146, TICKETS-45 - CHANGE APPLIED TO WORD DOC LABEL, MAY PARALLEL IN POWER POINT CONTROL
+							rect = New RectangleF(CSng(pnlChart.Width - (pStart.X - (nBarWidth * 0.5) + (nCounter3 * nBarWidth) + (nCounter3 * 2) * nXSpacing + nXSpacing + nExtrapolatedBarWidth + nStaggeredHorizontalSpacing)), CSng(pStart.Y + oStartBarBase.Y), CSng(nSizeOfLabelX), CSng(nSizeOfLabelY / 2))   ' *** CHANGE APPLIED TO WORD DOC LABEL, MAY PARALLEL IN POWER POINT CONTROL
 							lpDPATH.AddString(m_oAxisLabels(nCounter3), nFont.FontFamily, nFont.Style, nFont.Size, rect, nvSEngine)
 							xForm.RotateAt(45, New Point(CInt(pnlChart.Width - (pStart.X - (nBarWidth * 0.5) + (nCounter3 * nBarWidth) + (nCounter3 * 2) * nXSpacing + nXSpacing + nExtrapolatedBarWidth + nStaggeredHorizontalSpacing)), pStart.Y + oStartBarBase.Y))
 							lpDPATH.Transform(xForm)
@@ -674,7 +674,7 @@ Partial Public Class frmResults
 						For nCounter3 = 0 To m - 1
 							lpDPATH.Reset()                                                                 ' ** RESET PATH SO THAT IT DOES NOT RUN AMOK
 							xForm.Reset()                                                                   ' ** RESET FORM SO THAT IT DOES NOT RUN AMOK
-							rect = New RectangleF(CSng(pStart.X - (nBarWidth * 0.5) + (nCounter3 * nBarWidth) + ((nCounter3 * 2) * nXSpacing) + nXSpacing + nExtrapolatedBarWidth + nStaggeredHorizontalSpacing), CSng(pStart.Y), CSng(nSizeOfLabelX), CSng(nSizeOfLabelY / 2))    ' *** MM-146, TICKETS-45 - CHANGE APPLIED TO WORD DOC LABEL, MAY PARALLEL IN POWER POINT CONTROL
+							rect = New RectangleF(CSng(pStart.X - (nBarWidth * 0.5) + (nCounter3 * nBarWidth) + ((nCounter3 * 2) * nXSpacing) + nXSpacing + nExtrapolatedBarWidth + nStaggeredHorizontalSpacing), CSng(pStart.Y), CSng(nSizeOfLabelX), CSng(nSizeOfLabelY / 2))    ' *** CHANGE APPLIED TO WORD DOC LABEL, MAY PARALLEL IN POWER POINT CONTROL
 							lpDPATH.AddString(m_oAxisLabels(nCounter3), nFont.FontFamily, nFont.Style, nFont.Size, rect, nvSEngine)
 							xForm.RotateAt(-45, New Point(CInt(pStart.X - (nBarWidth * 0.5) + (nCounter3 * nBarWidth) + (nCounter3 * 2) * nXSpacing + nXSpacing + nExtrapolatedBarWidth + nStaggeredHorizontalSpacing), pStart.Y))
 							lpDPATH.Transform(xForm)
