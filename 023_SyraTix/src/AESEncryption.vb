@@ -86,7 +86,7 @@ Friend Class AESEncryption
         ' bytes gives New Byte(31), which holds 32.
         Dim result As Byte() = New [Byte](CInt(memStream.Length - 1)) {}
 
-        memStream.Read(result, 0, CInt(result.Length))
+        memStream.Read(result, 0, result.Length)
 
         memStream.Close()
         cryptStream.Close()

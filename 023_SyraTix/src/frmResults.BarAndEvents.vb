@@ -54,7 +54,7 @@ Partial Public Class frmResults
                         oFrontTopRight = New Point(pnlChart.Width - oOrigin.X, CInt(oOrigin.Y + dHeight))
                     End If
                 ElseIf bFlip Then
-                    oFrontBottomLeft = New Point(pnlChart.Width - (oOrigin.X + CInt(Me.Width)), oOrigin.Y)
+                    oFrontBottomLeft = New Point(pnlChart.Width - (oOrigin.X + Me.Width), oOrigin.Y)
                 End If
                 'Z-Array (draw any outline etc...
                 Dim oFrontGradient As Drawing2D.LinearGradientBrush
@@ -109,7 +109,7 @@ Partial Public Class frmResults
                         oFrontTopLeft = New Point(oOrigin.X, CInt(oOrigin.Y + dHeight))
                     End If
                 ElseIf bFlip Then
-                    oFrontBottomRight = New Point(oOrigin.X + CInt(Me.Width), oOrigin.Y)
+                    oFrontBottomRight = New Point(oOrigin.X + Me.Width, oOrigin.Y)
                 End If
                 'Z-Array (draw any outline etc...
                 Dim oFrontGradient As Drawing2D.LinearGradientBrush
@@ -310,7 +310,7 @@ Partial Public Class frmResults
     Private Sub frmResults_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Full user painting with double buffering avoids flicker, since every resize triggers a
         ' full repaint.
-        Me.SetStyle(CType(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.DoubleBuffer, ControlStyles), True)
+        Me.SetStyle(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.DoubleBuffer, True)
         SetFormDimensions()
 
         DrawText()

@@ -245,10 +245,10 @@ Partial Public Class frmResults
 			' from nStopX and m.
 			If nBarWidth = 0 Then
 				If bStacked = True Then
-					nBarWidth = CDbl((nStopX * 0.85) / m)
-					nBarWidth = CDbl(nBarWidth - (nBarWidth / ((1 + nPercentageRatio) / nPercentageRatio)))
+					nBarWidth = (nStopX * 0.85) / m
+					nBarWidth = nBarWidth - (nBarWidth / ((1 + nPercentageRatio) / nPercentageRatio))
 				Else
-					nBarWidth = CDbl((nStopX * 0.8) / m)
+					nBarWidth = (nStopX * 0.8) / m
 				End If
 
 				' This caps a bar at 15% of the primary screen working width, so a few bars on
@@ -259,15 +259,15 @@ Partial Public Class frmResults
 			End If
 
 			If bStacked Then
-				nBarDepth = CDbl(nBarWidth * nPercentageRatio)
-				nStopX = CDbl(nStopX - (Abs(TranslatePoint(oZeroPoint, nBarDisplacement, nBarDepth).X) - 2))
+				nBarDepth = nBarWidth * nPercentageRatio
+				nStopX = nStopX - (Abs(TranslatePoint(oZeroPoint, nBarDisplacement, nBarDepth).X) - 2)
 			End If
 
 			If Not m * nBarWidth > nStopX Then								' ** IF THE NUMBER OF BARS EXCEEDS THE WIDTH OF THE CONTRIL PANEL ...
 				' Half the spare width goes on each side of each bar. Example: nStopX 770, m 4
 				' and nBarWidth 150 give (770 - 600) / 8 = 21.25. When the bars do not fit,
 				' nXSpacing stays 0 and the bars touch.
-				nXSpacing = CDbl((nStopX - (m * nBarWidth)) / (m * 2))
+				nXSpacing = (nStopX - (m * nBarWidth)) / (m * 2)
 			End If
 
 			Dim nCounter3 As Integer
@@ -339,7 +339,7 @@ Partial Public Class frmResults
 						nXSpacing = 0
 					End If
 
-					nStopX = CDbl(nStopX - ((m * 2) * (nTextGap - nXSpacing)))
+					nStopX = nStopX - ((m * 2) * (nTextGap - nXSpacing))
 					pStart.X = CInt(pStart.X + (m * 2) * (nTextGap - nXSpacing))
 				End If
 
@@ -444,7 +444,7 @@ Partial Public Class frmResults
 			nStopY -= 2 * Abs(nTestTextHeight)
 			' This centres the value text over the bar face plus its depth offset. The
 			' per-format nudges below are fixed pixel corrections.
-			nTextOffset = CDbl((nBarWidth + xTranslationForAngle(nBarDisplacement, nBarDepth)) / 2 - nMaxTextWidth / 2)
+			nTextOffset = (nBarWidth + xTranslationForAngle(nBarDisplacement, nBarDepth)) / 2 - nMaxTextWidth / 2
 
 			If bStacked = True Then
 				Select Case m_Settings.AWChartValueFormat
@@ -485,7 +485,7 @@ Partial Public Class frmResults
 			' Total floor length is m bars plus two nXSpacing per bar, that is m * (nBarWidth
 			' + 2 * nXSpacing). Example: 4 bars of 150 with spacing 21.25 give 600 + 42.5 +
 			' 127.5 = 770.
-			nBarSeparation = CDbl((nBarWidth * m) + (nXSpacing * 2) + (nAdditionalBuffer * 2 * nXSpacing))
+			nBarSeparation = (nBarWidth * m) + (nXSpacing * 2) + (nAdditionalBuffer * 2 * nXSpacing)
 
 			If bStacked Then
 				nStopY -= Abs(yTranslationForAngle(nBarDisplacement, nBarDepth) + 2)
@@ -590,13 +590,13 @@ Partial Public Class frmResults
 
 			If bFlip Then
 				If bStacked Then
-					nStopY = CDbl(nStopY - Abs(yTranslationForAngle(nBarDisplacement, nBarDepth)) + 2)
+					nStopY = nStopY - Abs(yTranslationForAngle(nBarDisplacement, nBarDepth)) + 2
 				Else
-					nStopY = CDbl(nStopY + 2)
+					nStopY = nStopY + 2
 				End If
 			Else
 				If bStacked Then
-					nStopY = CDbl(nStopY + Abs(yTranslationForAngle(nBarDisplacement, nBarDepth)) + 2)
+					nStopY = nStopY + Abs(yTranslationForAngle(nBarDisplacement, nBarDepth)) + 2
 				Else
 					nStopY += 2
 				End If
