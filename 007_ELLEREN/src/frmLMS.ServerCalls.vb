@@ -132,17 +132,17 @@ Partial Public Class frmLMS
         Return JsonConvert.SerializeObject(gradesdata)
     End Function
 
-    Private Sub EnableDisableControlsWhilelogin(ByVal sval As Boolean)
-        ' Connect is disabled whichever way sval goes.
+    Private Sub EnableDisableControlsWhilelogin(ByVal enable As Boolean)
+        ' Connect is disabled whichever way enable goes.
         btnConnect.Enabled = False
-        btnCancel.Enabled = sval
-        txtServerName.Enabled = sval
-        txtUname.Enabled = sval
-        txtPwd.Enabled = sval
-        cboLMS.Enabled = sval
-        chkRemInfo.Enabled = sval
+        btnCancel.Enabled = enable
+        txtServerName.Enabled = enable
+        txtUname.Enabled = enable
+        txtPwd.Enabled = enable
+        cboLMS.Enabled = enable
+        chkRemInfo.Enabled = enable
         ' The institution list is disabled only when the other controls are re-enabled.
-        If sval = True Then
+        If enable = True Then
             cboInstitution.Enabled = False
         End If
     End Sub
@@ -295,10 +295,10 @@ Partial Public Class frmLMS
 
     End Sub
 
-    Private Sub ExportControlsEnableDisable(ByVal sval As Boolean)
-        btnBackExportSession.Enabled = sval
-        btnExportSession.Enabled = sval
-        btnCancelExportSession.Enabled = sval
+    Private Sub ExportControlsEnableDisable(ByVal enable As Boolean)
+        btnBackExportSession.Enabled = enable
+        btnExportSession.Enabled = enable
+        btnCancelExportSession.Enabled = enable
     End Sub
 
     Private Function LoginToServer(ByVal descp As LMSDescriptor.LMSDescriptor) As Boolean
@@ -548,16 +548,16 @@ Partial Public Class frmLMS
         Return loginWorkerWRT.Result
     End Function
 
-    Private Sub EnableDisableControlsWhilelogin_WRT(ByVal sval As Boolean)
-        btnConnect.Enabled = sval
-        btnCancel.Enabled = sval
-        txtServerName.Enabled = sval
+    Private Sub EnableDisableControlsWhilelogin_WRT(ByVal enable As Boolean)
+        btnConnect.Enabled = enable
+        btnCancel.Enabled = enable
+        txtServerName.Enabled = enable
         ' Username and password stay disabled in both directions for WRT login.
         txtUname.Enabled = False
         txtPwd.Enabled = False
-        cboLMS.Enabled = sval
-        chkRemInfo.Enabled = sval
-        If sval = True Then
+        cboLMS.Enabled = enable
+        chkRemInfo.Enabled = enable
+        If enable = True Then
             cboInstitution.Enabled = False
         End If
     End Sub

@@ -259,17 +259,17 @@ Namespace LMS.Services.Angel
             responseDoc.LoadXml(Responsestring)
 
             Dim ParticipantsList As XmlNodeList = responseDoc.SelectNodes("/response/responsedata/participants/participant")
-            Dim u As New Lorvonia.TTSessionLibrary.TTParticipantList
-            u.Name = coursename
-            u.LMSSource = courseid
+            Dim participantList As New Lorvonia.TTSessionLibrary.TTParticipantList
+            participantList.Name = coursename
+            participantList.LMSSource = courseid
             ' Both dates are set to the import time.
-            u.CreationDate = Now()
-            u.ModifiedDate = Now()
+            participantList.CreationDate = Now()
+            participantList.ModifiedDate = Now()
 
             ' Header order is firstname, lastname, userid. The user id is stored in Userinfo.
-            u.AddHeader("firstname")
-            u.AddHeader("lastname")
-            u.AddHeader("userid")
+            participantList.AddHeader("firstname")
+            participantList.AddHeader("lastname")
+            participantList.AddHeader("userid")
 
             Dim value As String
             Dim userid As String
@@ -287,10 +287,10 @@ Namespace LMS.Services.Angel
                     LastName = participantElement.Attributes("lastName").Value
                     value = participantElement.Attributes("deviceId").Value
                     userid = participantElement.Attributes("userId").Value
-                    Dim t As Lorvonia.TTSessionLibrary.TTParticipant = u.AddParticipant
-                    t.FirstName = firstName
-                    t.LastName = LastName
-                    t.Userinfo = userid
+                    Dim participant As Lorvonia.TTSessionLibrary.TTParticipant = participantList.AddParticipant
+                    participant.FirstName = firstName
+                    participant.LastName = LastName
+                    participant.Userinfo = userid
 
                     ' deviceId holds a comma-separated list of device ids.
                     DeviceIDArray = Split(value, ",")
@@ -301,12 +301,12 @@ Namespace LMS.Services.Angel
                         ActiveListdeviceCount = 10
                     End If
                     For deviceIndex As Integer = 0 To ActiveListdeviceCount - 1
-                        t.Register(DeviceIDArray(deviceIndex))
+                        participant.Register(DeviceIDArray(deviceIndex))
                     Next
 
                 End If
             Next
-            Return u
+            Return participantList
         End Function
 
         Function GetParticipantString(ByVal host As String, ByVal username As String, ByVal password As String, ByVal courseid As String) As String

@@ -233,26 +233,26 @@ Partial Public Class D2LServiceAdapter
             Dim xnoColl As XmlNodeList = xmldoc.SelectNodes("/d2l/responsedata/participants/participant")
             If Not xnoColl Is Nothing Then
                 Dim xel As XmlElement
-                Dim sel As XmlElement
+                Dim detailsElement As XmlElement
             For Each xel In xnoColl
                 ' Only entries whose roletype contains STUDENT, in any case, are imported. Other
                 ' roles are skipped without error.
                 If UCase(xel.FirstChild.Attributes("roletype").Value).Contains("STUDENT") Then
-                    sel = xel.FirstChild
+                    detailsElement = xel.FirstChild
                     ' Name, device and email attributes come from the participant's first child,
                     ' but userid comes from the participant element itself. This block has no Try,
                     ' so an error while reading these reaches the caller as it is, not as an
                     ' LMSException.
-                    fname = sel.Attributes("firstname").InnerText
-                    lname = sel.Attributes("lastname").InnerText
-                    Dim devs As String = sel.Attributes("deviceId").InnerText
-                    Dim pEmail As String = sel.Attributes("email").Value
+                    fname = detailsElement.Attributes("firstname").InnerText
+                    lname = detailsElement.Attributes("lastname").InnerText
+                    Dim devs As String = detailsElement.Attributes("deviceId").InnerText
+                    Dim pEmail As String = detailsElement.Attributes("email").Value
 
                     userid = xel.Attributes("userid").Value
                     Dim userinfo As String
                     ' Username is optional and becomes an empty string when absent.
-                    If sel.HasAttribute("Username") Then
-                        userinfo = sel.Attributes("Username").InnerText
+                    If detailsElement.HasAttribute("Username") Then
+                        userinfo = detailsElement.Attributes("Username").InnerText
                     Else
                         userinfo = ""
                     End If
