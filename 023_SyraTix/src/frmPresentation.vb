@@ -285,18 +285,18 @@ Public Class frmPresentation
     Private Shared _currentZoomIndex As Integer = 7
     ' increase zoom
     Private Sub ZoomIn()
-        Dim t As Integer = _currentZoomIndex + 1
+        Dim iNewIndex As Integer = _currentZoomIndex + 1
         ' Clamped at the last step (1000), so repeated zoom-ins stay in range.
-        If t > _zoomIncrements.Length - 1 Then t = _zoomIncrements.Length - 1
-        _currentZoomIndex = t
+        If iNewIndex > _zoomIncrements.Length - 1 Then iNewIndex = _zoomIncrements.Length - 1
+        _currentZoomIndex = iNewIndex
         Zoom()
     End Sub
 
     Private Sub ZoomOut()
-        Dim t As Integer = _currentZoomIndex - 1
+        Dim iNewIndex As Integer = _currentZoomIndex - 1
         ' Clamped at the first step (10).
-        If t < 0 Then t = 0
-        _currentZoomIndex = t
+        If iNewIndex < 0 Then iNewIndex = 0
+        _currentZoomIndex = iNewIndex
         Zoom()
     End Sub
 

@@ -616,18 +616,18 @@ Partial Public Class frmResults
 					pStart.Y -= oStartBarBase.Y
 				End If
 
-				Dim nvSEngine As StringFormat
+				Dim oLabelFormat As StringFormat
 
 				' Only the left-to-right format sets NoWrap, so right-to-left labels may wrap
 				' inside their box.
 				If m_bRightToLeft Then
-					nvSEngine = New StringFormat(StringFormatFlags.DirectionRightToLeft)
-					nvSEngine.Alignment = StringAlignment.Far
-					nvSEngine.LineAlignment = StringAlignment.Near
+					oLabelFormat = New StringFormat(StringFormatFlags.DirectionRightToLeft)
+					oLabelFormat.Alignment = StringAlignment.Far
+					oLabelFormat.LineAlignment = StringAlignment.Near
 				Else
-					nvSEngine = New StringFormat(StringFormatFlags.NoWrap)
-					nvSEngine.Alignment = StringAlignment.Far
-					nvSEngine.LineAlignment = StringAlignment.Near
+					oLabelFormat = New StringFormat(StringFormatFlags.NoWrap)
+					oLabelFormat.Alignment = StringAlignment.Far
+					oLabelFormat.LineAlignment = StringAlignment.Near
 				End If
 
 				If bStacked Then
@@ -642,7 +642,7 @@ Partial Public Class frmResults
 							' anchor and left-to-right ones rotate -45. Flat charts give each
 							' label box half the label height.
 							rect = New RectangleF(CSng(pnlChart.Width - (pStart.X - (nBarWidth * 0.5) + (nCounter3 * nBarWidth) + (nCounter3 * 2) * nXSpacing + nXSpacing + nExtrapolatedBarWidth + nStaggeredHorizontalSpacing)), CSng(pStart.Y + oStartBarBase.Y), CSng(nSizeOfLabelX), CSng(nSizeOfLabelY))
-							lpDPATH.AddString(m_oAxisLabels(nCounter3), nFont.FontFamily, nFont.Style, nFont.Size, rect, nvSEngine)
+							lpDPATH.AddString(m_oAxisLabels(nCounter3), nFont.FontFamily, nFont.Style, nFont.Size, rect, oLabelFormat)
 							xForm.RotateAt(45, New Point(CInt(pnlChart.Width - (pStart.X - (nBarWidth * 0.5) + (nCounter3 * nBarWidth) + (nCounter3 * 2) * nXSpacing + nXSpacing + nExtrapolatedBarWidth + nStaggeredHorizontalSpacing)), pStart.Y + oStartBarBase.Y))
 							lpDPATH.Transform(xForm)
 							e.Graphics.FillPath(Brushes.Black, lpDPATH)
@@ -652,7 +652,7 @@ Partial Public Class frmResults
 							lpDPATH.Reset()                                                                 ' ** RESET PATH SO THAT IT DOES NOT RUN AMOK
 							xForm.Reset()                                                                   ' ** RESET FORM SO THAT IT DOES NOT RUN AMOK
 							rect = New RectangleF(CSng(pStart.X - (nBarWidth * 0.5) + (nCounter3 * nBarWidth) + ((nCounter3 * 2) * nXSpacing) + nXSpacing + nExtrapolatedBarWidth + nStaggeredHorizontalSpacing), CSng(pStart.Y), CSng(nSizeOfLabelX), CSng(nSizeOfLabelY))
-							lpDPATH.AddString(m_oAxisLabels(nCounter3), nFont.FontFamily, nFont.Style, nFont.Size, rect, nvSEngine)
+							lpDPATH.AddString(m_oAxisLabels(nCounter3), nFont.FontFamily, nFont.Style, nFont.Size, rect, oLabelFormat)
 							xForm.RotateAt(-45, New Point(CInt(pStart.X - (nBarWidth * 0.5) + (nCounter3 * nBarWidth) + (nCounter3 * 2) * nXSpacing + nXSpacing + nExtrapolatedBarWidth + nStaggeredHorizontalSpacing), pStart.Y))
 							lpDPATH.Transform(xForm)
 							e.Graphics.FillPath(Brushes.Black, lpDPATH)
@@ -665,7 +665,7 @@ Partial Public Class frmResults
 							lpDPATH.Reset()                                                                 ' ** RESET PATH SO THAT IT DOES NOT RUN AMOK
 							xForm.Reset()                                                                   ' ** RESET FORM SO THAT IT DOES NOT RUN AMOK
 							rect = New RectangleF(CSng(pnlChart.Width - (pStart.X - (nBarWidth * 0.5) + (nCounter3 * nBarWidth) + (nCounter3 * 2) * nXSpacing + nXSpacing + nExtrapolatedBarWidth + nStaggeredHorizontalSpacing)), CSng(pStart.Y + oStartBarBase.Y), CSng(nSizeOfLabelX), CSng(nSizeOfLabelY / 2))   ' *** CHANGE APPLIED TO WORD DOC LABEL, MAY PARALLEL IN POWER POINT CONTROL
-							lpDPATH.AddString(m_oAxisLabels(nCounter3), nFont.FontFamily, nFont.Style, nFont.Size, rect, nvSEngine)
+							lpDPATH.AddString(m_oAxisLabels(nCounter3), nFont.FontFamily, nFont.Style, nFont.Size, rect, oLabelFormat)
 							xForm.RotateAt(45, New Point(CInt(pnlChart.Width - (pStart.X - (nBarWidth * 0.5) + (nCounter3 * nBarWidth) + (nCounter3 * 2) * nXSpacing + nXSpacing + nExtrapolatedBarWidth + nStaggeredHorizontalSpacing)), pStart.Y + oStartBarBase.Y))
 							lpDPATH.Transform(xForm)
 							e.Graphics.FillPath(Brushes.Black, lpDPATH)
@@ -675,7 +675,7 @@ Partial Public Class frmResults
 							lpDPATH.Reset()                                                                 ' ** RESET PATH SO THAT IT DOES NOT RUN AMOK
 							xForm.Reset()                                                                   ' ** RESET FORM SO THAT IT DOES NOT RUN AMOK
 							rect = New RectangleF(CSng(pStart.X - (nBarWidth * 0.5) + (nCounter3 * nBarWidth) + ((nCounter3 * 2) * nXSpacing) + nXSpacing + nExtrapolatedBarWidth + nStaggeredHorizontalSpacing), CSng(pStart.Y), CSng(nSizeOfLabelX), CSng(nSizeOfLabelY / 2))    ' *** CHANGE APPLIED TO WORD DOC LABEL, MAY PARALLEL IN POWER POINT CONTROL
-							lpDPATH.AddString(m_oAxisLabels(nCounter3), nFont.FontFamily, nFont.Style, nFont.Size, rect, nvSEngine)
+							lpDPATH.AddString(m_oAxisLabels(nCounter3), nFont.FontFamily, nFont.Style, nFont.Size, rect, oLabelFormat)
 							xForm.RotateAt(-45, New Point(CInt(pStart.X - (nBarWidth * 0.5) + (nCounter3 * nBarWidth) + (nCounter3 * 2) * nXSpacing + nXSpacing + nExtrapolatedBarWidth + nStaggeredHorizontalSpacing), pStart.Y))
 							lpDPATH.Transform(xForm)
 							e.Graphics.FillPath(Brushes.Black, lpDPATH)
@@ -684,7 +684,7 @@ Partial Public Class frmResults
 				End If
 
 				xForm.Dispose()
-				nvSEngine.Dispose()
+				oLabelFormat.Dispose()
 				pStart.Y += oStartBarBase.Y
 			End If
 
