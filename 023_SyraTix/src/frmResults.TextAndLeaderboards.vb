@@ -361,7 +361,7 @@ Partial Public Class frmResults
 
         If Not lst Is Nothing Then
             ClearLeaderBoard()
-            For iteration = 0 To 19 '--Do 20 iterations
+            For iteration = 0 To kMaxLeaderboardTableItems - 1 '--Do 20 iterations
                 ' After ten rows the row index wraps to 0 and the column base moves to 4 for the
                 ' second block.
                 If r > 9 Then
@@ -566,7 +566,7 @@ Partial Public Class frmResults
         End If
 
         ClearLeaderBoard()
-        For iteration = 0 To 19
+        For iteration = 0 To kMaxLeaderboardTableItems - 1
             If r > 9 Then
                 r = 0
                 c = 4
