@@ -635,10 +635,10 @@ Partial Public Class frmMain
         Dim strUser As New String(" "c, 50)
         Dim longLen As Integer = 50
         count = Me.GetUserName(strUser, longLen)
-        Dim temp As String
+        Dim sUserName As String
         ' The name is cut at the first null character the API wrote into the 50-character buffer.
-        temp = strUser.Substring(0, strUser.IndexOf(Microsoft.VisualBasic.ChrW(0)))
-        GetUserName = temp
+        sUserName = strUser.Substring(0, strUser.IndexOf(Microsoft.VisualBasic.ChrW(0)))
+        GetUserName = sUserName
     End Function
 
 #End Region
