@@ -216,21 +216,21 @@ Friend Class FTDIReceiver
         FTData.Version = 2
         Dim Handle As Integer
         'Try to prevent a lock
-        Dim z As String = Space(64)
-        FTDIAccess.FT_Status = FTDIAccess.FT_GetDeviceString(Index, z, &H40000002)
+        Dim DeviceString As String = Space(64)
+        FTDIAccess.FT_Status = FTDIAccess.FT_GetDeviceString(Index, DeviceString, &H40000002)
         If FTDIAccess.FT_Status <> FTDIAccess.FT_OK Then
-            Dim ss As Integer = 0
-            While FTDIAccess.FT_Status <> FTDIAccess.FT_OK And ss < 5
+            Dim Retries As Integer = 0
+            While FTDIAccess.FT_Status <> FTDIAccess.FT_OK And Retries < 5
                 Thread.Sleep(100)
-                FTDIAccess.FT_Status = FTDIAccess.FT_GetDeviceString(Index, z, &H40000002)
-                ss = ss + 1
+                FTDIAccess.FT_Status = FTDIAccess.FT_GetDeviceString(Index, DeviceString, &H40000002)
+                Retries = Retries + 1
             End While
             If FTDIAccess.FT_Status <> FTDIAccess.FT_OK Then
                 bDisabled = True
                 Exit Sub
             End If
         End If
-        FTDIAccess.FT_Description = Left(z, InStr(1, z, Chr(0)) - 1)
+        FTDIAccess.FT_Description = Left(DeviceString, InStr(1, DeviceString, Chr(0)) - 1)
         FTDIAccess.FT_Status = FTDIAccess.FT_OpenByDescription(FTDIAccess.FT_Description, 2, Handle)
         If FTDIAccess.FT_Status <> FTDIAccess.FT_OK Then
             bDisabled = True
@@ -1253,37 +1253,37 @@ Done:
     End Function
 
     Private Sub PollThread()
-        Dim oM As Message
+        Dim oMessage As Message
         Dim TRArgs As NXTTestResponseEventArgs
         Do While _PollingOpen
             If Read() Then
                 While oMessages.Count > 0
-                    oM = oMessages.Dequeue
-                    Select Case oM.Type
+                    oMessage = oMessages.Dequeue
+                    Select Case oMessage.Type
                         Case ReturnType.KeyData
-                            RaiseEvent Response(Me, oM.ID, oM.Data)
+                            RaiseEvent Response(Me, oMessage.ID, oMessage.Data)
                         Case ReturnType.LegacyKeyData
-                            RaiseEvent Response(Me, oM.ID, oM.Data)
+                            RaiseEvent Response(Me, oMessage.ID, oMessage.Data)
                         Case ReturnType.AlphaData
-                            RaiseEvent Response(Me, oM.ID, CharacterSwap(oM.Data))
+                            RaiseEvent Response(Me, oMessage.ID, CharacterSwap(oMessage.Data))
                         Case ReturnType.MultiDigitData
-                            RaiseEvent MultiDigitResponse(Me, oM.ID, oM.Data)
+                            RaiseEvent MultiDigitResponse(Me, oMessage.ID, oMessage.Data)
                         Case ReturnType.QuestionData
-                            RaiseEvent Feedback(Me, oM.ID, CharacterSwap(oM.Data))
+                            RaiseEvent Feedback(Me, oMessage.ID, CharacterSwap(oMessage.Data))
                         Case ReturnType.UserData
-                            Dim aUserParts() As String = Split(CharacterSwap(oM.Data), vbTab)
-                            RaiseEvent UserData(Me, oM.ID, oM.ControlNumber, aUserParts(0), aUserParts(1), aUserParts(2))
+                            Dim aUserParts() As String = Split(CharacterSwap(oMessage.Data), vbTab)
+                            RaiseEvent UserData(Me, oMessage.ID, oMessage.ControlNumber, aUserParts(0), aUserParts(1), aUserParts(2))
                         Case ReturnType.SingleDigitTestData
-                            Dim aData() As String = Split(DeviceLanguage.BuildString(System.Text.Encoding.ASCII.GetBytes(oM.Data), DeviceLanguage.GetXRMap(""), 0, oM.Data.Length), vbTab)
-                            RaiseEvent TestData(Me, oM.ID, oM.ControlNumber, aData)
+                            Dim aData() As String = Split(DeviceLanguage.BuildString(System.Text.Encoding.ASCII.GetBytes(oMessage.Data), DeviceLanguage.GetXRMap(""), 0, oMessage.Data.Length), vbTab)
+                            RaiseEvent TestData(Me, oMessage.ID, oMessage.ControlNumber, aData)
                         Case ReturnType.PresentationData
-                            RaiseEvent PresentationData(Me, oM.ID, oM.Data)
+                            RaiseEvent PresentationData(Me, oMessage.ID, oMessage.Data)
                         Case ReturnType.Essay
-                            RaiseEvent Response(Me, oM.ID, oM.Data)
+                            RaiseEvent Response(Me, oMessage.ID, oMessage.Data)
                         Case ReturnType.NXTAlphaData
-                            RaiseEvent Response(Me, oM.ID, oM.Data)
+                            RaiseEvent Response(Me, oMessage.ID, oMessage.Data)
                         Case ReturnType.Feedback
-                            RaiseEvent Feedback(Me, oM.ID, oM.Data)
+                            RaiseEvent Feedback(Me, oMessage.ID, oMessage.Data)
                         Case ReturnType.MultiDigitTestData
                         Case Else
                     End Select
@@ -1344,11 +1344,11 @@ Done:
             End If
         End Function
 
-        Friend Sub AddToPacket(ByVal iType As ReturnType, ByVal MsgID As Integer, ByVal bTemp() As Byte)
+        Friend Sub AddToPacket(ByVal iType As ReturnType, ByVal MsgID As Integer, ByVal bChunk() As Byte)
             Type = iType
             If MsgID = 0 Then
                 Dim iHeaderLength As Integer = If(iType = ReturnType.TestResponse, 5, 12)
-                If bTemp Is Nothing OrElse bTemp.Length < iHeaderLength Then
+                If bChunk Is Nothing OrElse bChunk.Length < iHeaderLength Then
                     Status = ePacketStatus.Malformed
                     Return
                 End If
@@ -1356,42 +1356,42 @@ Done:
                 iMsgNbr += 1
                 iLength = 0
                 If iType = ReturnType.UserData OrElse iType = ReturnType.SingleDigitTestData Then
-                    iLength = bTemp(0) - Asc("0")
-                    iLength = iLength * 10 + bTemp(1) - Asc("0")
-                    iLength = iLength * 10 + bTemp(2) - Asc("0")
-                    iLength = iLength * 10 + bTemp(3) - Asc("0")
+                    iLength = bChunk(0) - Asc("0")
+                    iLength = iLength * 10 + bChunk(1) - Asc("0")
+                    iLength = iLength * 10 + bChunk(2) - Asc("0")
+                    iLength = iLength * 10 + bChunk(3) - Asc("0")
                 Else
-                    iLength = bTemp(0) - Asc("0")
-                    iLength = iLength * 16 + bTemp(1) - Asc("0")
-                    iLength = iLength * 16 + bTemp(2) - Asc("0")
-                    iLength = iLength * 16 + bTemp(3) - Asc("0")
+                    iLength = bChunk(0) - Asc("0")
+                    iLength = iLength * 16 + bChunk(1) - Asc("0")
+                    iLength = iLength * 16 + bChunk(2) - Asc("0")
+                    iLength = iLength * 16 + bChunk(3) - Asc("0")
                 End If
                 If iLength < 0 Then
                     Status = ePacketStatus.Malformed
                     Return
                 End If
                 If Type = ReturnType.TestResponse Then
-                    iLocation = bTemp(4)
+                    iLocation = bChunk(4)
                 Else
-                    ControlNumber = System.Text.Encoding.ASCII.GetString(bTemp, 4, 8)
+                    ControlNumber = System.Text.Encoding.ASCII.GetString(bChunk, 4, 8)
                 End If
                 ReDim oData(iLength + 16)
                 Status = ePacketStatus.InProgress
             ElseIf MsgID = &H64DB OrElse MsgID = &HFFFF Then
-                If bTemp Is Nothing OrElse bTemp.Length < 4 Then
+                If bChunk Is Nothing OrElse bChunk.Length < 4 Then
                     Status = ePacketStatus.Malformed
                     Return
                 End If
-                iCheckSum = bTemp(3)
+                iCheckSum = bChunk(3)
                 If Status = ePacketStatus.InProgress Then
                     Status = ePacketStatus.Complete
                 Else
                     Status = ePacketStatus.Malformed
                 End If
             Else
-                If MsgID = iMsgNbr AndAlso oData IsNot Nothing AndAlso bTemp IsNot Nothing AndAlso Index + bTemp.Length <= oData.Length Then
-                    Array.Copy(bTemp, 0, oData, Index, bTemp.Length)
-                    Index += bTemp.Length
+                If MsgID = iMsgNbr AndAlso oData IsNot Nothing AndAlso bChunk IsNot Nothing AndAlso Index + bChunk.Length <= oData.Length Then
+                    Array.Copy(bChunk, 0, oData, Index, bChunk.Length)
+                    Index += bChunk.Length
                     iMsgNbr += 1
                     Status = ePacketStatus.InProgress
                 ElseIf iMsgNbr = 0 Then
