@@ -618,15 +618,15 @@ Public Module DeviceLanguage
     ''' </summary>
     Public Function BuildString(ByVal bData() As Byte, ByVal oMap() As Char, ByVal iStart As Integer, ByVal iLength As Integer) As String
 
-        Dim icTemp(0 To iLength - 1) As Char
+        Dim cDecoded(0 To iLength - 1) As Char
 
         For iBuild As Integer = 0 To iLength - 1
 
-            icTemp(iBuild) = oMap(bData(iStart + iBuild))
+            cDecoded(iBuild) = oMap(bData(iStart + iBuild))
 
         Next
 
-        Return New String(icTemp)
+        Return New String(cDecoded)
 
     End Function
 

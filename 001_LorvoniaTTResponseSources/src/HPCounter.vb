@@ -13,9 +13,9 @@ Public NotInheritable Class HPCounter
 
    Public Shared ReadOnly Property Counter() As Long
       Get
-         Dim tmpVal As Long = 0
-         Win32.QueryPerformanceCounter(tmpVal)
-         Return tmpVal
+         Dim counterValue As Long = 0
+         Win32.QueryPerformanceCounter(counterValue)
+         Return counterValue
       End Get
    End Property
 

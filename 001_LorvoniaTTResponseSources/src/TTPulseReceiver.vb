@@ -29,8 +29,8 @@ Friend Class TTPulseReceiver
             ' Expects at least two dot-separated parts. For example, "3.12" becomes major 3 - 1 =
             ' 2 and minor Hex(12) = "C", padded to "2.0C".
             Dim s() As String = Split(_receiver.FirmwareVersion, ".")
-            Dim temp As String = Hex(CInt(s(1)))
-            Return CStr(CDbl(s(0)) - 1) & "." & IIf(temp.Length = 1, "0", "") & temp
+            Dim minorHex As String = Hex(CInt(s(1)))
+            Return CStr(CDbl(s(0)) - 1) & "." & IIf(minorHex.Length = 1, "0", "") & minorHex
         End Get
     End Property
     Public ReadOnly Property SupportsSelfPaced As Boolean

@@ -1719,14 +1719,14 @@ Partial Public Class TTResponseSource
         End If
 
         ' Multiple selections are joined with no separator: {"A", "C"} becomes "AC".
-        Dim sTmpResult As String = Join(response.responses.ToArray, "")
-        If (sTmpResult IsNot Nothing) Then sTmpResult = sTmpResult.Trim()
+        Dim sResponse As String = Join(response.responses.ToArray, "")
+        If (sResponse IsNot Nothing) Then sResponse = sResponse.Trim()
         ' Responses without a device ID are dropped.
         If Not String.IsNullOrEmpty(response.deviceId) Then
             If iPollingMode = TPPollingMode.FIB Or iPollingMode = TPPollingMode.MultiResponse Then
-                CallNewResponse(kRemotePoll, response.deviceId, sTmpResult)
+                CallNewResponse(kRemotePoll, response.deviceId, sResponse)
             Else
-                CallNewResponse(kRemotePoll, response.deviceId, sTmpResult)
+                CallNewResponse(kRemotePoll, response.deviceId, sResponse)
             End If
         End If
 
@@ -2219,18 +2219,18 @@ Partial Public Class TTResponseSource
             If Response = "?" Then
                 CallNewFeedback(ReceiverID, DeviceId, Response, Now)
             Else
-                ' sTmp keeps only the characters found in sValid, and it only decides whether the
+                ' sValidKeys keeps only the characters found in sValid, and it only decides whether the
                 ' old answer is cleared. The unfiltered Response is what gets forwarded. With
-                ' sValid "1234?", a response "19" gives sTmp "1", so the device's previous answer
+                ' sValid "1234?", a response "19" gives sValidKeys "1", so the device's previous answer
                 ' is cleared and then "19" is sent. A response "9" clears nothing but still sends
                 ' "9".
-                Dim sTmp As String = ""
+                Dim sValidKeys As String = ""
                 For X As Integer = 0 To Response.Length - 1
                     If sValid.Contains(Response.Chars(X)) Then
-                        sTmp &= Response.Chars(X)
+                        sValidKeys &= Response.Chars(X)
                     End If
                 Next
-                If Not String.IsNullOrEmpty(sTmp) Then
+                If Not String.IsNullOrEmpty(sValidKeys) Then
                     Me.CallClearResponse(DeviceId)
                 End If
                 CallNewResponse(ReceiverID, DeviceId, Response)
@@ -2253,9 +2253,9 @@ Partial Public Class TTResponseSource
     End Sub
     ' probably only call as a result of an explicit call by the user
     Public Function ImportRCAWSessions() As List(Of TTSession)
-        Dim iTmpCount As Integer
+        Dim iPollsFound As Integer
         Dim iTotalPolls As Integer
-        Dim oTemp As TTSession
+        Dim oSession As TTSession
         Dim oPolls(100) As List(Of RCAW_01.StoredPoll)
         Dim oReturnedSessions As New List(Of TTSession)
 
@@ -2264,7 +2264,7 @@ Partial Public Class TTResponseSource
         If oRCAW IsNot Nothing AndAlso oRCAW.Initialize("") AndAlso oRCAW.Connect() Then
 
             Dim iSessionCount As Integer = 0
-            iTmpCount = 0
+            iPollsFound = 0
 
             iTotalPolls = oRCAW.GetNumberOfStoredPolls
 
@@ -2273,14 +2273,14 @@ Partial Public Class TTResponseSource
 
                 oPolls(X) = New List(Of RCAW_01.StoredPoll)()
                 If oRCAW.GetSession(X, oPolls(X)) Then
-                    iTmpCount += oPolls(X).Count
+                    iPollsFound += oPolls(X).Count
                     iSessionCount += 1
 
                     ' Sessions are read in order from 1 to 100. The scan stops once the polls
                     ' found reach the receiver's stored total; if fewer are found, all 100 slots
                     ' are tried. Slot 0 of oPolls is never used. A session that returns False
                     ' keeps its empty list and is skipped below.
-                    If iTmpCount >= iTotalPolls Then
+                    If iPollsFound >= iTotalPolls Then
                         Exit For
                     End If
                 End If
@@ -2293,12 +2293,12 @@ Partial Public Class TTResponseSource
                     Application.DoEvents()
 
                     If Not oPolls(X) Is Nothing AndAlso oPolls(X).Count > 0 Then
-                        oTemp = New TTSession(TTSessionType.RCAW)
-                        oTemp.Name = DisplayString(My.Resources.Localization.RCAWSession, "RCAW") & "  " & X & " " & Now.ToShortDateString.Replace("/", "-") & " " & Now.ToShortTimeString.Replace(":", "-")
+                        oSession = New TTSession(TTSessionType.RCAW)
+                        oSession.Name = DisplayString(My.Resources.Localization.RCAWSession, "RCAW") & "  " & X & " " & Now.ToShortDateString.Replace("/", "-") & " " & Now.ToShortTimeString.Replace(":", "-")
 
 
                         For Y As Integer = 0 To oPolls(X).Count - 1
-                            Dim oMC As MultiChoiceQuestion = oTemp.AddQuestion(TTQuestionType.SingleResponse)
+                            Dim oMC As MultiChoiceQuestion = oSession.AddQuestion(TTQuestionType.SingleResponse)
                             oMC.Text = My.Resources.Localization.Question & " " & (Y + 1)
 
                             ' Each stored poll becomes one single-response question with up to ten
@@ -2318,7 +2318,7 @@ Partial Public Class TTResponseSource
 
                         Next
 
-                        oReturnedSessions.Add(oTemp)
+                        oReturnedSessions.Add(oSession)
                     End If
                 Next
 

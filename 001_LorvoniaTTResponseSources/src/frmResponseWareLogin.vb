@@ -346,12 +346,12 @@ Public Class frmResponseWareLogin
     ''' array needs at least one element.
     ''' </summary>
     Private Function JoinBuckets(ByVal items() As Long) As String
-        Dim str As String = items(0)
+        Dim sLines As String = items(0)
         For i As Integer = 1 To items.Length - 1
-            str &= vbNewLine & items(i)
+            sLines &= vbNewLine & items(i)
         Next
 
-        Return str
+        Return sLines
     End Function
 
     ''' <summary>
