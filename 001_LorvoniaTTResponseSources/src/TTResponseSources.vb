@@ -2141,8 +2141,7 @@ Partial Public Class TTResponseSource
             If Response = "?" Then
                 CallNewFeedback(SerialNumber, DeviceID, Response, Now)
             Else
-                Dim sTemp As String = Response.Trim()
-                CallNewResponse(SerialNumber, DeviceID, sTemp)
+                CallNewResponse(SerialNumber, DeviceID, Response.Trim())
             End If
         End If
     End Sub
