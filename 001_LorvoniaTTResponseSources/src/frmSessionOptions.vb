@@ -87,7 +87,7 @@ Public Class frmSessionOptions
                     Me.DialogResult = Windows.Forms.DialogResult.Abort
                     Me.Close()
                 ' This error code gets the same message and Cancel result as any other failure.
-                Case CType(11, ErrorCodes)
+                Case ErrorCodes.INVALID_RESPONSE
                     CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ServerErrorMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.ServerErrorTitle, Me, "OK")
                     Me.DialogResult = Windows.Forms.DialogResult.Cancel
                     Me.Close()
