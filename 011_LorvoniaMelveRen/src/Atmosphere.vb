@@ -123,17 +123,17 @@ Friend Class Atmosphere
     Private Sub Transport_ReceivedMessage(data As String) Handles _transport.ReceivedMessage
         _buffer &= data
         Do
-            Dim bar As Integer = _buffer.IndexOf("|"c)
+            Dim separatorIndex As Integer = _buffer.IndexOf("|"c)
             Dim length As Integer
-            If bar < 0 Then Exit Do
-            If Not Integer.TryParse(_buffer.Substring(0, bar), length) Then
+            If separatorIndex < 0 Then Exit Do
+            If Not Integer.TryParse(_buffer.Substring(0, separatorIndex), length) Then
                 RaiseEvent ParsingError(_buffer)
                 _buffer = String.Empty
                 Exit Do
             End If
-            If _buffer.Length - bar - 1 < length Then Exit Do
-            Dim message As String = _buffer.Substring(bar + 1, length)
-            _buffer = _buffer.Substring(bar + 1 + length)
+            If _buffer.Length - separatorIndex - 1 < length Then Exit Do
+            Dim message As String = _buffer.Substring(separatorIndex + 1, length)
+            _buffer = _buffer.Substring(separatorIndex + 1 + length)
             If message.Trim().Length > 0 Then RaiseEvent ReceivedMessage(message)
         Loop
     End Sub

@@ -70,10 +70,10 @@ Friend Class LongPollingTransport
         worker.RunWorkerAsync()
 
         ' Waits up to 10 seconds, checking every 10 ms, for the worker to mark the link connected.
-        Dim t As Date = Now.AddSeconds(10)
+        Dim deadline As Date = Now.AddSeconds(10)
         While Not _isConnected
             Threading.Thread.Sleep(10)
-            If Now > t Then
+            If Now > deadline Then
                 Return False
             End If
         End While
@@ -140,7 +140,7 @@ Friend Class LongPollingTransport
                 trackingId = webReader.ResponseHeaders("X-Atmosphere-tracking-id")
             Catch
             End Try
-            Dim final As String
+            Dim responseText As String
             Using s = e.Result
                 Dim dataLength As Integer = 0
                 ' Reads the whole response in chunks of at most 65536 bytes, then decodes it.
@@ -150,10 +150,10 @@ Friend Class LongPollingTransport
                     ms.Write(dataBuffer, 0, dataLength)
                     dataLength = s.Read(dataBuffer, 0, 65536)
                 End While
-                final = System.Text.Encoding.UTF8.GetString(ms.ToArray())
+                responseText = System.Text.Encoding.UTF8.GetString(ms.ToArray())
             End Using
 
-            RaiseEvent ReceivedMessage(final)
+            RaiseEvent ReceivedMessage(responseText)
             ' Ends this request so IsBusy clears and the worker loop issues the next poll.
             webReader.CancelAsync()
             _lastMessage = Now

@@ -137,15 +137,15 @@ Public Class RWStatus
     ''' is left unchanged.
     ''' </summary>
     Friend Sub Log502(Message As MessageStatus)
-        Dim new502 As MessageStatus
+        Dim errorStatus As MessageStatus
         CountOf502s += 1
-        new502 = New MessageStatus()
-        new502.Message = "502 error on " & Message.Message
-        new502.RetryCount = Message.RetryCount
-        new502.Success = False
-        new502.StartTime = Message.StartTime
-        new502.EndTime = Message.EndTime
-        MessageQueue.Enqueue(new502)
+        errorStatus = New MessageStatus()
+        errorStatus.Message = "502 error on " & Message.Message
+        errorStatus.RetryCount = Message.RetryCount
+        errorStatus.Success = False
+        errorStatus.StartTime = Message.StartTime
+        errorStatus.EndTime = Message.EndTime
+        MessageQueue.Enqueue(errorStatus)
     End Sub
 
     Public Class MessageStatus

@@ -519,12 +519,12 @@ Partial Public Class ResponseWareServer
             Case "PARTICIPANT_JOIN_SESSION"
                 'The device has sent join information on initial connection
                 If SessionParticipants.ContainsKey(newEvent.deviceId) Then
-                    Dim connect As ParticipantConnectedMessage = SessionParticipants(newEvent.deviceId)
+                    Dim connectedMessage As ParticipantConnectedMessage = SessionParticipants(newEvent.deviceId)
 
                     If GetInstance.ActiveParticipants.ContainsKey(newEvent.deviceId) Then
-                        Return New RWParticipantEventInfo("REJOINED_SESSION", connect.deviceId, connect.deviceType, connect.appVersion, connect.deviceOsVersion)
+                        Return New RWParticipantEventInfo("REJOINED_SESSION", connectedMessage.deviceId, connectedMessage.deviceType, connectedMessage.appVersion, connectedMessage.deviceOsVersion)
                     Else
-                        Return New RWParticipantEventInfo("JOINED_SESSION", connect.deviceId, connect.deviceType, connect.appVersion, connect.deviceOsVersion)
+                        Return New RWParticipantEventInfo("JOINED_SESSION", connectedMessage.deviceId, connectedMessage.deviceType, connectedMessage.appVersion, connectedMessage.deviceOsVersion)
                     End If
                 Else
                     'Race Condition: A device can send SOCKET_OPEN after it has joined the session, with the join event being sent first

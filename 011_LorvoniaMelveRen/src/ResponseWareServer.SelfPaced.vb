@@ -145,11 +145,11 @@ Partial Public Class ResponseWareServer
         _rejectedQuestions.Clear()
         Dim request As New PrepareTestMessage(SessionId, name, loggingInMessage, waitingMessage)
         Try
-            Dim str As String = JsonConvert.SerializeObject(request, Formatting.None, _jsonSettings)
+            Dim json As String = JsonConvert.SerializeObject(request, Formatting.None, _jsonSettings)
 
-            str = ResponseWareRequest(request.Uri, "POST", str)
+            json = ResponseWareRequest(request.Uri, "POST", json)
 
-            Dim resp As PrepareTestResponse = DirectCast(JsonConvert.DeserializeObject(str, GetType(PrepareTestResponse)),
+            Dim resp As PrepareTestResponse = DirectCast(JsonConvert.DeserializeObject(json, GetType(PrepareTestResponse)),
                                               PrepareTestResponse)
             _testUUID = resp.uuid
         Catch ex As ResponseWareException
@@ -177,8 +177,8 @@ Partial Public Class ResponseWareServer
         Dim request As New StartTestMessage(SessionId, endMessage, lateJoinMessage)
 
         Try
-            Dim str As String = JsonConvert.SerializeObject(request, Formatting.None, _jsonSettings)
-            str = ResponseWareRequest(request.Uri, "POST", str)
+            Dim json As String = JsonConvert.SerializeObject(request, Formatting.None, _jsonSettings)
+            json = ResponseWareRequest(request.Uri, "POST", json)
         Catch ex As ResponseWareException
             Return ResponseWareResult.CreateFailure(ex.FailureCode, ex)
         Catch ex As Exception
@@ -197,8 +197,8 @@ Partial Public Class ResponseWareServer
         Dim request As New EndTestMessage(SessionId, message)
 
         Try
-            Dim str As String = JsonConvert.SerializeObject(request, Formatting.None, _jsonSettings)
-            str = ResponseWareRequest(request.Uri, "POST", str)
+            Dim json As String = JsonConvert.SerializeObject(request, Formatting.None, _jsonSettings)
+            json = ResponseWareRequest(request.Uri, "POST", json)
             ' State changes only if the request succeeded.
             _testState = ResponseWareSelfPaced.TestStatus.Ended
             _testsUpload = ResponseWareSelfPaced.TestUploadStatus.Inprogress

@@ -152,16 +152,16 @@ Class WebsocketTransportII
 
 
         Dim proxy As System.Net.IWebProxy = System.Net.WebRequest.DefaultWebProxy
-        Dim specimen As New Uri(Replace(urlString, "wss://", "https://", 1))
-        If proxy IsNot Nothing AndAlso Not proxy.IsBypassed(specimen) Then
+        Dim httpsUri As New Uri(Replace(urlString, "wss://", "https://", 1))
+        If proxy IsNot Nothing AndAlso Not proxy.IsBypassed(httpsUri) Then
             socket.Options.Proxy = proxy
-            ResponseWareServer.RaiseLogEvent("ResponseWareServer using Default Proxy '" & proxy.GetProxy(specimen).ToString & "'")
+            ResponseWareServer.RaiseLogEvent("ResponseWareServer using Default Proxy '" & proxy.GetProxy(httpsUri).ToString & "'")
             If ResponseWareServer._credentials IsNot Nothing Then
                 socket.Options.Proxy.Credentials = ResponseWareServer._credentials
                 ResponseWareServer.RaiseLogEvent("Using credentials")
             End If
         ElseIf (socket.Options.Proxy IsNot Nothing) Then
-            ResponseWareServer.RaiseLogEvent("ResponseWareServer using Proxy '" & socket.Options.Proxy.GetProxy(specimen).ToString & "'")
+            ResponseWareServer.RaiseLogEvent("ResponseWareServer using Proxy '" & socket.Options.Proxy.GetProxy(httpsUri).ToString & "'")
             If ResponseWareServer._credentials IsNot Nothing Then
                 socket.Options.Proxy.Credentials = ResponseWareServer._credentials
                 ResponseWareServer.RaiseLogEvent("Using credentials")
