@@ -560,7 +560,7 @@ namespace SelreTec.RCAW_01
 
             //Setup Command to been sent
             int length = 7;
-            string str;
+            string pollNumberText;
             byte[] command = new byte[length];
 
             command[0] = (byte)(0x02);
@@ -568,10 +568,10 @@ namespace SelreTec.RCAW_01
             command[2] = (byte)0x31;	//Subcommand
 
             //Add Poll Number (3 bytes)
-            str = pollNumber.ToString("000");
-            for (int i = 0; i < str.Length; i++)
+            pollNumberText = pollNumber.ToString("000");
+            for (int i = 0; i < pollNumberText.Length; i++)
             {
-                command[3 + i] = (byte)str[i];
+                command[3 + i] = (byte)pollNumberText[i];
             }
 
             command[6] = (byte)(0x03);
