@@ -43,10 +43,10 @@ namespace EvdeVio {
 		/// Initializes the device library to support the creation of event
 		/// handlers.
 		/// </summary>
-		public static void Initialize(ISynchronizeInvoke newObject) {
+		public static void Initialize(ISynchronizeInvoke syncObject) {
             // Passing null makes all later events run synchronously on the raising thread. A later
             // call replaces the previous object.
-            PriteRo.SyncObject = newObject;
+            PriteRo.SyncObject = syncObject;
         }
 
         /// <summary>
@@ -62,12 +62,12 @@ namespace EvdeVio {
             deviceTypes.Add(PULSE_DEVICE_ID);
 
             // Check each matching device, creating the response receiver as necessary.
-            foreach (var h in HidDevices.Enumerate(deviceTypes)) {
+            foreach (var hidDevice in HidDevices.Enumerate(deviceTypes)) {
                 // Null means the device could not be opened or did not answer the protocol. Such
                 // devices are left out of the result.
-                var p = TryCreatePulseReceiver(h);
-                if (p != null)
-                    result.Add(p);
+                var receiver = TryCreatePulseReceiver(hidDevice);
+                if (receiver != null)
+                    result.Add(receiver);
             }
             // Empty when no matching device is attached or none could be claimed.
             return result;
