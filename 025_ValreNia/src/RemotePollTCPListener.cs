@@ -87,12 +87,12 @@ namespace ValreNia
         {
             isShutdown = false;
             isRunning = false;
-            DateTime startTime = DateTime.Now.AddMilliseconds(2000d);
+            DateTime stopDeadline = DateTime.Now.AddMilliseconds(2000d);
             if (listener != null)
             {
                 listener.Stop();
             }
-            while (!isShutdown && startTime > DateTime.Now)
+            while (!isShutdown && stopDeadline > DateTime.Now)
             {
                 System.Threading.Thread.Sleep(10);
             }
