@@ -184,9 +184,9 @@ namespace ValreNia
                 {
                     try
                     {
-                        DateTime disconnectTest = DateTime.Now.AddMilliseconds(20.0d);
+                        DateTime disconnectDeadline = DateTime.Now.AddMilliseconds(20.0d);
                         writeStream(stream, TCPWrapperMessage.CreateControlMessage(ControlMessage.Create("DISCONNECT")));
-                        while (status == RemotePollServer.RPClientStatus.DISCONNECTING && DateTime.Now < disconnectTest)
+                        while (status == RemotePollServer.RPClientStatus.DISCONNECTING && DateTime.Now < disconnectDeadline)
                         {
                             System.Threading.Thread.Sleep(10);
                         }
