@@ -905,10 +905,10 @@ partial class HIDReceiver
                             while (i < mRay.FinalLength);
                         }
 
-                        var temp = MakeString(mRay.Buffer, iTokenStart, i - iTokenStart, caXRMap);
+                        var uData3 = MakeString(mRay.Buffer, iTokenStart, i - iTokenStart, caXRMap);
 
-                        string cTemp = "\t";
-                        HIDResponseEventArgs evRay = new HIDResponseEventArgs(serialNumber, xVal, (uData1 + cTemp) + uData2 + cTemp + temp);
+                        string cTab = "\t";
+                        HIDResponseEventArgs evRay = new HIDResponseEventArgs(serialNumber, xVal, (uData1 + cTab) + uData2 + cTab + uData3);
                         UserDataData(evRay);
                     }
 
