@@ -380,7 +380,7 @@ Public Class TTPresenterWare
                     tmrConnectionTest.Change(5000, 5000)
                 End If
 
-                Dim bytes As Integer
+                Dim bytesRead As Integer
                 Dim reclen As Integer
                 Dim receivedLength As Integer
                 reclen = tcpClient.ReceiveBufferSize
@@ -394,12 +394,12 @@ Public Class TTPresenterWare
                         Try
                             If tcpNetworkStream.CanRead Then
                                 If tcpNetworkStream.DataAvailable Then
-                                    bytes = tcpNetworkStream.Read(myReadBuffer, 0, reclen)
-                                    If bytes = 0 Then
+                                    bytesRead = tcpNetworkStream.Read(myReadBuffer, 0, reclen)
+                                    If bytesRead = 0 Then
                                         Exit While
                                     End If
                                     SyncLock m_oiPadData
-                                        m_oiPadData.Add(New iPhoneData(Encoding.ASCII.GetString(myReadBuffer, 0, bytes)))
+                                        m_oiPadData.Add(New iPhoneData(Encoding.ASCII.GetString(myReadBuffer, 0, bytesRead)))
                                     End SyncLock
                                 End If
                             End If
