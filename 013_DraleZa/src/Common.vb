@@ -844,8 +844,8 @@ checkScheme:
     ''' </summary>
     Private Sub CheckFont()
         Try
-            Dim f1 As New Font("Tahoma", 8)
-            Dim f2 As New Font("Tahoma", CSng(8), FontStyle.Bold)
+            Dim oPlainFont As New Font("Tahoma", 8)
+            Dim oBoldFont As New Font("Tahoma", 8, FontStyle.Bold)
         Catch ex As Exception
             MsgBox(My.Resources.Localization.FontWarning, MsgBoxStyle.Critical, "Error")
             End
