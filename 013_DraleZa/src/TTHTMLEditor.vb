@@ -170,18 +170,18 @@ Public Class TTHTMLEditor
 
         'we have a command.  let's handle it.
         Dim commandArgs As String() = command.Split(";"c)
-        Dim sTemp As String = CStr(commandArgs(0))
+        Dim sCommandName As String = commandArgs(0)
 
-        If Not String.IsNullOrEmpty(sTemp) Then
-            Select Case sTemp
+        If Not String.IsNullOrEmpty(sCommandName) Then
+            Select Case sCommandName
                 Case "InsertImage"
-                    InsertImage(CType(commandArgs(1), Integer), CType(commandArgs(2), String))
+                    InsertImage(CType(commandArgs(1), Integer), commandArgs(2))
                 Case "AddAnswer"
                     Me.AddAnswer()
                 Case "DeleteAnswer"
-                    Me.DeleteAnswer(CType(commandArgs(1), String))
+                    Me.DeleteAnswer(commandArgs(1))
                 Case "MoveAnswer"
-                    Me.MoveAnswer(CType(commandArgs(1), String), CType(commandArgs(2), Integer))
+                    Me.MoveAnswer(commandArgs(1), CType(commandArgs(2), Integer))
                 Case "AddMatch"
                     Me.AddMatch()
                 Case "DeleteMatch"
@@ -189,7 +189,7 @@ Public Class TTHTMLEditor
                 Case "SaveQuestion"
                     Me.SaveQuestionChanges()
                 Case "DisplayMessage"
-                    DisplayMessage(CType(commandArgs(1), String))
+                    DisplayMessage(commandArgs(1))
             End Select
         End If
     End Sub
@@ -471,12 +471,12 @@ Public Class TTHTMLEditor
     ''' <summary>
     ''' Replaces each &lt;IFRAME&gt;...&lt;/IFRAME&gt; block that holds MathML with a PNG rendered
     ''' through BELRABEX and saved in the session's images folder. The file is registered through
-    ''' obj.AddFile, so obj must be a question base, an answer or a match. Blocks without MathML,
+    ''' attachmentOwner.AddFile, so attachmentOwner must be a question base, an answer or a match. Blocks without MathML,
     ''' and blocks whose rendering or write fails, are removed. The tags are matched
     ''' case-sensitively in upper case. This must run before ConvertImagePathsToRelative, which
     ''' rewrites the src written here.
     ''' </summary>
-    Private Function ConvertEquationsToImages(ByVal html As String, ByVal obj As Object) As String
+    Private Function ConvertEquationsToImages(ByVal html As String, ByVal attachmentOwner As Object) As String
         Dim start As Integer = html.IndexOf("<IFRAME")
         Dim locOfEndOfEquationString As Integer = -1
         Dim bOneSetFails As Boolean = False
@@ -546,7 +546,7 @@ Public Class TTHTMLEditor
                     html = html.Replace(html.Substring(start, locOfEndOfEquationString - start + 9), "<img alt='equation' src=" + Chr(34) + fullPath.AbsolutePath.Replace("/", "\") + Chr(34) + ">")
 
                     'The insert equation command creates question or answer attachment(s).  Tell them about the image file here
-                    obj.AddFile(relativePath)
+                    attachmentOwner.AddFile(relativePath)
                 Else
                     ' Reset so that a failure drops only this equation, not the ones after it.
                     html = html.Replace(html.Substring(start, locOfEndOfEquationString - start + 9), "")
