@@ -90,9 +90,9 @@ Partial Friend Class TTConnectionSettings
     End Sub
 
     Private Sub InitializeChannelMenus()
-        For Each Tmp As Control In pnlChannels.Controls
-            If TypeOf Tmp Is ComboBox Then
-                With CType(Tmp, ComboBox)
+        For Each oControl As Control In pnlChannels.Controls
+            If TypeOf oControl Is ComboBox Then
+                With CType(oControl, ComboBox)
                     ' Each box lists channels 1 to 82, so a channel's item index is one less than
                     ' the channel. For example, channel 41 sits at index 40.
                     For iChannel As Integer = 1 To 82
@@ -330,8 +330,7 @@ Partial Friend Class TTConnectionSettings
                     For Each oAddress As Net.NetworkInformation.UnicastIPAddressInformation In oNetwork.GetIPProperties.UnicastAddresses
                         ' Only want the IPv4 addresses (for now)
                         If oAddress.Address.AddressFamily = System.Net.Sockets.AddressFamily.InterNetwork Then
-                            Dim strIPAddress As String = oAddress.Address.ToString
-                            Return strIPAddress
+                            Return oAddress.Address.ToString
                         End If
                     Next
                 End If
