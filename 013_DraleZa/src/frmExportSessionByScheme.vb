@@ -443,7 +443,7 @@ Public Class frmExportSessionByScheme
             row.Append(_lineDelimiter)
         End If
 
-        Return CType(row.ToString, String)
+        Return row.ToString
     End Function
 
     Private Function HandleCustomParticipantField(ByVal column As TTSchemeColumn, ByVal gradeEntry As TTGradeEntry, ByRef result As String) As Boolean
@@ -483,8 +483,7 @@ Public Class frmExportSessionByScheme
             Case 2
                 ' Left-pads to six characters, so "4F2A" becomes "004F2A". Longer values are
                 ' unchanged.
-                Dim assignedString1 As String = gradeEntry.AssignedDevice.PadLeft(6, CType("0", Char))
-                result = assignedString1
+                result = gradeEntry.AssignedDevice.PadLeft(6, "0"c)
             Case 3
                 'need to handle the case where there is no valid participant
                 If Not IsNothing(participant) AndAlso Not String.IsNullOrEmpty(participant.FirstName) Then
@@ -506,7 +505,7 @@ Public Class frmExportSessionByScheme
                 End If
             Case 5
                 If Not IsNothing(participant) AndAlso Not String.IsNullOrEmpty(participant.Userinfo) Then
-                    result = CType(participant.Userinfo, String)
+                    result = participant.Userinfo
                 Else
                     If _selectedScheme.AllExportFieldsRequired Then
                         _participantSkipped = True
@@ -537,9 +536,9 @@ Public Class frmExportSessionByScheme
                 ' An empty combined name drops the row whatever AllExportFieldsRequired says. Only
                 ' a missing participant honours that setting.
                 If Not IsNothing(participant) Then
-                    Dim combinedString1 As String = GetCombinedName(participant)
-                    If Not String.IsNullOrEmpty(combinedString1) Then
-                        result = combinedString1
+                    Dim combinedName As String = GetCombinedName(participant)
+                    If Not String.IsNullOrEmpty(combinedName) Then
+                        result = combinedName
                     Else
                         _participantSkipped = True
                         Return False
