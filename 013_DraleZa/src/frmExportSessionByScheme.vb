@@ -478,13 +478,13 @@ Public Class frmExportSessionByScheme
         ' than 1 to 8 leave the field empty and keep the row.
         Select Case CInt(column.Value)
             ' Device codes need no matched participant, so entries without one still get them.
-            Case 1
+            Case TTSchemeColumn.eParticipantField.DeviceId
                 result = gradeEntry.AssignedDevice
-            Case 2
+            Case TTSchemeColumn.eParticipantField.PaddedDeviceId
                 ' Left-pads to six characters, so "4F2A" becomes "004F2A". Longer values are
                 ' unchanged.
                 result = gradeEntry.AssignedDevice.PadLeft(6, "0"c)
-            Case 3
+            Case TTSchemeColumn.eParticipantField.FirstName
                 'need to handle the case where there is no valid participant
                 If Not IsNothing(participant) AndAlso Not String.IsNullOrEmpty(participant.FirstName) Then
                     result = participant.FirstName
@@ -494,7 +494,7 @@ Public Class frmExportSessionByScheme
                         Return False
                     End If
                 End If
-            Case 4
+            Case TTSchemeColumn.eParticipantField.LastName
                 If Not IsNothing(participant) AndAlso Not String.IsNullOrEmpty(participant.LastName) Then
                     result = participant.LastName
                 Else
@@ -503,7 +503,7 @@ Public Class frmExportSessionByScheme
                         Return False
                     End If
                 End If
-            Case 5
+            Case TTSchemeColumn.eParticipantField.UserId
                 If Not IsNothing(participant) AndAlso Not String.IsNullOrEmpty(participant.Userinfo) Then
                     result = participant.Userinfo
                 Else
@@ -512,7 +512,7 @@ Public Class frmExportSessionByScheme
                         Return False
                     End If
                 End If
-            Case 6
+            Case TTSchemeColumn.eParticipantField.VotingWeight
                 ' Voting weight and initial points are written only when the master list defines
                 ' that header, even if the participant exists.
                 If Not IsNothing(participant) AndAlso Not IsNothing(_course.MasterList.Header("votingweight")) Then
@@ -523,7 +523,7 @@ Public Class frmExportSessionByScheme
                         Return False
                     End If
                 End If
-            Case 7
+            Case TTSchemeColumn.eParticipantField.InitialPoints
                 If Not IsNothing(participant) AndAlso Not IsNothing(_course.MasterList.Header("initialpoints")) Then
                     result = Format(participant.InitialPoints, DOUBLE_FORMAT_FOUR_DECIMALS)
                 Else
@@ -532,7 +532,7 @@ Public Class frmExportSessionByScheme
                         Return False
                     End If
                 End If
-            Case 8
+            Case TTSchemeColumn.eParticipantField.CombinedName
                 ' An empty combined name drops the row whatever AllExportFieldsRequired says. Only
                 ' a missing participant honours that setting.
                 If Not IsNothing(participant) Then
