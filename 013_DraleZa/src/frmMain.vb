@@ -581,13 +581,13 @@ Public Class frmMain
     Private Sub RefreshContentListing()
         ' The selection is read before Update and put back after, since Update refreshes
         ' the listing.
-        Dim selItem As SelectionInfo = DirectCast(_questionListView.oTTDirectoryListing.SelectedItem, SelectionInfo)
+        Dim selItem As SelectionInfo = _questionListView.oTTDirectoryListing.SelectedItem
         _questionListView.oTTDirectoryListing.Update()
         _questionListView.oTTDirectoryListing.SetSelectedItem(selItem)
     End Sub
 
     Private Sub RefreshPollingListing()
-        Dim SelectedItem As SelectionInfo = DirectCast(_pollingManager.oTtDirectoryListing.SelectedItem, SelectionInfo)
+        Dim SelectedItem As SelectionInfo = _pollingManager.oTtDirectoryListing.SelectedItem
         _pollingManager.oTtDirectoryListing.Update()
         _pollingManager.oTtDirectoryListing.SetSelectedItem(SelectedItem)
         _pollingManager.PopulateCourses()

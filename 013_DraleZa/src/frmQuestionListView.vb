@@ -162,7 +162,7 @@ Public Class frmQuestionListView
             _questionList = Nothing
             ShowFileNotFound()
         End If
-        _currentSelected = CType(oTTDirectoryListing.SelectedItem, SelectionInfo)
+        _currentSelected = oTTDirectoryListing.SelectedItem
         If _questionList IsNot Nothing Then
             If _questionList.IsReadOnly Then
                 ' The selection's read-only flag mirrors the list just loaded; the edit menu and
@@ -196,7 +196,7 @@ Public Class frmQuestionListView
         _currentDirectory = filename.Substring(0, filename.LastIndexOf("\") + 1)
         _currentOverview = QuestionView.PPT_FILE_OVERVIEW
         If File.Exists(filename) Then ShowOverview(filename) Else ShowFileNotFound()
-        _currentSelected = CType(oTTDirectoryListing.SelectedItem, SelectionInfo)
+        _currentSelected = oTTDirectoryListing.SelectedItem
     End Sub
 
     ''' <summary>
@@ -397,7 +397,7 @@ Public Class frmQuestionListView
         Try
             Dim selectedItem As SelectionInfo = Nothing
             If Not Me.oTTDirectoryListing.SelectedItem Is Nothing Then
-                selectedItem = CType(Me.oTTDirectoryListing.SelectedItem, SelectionInfo)
+                selectedItem = Me.oTTDirectoryListing.SelectedItem
             End If
             AddNewFolder(selectedItem)
         Catch ex As Exception
@@ -662,7 +662,7 @@ Public Class frmQuestionListView
     Private Sub btnEditContent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
     Handles btnEditContent.Click, mnuEdit.Click
         If oTTDirectoryListing.SelectedItem IsNot Nothing Then
-            Dim selected As SelectionInfo = CType(oTTDirectoryListing.SelectedItem, SelectionInfo)
+            Dim selected As SelectionInfo = oTTDirectoryListing.SelectedItem
             ' The menu item and the button share this handler and route by the selected item's
             ' type.
             If selected.IsPPTFile Then
@@ -890,11 +890,11 @@ Public Class frmQuestionListView
     End Sub
 
     Private Sub mnuDeleteQList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDeleteQList.Click
-        If CType(oTTDirectoryListing.SelectedItem, SelectionInfo).IsPPTFile Then
-            oTTDirectoryList_DeletePPTFile(CType(oTTDirectoryListing.SelectedItem, SelectionInfo).Path)
+        If oTTDirectoryListing.SelectedItem.IsPPTFile Then
+            oTTDirectoryList_DeletePPTFile(oTTDirectoryListing.SelectedItem.Path)
         Else
             If _questionList Is Nothing Then
-                oTTDirectoryList_DeleteQuestionList(CType(oTTDirectoryListing.SelectedItem, SelectionInfo).Path)
+                oTTDirectoryList_DeleteQuestionList(oTTDirectoryListing.SelectedItem.Path)
             Else
                 ' A loaded list is deleted by its own file name in preference to the tree
                 ' selection's path.
@@ -905,11 +905,11 @@ Public Class frmQuestionListView
 
     Private Sub cmnuQuestionList_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles cmnuQuestionList.Opening
         'enables/disables delete and edit on right click
-        If IsNothing(oTTDirectoryListing.SelectedItem) OrElse CType(oTTDirectoryListing.SelectedItem, SelectionInfo).isDirectory Then
+        If IsNothing(oTTDirectoryListing.SelectedItem) OrElse oTTDirectoryListing.SelectedItem.isDirectory Then
             ' With nothing or a folder selected, neither delete nor edit applies.
             mnuDeleteQList.Enabled = False
             mnuEdit.Enabled = False
-        ElseIf CType(oTTDirectoryListing.SelectedItem, SelectionInfo).IsPPTFile Then
+        ElseIf oTTDirectoryListing.SelectedItem.IsPPTFile Then
             mnuDeleteQList.Enabled = True
             If VallaNor.RegisterAddIn.IsPPTInstalled("") AndAlso Common.g_oPipeServer.IsDisabled = False Then
                 mnuEdit.Enabled = True
@@ -937,7 +937,7 @@ Public Class frmQuestionListView
 
     Private Sub btnFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFolder.Click
         'disables delete directory if a question list selected
-        If IsNothing(oTTDirectoryListing.SelectedItem) OrElse Not CType(oTTDirectoryListing.SelectedItem, SelectionInfo).isDirectory Then
+        If IsNothing(oTTDirectoryListing.SelectedItem) OrElse Not oTTDirectoryListing.SelectedItem.isDirectory Then
             ' Folder delete is offered only when a directory is selected, because
             ' mnuDeleteFolder_Click deletes _currentDirectory.
             mnuDeleteFolder.Enabled = False

@@ -1233,7 +1233,7 @@ Friend Class frmResultsManager
         frm.Course = _Course
         ' oSelectedSession is set here only when the menu item is enabled; cmnuData_Opening
         ' disables it when no session is selected.
-        frm.SessionMetaData = CType(oSelectedSession, Lorvonia.TTSessionLibrary.TTSessionMetaData)
+        frm.SessionMetaData = oSelectedSession
         frm.DefaultSchemeGuid = g_oSettings.ExportSchemeId
         frm.ShowDialog(Me)
         g_oSettings.ExportSchemeId = frm.DefaultSchemeGuid
