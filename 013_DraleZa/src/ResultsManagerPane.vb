@@ -242,10 +242,10 @@ Friend Class ResultsManagerPane
         Dim SessionsAnswered As Integer = 0
         Dim iattendancescored As Double = 0
         Dim iattendancepossible As Double = 0
-        Dim tmptotalpointscored As Double = 0
-        Dim tmptotalpointspossible As Double = 0
-        Dim itotalpointscored As Double = 0
-        Dim itotalpointspossible As Double = 0
+        Dim isessionpointscored As Double = 0
+        Dim isessionpointspossible As Double = 0
+        Dim imanualpointscored As Double = 0
+        Dim imanualpointspossible As Double = 0
 
         _Course = Nothing
         _Meta = Nothing
@@ -278,11 +278,11 @@ Friend Class ResultsManagerPane
                 If ogradeentry.Parent.SessionType = Lorvonia.TTSessionLibrary.TTSessionType.Manual Then
                     ' Manual and non-manual points are summed separately but only shown combined.
                     ' For example, manual 8 of 10 plus session 12 of 20 shows as 20 of 30.
-                    itotalpointscored += ogradeentry.Score
-                    itotalpointspossible += ogradeentry.Parent.Points
+                    imanualpointscored += ogradeentry.Score
+                    imanualpointspossible += ogradeentry.Parent.Points
                 Else
-                    tmptotalpointscored += ogradeentry.Score
-                    tmptotalpointspossible += ogradeentry.Parent.Points
+                    isessionpointscored += ogradeentry.Score
+                    isessionpointspossible += ogradeentry.Parent.Points
                 End If
                 iattendancescored += ogradeentry.ParticipationPoints
                 iattendancepossible += ogradeentry.Parent.ParticipationPoints
@@ -303,12 +303,12 @@ Friend Class ResultsManagerPane
         Me.pnlRemoveParticipant.Visible = False
         Me.lblSessionCount.DisplayString(My.Resources.Localization.XofX, SessionsAnswered, _ResultsManager._Course.IncludedSessionCount)
         Me.lblAttendancePoints.DisplayString(My.Resources.Localization.XofX, iattendancescored, iattendancepossible)
-        Me.lblPerformancePoints.DisplayString(My.Resources.Localization.XofX, tmptotalpointscored + itotalpointscored, tmptotalpointspossible + itotalpointspossible)
-        Me.lblTotalPoints.DisplayString(My.Resources.Localization.XofX, itotalpointscored + iattendancescored + tmptotalpointscored, itotalpointspossible + iattendancepossible + tmptotalpointspossible)
+        Me.lblPerformancePoints.DisplayString(My.Resources.Localization.XofX, isessionpointscored + imanualpointscored, isessionpointspossible + imanualpointspossible)
+        Me.lblTotalPoints.DisplayString(My.Resources.Localization.XofX, imanualpointscored + iattendancescored + isessionpointscored, imanualpointspossible + iattendancepossible + isessionpointspossible)
         ' Avoids dividing by zero when nothing is possible. For example, 45 scored of 60 possible
         ' shows 75.00 percent.
-        If (itotalpointspossible + iattendancepossible + tmptotalpointspossible) <> 0 Then
-            Me.lblTotalPercentage.Text = DisplayString(My.Resources.Localization.XPercent, FormatNumber((itotalpointscored + iattendancescored + tmptotalpointscored) * 100 / (itotalpointspossible + iattendancepossible + tmptotalpointspossible), 2))
+        If (imanualpointspossible + iattendancepossible + isessionpointspossible) <> 0 Then
+            Me.lblTotalPercentage.Text = DisplayString(My.Resources.Localization.XPercent, FormatNumber((imanualpointscored + iattendancescored + isessionpointscored) * 100 / (imanualpointspossible + iattendancepossible + isessionpointspossible), 2))
         Else
             Me.lblTotalPercentage.Text = DisplayString(My.Resources.Localization.XPercent, FormatNumber(0, 2))
         End If
@@ -316,8 +316,8 @@ Friend Class ResultsManagerPane
         ' The master list is indexed by device ID here. If a participant already owns this device,
         ' their name is shown and no assignment is offered.
         If _ResultsManager._Course.MasterList.Participants(_Unassigned.AssignedDeviceID) IsNot Nothing Then
-            Dim tmppart As Lorvonia.TTSessionLibrary.TTParticipant = _ResultsManager._Course.MasterList.Participants(_Unassigned.AssignedDeviceID)
-            lblNoDevice.Text = DisplayString(My.Resources.Localization.DeviceRegisteredToX, tmppart.DisplayName)
+            Dim oOwner As Lorvonia.TTSessionLibrary.TTParticipant = _ResultsManager._Course.MasterList.Participants(_Unassigned.AssignedDeviceID)
+            lblNoDevice.Text = DisplayString(My.Resources.Localization.DeviceRegisteredToX, oOwner.DisplayName)
             pnlAssignDevice.Visible = False
             pnlNoDevice.Visible = True
         Else
@@ -337,10 +337,10 @@ Friend Class ResultsManagerPane
         Dim SessionsAnswered As Integer = 0
         Dim iattendancescored As Double = 0
         Dim iattendancepossible As Double = 0
-        Dim tmptotalpointscored As Double = 0
-        Dim tmptotalpointspossible As Double = 0
-        Dim itotalpointscored As Double = 0
-        Dim itotalpointspossible As Double = 0
+        Dim isessionpointscored As Double = 0
+        Dim isessionpointspossible As Double = 0
+        Dim imanualpointscored As Double = 0
+        Dim imanualpointspossible As Double = 0
 
         _Course = Nothing
         _Meta = Nothing
@@ -369,11 +369,11 @@ Friend Class ResultsManagerPane
             If Not ogradeentry.Parent.IsExcluded Then
                 If ogradeentry.HasScore AndAlso Not (ogradeentry.Parent.SessionType = Lorvonia.TTSessionLibrary.TTSessionType.Manual) Then SessionsAnswered += 1
                 If ogradeentry.Parent.SessionType = Lorvonia.TTSessionLibrary.TTSessionType.Manual Then
-                    itotalpointscored += ogradeentry.Score
-                    itotalpointspossible += ogradeentry.Parent.Points
+                    imanualpointscored += ogradeentry.Score
+                    imanualpointspossible += ogradeentry.Parent.Points
                 Else
-                    tmptotalpointscored += ogradeentry.Score
-                    tmptotalpointspossible += ogradeentry.Parent.Points
+                    isessionpointscored += ogradeentry.Score
+                    isessionpointspossible += ogradeentry.Parent.Points
                 End If
                 iattendancescored += ogradeentry.ParticipationPoints
                 iattendancepossible += ogradeentry.Parent.ParticipationPoints
@@ -400,15 +400,15 @@ Friend Class ResultsManagerPane
             _ResultsManager.lblPaneHeader.Text = My.Resources.Localization.ParticipantView
         End If
         '-----------------------
-        Dim dTotalPossible As Double = itotalpointspossible + iattendancepossible + tmptotalpointspossible
+        Dim dTotalPossible As Double = imanualpointspossible + iattendancepossible + isessionpointspossible
         Me.pnlPartOverview.Visible = True
         Me.lblSessionCount.DisplayString(My.Resources.Localization.XofX, SessionsAnswered, _ResultsManager._Course.IncludedSessionCount)
         Me.lblAttendancePoints.DisplayString(My.Resources.Localization.XofX, iattendancescored, iattendancepossible)
-        Me.lblPerformancePoints.DisplayString(My.Resources.Localization.XofX, itotalpointscored + tmptotalpointscored, itotalpointspossible + tmptotalpointspossible)
-        Me.lblTotalPoints.DisplayString(My.Resources.Localization.XofX, itotalpointscored + iattendancescored + tmptotalpointscored, dTotalPossible)
+        Me.lblPerformancePoints.DisplayString(My.Resources.Localization.XofX, imanualpointscored + isessionpointscored, imanualpointspossible + isessionpointspossible)
+        Me.lblTotalPoints.DisplayString(My.Resources.Localization.XofX, imanualpointscored + iattendancescored + isessionpointscored, dTotalPossible)
         ' Avoids dividing by zero. For example, 30 scored of 40 possible shows 75.00 percent.
         If dTotalPossible <> 0 Then
-            Me.lblTotalPercentage.Text = DisplayString(My.Resources.Localization.XPercent, FormatNumber((itotalpointscored + iattendancescored + tmptotalpointscored) * 100 / dTotalPossible, 2))
+            Me.lblTotalPercentage.Text = DisplayString(My.Resources.Localization.XPercent, FormatNumber((imanualpointscored + iattendancescored + isessionpointscored) * 100 / dTotalPossible, 2))
         Else
             Me.lblTotalPercentage.Text = DisplayString(My.Resources.Localization.XPercent, FormatNumber(0, 2))
         End If
@@ -1128,22 +1128,22 @@ Friend Class ResultsManagerPane
 
     Private Sub btnMakePermanent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMakePermanent.Click
         Dim result As Integer
-        Dim bresult As Boolean = False
+        Dim bAttendance As Boolean = False
         ' On Yes, the session's device assignments are made permanent in the participant list. A
         ' result of 0 means none could be made.
         result = CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.UpdatePListFromSessionConfirm, MsgBoxStyle.YesNo, "DraleZa", Nothing, "OK")
         If result = DialogResult.Yes Then
             ' The session, and whether the selected column name starts with "sa", are read before
             ' the course view is shown again, so the same session can be selected afterwards.
-            Dim TempMeta As Lorvonia.TTSessionLibrary.TTSessionMetaData = _Meta
-            bresult = _ResultsManager.oRMGrid.SelectedColumns.Item(0).Name.StartsWith("sa")
-            result = _ResultsManager._Course.MakeAssignmentsPermanent(TempMeta)
+            Dim oMeta As Lorvonia.TTSessionLibrary.TTSessionMetaData = _Meta
+            bAttendance = _ResultsManager.oRMGrid.SelectedColumns.Item(0).Name.StartsWith("sa")
+            result = _ResultsManager._Course.MakeAssignmentsPermanent(oMeta)
             If result = 0 Then
                 CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.UnableToAssignDevices, MsgBoxStyle.OkOnly, "DraleZa", Nothing, "OK")
             Else
                 CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.DeviceAssignmentSuccess, MsgBoxStyle.OkOnly, "DraleZa", Nothing, "OK")
                 _ResultsManager.ShowCourse(_ResultsManager._Course)
-                _ResultsManager.SelectSession(TempMeta.RepositoryGUID, bresult)
+                _ResultsManager.SelectSession(oMeta.RepositoryGUID, bAttendance)
             End If
         End If
     End Sub
