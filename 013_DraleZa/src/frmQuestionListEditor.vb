@@ -329,9 +329,9 @@ Partial Public Class frmQuestionListEditor
             'Check version points before save
             If _questionList.VersionCount > 1 Then
                 Dim bNotTheSame As Boolean = False
-                Dim dWuzAlready As Double = _questionList.Version(0).CalculatedPoints
+                Dim dFirstVersionPoints As Double = _questionList.Version(0).CalculatedPoints
                 For iVersion As Integer = 1 To _questionList.VersionCount - 1
-                    If dWuzAlready <> _questionList.Version(iVersion).CalculatedPoints Then
+                    If dFirstVersionPoints <> _questionList.Version(iVersion).CalculatedPoints Then
                         bNotTheSame = True
                         Exit For
                     End If

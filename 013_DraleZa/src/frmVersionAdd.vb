@@ -160,22 +160,22 @@ Public Class frmVersionAdd
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
 
         Dim dialogBoxCanceled As Boolean
-        Dim tmpCode As Integer
+        Dim versionCode As Integer
         Dim version As TTVersion
         Dim counter As Integer
         ' Text that is not a whole number in range is taken as 0. "000" also becomes 0, and both
         ' are rejected below.
-        If Not Integer.TryParse(Trim(txtCode.Text), tmpCode) Then
-            tmpCode = 0
+        If Not Integer.TryParse(Trim(txtCode.Text), versionCode) Then
+            versionCode = 0
         End If
         'check for invalid version codes
-        If tmpCode = 0 Then
+        If versionCode = 0 Then
             CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.Version_OnlyZerosWarning, MsgBoxStyle.OkOnly, "DraleZa", Nothing, "OK")
             Exit Sub
         End If
 
         'check for duplicates
-        If VersionExists(tmpCode.ToString) IsNot Nothing Then
+        If VersionExists(versionCode.ToString) IsNot Nothing Then
             CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.VersionExistsWarning & VersionExists(CInt(Trim(txtCode.Text))).Code, MsgBoxStyle.OkOnly, My.Resources.Localization.VersionExists, Nothing, "OK")
             Exit Sub
         End If
@@ -200,7 +200,7 @@ Public Class frmVersionAdd
         ' open.
         Me.DialogResult = Windows.Forms.DialogResult.OK
 
-        version = _questionList.AddVersion(tmpCode.ToString)
+        version = _questionList.AddVersion(versionCode.ToString)
 
         If optExistingQuestions.Checked Then
             selected = New List(Of Integer)

@@ -86,18 +86,18 @@ Public Class frmVersionEdit
                 For i = 0 To dialog.lstvVersionList.Items.Count - 1
                     ' Add the questions to the new version
 
-                    Dim tempGuidId As Guid = dialog.lstvVersionList.Items(i).Tag
+                    Dim questionId As Guid = dialog.lstvVersionList.Items(i).Tag
 
                     ' The order of the version list becomes the order of the new version. A question
                     ' found in the old version is reused as that versioned question; otherwise the
                     ' master question is added. A Guid found in neither is skipped.
-                    Dim questionFromVersion As TTSessionLibrary.TTVersionedQuestion = GetQuestionFromVersion(version, tempGuidId)
+                    Dim questionFromVersion As TTSessionLibrary.TTVersionedQuestion = GetQuestionFromVersion(version, questionId)
 
                     If questionFromVersion Is Nothing = False Then
                         versionNew.AddQuestion(questionFromVersion)
                     Else
                         ' The question did not come from the version parameter
-                        Dim questionFromMaster As TTSessionLibrary.TTQuestion = GetQuestionFromMasterList(questionList, tempGuidId)
+                        Dim questionFromMaster As TTSessionLibrary.TTQuestion = GetQuestionFromMasterList(questionList, questionId)
                         If questionFromMaster Is Nothing = False Then
                             versionNew.AddQuestion(questionFromMaster)
                         End If
@@ -170,8 +170,8 @@ Public Class frmVersionEdit
         Dim i As Integer
         For i = 0 To lstvQuestionList.Items.Count - 1
             ' Every item's Tag must hold a Guid; both lists set one whenever an item is created.
-            Dim tempGuidId As Guid = lstvQuestionList.Items(i).Tag
-            If tempGuidId = id Then
+            Dim questionId As Guid = lstvQuestionList.Items(i).Tag
+            If questionId = id Then
                 Return True
             End If
         Next
