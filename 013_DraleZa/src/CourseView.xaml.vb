@@ -73,7 +73,7 @@ Partial Public Class CourseView
     ''' Walks up the visual tree, starting with current itself, and returns the first element of
     ''' type T. Returns Nothing when the root is passed without a match.
     ''' </summary>
-    Private Shared Function FindAchestor(Of T As DependencyObject)(ByVal current As DependencyObject) As T
+    Private Shared Function FindAncestor(Of T As DependencyObject)(ByVal current As DependencyObject) As T
         Do
             If TypeOf current Is T Then Return DirectCast(current, T)
             current = VisualTreeHelper.GetParent(current)
@@ -186,12 +186,12 @@ Partial Public Class CourseView
 
     ''' <summary>Releasing the button on the selected item selects it again (its course or session is shown anew).</summary>
     Private Sub trvCourses_PreviewMouseLeftButtonUp(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
-        Dim treeviewitem1 As TreeViewItem = FindAchestor(Of TreeViewItem)(DirectCast(e.OriginalSource, DependencyObject))
-        If treeviewitem1 Is Nothing OrElse Not treeviewitem1.IsSelected Then Return
-        If TypeOf treeviewitem1.DataContext Is TTSessionInfo Then
-            RaiseEvent SessionSelected(DirectCast(treeviewitem1.DataContext, TTSessionInfo))
-        ElseIf TypeOf treeviewitem1.DataContext Is TTCourseInfo Then
-            RaiseEvent CourseSelected(DirectCast(treeviewitem1.DataContext, TTCourseInfo))
+        Dim treeItem As TreeViewItem = FindAncestor(Of TreeViewItem)(DirectCast(e.OriginalSource, DependencyObject))
+        If treeItem Is Nothing OrElse Not treeItem.IsSelected Then Return
+        If TypeOf treeItem.DataContext Is TTSessionInfo Then
+            RaiseEvent SessionSelected(DirectCast(treeItem.DataContext, TTSessionInfo))
+        ElseIf TypeOf treeItem.DataContext Is TTCourseInfo Then
+            RaiseEvent CourseSelected(DirectCast(treeItem.DataContext, TTCourseInfo))
         End If
     End Sub
 
@@ -208,39 +208,39 @@ Partial Public Class CourseView
         If math.Abs(pDifferencePoint.x) <= system.windows.SystemParameters.MinimumHorizontalDragDistance AndAlso math.Abs(pDifferencePoint.y) <= system.windows.SystemParameters.MinimumVerticalDragDistance Then Return
 
         ' Verify that this a valid drop and then store the drop data.
-        Dim treeviewitem1 As TreeViewItem = FindAchestor(Of TreeViewItem)(DirectCast(e.OriginalSource, DependencyObject))
-        If treeviewitem1 Is Nothing Then Return
+        Dim treeItem As TreeViewItem = FindAncestor(Of TreeViewItem)(DirectCast(e.OriginalSource, DependencyObject))
+        If treeItem Is Nothing Then Return
         ' Do not allow dragging of unselected item.
-        If Not treeviewitem1.IsSelected Then Return
+        If Not treeItem.IsSelected Then Return
 
         Dim dataobject As DataObject
         ' Courses and sessions of the special courses are dragged with effect None, so they can
         ' never be moved. Only sessions of ordinary courses are dragged with Move. The format
         ' names "TTCourseInfo" and "TTSessionInfo" must match the strings tested in DragOver and
         ' Drop.
-        If Not TypeOf treeviewitem1.DataContext Is TTSessionInfo Then
-            dataobject = New DataObject("TTCourseInfo", treeviewitem1.DataContext)
-            treeviewitem1.IsSelected = True
+        If Not TypeOf treeItem.DataContext Is TTSessionInfo Then
+            dataobject = New DataObject("TTCourseInfo", treeItem.DataContext)
+            treeItem.IsSelected = True
             Try
-                DragDrop.DoDragDrop(treeviewitem1, dataobject, System.Windows.DragDropEffects.None)
+                DragDrop.DoDragDrop(treeItem, dataobject, System.Windows.DragDropEffects.None)
 
             Catch ex As Exception
 
             End Try
 
-        ElseIf DirectCast(treeviewitem1.DataContext, TTSessionInfo).Course Is Repository.Merged OrElse DirectCast(treeviewitem1.DataContext, TTSessionInfo).Course Is Repository.Anonymous OrElse DirectCast(treeviewitem1.DataContext, TTSessioninfo).Course Is Repository.Simulated OrElse DirectCast(treeviewitem1.DataContext, TTSessioninfo).Course Is Repository.Acuity OrElse DirectCast(treeviewitem1.DataContext, TTSessioninfo).Course Is Repository.IGOR Then
-                dataobject = New DataObject("TTSessionInfo", DirectCast(treeviewitem1.DataContext, TTSessionInfo))
-                treeviewitem1.IsSelected = True
+        ElseIf DirectCast(treeItem.DataContext, TTSessionInfo).Course Is Repository.Merged OrElse DirectCast(treeItem.DataContext, TTSessionInfo).Course Is Repository.Anonymous OrElse DirectCast(treeItem.DataContext, TTSessioninfo).Course Is Repository.Simulated OrElse DirectCast(treeItem.DataContext, TTSessioninfo).Course Is Repository.Acuity OrElse DirectCast(treeItem.DataContext, TTSessioninfo).Course Is Repository.IGOR Then
+                dataobject = New DataObject("TTSessionInfo", DirectCast(treeItem.DataContext, TTSessionInfo))
+                treeItem.IsSelected = True
                 Try
-                    DragDrop.DoDragDrop(treeviewitem1, dataobject, System.Windows.DragDropEffects.None)
+                    DragDrop.DoDragDrop(treeItem, dataobject, System.Windows.DragDropEffects.None)
                 Catch ex As Exception
 
                 End Try
         Else
-            dataobject = New DataObject("TTSessionInfo", DirectCast(treeviewitem1.DataContext, TTSessionInfo))
-            treeviewitem1.IsSelected = True
+            dataobject = New DataObject("TTSessionInfo", DirectCast(treeItem.DataContext, TTSessionInfo))
+            treeItem.IsSelected = True
             Try
-                DragDrop.DoDragDrop(treeviewitem1, dataobject, System.Windows.DragDropEffects.Move)
+                DragDrop.DoDragDrop(treeItem, dataobject, System.Windows.DragDropEffects.Move)
             Catch ex As Exception
             End Try
         End If
@@ -308,7 +308,7 @@ Partial Public Class CourseView
         ElseIf e.Data.GetDataPresent("TTSessionInfo") Then
 
             Dim oSessionCourse As TTCourseInfo = CType(e.Data.GetData("TTSessionInfo").Course, TTCourseInfo)
-            Dim tree As TreeViewItem = FindAchestor(Of TreeViewItem)(DirectCast(e.OriginalSource, DependencyObject))
+            Dim tree As TreeViewItem = FindAncestor(Of TreeViewItem)(DirectCast(e.OriginalSource, DependencyObject))
             If tree Is Nothing Then
                 e.Effects = DragDropEffects.None
                 e.Handled = True
@@ -353,7 +353,7 @@ Partial Public Class CourseView
             Dim oItem As TTSessionInfo = DirectCast(e.Data.GetData("TTSessionInfo"), TTSessionInfo)
             Dim oSessionCourse As TTCourseInfo = oItem.Course
 
-            Dim tree As TreeViewItem = FindAchestor(Of TreeViewItem)(DirectCast(e.OriginalSource, DependencyObject))
+            Dim tree As TreeViewItem = FindAncestor(Of TreeViewItem)(DirectCast(e.OriginalSource, DependencyObject))
             If tree Is Nothing Then Return
             Dim oCourse As TTCourseInfo
             If TypeOf tree.Datacontext Is TTSessionInfo Then
@@ -452,7 +452,7 @@ Partial Public Class CourseView
     Private Sub trvCourses_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles trvCourses.MouseDoubleClick
         Dim tree As TreeViewItem
         If e.OriginalSource IsNot Nothing Then
-            tree = FindAchestor(Of TreeViewItem)(DirectCast(e.OriginalSource, DependencyObject))
+            tree = FindAncestor(Of TreeViewItem)(DirectCast(e.OriginalSource, DependencyObject))
         End If
         If tree Is Nothing Then Return
         ' Only an item that is already selected reacts. Reports open only when the session file
@@ -486,9 +486,9 @@ Partial Public Class CourseView
             Return
         End If
 
-        Dim treeviewitem1 As TreeViewItem = FindAchestor(Of TreeViewItem)(DirectCast(e.OriginalSource, DependencyObject))
-        If treeviewitem1 Is Nothing Then Return
-        oMenuItem = treeviewitem1.DataContext
+        Dim treeItem As TreeViewItem = FindAncestor(Of TreeViewItem)(DirectCast(e.OriginalSource, DependencyObject))
+        If treeItem Is Nothing Then Return
+        oMenuItem = treeItem.DataContext
         If oMenuItem Is Nothing Then Return
         oMenuItem.IsSelected = True
         trvCourses.Focus()
