@@ -427,7 +427,7 @@ Friend Class frmMergeSessions
         Next
 
         For Each questionList In orderedSessions
-            Dim psl As List(Of List(Of TTQuestion)) = New List(Of List(Of TTQuestion))
+            Dim parentRuns As List(Of List(Of TTQuestion)) = New List(Of List(Of TTQuestion))
             Dim qnCount As Integer = 0
             Dim qnParent As TTSession = Nothing
 
@@ -437,11 +437,11 @@ Friend Class frmMergeSessions
             For Each qn As TTQuestion In questionList
                 If qn.Parent IsNot qnParent Then
                     qnParent = qn.Parent
-                    psl.Add(New List(Of TTQuestion)())
+                    parentRuns.Add(New List(Of TTQuestion)())
                 End If
-                psl(psl.Count - 1).Add(qn)
-                If psl(psl.Count - 1).Count > qnCount Then
-                    qnCount = psl(psl.Count - 1).Count
+                parentRuns(parentRuns.Count - 1).Add(qn)
+                If parentRuns(parentRuns.Count - 1).Count > qnCount Then
+                    qnCount = parentRuns(parentRuns.Count - 1).Count
                 End If
             Next
 
@@ -451,9 +451,9 @@ Friend Class frmMergeSessions
             ' B1 into one question.
             For index As Integer = qnCount - 1 To 0 Step -1
                 newqn = Nothing
-                For cnt As Integer = 0 To psl.Count - 1
-                    If psl(cnt).Count > index Then
-                        questionList = psl(cnt)
+                For cnt As Integer = 0 To parentRuns.Count - 1
+                    If parentRuns(cnt).Count > index Then
+                        questionList = parentRuns(cnt)
                         ' The new question is copied from the first run holding this position.
                         ' Later runs only add their responses.
                         If newqn Is Nothing Then
@@ -501,7 +501,7 @@ Friend Class frmMergeSessions
         Dim newResponder As TTResponder
         Dim response As TTResponse
         Dim excludeResponders As New SortedList(Of String, TTResponder)
-        Dim participant2 As TTParticipant
+        Dim newParticipant As TTParticipant
         Dim courseName As String
         Dim courseGuid As System.Guid
 
@@ -575,19 +575,19 @@ Friend Class frmMergeSessions
                             newResponder = newSession.AddResponder(p.Responder.DeviceID, p.Responder.FirstName, p.Responder.LastName, p.Responder.UserID, p.Responder.Email)
                             ' This reuses a participant added earlier with this ID, for example
                             ' from a session where they gave no responses.
-                            participant2 = newSession.ParticipantList.FindParticipantByID(p.ID)
-                            If participant2 Is Nothing Then
-                                participant2 = newSession.ParticipantList.AddParticipant
-                                p.CopyInfoTo(participant2, False)
+                            newParticipant = newSession.ParticipantList.FindParticipantByID(p.ID)
+                            If newParticipant Is Nothing Then
+                                newParticipant = newSession.ParticipantList.AddParticipant
+                                p.CopyInfoTo(newParticipant, False)
                             End If
-                            participant2.AssignDeviceID(newResponder.DeviceID)
+                            newParticipant.AssignDeviceID(newResponder.DeviceID)
                             excludeResponders.Add(newResponder.DeviceID, newResponder)
-                            deviceResponders.Add(participant2.ID, newResponder)
+                            deviceResponders.Add(newParticipant.ID, newResponder)
                         Else
-                            participant2 = newSession.ParticipantList.FindParticipantByID(p.ID)
-                            If participant2 Is Nothing Then
-                                participant2 = newSession.ParticipantList.AddParticipant
-                                p.CopyInfoTo(participant2, False)
+                            newParticipant = newSession.ParticipantList.FindParticipantByID(p.ID)
+                            If newParticipant Is Nothing Then
+                                newParticipant = newSession.ParticipantList.AddParticipant
+                                p.CopyInfoTo(newParticipant, False)
                             End If
                         End If
                     End If
@@ -606,18 +606,18 @@ Friend Class frmMergeSessions
         Next ses   'TTSession in MergeSessionList 
 
         For Each questionList In orderedSessions
-            Dim psl As List(Of List(Of TTQuestion)) = New List(Of List(Of TTQuestion))
+            Dim parentRuns As List(Of List(Of TTQuestion)) = New List(Of List(Of TTQuestion))
             Dim qnCount As Integer = 0
             Dim qnParent As TTSession = Nothing
 
             For Each qn As TTQuestion In questionList
                 If qn.Parent IsNot qnParent Then
                     qnParent = qn.Parent
-                    psl.Add(New List(Of TTQuestion)())
+                    parentRuns.Add(New List(Of TTQuestion)())
                 End If
-                psl(psl.Count - 1).Add(qn)
-                If psl(psl.Count - 1).Count > qnCount Then
-                    qnCount = psl(psl.Count - 1).Count
+                parentRuns(parentRuns.Count - 1).Add(qn)
+                If parentRuns(parentRuns.Count - 1).Count > qnCount Then
+                    qnCount = parentRuns(parentRuns.Count - 1).Count
                 End If
             Next
 
@@ -625,9 +625,9 @@ Friend Class frmMergeSessions
             Dim newr As TTResponder
             For index As Integer = qnCount - 1 To 0 Step -1
                 newqn = Nothing
-                For cnt As Integer = 0 To psl.Count - 1
-                    If psl(cnt).Count > index Then
-                        questionList = psl(cnt)
+                For cnt As Integer = 0 To parentRuns.Count - 1
+                    If parentRuns(cnt).Count > index Then
+                        questionList = parentRuns(cnt)
                         If newqn Is Nothing Then
                             newqn = newSession.CopyQuestion(questionList(questionList.Count - index - 1))
                             newqn.StartTime = questionList(questionList.Count - index - 1).StartTime
