@@ -122,14 +122,14 @@ Public Class frmExportSession
             Return
         End If
 
-        Dim lvIte As ListViewItem
+        Dim lvItem As ListViewItem
         Dim dlgResult As DialogResult
 
         ' Turn selected sessions into a list.
         Dim lstSessions As New List(Of TTSessionInfo)
-        For Each lvIte In lvwSessions.Items
-            If lvIte.Checked = True Then
-                lstSessions.Add(CType(lvIte.Tag, TTSessionInfo))
+        For Each lvItem In lvwSessions.Items
+            If lvItem.Checked = True Then
+                lstSessions.Add(CType(lvItem.Tag, TTSessionInfo))
             End If
         Next
         If lstSessions.Count = 0 Then

@@ -21,7 +21,7 @@ Public Class frmRemoveCourse
     ''' <summary>
     ''' Starts at MOVE to match the option the constructor checks, so OK with no click returns MOVE.
     ''' </summary>
-    Private _tempState As ERemoveCourseAction = ERemoveCourseAction.MOVE
+    Private _checkedAction As ERemoveCourseAction = ERemoveCourseAction.MOVE
 
     ''' <summary>
     ''' Private, so the dialog is reached only through ShowTTDialog, which reads _state once it
@@ -35,19 +35,19 @@ Public Class frmRemoveCourse
     End Sub
 
     Private Sub optMoveSessions_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optMoveSessions.CheckedChanged
-        _tempState = ERemoveCourseAction.MOVE
+        _checkedAction = ERemoveCourseAction.MOVE
     End Sub
 
     Private Sub optDeleteSessions_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optDeleteSessions.CheckedChanged
-        _tempState = ERemoveCourseAction.DELETE
+        _checkedAction = ERemoveCourseAction.DELETE
     End Sub
 
     Private Sub optRemoveSessions_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optRemoveSessions.CheckedChanged
-        _tempState = ERemoveCourseAction.REMOVE
+        _checkedAction = ERemoveCourseAction.REMOVE
     End Sub
 
     Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
-        _state = _tempState
+        _state = _checkedAction
         Me.Close()
     End Sub
 

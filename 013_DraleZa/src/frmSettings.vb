@@ -106,7 +106,7 @@ Public Class frmSettings
     Public Sub ResetDefaults()
         Dim result = TTMsgBox.ShowForm(My.Resources.Localization.ResetAllPrompt, MsgBoxStyle.OkCancel, My.Resources.Localization.ResetPreferences, Me, My.Resources.Localization.Reset)
         If result <> Windows.Forms.DialogResult.OK Then Exit Sub
-        Dim secstate = Me._currentSection
+        Dim savedSection = Me._currentSection
 
         ' Each section is shown once so every control has been created and loaded in the form
         ' before its RestoreDefaults runs below.
@@ -118,7 +118,7 @@ Public Class frmSettings
 
         ' Returning to the saved section keeps pnlMain in step with the list selection; DoEvents
         ' lets pending messages for these switches run first.
-        DisplaySettings(secstate)
+        DisplaySettings(savedSection)
         System.Windows.Forms.Application.DoEvents()
 
         Me._softwareSettings.RestoreDefaults()
