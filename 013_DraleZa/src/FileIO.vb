@@ -146,16 +146,16 @@ Module FileIO
 
     Public Function FreeSessionName(sSessionName As String, oCourse As TTCourseInfo) As String
         Dim nIndex As Integer = 0
-        Dim sTempName As String = sSessionName
+        Dim sCandidateName As String = sSessionName
 
         ' Unlike FreeFileName, no existing suffix is parsed. "Week 1" becomes "Week 1 (1)", then
         ' "Week 1 (2)". A taken "Week 1 (1)" becomes "Week 1 (1) (1)".
-        Do While SessionNameExists(sTempName, oCourse)
+        Do While SessionNameExists(sCandidateName, oCourse)
             nIndex = nIndex + 1
-            sTempName = sSessionName & " (" & nIndex & ")"
+            sCandidateName = sSessionName & " (" & nIndex & ")"
         Loop
 
-        Return sTempName
+        Return sCandidateName
     End Function
 
     ''' <summary>

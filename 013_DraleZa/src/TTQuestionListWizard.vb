@@ -264,15 +264,15 @@ Friend Class TTQuestionListWizard
     ''' result is "Quiz (2)", and if that also exists it is "Quiz (3)".
     ''' </summary>
     Private Function HandleDuplicateNames(ByVal name As String, ByVal directory As String, ByVal extension As String) As String
-        Dim checker As String = name
+        Dim candidateName As String = name
         Dim count As Integer = 2
 
-        While (IO.File.Exists(directory & checker & extension))
-            checker = name & " (" & CStr(count) & ")"
+        While (IO.File.Exists(directory & candidateName & extension))
+            candidateName = name & " (" & CStr(count) & ")"
             count = count + 1
         End While
 
-        Return checker
+        Return candidateName
     End Function
 
     Private Sub CreateQuestionList()
