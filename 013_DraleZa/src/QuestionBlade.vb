@@ -18,7 +18,7 @@ Public Class QuestionBlade
     Private _selected As Boolean = False
     Public Event PropertyChanged As PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
     Public Shared Event SelectedChanged(ByVal blade As QuestionBlade)
-    Private _ingoreQuestionPropertyChange As Boolean = False
+    Private _ignoreQuestionPropertyChange As Boolean = False
 
     Private _hasCorrectFocus As Boolean = False
     ''' <summary>
@@ -307,7 +307,7 @@ Public Class QuestionBlade
             ' Per-answer events from the question are muted while answers are added or removed,
             ' and one set of notifications is raised at the end instead. The flag is cleared on
             ' every normal exit, including when the count is unchanged.
-            _ingoreQuestionPropertyChange = True
+            _ignoreQuestionPropertyChange = True
             value = value + 1
 
             Dim q As Object = _question
@@ -348,7 +348,7 @@ Public Class QuestionBlade
                 NotifyPropertyChanged("CorrectText")
                 NotifyPropertyChanged("CorrectTextColor")
             End If
-            _ingoreQuestionPropertyChange = False
+            _ignoreQuestionPropertyChange = False
         End Set
     End Property
 
@@ -1218,7 +1218,7 @@ Public Class QuestionBlade
     ''' ResponseLimit setter raises its own.
     ''' </summary>
     Private Sub oQuestion_PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Handles _question.PropertyChanged
-        If _ingoreQuestionPropertyChange = True Then
+        If _ignoreQuestionPropertyChange = True Then
             Return
         End If
         Select Case e.PropertyName

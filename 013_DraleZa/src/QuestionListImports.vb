@@ -21,8 +21,8 @@ Module QuestionListImports
 
         Try
             'Convert Examview Rich Text Format to TTSession
-            Dim trtfsession = New TTImportRTF
-            outputSession = trtfsession.LoadExamviewRTF(filename, Nothing)
+            Dim rtfImport = New TTImportRTF
+            outputSession = rtfImport.LoadExamviewRTF(filename, Nothing)
             If outputSession IsNot Nothing Then
                 Return outputSession
             Else
@@ -54,8 +54,8 @@ Module QuestionListImports
             Dim xmlDoc As System.Xml.XmlDocument = New XmlDocument
             Try
                 xmlDoc.LoadXml(sContents)
-                Dim AnwserKeyImport As New TTImportTKY
-                outputSession = AnwserKeyImport.LoadAnswerKeyXML(xmlDoc, Nothing)
+                Dim answerKeyImport As New TTImportTKY
+                outputSession = answerKeyImport.LoadAnswerKeyXML(xmlDoc, Nothing)
             Catch ex As Exception
                 ' Clearing the document is the flag that triggers the corrupted-file message
                 ' below.
