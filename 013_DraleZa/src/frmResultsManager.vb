@@ -1298,32 +1298,32 @@ Friend Class frmResultsManager
     End Sub
 
     ''' <summary>
-    ''' Always takes the first removed participant. The loop ends only because ppt.Remove() takes it
+    ''' Always takes the first removed participant. The loop ends only because oRemovedPart.Remove() takes it
     ''' out of RemovedList.
     ''' </summary>
     Private Sub btnDeleteAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeleteAll.Click
         If CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.DeleteAllRemovedWarning, MsgBoxStyle.OkCancel, My.Resources.Localization.DeleteAllRemoved, Me, My.Resources.Localization._Delete) = DialogResult.Cancel Then Exit Sub
-        Dim ppt As Lorvonia.TTSessionLibrary.TTParticipant
-        Dim newppt As Lorvonia.TTSessionLibrary.TTParticipant
+        Dim oRemovedPart As Lorvonia.TTSessionLibrary.TTParticipant
+        Dim oUnassignedPart As Lorvonia.TTSessionLibrary.TTParticipant
         Dim ge As Lorvonia.TTSessionLibrary.TTGradeEntry
         Dim unassignedge As Lorvonia.TTSessionLibrary.TTGradeEntry
         While _Course.RemovedList.Count > 0
-            ppt = _Course.RemovedList.Participants(0)
-            For Each gradeEntry As Lorvonia.TTSessionLibrary.TTGradeEntry In _Course.GradeEntries(ppt)
+            oRemovedPart = _Course.RemovedList.Participants(0)
+            For Each gradeEntry As Lorvonia.TTSessionLibrary.TTGradeEntry In _Course.GradeEntries(oRemovedPart)
                 ' Grade entries bound to a device are first moved to an unassigned device
                 ' participant. One is created when none exists for that device, so the device's
                 ' data is kept.
                 If Not String.IsNullOrEmpty(gradeEntry.AssignedDevice) Then
                     unassignedge = gradeEntry.Parent.UnassignDevice(gradeEntry)
-                    newppt = _Course.Unassigned.Participants(gradeEntry.AssignedDevice)
-                    If newppt Is Nothing Then
-                        newppt = _Course.Unassigned.AddParticipant()
-                        newppt.AssignDeviceID(unassignedge.AssignedDevice)
+                    oUnassignedPart = _Course.Unassigned.Participants(gradeEntry.AssignedDevice)
+                    If oUnassignedPart Is Nothing Then
+                        oUnassignedPart = _Course.Unassigned.AddParticipant()
+                        oUnassignedPart.AssignDeviceID(unassignedge.AssignedDevice)
                     End If
                 End If
                 gradeEntry.Parent.RemoveGradeEntry(gradeEntry)
             Next
-            ppt.Remove()
+            oRemovedPart.Remove()
         End While
         ShowCourse(_Course)
     End Sub
