@@ -32,8 +32,6 @@ Module ResponseDevices
     Public Sub Initialize()
         m_oResponseSource = TTResponseSource.Create("", g_oSettings, g_frmMainNew, Nothing)
 
-        Dim o = m_oResponseSource
-
         'These reduce flicker on the Attendance screen 
         m_oResponseSource.AcceptUserData = False
         ' Handlers for these objects attach only on this assignment, so events raised before
