@@ -73,11 +73,11 @@ Public Class TPFastestResponderSlide
         ' Walks backwards because Delete shifts the indexes of later shapes; a forward loop would
         ' skip shapes and run past the end.
         For counter = slide.Shapes.Count To 1 Step -1
-            Dim obj = slide.Shapes(counter)
-            If obj.Name = "TPBoardTitle" Then
-                obj.Name = "TPLeaderBoardTitle"
-            ElseIf obj.Tags("IsScores") <> "" Then
-                obj.Delete()
+            Dim oShape = slide.Shapes(counter)
+            If oShape.Name = "TPBoardTitle" Then
+                oShape.Name = "TPLeaderBoardTitle"
+            ElseIf oShape.Tags("IsScores") <> "" Then
+                oShape.Delete()
             End If
         Next
 

@@ -35,8 +35,8 @@ Public Class TPHotSpotSlide
             'create placeholder shape if found
             If Not hotSpotPlaceHolder Is Nothing Then
                 hotSpotPlaceHolder.Name = "hotSpotPlaceHolder"
-                Dim obiad = New HotSpotImage
-                obiad.AddObject(Me._question, Me)
+                Dim oHotSpotImage = New HotSpotImage
+                oHotSpotImage.AddObject(Me._question, Me)
             Else
                 bNeedDemote = True
             End If

@@ -81,8 +81,8 @@ Public Class TPM2MSlide
     ''' cannot break the show.
     ''' </summary>
     Public Sub ShowM2MResults(data As String, seconds As Integer)
-        Dim temp As TimeSpan = Now - _lastM2MUpdate
-        If temp.TotalMilliseconds < 500 Then
+        Dim sinceLastUpdate As TimeSpan = Now - _lastM2MUpdate
+        If sinceLastUpdate.TotalMilliseconds < 500 Then
             Return
         End If
         Try

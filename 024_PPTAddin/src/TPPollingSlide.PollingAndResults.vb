@@ -303,7 +303,7 @@ Partial Public MustInherit Class TPPollingSlide
         Dim shpKeywords As PowerPoint.Shape = Nothing
         Dim shpChart As PowerPoint.Shape = Nothing
 
-        Dim temp As String
+        Dim cellText As String
 
         If Not bBusy Then
             TTLog.LogTrace(TTLog.LogEventType.ActionEvent, "Started", Nothing)
@@ -343,16 +343,16 @@ Partial Public MustInherit Class TPPollingSlide
                     For index = 2 To tblResults.Rows.Count
                         If results.Results.Count > index - 2 Then
                             tblResults.Cell(index, 1).Shape.TextFrame.TextRange.Text = (index - 1 + results.Offset).ToString
-                            temp = results.Result(index - 2).Name
+                            cellText = results.Result(index - 2).Name
 
                             ' Names over 14 characters become 12 characters plus "...", which is
                             ' 15 in all. A 20-character name shows as 15 characters, and names of
                             ' 13 or 14 characters stay whole.
-                            If temp.Length > 14 Then
-                                temp = temp.Substring(0, 12) & "..."
+                            If cellText.Length > 14 Then
+                                cellText = cellText.Substring(0, 12) & "..."
                             End If
 
-                            tblResults.Cell(index, 2).Shape.TextFrame.TextRange.Text = temp
+                            tblResults.Cell(index, 2).Shape.TextFrame.TextRange.Text = cellText
                         Else
                             tblResults.Cell(index, 1).Shape.TextFrame.TextRange.Text = String.Empty
                             tblResults.Cell(index, 2).Shape.TextFrame.TextRange.Text = String.Empty
@@ -365,15 +365,15 @@ Partial Public MustInherit Class TPPollingSlide
                 shpKeywords = Common.GetShape(_slide, "TPKeywords")
                 If shpKeywords IsNot Nothing AndAlso shpKeywords.HasTable AndAlso _question.UseCorrectAnswerIndicator Then
                     Dim tblKeywords As PowerPoint.Table = shpKeywords.Table
-                    temp = results.CorrectValues
-                    If temp.Length > 14 Then
-                        temp = temp.Substring(0, 12) & "..."
+                    cellText = results.CorrectValues
+                    If cellText.Length > 14 Then
+                        cellText = cellText.Substring(0, 12) & "..."
                     End If
 
                     ' During live updates both keyword cells are blanked. Values and match counts
                     ' appear only for final results.
                     If isLiveResults = False Then
-                        tblKeywords.Cell(1, 1).Shape.TextFrame.TextRange.Text = My.Resources.Localization.ValuesColon & " " & temp
+                        tblKeywords.Cell(1, 1).Shape.TextFrame.TextRange.Text = My.Resources.Localization.ValuesColon & " " & cellText
                         tblKeywords.Cell(2, 1).Shape.TextFrame.TextRange.Text = My.Resources.Localization.ValueMatchesColon & " " & CStr(results.TotalCorrect)
                     Else
                         tblKeywords.Cell(1, 1).Shape.TextFrame.TextRange.Text = String.Empty

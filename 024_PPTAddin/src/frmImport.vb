@@ -169,8 +169,8 @@ Public Class frmImport
                 End Try
 
                 If Not doc Is Nothing Then
-                    Dim tkyif As New TTImportTKY
-                    oQList = tkyif.LoadAnswerKeyXML(doc, Nothing)
+                    Dim tkyIm As New TTImportTKY
+                    oQList = tkyIm.LoadAnswerKeyXML(doc, Nothing)
                 End If
         End Select
 
