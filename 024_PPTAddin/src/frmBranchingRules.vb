@@ -369,8 +369,8 @@ Friend Class frmBranchingRules
                 If pSlide.Question.BaseQuestionType <> Lorvonia.TTSessionLibrary.TTQuestionType.SingleResponse Then
                     Exit Sub
                 End If
-                Dim QMulti As Lorvonia.TTSessionLibrary.MultiChoiceQuestion = CType(pSlide.Question, Lorvonia.TTSessionLibrary.MultiChoiceQuestion)
-                For Each nextAns As Lorvonia.TTSessionLibrary.TTAnswer In QMulti.Answers
+                Dim oMultiChoiceQuestion As Lorvonia.TTSessionLibrary.MultiChoiceQuestion = CType(pSlide.Question, Lorvonia.TTSessionLibrary.MultiChoiceQuestion)
+                For Each nextAns As Lorvonia.TTSessionLibrary.TTAnswer In oMultiChoiceQuestion.Answers
                     m_lvAnswers.Items.Add(iIndex.ToString & " " & nextAns.Text)
                     iIndex += 1
                 Next
@@ -981,20 +981,20 @@ Friend Class frmBranchingRules
         Dim siteIndex As Integer = 0
         Dim iSiteOffset As Integer = 0
         m_llCompound.Text = ""
-        Dim foo() As String = Split(str, """^")
+        Dim sSegments() As String = Split(str, """^")
         ' A template that starts with a field begins with a quote, so its first link starts at 1.
         ' Otherwise the leading text plus the quote sets the offset.
         If CStr(str(0)) = """" Then
             iSiteOffset += 1
         Else
-            m_llCompound.Text = m_llCompound.Text & foo(0)
+            m_llCompound.Text = m_llCompound.Text & sSegments(0)
             m_llCompound.Text.IndexOf(ChrW(13) & ChrW(10))
             iSiteOffset = m_llCompound.Text.Length + 1
         End If
 
-        For iIndex = 1 To foo.Length - 1
-            m_llCompound.Text = m_llCompound.Text & """" & foo(iIndex)
-            If siteIndex = foo(iIndex).IndexOf(My.Resources.Branching.Branch_lblCompOp) Then
+        For iIndex = 1 To sSegments.Length - 1
+            m_llCompound.Text = m_llCompound.Text & """" & sSegments(iIndex)
+            If siteIndex = sSegments(iIndex).IndexOf(My.Resources.Branching.Branch_lblCompOp) Then
                 If m_acrtCurrent(m_iLastRule).oRule(item).sCompOp = "" Then
                     m_llCompound.Links.Add(siteIndex + iSiteOffset, My.Resources.Branching.Branch_lblCompOp.ToString.Length)
                     m_llCompound.Links.Item(m_llCompound.Links.Count - 1).Tag = "Comparison"
@@ -1031,7 +1031,7 @@ Friend Class frmBranchingRules
                     m_llCompound.Text = m_llCompound.Text.Replace(My.Resources.Branching.Branch_lblCompOp, m_acrtCurrent(m_iLastRule).oRule(item).sCompOp)
                     m_llCompound.Links.Item(m_llCompound.Links.Count - 1).Tag = "Comparison"
                 End If
-            ElseIf siteIndex = foo(iIndex).IndexOf(My.Resources.Branching.Branch_SelectedAns) Then
+            ElseIf siteIndex = sSegments(iIndex).IndexOf(My.Resources.Branching.Branch_SelectedAns) Then
                 If m_acrtCurrent(m_iLastRule).oRule(item).sAnswer = "" Or m_acrtCurrent(m_iLastRule).oRule(item).sAnswer = "-1" Then
                     m_llCompound.Links.Add(siteIndex + iSiteOffset, My.Resources.Branching.Branch_SelectedAns.ToString.Length)
                     m_llCompound.Links.Item(m_llCompound.Links.Count - 1).Tag = "Answer-Value"
@@ -1050,7 +1050,7 @@ Friend Class frmBranchingRules
                         m_llCompound.Text = m_llCompound.Text.Replace(My.Resources.Branching.Branch_SelectedAns, My.Resources.Branching.Branch_TotCor)
                     End If
                 End If
-            ElseIf siteIndex = foo(iIndex).IndexOf(My.Resources.Branching.Branch_lblValue) Then
+            ElseIf siteIndex = sSegments(iIndex).IndexOf(My.Resources.Branching.Branch_lblValue) Then
                 If m_acrtCurrent(m_iLastRule).oRule(item).iValue = -1 Then
                     m_llCompound.Links.Add(siteIndex + iSiteOffset, My.Resources.Branching.Branch_lblValue.ToString.Length)
                     m_llCompound.Links.Item(m_llCompound.Links.Count - 1).Tag = "X-Value"
@@ -1134,13 +1134,13 @@ Friend Class frmBranchingRules
     Private Sub m_bCompoundChange_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' getRule resets condition m_iCondition to the newly chosen type. The dialog is then
         ' rebuilt from that type's template at the same position.
-        Dim iTemp As Integer = getRule(m_iCondition)
-        If iTemp >= 0 Then
+        Dim iTemplate As Integer = getRule(m_iCondition)
+        If iTemplate >= 0 Then
             m_ccLocation = New Point(m_frmCompound.Location.X, m_frmCompound.Location.Y)
             m_bClosing = True
             m_frmCompound.Close()
             m_frmCompound.Dispose()
-            compoundCondition(Templates(iTemp).sTemplate, m_iCondition)
+            compoundCondition(Templates(iTemplate).sTemplate, m_iCondition)
         End If
     End Sub
 
@@ -1171,7 +1171,7 @@ Friend Class frmBranchingRules
             m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule) = New CompoundRule(-1)
         ElseIf m_acrtCurrent(m_iLastRule).iCount > 1 And m_iCondition < m_acrtCurrent(m_iLastRule).iCount Then
             Dim iIndex As Integer
-            Dim foo() As String
+            Dim sSegments() As String
 
             ' Moves every later condition down one slot; the array then shrinks by one.
             For iIndex = m_iCondition To m_acrtCurrent(m_iLastRule).iCount - 2
@@ -1191,31 +1191,31 @@ Friend Class frmBranchingRules
             ' into If "^C" GoTo "^S". It does this by trimming the connector from the segment
             ' before it and the label, quote and space from its own segment. Removing the first
             ' condition drops segment 1 whole, connector included.
-            foo = Split(m_acrtCurrent(m_iLastRule).sTemplate, "^")
-            m_acrtCurrent(m_iLastRule).sTemplate = foo(0) & ""
+            sSegments = Split(m_acrtCurrent(m_iLastRule).sTemplate, "^")
+            m_acrtCurrent(m_iLastRule).sTemplate = sSegments(0) & ""
 
-            For iIndex = 1 To foo.Length - 1
+            For iIndex = 1 To sSegments.Length - 1
                 If Not (m_iCondition = 0 And iIndex = 1) Then
                     If iIndex <> m_iCondition + 1 Then
                         m_acrtCurrent(m_iLastRule).sTemplate = m_acrtCurrent(m_iLastRule).sTemplate & "^"
                     End If
                     If iIndex = m_iCondition Then
-                        If foo(m_iCondition).EndsWith(My.Resources.Localization.TPAnd & " " & """") Then
+                        If sSegments(m_iCondition).EndsWith(My.Resources.Localization.TPAnd & " " & """") Then
                             ' Trims 5 characters after an and-connector and 4 after an
                             ' or-connector. That covers the word, its space and the opening quote
                             ' of the removed field, for connectors spelled "and " and "or " as
                             ' bAndRule_Click and bOrRule_Click write them.
-                            m_acrtCurrent(m_iLastRule).sTemplate = m_acrtCurrent(m_iLastRule).sTemplate & foo(iIndex).Substring(0, foo(iIndex).Length - 5)
-                        ElseIf foo(m_iCondition).EndsWith(My.Resources.Localization.TPOr & " " & """") Then
-                            m_acrtCurrent(m_iLastRule).sTemplate = m_acrtCurrent(m_iLastRule).sTemplate & foo(iIndex).Substring(0, foo(iIndex).Length - 4)
+                            m_acrtCurrent(m_iLastRule).sTemplate = m_acrtCurrent(m_iLastRule).sTemplate & sSegments(iIndex).Substring(0, sSegments(iIndex).Length - 5)
+                        ElseIf sSegments(m_iCondition).EndsWith(My.Resources.Localization.TPOr & " " & """") Then
+                            m_acrtCurrent(m_iLastRule).sTemplate = m_acrtCurrent(m_iLastRule).sTemplate & sSegments(iIndex).Substring(0, sSegments(iIndex).Length - 4)
                         End If
                     ElseIf iIndex = m_iCondition + 1 Then
                         ' Drops the removed field's label plus the closing quote and space after
                         ' it.
-                        foo(iIndex) = foo(iIndex).Remove(0, My.Resources.Branching.Branch_lblCond.ToString.Length + 2)
-                        m_acrtCurrent(m_iLastRule).sTemplate = m_acrtCurrent(m_iLastRule).sTemplate & foo(iIndex)
+                        sSegments(iIndex) = sSegments(iIndex).Remove(0, My.Resources.Branching.Branch_lblCond.ToString.Length + 2)
+                        m_acrtCurrent(m_iLastRule).sTemplate = m_acrtCurrent(m_iLastRule).sTemplate & sSegments(iIndex)
                     Else
-                        m_acrtCurrent(m_iLastRule).sTemplate = m_acrtCurrent(m_iLastRule).sTemplate & foo(iIndex)
+                        m_acrtCurrent(m_iLastRule).sTemplate = m_acrtCurrent(m_iLastRule).sTemplate & sSegments(iIndex)
                     End If
                 End If
             Next
@@ -1556,7 +1556,7 @@ Friend Class frmBranchingRules
                 ' Templates mark each clickable field as "^label" inside quotes. Splitting on the
                 ' quote and caret leaves each field's label at the start of segments 1 onward, and
                 ' the quote is written back in front of each segment.
-                Dim foo() As String = Split(m_acrtCurrent(m_iLastRule).sTemplate, """^")
+                Dim sSegments() As String = Split(m_acrtCurrent(m_iLastRule).sTemplate, """^")
                 m_llallone.Text = ""
                 ' Removes the first link once per link, which clears the collection before the
                 ' rebuild.
@@ -1564,14 +1564,14 @@ Friend Class frmBranchingRules
                     m_llallone.Links.Remove(m_llallone.Links(0))
                 Next
 
-                For iIndex = 0 To foo.Length - 1
+                For iIndex = 0 To sSegments.Length - 1
                     ' The link start for this segment is the text length before it plus 1, which
                     ' skips the quote written back in front of it.
                     iSiteOffset = m_llallone.Text.Length + 1
                     If iIndex = 0 Then
-                        m_llallone.Text = m_llallone.Text & foo(iIndex)
+                        m_llallone.Text = m_llallone.Text & sSegments(iIndex)
                     Else
-                        m_llallone.Text = m_llallone.Text & """" & foo(iIndex)
+                        m_llallone.Text = m_llallone.Text & """" & sSegments(iIndex)
                     End If
                     Dim LineBreakIndex As Integer = m_llallone.Text.LastIndexOf(ChrW(13) & ChrW(10))
                     ' Wraps once the current line passes 60 characters. With no line break yet,
@@ -1585,7 +1585,7 @@ Friend Class frmBranchingRules
                     ' siteIndex is never assigned and stays 0. So each test asks whether the
                     ' segment begins with that label, and siteIndex + iSiteOffset is the position
                     ' just after the quote.
-                    If siteIndex = foo(iIndex).IndexOf(My.Resources.Branching.Branch_SlideSelection) Then
+                    If siteIndex = sSegments(iIndex).IndexOf(My.Resources.Branching.Branch_SlideSelection) Then
                         If m_acrtCurrent(m_iLastRule).iDestSlideID1 = 0 Or m_acrtCurrent(m_iLastRule).iDestSlideID1 = 0 Then
                             m_llallone.Links.Add(siteIndex + iSiteOffset, My.Resources.Branching.Branch_SlideSelection.ToString.Length)
                             m_llallone.Links.Item(m_llallone.Links.Count - 1).Tag = "Slides"
@@ -1614,7 +1614,7 @@ Friend Class frmBranchingRules
                                 End If
                             End If
                         End If
-                    ElseIf siteIndex = foo(iIndex).IndexOf(My.Resources.Branching.Branch_lblCond) Then
+                    ElseIf siteIndex = sSegments(iIndex).IndexOf(My.Resources.Branching.Branch_lblCond) Then
                         ' Condition field k is segment k+1, so iIndex - 1 maps the segment to
                         ' oRule. The guard skips segments beyond iCount.
                         If iIndex - 1 < m_acrtCurrent(m_iLastRule).iCount And iIndex - 1 >= 0 Then
@@ -1955,16 +1955,16 @@ Friend Class frmBranchingRules
                     emptyRules()
                     lvCBRules.Items(0).Selected = True
                 ElseIf lvCBRules.Items.Count > 1 Then
-                    Dim iTemp As Integer = m_iLastRule
-                    For iIndex = iTemp To m_acrtCurrent.Length - 2
+                    Dim iRemovedRule As Integer = m_iLastRule
+                    For iIndex = iRemovedRule To m_acrtCurrent.Length - 2
                         m_acrtCurrent(iIndex) = m_acrtCurrent(iIndex + 1)
                     Next
                     ReDim Preserve m_acrtCurrent(m_acrtCurrent.Length - 2)
-                    lvCBRules.Items(iTemp).Remove()
-                    If lvCBRules.Items.Count < iTemp Then
-                        lvCBRules.Items(iTemp).Selected = True
-                    ElseIf iTemp > 0 Then
-                        lvCBRules.Items(iTemp - 1).Selected = True
+                    lvCBRules.Items(iRemovedRule).Remove()
+                    If lvCBRules.Items.Count < iRemovedRule Then
+                        lvCBRules.Items(iRemovedRule).Selected = True
+                    ElseIf iRemovedRule > 0 Then
+                        lvCBRules.Items(iRemovedRule - 1).Selected = True
                     Else
                         lvCBRules.Items(0).Selected = True
                     End If
@@ -2062,15 +2062,15 @@ Friend Class frmBranchingRules
                     For rCount = 0 To m_acrtCurrent.Length - 1
                         Dim iCount As Integer
                         For iCount = 0 To m_acrtCurrent(rCount).oRule.Length - 1
-                            Dim foo() As String = Split(strArray(iCurrentIndex), ",")
-                            m_acrtCurrent(rCount).oRule(iCount).iLogOp = CInt(foo(0))
-                            m_acrtCurrent(rCount).oRule(iCount).sAnswer = foo(1)
-                            m_acrtCurrent(rCount).oRule(iCount).sCompOp = foo(2)
-                            m_acrtCurrent(rCount).oRule(iCount).iValue = CInt(foo(4))
+                            Dim sFields() As String = Split(strArray(iCurrentIndex), ",")
+                            m_acrtCurrent(rCount).oRule(iCount).iLogOp = CInt(sFields(0))
+                            m_acrtCurrent(rCount).oRule(iCount).sAnswer = sFields(1)
+                            m_acrtCurrent(rCount).oRule(iCount).sCompOp = sFields(2)
+                            m_acrtCurrent(rCount).oRule(iCount).iValue = CInt(sFields(4))
                             ' Reverse of the type mapping in saveData: stored 2 becomes Templates
                             ' index 0, 1 stays 1, 3 becomes 2, and 4 becomes 3. Unknown codes give
                             ' -1, which ValidateRules refuses.
-                            Select Case foo(3)
+                            Select Case sFields(3)
                                 Case 1
                                     m_acrtCurrent(rCount).oRule(iCount).iTemplateID = 1
                                 Case 2
@@ -2086,12 +2086,12 @@ Friend Class frmBranchingRules
                             ' Slide ids here and in saved records are slide positions
                             ' (SlideIndex), as shown at the start of each cboSlides entry.
                             m_acrtCurrent(rCount).iConditionalSlideID = CInt(selectedSlide(0))
-                            m_acrtCurrent(rCount).iDestSlideID1 = CInt(foo(5))
+                            m_acrtCurrent(rCount).iDestSlideID1 = CInt(sFields(5))
                             ' Records with no more than six fields carry no second destination or
                             ' name. They get 0 and the default existing-rule name.
-                            If foo.Length > 6 Then
-                                m_acrtCurrent(rCount).iDestSlideID2 = CInt(foo(6))
-                                m_acrtCurrent(rCount).sName = foo(7)
+                            If sFields.Length > 6 Then
+                                m_acrtCurrent(rCount).iDestSlideID2 = CInt(sFields(6))
+                                m_acrtCurrent(rCount).sName = sFields(7)
                             Else
                                 m_acrtCurrent(rCount).iDestSlideID2 = 0
                                 m_acrtCurrent(rCount).sName = My.Resources.Branching.Branch_ExistRule
