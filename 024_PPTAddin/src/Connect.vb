@@ -417,22 +417,22 @@ Public Class Connect
         Dim resBitmap As Bitmap = Nothing
         For Each res As String In resourceNames
             If res = "PPTAddin." & resourceName Then
-                Dim str As Stream = asm.GetManifestResourceStream(res)
-                If str Is Nothing Then Exit For
+                Dim resStream As Stream = asm.GetManifestResourceStream(res)
+                If resStream Is Nothing Then Exit For
                 Select Case Path.GetExtension(resourceName).ToLower
                     Case ".ico"
                         ' Converting through Icon keeps the icon's own transparency. The other
                         ' branches apply MakeTransparent instead.
-                        resBitmap = New Icon(str).ToBitmap
+                        resBitmap = New Icon(resStream).ToBitmap
                     Case ".jpg"
                     Case ".bmp"
-                        resBitmap = New Bitmap(str)
+                        resBitmap = New Bitmap(resStream)
                         resBitmap.MakeTransparent()
                     Case Else
-                        resBitmap = New Bitmap(str)
+                        resBitmap = New Bitmap(resStream)
                         resBitmap.MakeTransparent()
                 End Select
-                str.Close()
+                resStream.Close()
                 Exit For
             End If
         Next

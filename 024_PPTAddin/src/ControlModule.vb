@@ -212,15 +212,15 @@ Partial Public Module ControlModule
                 ' Keys are gathered first and removed in a separate loop, because changing a
                 ' SortedList inside its own For Each throws.
                 For Each item In customTaskPanes
-                    Dim window As Boolean = False
+                    Dim windowFound As Boolean = False
                     For iii As Integer = 1 To PPApp.Windows.Count
                         If item.Key = PPApp.Windows(iii).HWND Then
-                            window = True
+                            windowFound = True
                             Exit For
                         End If
                     Next
 
-                    If Not window Then
+                    If Not windowFound Then
                         RemoveKeys.Add(item.Key)
                     End If
                 Next

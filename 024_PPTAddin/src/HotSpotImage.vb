@@ -122,7 +122,7 @@ Public Class HotSpotImage
     Public Shared Function FetchImageBase64Png(ByRef slide As PowerPoint.Slide) As String
         Dim groupShape = Common.GetGroupShape(Common.GetShape(slide, "TWHotSpotShape"), "TWHotSpotImageShape")
         Dim ms As System.IO.MemoryStream
-        Dim iimg As System.Drawing.Image = Nothing
+        Dim shapeImage As System.Drawing.Image = Nothing
         Dim jgpEncoder As Imaging.ImageCodecInfo
         Dim myEncoderParameters As Imaging.EncoderParameters
         Dim tmpPath As String
@@ -135,9 +135,9 @@ Public Class HotSpotImage
                 {tmpPath, Microsoft.Office.Interop.PowerPoint.PpShapeFormat.ppShapeFormatPNG, 0, 0, _
                 Microsoft.Office.Interop.PowerPoint.PpExportMode.ppScaleXY})
 
-            iimg = HotSpotQuestion.CompressImage(Bitmap.FromFile(tmpPath))
+            shapeImage = HotSpotQuestion.CompressImage(Bitmap.FromFile(tmpPath))
         Catch e As Exception
-            iimg = New Bitmap(CInt(groupShape.Width), CInt(groupShape.Height))
+            shapeImage = New Bitmap(CInt(groupShape.Width), CInt(groupShape.Height))
         End Try
 
         Dim strImage As String
@@ -148,7 +148,7 @@ Public Class HotSpotImage
         myEncoderParameters.Param(0) = New Imaging.EncoderParameter(Imaging.Encoder.Quality, 80L)
 
 
-        iimg.Save(ms, jgpEncoder, myEncoderParameters)
+        shapeImage.Save(ms, jgpEncoder, myEncoderParameters)
         ms.Flush()
 
         ' GetBuffer can be longer than the data written, so only the first ms.Length bytes are

@@ -58,15 +58,15 @@ Friend Class TPComparativeLinkSlide
                 ' unchanged.
                 If oPresentation.Slides.Item(i).Tags("SlideGUID") = oSlide.Tags("CompSlideGUID") Then
                     oSlide2 = oPresentation.Slides.Item(i)
-                    Dim s2 As TPMultichoiceSlide = CType(TPSlides.LoadSlide(oSlide2, False), TPMultichoiceSlide)
-                    If Not s2 Is Nothing Then
-                        _Secondary = s2.SlideGUID
+                    Dim secondarySlide As TPMultichoiceSlide = CType(TPSlides.LoadSlide(oSlide2, False), TPMultichoiceSlide)
+                    If Not secondarySlide Is Nothing Then
+                        _Secondary = secondarySlide.SlideGUID
                     End If
                 ElseIf oPresentation.Slides.Item(i).Tags("SlideGUID") = oSlide.Tags("CompLinkToGUID") Then
                     oSlide2 = oPresentation.Slides.Item(i)
-                    Dim s As TPMultichoiceSlide = CType(TPSlides.LoadSlide(oSlide2, False), TPMultichoiceSlide)
-                    If Not s Is Nothing Then
-                        _Primary = s.SlideGUID
+                    Dim primarySlide As TPMultichoiceSlide = CType(TPSlides.LoadSlide(oSlide2, False), TPMultichoiceSlide)
+                    If Not primarySlide Is Nothing Then
+                        _Primary = primarySlide.SlideGUID
                     End If
                 End If
             Next

@@ -275,16 +275,16 @@ Friend Class TPDemographicSlide
                 Dim oQuestion As TTSessionLibrary.MultiChoiceQuestion
                 If oPresentation.Slides.Item(i).Tags("SlideGUID") = oSlide.Tags("DCDemoGUID") Then
                     oSlide2 = oPresentation.Slides.Item(i)
-                    Dim s2 As TPMultichoiceSlide = CType(TPSlides.LoadSlide(oSlide2, False), TPMultichoiceSlide)
-                    oQuestion = CType(s2.Question, TTSessionLibrary.MultiChoiceQuestion)
+                    Dim demoSlide As TPMultichoiceSlide = CType(TPSlides.LoadSlide(oSlide2, False), TPMultichoiceSlide)
+                    oQuestion = CType(demoSlide.Question, TTSessionLibrary.MultiChoiceQuestion)
                     ' The group name is taken from the old demographic question's GroupName.
                     ' Its slide GUID marks the grouping as slide-based.
                     _Demo.Name = oQuestion.GroupName
-                    _Demo.SlideGUID = s2.SlideGUID
+                    _Demo.SlideGUID = demoSlide.SlideGUID
                 ElseIf oPresentation.Slides.Item(i).Tags("SlideGUID") = oSlide.Tags("DCSlideGUID") Then
                     oSlide2 = oPresentation.Slides.Item(i)
-                    Dim s As TPMultichoiceSlide = CType(TPSlides.LoadSlide(oSlide2, False), TPMultichoiceSlide)
-                    _Source = s.SlideGUID
+                    Dim sourceSlide As TPMultichoiceSlide = CType(TPSlides.LoadSlide(oSlide2, False), TPMultichoiceSlide)
+                    _Source = sourceSlide.SlideGUID
                 End If
             Next
         End If

@@ -77,10 +77,10 @@ Partial Public Class TPM2MGraph
             Return
         End If
         Dim oChart As Microsoft.Office.Interop.Graph.Chart
-        Dim ms As Microsoft.Office.Interop.Graph.DataSheet
+        Dim oDataSheet As Microsoft.Office.Interop.Graph.DataSheet
         Dim c As Integer
         Dim values As Double()
-        Dim Num10 As Integer
+        Dim iFirstOfLastTen As Integer
 
         Try
             oChart = CType(chartShape.OLEFormat.Object, Microsoft.Office.Interop.Graph.Chart)
@@ -90,7 +90,7 @@ Partial Public Class TPM2MGraph
 
         If Not (oChart Is Nothing) Then
             Try
-                ms = oChart.Application.DataSheet
+                oDataSheet = oChart.Application.DataSheet
 
                 values = ConvertData(data)
 
@@ -99,14 +99,14 @@ Partial Public Class TPM2MGraph
                 ' matching its index, rounded to 2 places. For 12 values that is values 2..11 into
                 ' columns 4..13, and other cells are left unchanged.
                 If (values.Length < 10) Then
-                    ms.Cells.ClearContents()
+                    oDataSheet.Cells.ClearContents()
                     For c = 0 To values.Length - 1
-                        ms.Cells(2, c + 2).Value = values(c)
+                        oDataSheet.Cells(2, c + 2).Value = values(c)
                     Next c
                 Else
-                    Num10 = values.Length - 10
-                    For c = Num10 To values.Length - 1
-                        ms.Cells(2, c + 2).Value = Common.MyFormatNumber(values(c), 2)
+                    iFirstOfLastTen = values.Length - 10
+                    For c = iFirstOfLastTen To values.Length - 1
+                        oDataSheet.Cells(2, c + 2).Value = Common.MyFormatNumber(values(c), 2)
                     Next c
                 End If
 
@@ -127,15 +127,15 @@ Partial Public Class TPM2MGraph
     ''' from CDbl, and an empty data string gives one such piece.
     ''' </summary>
     Private Function ConvertData(stringData As String) As Double()
-        Dim str As String() = Split(stringData, vbTab)
+        Dim pieces As String() = Split(stringData, vbTab)
 
         SetCulture(DefaultCulture)
 
-        Dim values As Double() = New Double(str.Length - 1) {}
+        Dim values As Double() = New Double(pieces.Length - 1) {}
 
         Try
-            For c As Integer = 0 To str.Length - 1
-                values(c) = CDbl(str(c))
+            For c As Integer = 0 To pieces.Length - 1
+                values(c) = CDbl(pieces(c))
             Next c
         Finally
             RestoreCulture()
@@ -150,7 +150,7 @@ Partial Public Class TPM2MGraph
     Protected Overrides Sub FormatChart(ByVal question As TTQuestion, ByRef chartShape As PowerPoint.Shape, ByRef slide As PowerPoint.Slide)
         ' Shared look for every M2M graph: a smoothed, thick line with no legend and no plot
         ' border. This assumes the datasheet yields at least one series.
-        Dim c1 As Microsoft.Office.Interop.Graph.XlColorIndex
+        Dim lineStyleNone As Microsoft.Office.Interop.Graph.XlColorIndex
         Dim oChart As Microsoft.Office.Interop.Graph.Chart
         Dim axis As Microsoft.Office.Interop.Graph.Axis
         Dim valueAxis As Microsoft.Office.Interop.Graph.Axis
@@ -160,8 +160,8 @@ Partial Public Class TPM2MGraph
         oChart.ChartType = Microsoft.Office.Interop.Graph.XlChartType.xlLine
         oChart.HasLegend = False
 
-        c1 = Microsoft.Office.Interop.Graph.XlColorIndex.xlColorIndexNone
-        oChart.PlotArea.Border.LineStyle = c1
+        lineStyleNone = Microsoft.Office.Interop.Graph.XlColorIndex.xlColorIndexNone
+        oChart.PlotArea.Border.LineStyle = lineStyleNone
 
         oChart.SeriesCollection(1).Smooth = True
 
@@ -179,9 +179,9 @@ Partial Public Class TPM2MGraph
 
         axis.AxisTitle.Text = My.Resources.Localization.DurationColon & " 0 " & My.Resources.Localization.Seconds
 
-        c1 = Microsoft.Office.Interop.Graph.XlColorIndex.xlColorIndexNone
+        lineStyleNone = Microsoft.Office.Interop.Graph.XlColorIndex.xlColorIndexNone
 
-        valueAxis.Border.LineStyle = c1
+        valueAxis.Border.LineStyle = lineStyleNone
 
         valueAxis.HasMinorGridlines = False
         valueAxis.HasMajorGridlines = True

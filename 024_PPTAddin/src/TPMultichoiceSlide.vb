@@ -452,8 +452,8 @@ Public Class TPMultichoiceSlide
         Dim i As Integer
         Dim j As Integer
         Dim count As Integer
-        Dim arrX() As Integer = Nothing
-        Dim arrI() As Integer = Nothing
+        Dim arrShapeIds() As Integer = Nothing
+        Dim arrShapeIndexes() As Integer = Nothing
         Dim bAddToList As Boolean = False
 
         '   collect the index of all shapes that should be selected
@@ -502,11 +502,11 @@ Public Class TPMultichoiceSlide
 
             End Select
             If bAddToList Then
-                ReDim Preserve arrX(j)
+                ReDim Preserve arrShapeIds(j)
                 ' Shape Ids are stored instead of selection positions, because positions within
                 ' the selection differ from positions in oSlide.Shapes, and Shapes.Range needs the
                 ' slide indexes.
-                arrX(j) = oSelection.ShapeRange.Item(count).Id
+                arrShapeIds(j) = oSelection.ShapeRange.Item(count).Id
                 j = j + 1
             End If
         Next count
@@ -515,13 +515,13 @@ Public Class TPMultichoiceSlide
         ' not stay selected.
         oSelection.Unselect()
         If j > 0 Then
-            If arrX IsNot Nothing Then
-                For count = 0 To arrX.Count - 1
+            If arrShapeIds IsNot Nothing Then
+                For count = 0 To arrShapeIds.Count - 1
                     '   convert the Id into the index
-                    ReDim Preserve arrI(count)
+                    ReDim Preserve arrShapeIndexes(count)
                     For i = 1 To oSlide.Shapes.Count
-                        If oSlide.Shapes.Item(i).Id = arrX(count) Then
-                            arrI(count) = i
+                        If oSlide.Shapes.Item(i).Id = arrShapeIds(count) Then
+                            arrShapeIndexes(count) = i
                             Exit For
                         End If
                     Next i
@@ -529,7 +529,7 @@ Public Class TPMultichoiceSlide
 
                 '   now select the shapes
                 Try
-                    oSlide.Shapes.Range(arrI).Select()
+                    oSlide.Shapes.Range(arrShapeIndexes).Select()
                 Catch oError As Exception
                     MsgBox(oError.ToString)
                 End Try
@@ -545,7 +545,7 @@ Public Class TPMultichoiceSlide
     Private Sub SelectPictureShapes(ByRef oSlide As Microsoft.Office.Interop.PowerPoint.Slide)
         Dim i As Integer
         Dim j As Integer
-        Dim arrI() As Integer = Nothing
+        Dim arrShapeIndexes() As Integer = Nothing
         Dim bAddToList As Boolean = False
 
         '   collect the index of all shapes that should be selected
@@ -593,14 +593,14 @@ Public Class TPMultichoiceSlide
             End Select
 
             If bAddToList Then
-                ReDim Preserve arrI(j)
-                arrI(j) = i
+                ReDim Preserve arrShapeIndexes(j)
+                arrShapeIndexes(j) = i
                 j = j + 1
             End If
         Next i
 
         If j > 0 Then
-            oSlide.Shapes.Range(arrI).Select()
+            oSlide.Shapes.Range(arrShapeIndexes).Select()
         End If
 
     End Sub

@@ -529,7 +529,7 @@ Module TPSlides
 
         Dim iPosition As Integer
         Dim sSplit() As String
-        Dim sTemp As String
+        Dim sAnswerList As String
 
         Dim eChartType As ITPChart.TpChartType = GetDefaultChartType()
         Dim oQuestion As MultiChoiceQuestion = New TTSession(TTSessionType.Unknown).AddQuestion(TTQuestionType.SingleResponse)
@@ -541,13 +541,13 @@ Module TPSlides
         Randomize()
         ' Int(Count * Rnd()) picks an index from 0 to Count - 1.
         sSplit = Split(alAnalogies.Item(Int(alAnalogies.Count * Rnd())), ",")
-        sTemp = ""
+        sAnswerList = ""
 
         oQuestion.Text = sSplit(0) & " : " & sSplit(1) & " :: " & sSplit(2) & " : "
 
         Dim iCorrect As Integer
         ' Each analogy line must have seven comma-separated fields: three for the question, the
-        ' correct answer at index 3, and three distractors at 4 to 6. With any other count, sTemp
+        ' correct answer at index 3, and three distractors at 4 to 6. With any other count, sAnswerList
         ' stays empty and no answers are added.
         If UBound(sSplit) = 6 Then
             ' Int(4 * Rnd()) is 0 to 3 because Rnd is below 1, so iCorrect is 1 to 4. That value
@@ -557,18 +557,18 @@ Module TPSlides
             ' iCorrect. For example, with iCorrect = 2 the list becomes d4, correct, d5, d6.
             For iPosition = 4 To 6
                 If iPosition - 3 = iCorrect Then
-                    sTemp = sTemp & vbCrLf & sSplit(3)
+                    sAnswerList = sAnswerList & vbCrLf & sSplit(3)
                 End If
-                sTemp = sTemp & vbCrLf & sSplit(iPosition)
+                sAnswerList = sAnswerList & vbCrLf & sSplit(iPosition)
             Next
 
             ' Position 4 has no distractor after it, so the correct answer is appended last.
-            If iCorrect = 4 Then sTemp = sTemp & vbCrLf & sSplit(3)
+            If iCorrect = 4 Then sAnswerList = sAnswerList & vbCrLf & sSplit(3)
         End If
 
-        ' sTemp starts with vbCrLf, so element 0 of the split is empty. The loop therefore starts
+        ' sAnswerList starts with vbCrLf, so element 0 of the split is empty. The loop therefore starts
         ' at 1, which lets the array index equal the answer position compared with iCorrect.
-        Dim sAnswers() As String = Split(sTemp, vbCrLf)
+        Dim sAnswers() As String = Split(sAnswerList, vbCrLf)
         For iPosition = 1 To sAnswers.Length - 1
             If iPosition = iCorrect Then
                 oQuestion.AddAnswer(sAnswers(iPosition), TTValueType.NoValue)
@@ -694,7 +694,7 @@ Module TPSlides
             iCorrect = CInt(Int(4 * Rnd()) + 1)
 
 
-            Dim sTemp As String = ""
+            Dim sAnswerList As String = ""
             ' Slot 0 keeps the hidden letters in their original order. sCorrectAnswer becomes the
             ' shuffled, space-separated form that is shown as a choice.
             asAnswer(0) = sCorrectAnswer
@@ -741,14 +741,14 @@ Module TPSlides
                     sBuffer = ChangeOrder(sBuffer)
 
                     'Check for duplicates...
-                    If sBuffer <> sCorrectAnswer And sTemp.IndexOf(sBuffer) = -1 Then
+                    If sBuffer <> sCorrectAnswer And sAnswerList.IndexOf(sBuffer) = -1 Then
                         ' The correct answer is placed just before the distractor at its own
                         ' position. This is the same scheme as the analogy slide.
                         If iAnswerPosition = iCorrect Then
-                            sTemp = sTemp & vbCrLf & sCorrectAnswer
+                            sAnswerList = sAnswerList & vbCrLf & sCorrectAnswer
                         End If
 
-                        sTemp = sTemp & vbCrLf & sBuffer
+                        sAnswerList = sAnswerList & vbCrLf & sBuffer
                         iAnswerPosition += 1
                     End If
                 End If
@@ -757,11 +757,11 @@ Module TPSlides
             ' When the correct answer is fourth, there is no later distractor to precede, so it
             ' goes last.
             If iCorrect = 4 Then
-                sTemp = sTemp & vbCrLf & sCorrectAnswer
+                sAnswerList = sAnswerList & vbCrLf & sCorrectAnswer
             End If
 
             oQuestion.Text = sQuestion
-            Dim sAnswers() As String = Split(sTemp, vbCrLf)
+            Dim sAnswers() As String = Split(sAnswerList, vbCrLf)
             ' The split yields an empty element 0 from the leading vbCrLf, so answer positions
             ' start at 1 and line up with iCorrect.
             For iAnswerPosition = 1 To sAnswers.Length - 1

@@ -207,28 +207,28 @@ Public MustInherit Class TPStats
 
         ' The font is read after formatting and originalShape.Apply so the rendered image matches
         ' the text settings.
-        Dim tmpFont As Font = New Font(responseTextBox.TextEffect.FontName, responseTextBox.TextEffect.FontSize, FontStyle.Bold)
-        Dim tmpText As String = ""
-        Dim tmpAccessibility As String = ""
+        Dim labelFont As Font = New Font(responseTextBox.TextEffect.FontName, responseTextBox.TextEffect.FontSize, FontStyle.Bold)
+        Dim labelText As String = ""
+        Dim labelAccessibility As String = ""
         Dim myColor As System.Drawing.Color
 
         ' NONE has no case and leaves the text empty.
         Select Case StatsType
             Case TpStatsType.MEAN
-                tmpText = Common.DisplayString(My.Resources.Localization.MeanX, "")
-                tmpAccessibility = My.Resources.AccessibilityText.Stat_Mean
+                labelText = Common.DisplayString(My.Resources.Localization.MeanX, "")
+                labelAccessibility = My.Resources.AccessibilityText.Stat_Mean
 
             Case TpStatsType.MEDIAN
-                tmpText = Common.DisplayString(My.Resources.Localization.MedianX, "")
-                tmpAccessibility = My.Resources.AccessibilityText.Stat_Median
+                labelText = Common.DisplayString(My.Resources.Localization.MedianX, "")
+                labelAccessibility = My.Resources.AccessibilityText.Stat_Median
 
             Case TpStatsType.STANDARD_DEVIATION
-                tmpText = Common.DisplayString(My.Resources.Localization.StandardDeviationX, "")
-                tmpAccessibility = My.Resources.AccessibilityText.Stat_StdDev
+                labelText = Common.DisplayString(My.Resources.Localization.StandardDeviationX, "")
+                labelAccessibility = My.Resources.AccessibilityText.Stat_StdDev
 
             Case TpStatsType.VARIANCE
-                tmpText = Common.DisplayString(My.Resources.Localization.VarianceX, "")
-                tmpAccessibility = My.Resources.AccessibilityText.Stat_Variance
+                labelText = Common.DisplayString(My.Resources.Localization.VarianceX, "")
+                labelAccessibility = My.Resources.AccessibilityText.Stat_Variance
 
         End Select
 
@@ -239,7 +239,7 @@ Public MustInherit Class TPStats
         Try
             ' The label is drawn at 1.5 times the box size, e.g. 250x35 gives 375x52.5, and used
             ' as a picture fill instead of frame text.
-            Dim tmpFilename As String = TPSlideObject.WriteTextToImage(tmpText, tmpFont, myColor, responseTextBox.Width * 1.5, responseTextBox.Height * 1.5)
+            Dim tmpFilename As String = TPSlideObject.WriteTextToImage(labelText, labelFont, myColor, responseTextBox.Width * 1.5, responseTextBox.Height * 1.5)
             responseTextBox.Fill.UserPicture(tmpFilename)
             System.IO.File.Delete(tmpFilename)
         Catch e As Exception
@@ -247,12 +247,12 @@ Public MustInherit Class TPStats
             ' picture.
             TTLog.LogMessage(TTLog.LogEventType.ErrorEvent, e.Message, e.StackTrace.ToString)
         Finally
-            tmpFont.Dispose()
+            labelFont.Dispose()
         End Try
 
         responseTextBox.Fill.Visible = MsoTriState.msoTrue
 
-        PowerPointConvienceMethods.PPSetShapeTitle(responseGroup, tmpAccessibility)
+        PowerPointConvienceMethods.PPSetShapeTitle(responseGroup, labelAccessibility)
 
         ' Add the magic animation
         AddAnimation(slide, responseGroup, True)

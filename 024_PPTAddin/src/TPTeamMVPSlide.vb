@@ -63,22 +63,22 @@ Public Class TPTeamMVPSlide
                         ' The score is rounded to two decimals, so 7.6667 shows as 7.67.
                         tbl.Cell(i + 2, 1).Shape.TextFrame.TextRange.Text = Math.Round(results.Result(i).Count, 2)
 
-                        Dim tmpstr As String
+                        Dim displayName As String
 
-                        tmpstr = results.Result(i).SecondaryName
+                        displayName = results.Result(i).SecondaryName
                         ' Names over 26 characters are cut to 24 plus "...", giving 27 characters.
                         ' A 30-character name becomes 27, and a 26-character name stays whole.
-                        If tmpstr.Length > 26 Then
-                            tmpstr = tmpstr.Substring(0, 24) & "..."
+                        If displayName.Length > 26 Then
+                            displayName = displayName.Substring(0, 24) & "..."
                         End If
-                        tbl.Cell(i + 2, 2).Shape.TextFrame.TextRange.Text = tmpstr
+                        tbl.Cell(i + 2, 2).Shape.TextFrame.TextRange.Text = displayName
 
-                        tmpstr = results.Result(i).Name
+                        displayName = results.Result(i).Name
                         ' Names over 24 characters are cut to 20 plus "...", giving 23 characters.
-                        If tmpstr.Length > 24 Then
-                            tmpstr = tmpstr.Substring(0, 20) & "..."
+                        If displayName.Length > 24 Then
+                            displayName = displayName.Substring(0, 20) & "..."
                         End If
-                        tbl.Cell(i + 2, 3).Shape.TextFrame.TextRange.Text = tmpstr
+                        tbl.Cell(i + 2, 3).Shape.TextFrame.TextRange.Text = displayName
 
                     Else
                         ' Rows past the result count are blanked so values from an earlier fetch
