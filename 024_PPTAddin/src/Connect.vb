@@ -400,8 +400,7 @@ Public Class Connect
             If res.EndsWith(resourceName) Then
                 Dim sr As New StreamReader(asm.GetManifestResourceStream(res))
                 If sr IsNot Nothing Then
-                    Dim resText As String = sr.ReadToEnd()
-                    Return resText
+                    Return sr.ReadToEnd()
                 End If
             End If
         Next
@@ -1236,12 +1235,8 @@ Public Class Connect
     End Function
 
     Public Function GetParticipantSelectedItemIndex(ByVal control As IRibbonControl) As Integer
-        Dim getNum As Integer
-
         ' IndexOf returns -1 when the current list type is not among the ids.
-        getNum = GetParticipantListIds.IndexOf(ParticpantListType)
-
-        Return getNum
+        Return GetParticipantListIds.IndexOf(ParticpantListType)
     End Function
 
     ''' <summary>

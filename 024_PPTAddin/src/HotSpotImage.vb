@@ -140,8 +140,6 @@ Public Class HotSpotImage
             shapeImage = New Bitmap(CInt(groupShape.Width), CInt(groupShape.Height))
         End Try
 
-        Dim strImage As String
-
         ms = New IO.MemoryStream()
         jgpEncoder = System.Drawing.Imaging.ImageCodecInfo.GetImageEncoders.FirstOrDefault(Function(x) x.FormatID = System.Drawing.Imaging.ImageFormat.Jpeg.Guid)
         myEncoderParameters = New Imaging.EncoderParameters(1)
@@ -153,9 +151,7 @@ Public Class HotSpotImage
 
         ' GetBuffer can be longer than the data written, so only the first ms.Length bytes are
         ' encoded.
-        strImage = Convert.ToBase64String(ms.GetBuffer(), 0, CInt(ms.Length))
-
-        Return strImage
+        Return Convert.ToBase64String(ms.GetBuffer(), 0, CInt(ms.Length))
     End Function
     ''' <summary>
     ''' Redraws the click plots into the result rectangle at twice its size. For example, a 300x200

@@ -134,9 +134,7 @@ Friend Class TPComparativeLinkSlide
         Dim oDataMsg As TTMessage = g_oPipeClient.GetData(oQueryMsg, 2000)
 
         If Not oDataMsg Is Nothing Then
-            Dim oData As String = oDataMsg.Value("ComparisonData")
-
-            Return oData
+            Return oDataMsg.Value("ComparisonData")
         Else
             Return ""
         End If

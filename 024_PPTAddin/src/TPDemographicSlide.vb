@@ -189,8 +189,7 @@ Friend Class TPDemographicSlide
         ' HandleColorSchemeChanged falls back to placeholder data.
         Dim oDataMsg As TTMessage = g_oPipeClient.GetData(oQueryMsg, 2000)
         If Not oDataMsg Is Nothing Then
-            Dim oData As String = oDataMsg.Value("DemographicData")
-            Return oData
+            Return oDataMsg.Value("DemographicData")
         Else
             Return ""
         End If
