@@ -21,12 +21,12 @@ Friend Class TPComparativeLinkSlide
         MyBase.LoadSlide(oSlide)
         ' The GUID tags are parsed outside the Try, so a missing or malformed PrimaryGUID or
         ' SecondaryGUID tag makes LoadSlide throw.
-        _Primary = New Guid(CType(oSlide.Tags("PrimaryGUID"), String))
-        _Secondary = New Guid(CType(oSlide.Tags("SecondaryGUID"), String))
+        _Primary = New Guid(oSlide.Tags("PrimaryGUID"))
+        _Secondary = New Guid(oSlide.Tags("SecondaryGUID"))
         Try
             ' A missing or non-numeric NumberFormat tag fails the conversion, so the slide
             ' falls back to the global chart format.
-            _NumberFormat = CType(CType(oSlide.Tags("NumberFormat"), String), TTTPSettings.DataValueFormat)
+            _NumberFormat = CType(oSlide.Tags("NumberFormat"), TTTPSettings.DataValueFormat)
         Catch
             _NumberFormat = g_oSettings.TPChartValueFormat
         End Try
@@ -234,7 +234,7 @@ Friend Class TPComparativeLinkSlide
         ' Reads the format stored on the chart shape rather than _NumberFormat. It uses the
         ' global format when the shape has no NumberFormat tag.
         If oShape.Tags("NumberFormat") <> "" Then
-            nFormat = CType(CType(oShape.Tags("NumberFormat"), String), TTTPSettings.DataValueFormat)
+            nFormat = CType(oShape.Tags("NumberFormat"), TTTPSettings.DataValueFormat)
         Else
             nFormat = g_oSettings.TPChartValueFormat
         End If

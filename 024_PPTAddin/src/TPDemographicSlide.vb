@@ -112,7 +112,7 @@ Friend Class TPDemographicSlide
         _Demo.Load(oSlide.Tags("DemoData"))
         _Source = New Guid(oSlide.Tags("SourceGUID"))
         Try
-            _NumberFormat = CType(CType(oSlide.Tags("NumberFormat"), String), TTTPSettings.DataValueFormat)
+            _NumberFormat = CType(oSlide.Tags("NumberFormat"), TTTPSettings.DataValueFormat)
         Catch
             _NumberFormat = g_oSettings.TPChartValueFormat
         End Try
@@ -298,7 +298,7 @@ Friend Class TPDemographicSlide
         ' Uses the format stored on the chart shape, or the global format when that tag is
         ' empty, rather than _NumberFormat.
         If oAutoshape.Tags("NumberFormat") <> "" Then
-            nFormat = CType(CType(oAutoshape.Tags("NumberFormat"), String), TTTPSettings.DataValueFormat)
+            nFormat = CType(oAutoshape.Tags("NumberFormat"), TTTPSettings.DataValueFormat)
         Else
             nFormat = g_oSettings.TPChartValueFormat
         End If

@@ -41,7 +41,7 @@ Public Class TPMultichoiceSlide
         
         ' CInt on an empty tag would throw, so a missing NumResponses defaults to a single-choice
         ' question.
-        If CStr(slide.Tags("NumResponses")) <> "" Then
+        If slide.Tags("NumResponses") <> "" Then
 
             ' One allowed response means single choice. More than one means priority ranking when
             ' PriorityRanking is "True", otherwise multiple response.

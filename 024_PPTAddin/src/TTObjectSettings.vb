@@ -539,7 +539,7 @@ Public Class TTObjectSettings
 
 
             If m_oTPSlide.IsResultSlide Then
-                Dim oTPSlide As ITPSlide = TryCast(m_oTPSlide, ITPSlide)
+                Dim oTPSlide As ITPSlide = m_oTPSlide
                 'The logic is the same for all chart types, so do the check and set for all
 
                 If Not oTPSlide Is Nothing Then
@@ -573,7 +573,7 @@ Public Class TTObjectSettings
     Private Sub cboChartLabels_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboChartLabels.SelectedIndexChanged
         If Not bUpdating Then
             If m_oTPSlide.IsResultSlide Then
-                Dim oTPSlide As ITPSlide = TryCast(m_oTPSlide, ITPSlide)
+                Dim oTPSlide As ITPSlide = m_oTPSlide
 
                 If Not oTPSlide Is Nothing Then
                     If Not m_oTPChartShape Is Nothing Then
@@ -594,7 +594,7 @@ Public Class TTObjectSettings
 
     Private Sub cboChartValue_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboChartValue.SelectedIndexChanged
         If Not bUpdating AndAlso m_oTPSlide.IsResultSlide Then
-            Dim oTPSlide As ITPSlide = TryCast(m_oTPSlide, ITPSlide)
+            Dim oTPSlide As ITPSlide = m_oTPSlide
 
             If Not oTPSlide Is Nothing Then
                 If Not m_oTPChartShape Is Nothing Then
