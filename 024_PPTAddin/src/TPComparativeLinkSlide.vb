@@ -45,7 +45,7 @@ Friend Class TPComparativeLinkSlide
     '3.9 to 4.0+ update
     Public Overrides Sub Convert2008Slide(ByRef oSlide As Microsoft.Office.Interop.PowerPoint.Slide)
         _slide = oSlide
-        oSlide.Tags.Add("Type", CStr(1003L))
+        oSlide.Tags.Add("Type", CStr(CLng(ITPSlide.TPSlideType.ComparativeLinkSlide)))
         ' If either old link tag is empty, both GUIDs stay Empty, but SaveSlide still writes
         ' them and the new Type tag.
         If oSlide.Tags("CompSlideGUID") <> "" AndAlso oSlide.Tags("CompLinkToGUID") <> "" Then

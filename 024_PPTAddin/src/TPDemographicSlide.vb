@@ -265,7 +265,7 @@ Friend Class TPDemographicSlide
         ' _Demo is created first, so SaveSlide can serialize it even when the old tags are
         ' empty and no slide matches.
         _Demo = New DemoData("")
-        oSlide.Tags.Add("Type", CStr(1002L))
+        oSlide.Tags.Add("Type", CStr(CLng(ITPSlide.TPSlideType.DemographicComparisonSlide)))
         If oSlide.Tags("DCDemoGUID") <> "" AndAlso oSlide.Tags("DCSlideGUID") <> "" Then
             Dim oPresentation As Presentation = oSlide.Parent
             Dim i As Integer

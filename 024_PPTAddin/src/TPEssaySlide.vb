@@ -23,7 +23,7 @@ Public Class TPEssaySlide
     Public Overrides Sub Convert2008Slide(ByRef slide As Slide)
         Dim session As TTSession = New TTSession(TTSessionType.Unknown)
         _slide = slide
-        _question = session.AddQuestion(CType(5, TTQuestionType))
+        _question = session.AddQuestion(TTQuestionType.Essay)
         slide.Tags.Add("Type", ITPSlide.TPSlideType.EssaySlide)
         slide.Tags.Add("AutoOpenPoll", "True")
         slide.Tags.Add("AutoFormatChart", "True")

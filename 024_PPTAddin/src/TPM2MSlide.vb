@@ -33,7 +33,7 @@ Public Class TPM2MSlide
     Public Overrides Sub Convert2008Slide(ByRef slide As Slide)
         Dim session As TTSession = New TTSession(TTSessionType.Unknown)
         _slide = slide
-        _question = session.AddQuestion(CType(3, TTQuestionType))
+        _question = session.AddQuestion(TTQuestionType.M2M)
         slide.Tags.Add("Type", ITPSlide.TPSlideType.M2MSlide)
         Dim shp = GetShape(slide, "TPChart")
         If shp IsNot Nothing Then
@@ -62,7 +62,7 @@ Public Class TPM2MSlide
         strm.Read(bytes, 0, bytes.Length)
         questionString = Encoding.UTF8.GetString(bytes)
 
-        Dim msg As TTMessage = g_oPipeClient.CreateMessage(CType(104, ClientMessages))
+        Dim msg As TTMessage = g_oPipeClient.CreateMessage(ClientMessages.Client_PollM2M)
         msg.Value("Question") = questionString
         msg.Value("QuestionHTML") = GetSlideImageHTML()
         g_oPipeClient.SendMessage(msg)

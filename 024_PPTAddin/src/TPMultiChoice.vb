@@ -25,12 +25,12 @@ Public Class TPRankingDataSlide
     ''' </summary>
     Public Overrides Sub Convert2008Slide(ByRef oSlide As PowerPoint.Slide)
 
-        Dim TTSession As New Lorvonia.TTSessionLibrary.TTSession(CType(-500, Lorvonia.TTSessionLibrary.TTSessionType))
+        Dim TTSession As New Lorvonia.TTSessionLibrary.TTSession(Lorvonia.TTSessionLibrary.TTSessionType.Unknown)
         _question = TTSession.AddQuestion(Lorvonia.TTSessionLibrary.TTQuestionType.SingleResponse)
         Dim MCQuestion As Lorvonia.TTSessionLibrary.MultiChoiceQuestion = _question
         _slide = oSlide
 
-        oSlide.Tags.Add("Type", CType(302, String))
+        oSlide.Tags.Add("Type", CType(ITPSlide.TPSlideType.RankingDataSlide, String))
 
 
         'Get question from question shape

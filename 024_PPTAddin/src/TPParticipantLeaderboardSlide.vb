@@ -49,7 +49,7 @@ Public Class TPParticipantLeaderboardSlide
     Public Overrides Sub HandleSlideShowNextSlide()
         ' Sends the count and the two display tags set by the setting helpers, then waits with a
         ' timeout of 2000 for the results reply.
-        Dim msgData As TTMessage = g_oPipeClient.CreateMessage(CType(203, ClientMessages))
+        Dim msgData As TTMessage = g_oPipeClient.CreateMessage(ClientMessages.Client_FindParticipantLeaders)
         msgData.Value("Count") = _dataPoints
         msgData.Value("ScoreCalculation") = _slide.Tags("ScoreCalculation")
         msgData.Value("ParticipantDisplay") = _slide.Tags("ParticipantDisplay")

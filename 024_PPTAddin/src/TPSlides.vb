@@ -64,7 +64,7 @@ Module TPSlides
         ' These question types always accept more than the first response, whatever the
         ' FirstResponseOnly setting says.
         Select Case oQuestion.TPQuestionType
-            Case TTQuestionType.M2M, TTQuestionType.Matching, TTQuestionType.PriorityRanking, CType(1000, TTQuestionType)
+            Case TTQuestionType.M2M, TTQuestionType.Matching, TTQuestionType.PriorityRanking, TTQuestionType.M2MLegacy
                 oQuestion.FirstResponseOnly = False
             Case Else
                 oQuestion.FirstResponseOnly = g_oSettings.AcceptFirstResponseOnly
@@ -1205,7 +1205,7 @@ Module TPSlides
         Dim oSlide As POWERPOINT.Slide
         Dim oTPSlide As ITPSlide
         ' AddSlide does not read the chart type, so -1 has no effect on the slide created.
-        oSlide = AddSlide(iTPSlideType, CType(-1, ITPChart.TpChartType))
+        oSlide = AddSlide(iTPSlideType, ITPChart.TpChartType.NONE)
         ' The Type tag is written before PopulateSlide so LoadSlide can recognise the slide. An
         ' unsupported type returns Nothing below but leaves this tagged, empty slide in place.
         oSlide.Tags.Add("Type", CStr(CLng(iTPSlideType)))
@@ -1256,7 +1256,7 @@ Module TPSlides
 
         ' Same as leaderboards: the chart type is unused, and an unsupported type leaves an empty
         ' tagged slide behind.
-        oSlide = AddSlide(iTPSlideType, CType(-1, ITPChart.TpChartType))
+        oSlide = AddSlide(iTPSlideType, ITPChart.TpChartType.NONE)
         oSlide.Tags.Add("Type", CStr(CLng(iTPSlideType)))
 
         Select Case iTPSlideType

@@ -63,7 +63,7 @@ Public Class TPTeamLeaderboardSlide
     Public Overrides Sub Convert2008Slide(ByRef slide As Microsoft.Office.Interop.PowerPoint.Slide)
 
         _slide = slide
-        slide.Tags.Add("Type", 1101)
+        slide.Tags.Add("Type", ITPSlide.TPSlideType.TeamLeaderboardSlide)
 
         ' Walks from last to first because Delete shifts the indexes of later shapes. A forward
         ' loop would skip the shape after each deleted one.

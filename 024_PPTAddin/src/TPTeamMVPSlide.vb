@@ -98,7 +98,7 @@ Public Class TPTeamMVPSlide
     Public Overrides Sub Convert2008Slide(ByRef oSlide As Microsoft.Office.Interop.PowerPoint.Slide)
 
         _slide = oSlide
-        oSlide.Tags.Add("Type", 1103)
+        oSlide.Tags.Add("Type", ITPSlide.TPSlideType.TeamMVPSlide)
 
         ' Reverse order keeps indexes valid while shapes are deleted.
         For i As Integer = oSlide.Shapes.Count To 1 Step -1

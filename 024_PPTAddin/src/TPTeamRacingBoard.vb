@@ -30,7 +30,7 @@ Public Class TPTeamRacingBoard
     ''' </summary>
     Public Overrides Sub Convert2008Slide(ByRef slide As Microsoft.Office.Interop.PowerPoint.Slide)
         _slide = slide
-        slide.Tags.Add("Type", CStr(1201))
+        slide.Tags.Add("Type", CStr(ITPSlide.TPSlideType.RacingSlide))
         slide.Tags.Add("NumberToDisplay", g_oSettings.TeamDisplayCount)
         SetScoringCalculation(g_oSettings.ScoreCalculation_TeamScores)
         slide.Tags.Add("Animation", 2)
