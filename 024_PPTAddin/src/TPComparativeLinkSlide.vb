@@ -268,7 +268,7 @@ Friend Class TPComparativeLinkSlide
         Dim oShape As PowerPoint.Shape = Common.GetShape(oSlide, "TPChart")
         ' SetCulture reports whether it changed the culture. The culture is restored only in
         ' that case.
-        Dim b As Boolean = Common.SetCulture(Nothing)
+        Dim bCultureChanged As Boolean = Common.SetCulture(Nothing)
         Dim oSecondary As TPPollingSlide = CType(TPSlides.FindSlideBySlideGUID(_Secondary), TPPollingSlide)
         Dim sQuestion As String
         If oSecondary IsNot Nothing Then
@@ -282,13 +282,13 @@ Friend Class TPComparativeLinkSlide
         End If
 
         VariableCustomImageChart.GenerateCompairisonChart(oShape, _NumberFormat, GetBlankData(), sQuestion)
-        If b Then
+        If bCultureChanged Then
             Common.RestoreCulture()
         End If
     End Sub
 
     Private Sub ShowResults()
-        Dim b As Boolean = Common.SetCulture(Nothing)
+        Dim bCultureChanged As Boolean = Common.SetCulture(Nothing)
         Dim oShape As PowerPoint.Shape = _slide.Shapes.Item("TPChart")
         Dim oSecondary As TPPollingSlide = CType(TPSlides.FindSlideBySlideGUID(_Secondary), TPPollingSlide)
         Dim sQuestion As String
@@ -306,13 +306,13 @@ Friend Class TPComparativeLinkSlide
         ' fallback.
         Dim data As String = GetLiveData()
         VariableCustomImageChart.GenerateCompairisonChart(oShape, _NumberFormat, data, sQuestion)
-        If b Then
+        If bCultureChanged Then
             Common.RestoreCulture()
         End If
     End Sub
 
     Public Overrides Sub ResetSlide()
-        Dim b As Boolean = Common.SetCulture(Nothing)
+        Dim bCultureChanged As Boolean = Common.SetCulture(Nothing)
         Dim oShape As PowerPoint.Shape = _slide.Shapes.Item("TPChart")
         Dim oSecondary As TPPollingSlide = CType(TPSlides.FindSlideBySlideGUID(_Secondary), TPPollingSlide)
         Dim sQuestion As String
@@ -327,7 +327,7 @@ Friend Class TPComparativeLinkSlide
         End If
 
         VariableCustomImageChart.GenerateCompairisonChart(oShape, _NumberFormat, GetBlankData(), sQuestion)
-        If b Then
+        If bCultureChanged Then
             Common.RestoreCulture()
         End If
     End Sub

@@ -41,8 +41,8 @@ Public MustInherit Class TPGraph
         Dim dStartTime As Date = Now
         ' Call the base chart First
         MyBase.AddChart(question, slide, slideType, isNewSlide)
-        Dim sD = GetShape(slide, "TPAnswers")
-        If Not sD Is Nothing Then
+        Dim answersShape = GetShape(slide, "TPAnswers")
+        If Not answersShape Is Nothing Then
 
             Select Case ChartType
 
@@ -52,66 +52,66 @@ Public MustInherit Class TPGraph
                     ' changes survive. Paragraph spacing below is reapplied on every call.
                     If isNewSlide Then
                         If ChartType = ITPChart.TpChartType.HORIZONTAL Then
-                            sD.Left = 110
-                            sD.Top = 126
+                            answersShape.Left = 110
+                            answersShape.Top = 126
                         Else
-                            sD.Left = 36
-                            sD.Top = 126
+                            answersShape.Left = 36
+                            answersShape.Top = 126
                             ' The answer box fills the left half of the slide, leaving the right
                             ' half for the chart. For example, on a 720 pt wide slide the width is
                             ' 360 - 36 = 324.
-                            sD.Width = PPAPP.ActivePresentation.PageSetup.SlideWidth / 2 - sD.Left
+                            answersShape.Width = PPAPP.ActivePresentation.PageSetup.SlideWidth / 2 - answersShape.Left
                         End If
                         ' This sets the font size by answer count: 1 to 8 answers use 32 pt, 9 use
                         ' 30, and 10 use 27. Any other count leaves the size unchanged.
-                        Select Case sD.TextFrame.TextRange.Paragraphs().Count()
+                        Select Case answersShape.TextFrame.TextRange.Paragraphs().Count()
                             Case 1, 2, 3, 4, 5, 6, 7, 8
-                                If sD.TextFrame.TextRange.Font.Size <> 32 Then
-                                    sD.TextFrame.TextRange.Font.Size = 32
+                                If answersShape.TextFrame.TextRange.Font.Size <> 32 Then
+                                    answersShape.TextFrame.TextRange.Font.Size = 32
                                 End If
                             Case 9
-                                If sD.TextFrame.TextRange.Font.Size <> 30 Then
-                                    sD.TextFrame.TextRange.Font.Size = 30
+                                If answersShape.TextFrame.TextRange.Font.Size <> 30 Then
+                                    answersShape.TextFrame.TextRange.Font.Size = 30
                                 End If
                             Case 10
-                                If sD.TextFrame.TextRange.Font.Size <> 27 Then
-                                    sD.TextFrame.TextRange.Font.Size = 27
+                                If answersShape.TextFrame.TextRange.Font.Size <> 27 Then
+                                    answersShape.TextFrame.TextRange.Font.Size = 27
                                 End If
                         End Select
 
                     End If
 
-                    If sD.TextFrame.TextRange.ParagraphFormat.LineRuleAfter <> MsoTriState.msoFalse Then
-                        sD.TextFrame.TextRange.ParagraphFormat.LineRuleAfter = MsoTriState.msoFalse
+                    If answersShape.TextFrame.TextRange.ParagraphFormat.LineRuleAfter <> MsoTriState.msoFalse Then
+                        answersShape.TextFrame.TextRange.ParagraphFormat.LineRuleAfter = MsoTriState.msoFalse
                     End If
 
-                    If sD.TextFrame.TextRange.ParagraphFormat.LineRuleBefore = MsoTriState.msoFalse Then
-                        sD.TextFrame.TextRange.ParagraphFormat.LineRuleBefore = MsoTriState.msoTrue
+                    If answersShape.TextFrame.TextRange.ParagraphFormat.LineRuleBefore = MsoTriState.msoFalse Then
+                        answersShape.TextFrame.TextRange.ParagraphFormat.LineRuleBefore = MsoTriState.msoTrue
                     End If
 
-                    If sD.TextFrame.TextRange.ParagraphFormat.SpaceBefore <> 0.2 Then
-                        sD.TextFrame.TextRange.ParagraphFormat.SpaceBefore = 0.2
+                    If answersShape.TextFrame.TextRange.ParagraphFormat.SpaceBefore <> 0.2 Then
+                        answersShape.TextFrame.TextRange.ParagraphFormat.SpaceBefore = 0.2
                     End If
 
-                    If sD.TextFrame.TextRange.ParagraphFormat.LineRuleWithin = MsoTriState.msoFalse Then
-                        sD.TextFrame.TextRange.ParagraphFormat.LineRuleWithin = MsoTriState.msoTrue
+                    If answersShape.TextFrame.TextRange.ParagraphFormat.LineRuleWithin = MsoTriState.msoFalse Then
+                        answersShape.TextFrame.TextRange.ParagraphFormat.LineRuleWithin = MsoTriState.msoTrue
                     End If
 
-                    If sD.TextFrame.TextRange.ParagraphFormat.SpaceWithin <> 1 Then
-                        sD.TextFrame.TextRange.ParagraphFormat.SpaceWithin = 1
+                    If answersShape.TextFrame.TextRange.ParagraphFormat.SpaceWithin <> 1 Then
+                        answersShape.TextFrame.TextRange.ParagraphFormat.SpaceWithin = 1
                     End If
                     Try
                         ' Shrink-to-fit is switched on only when autosize is off, so a frame that
                         ' already has an autosize mode keeps it. Any COM error during this step is
                         ' ignored, and the layout stays as it was.
-                        If sD.TextFrame2.AutoSize = False Then
-                            Dim oldHeight As Double = sD.TextFrame2.TextRange.BoundHeight
-                            sD.TextFrame2.AutoSize = MsoAutoSize.msoAutoSizeTextToFitShape
+                        If answersShape.TextFrame2.AutoSize = False Then
+                            Dim oldHeight As Double = answersShape.TextFrame2.TextRange.BoundHeight
+                            answersShape.TextFrame2.AutoSize = MsoAutoSize.msoAutoSizeTextToFitShape
                             ' The wait is capped at one second measured from dStartTime, which is
                             ' taken on entry to AddChart. Time already spent in MyBase.AddChart
                             ' counts against that budget. DoEvents keeps PowerPoint pumping
                             ' messages so the autosize can take effect while the loop polls.
-                            Do While oldHeight = sD.TextFrame.TextRange.BoundHeight AndAlso (Now - dStartTime).TotalMilliseconds < 1000
+                            Do While oldHeight = answersShape.TextFrame.TextRange.BoundHeight AndAlso (Now - dStartTime).TotalMilliseconds < 1000
                                 System.Windows.Forms.Application.DoEvents()
                             Loop
                         End If
@@ -123,74 +123,74 @@ Public MustInherit Class TPGraph
 
                 Case ITPChart.TpChartType.OFFSET
                     If isNewSlide Then
-                        sD.Left = 110
-                        sD.Top = 90
+                        answersShape.Left = 110
+                        answersShape.Top = 90
                         ' For example, on a 720 pt slide the width is 580, so the box ends at 690,
                         ' 30 pt from the right edge.
-                        sD.Width = PPAPP.ActivePresentation.PageSetup.SlideWidth - 140
+                        answersShape.Width = PPAPP.ActivePresentation.PageSetup.SlideWidth - 140
                     End If
 
-                    If sD.TextFrame.TextRange.ParagraphFormat.LineRuleAfter = MsoTriState.msoFalse Then
-                        sD.TextFrame.TextRange.ParagraphFormat.LineRuleAfter = MsoTriState.msoTrue
+                    If answersShape.TextFrame.TextRange.ParagraphFormat.LineRuleAfter = MsoTriState.msoFalse Then
+                        answersShape.TextFrame.TextRange.ParagraphFormat.LineRuleAfter = MsoTriState.msoTrue
                     End If
 
-                    If sD.TextFrame.TextRange.ParagraphFormat.SpaceAfter <> 1 Then
-                        sD.TextFrame.TextRange.ParagraphFormat.SpaceAfter = 1
+                    If answersShape.TextFrame.TextRange.ParagraphFormat.SpaceAfter <> 1 Then
+                        answersShape.TextFrame.TextRange.ParagraphFormat.SpaceAfter = 1
                     End If
 
-                    If sD.TextFrame.TextRange.ParagraphFormat.LineRuleBefore = MsoTriState.msoFalse Then
-                        sD.TextFrame.TextRange.ParagraphFormat.LineRuleBefore = MsoTriState.msoTrue
+                    If answersShape.TextFrame.TextRange.ParagraphFormat.LineRuleBefore = MsoTriState.msoFalse Then
+                        answersShape.TextFrame.TextRange.ParagraphFormat.LineRuleBefore = MsoTriState.msoTrue
                     End If
 
-                    If sD.TextFrame.TextRange.ParagraphFormat.SpaceBefore <> 0.2 Then
-                        sD.TextFrame.TextRange.ParagraphFormat.SpaceBefore = 0.2
+                    If answersShape.TextFrame.TextRange.ParagraphFormat.SpaceBefore <> 0.2 Then
+                        answersShape.TextFrame.TextRange.ParagraphFormat.SpaceBefore = 0.2
                     End If
 
-                    If sD.TextFrame.TextRange.ParagraphFormat.LineRuleWithin = MsoTriState.msoFalse Then
-                        sD.TextFrame.TextRange.ParagraphFormat.LineRuleWithin = MsoTriState.msoTrue
+                    If answersShape.TextFrame.TextRange.ParagraphFormat.LineRuleWithin = MsoTriState.msoFalse Then
+                        answersShape.TextFrame.TextRange.ParagraphFormat.LineRuleWithin = MsoTriState.msoTrue
                     End If
 
-                    If sD.TextFrame.TextRange.ParagraphFormat.SpaceWithin <> 1 Then
-                        sD.TextFrame.TextRange.ParagraphFormat.SpaceWithin = 1
+                    If answersShape.TextFrame.TextRange.ParagraphFormat.SpaceWithin <> 1 Then
+                        answersShape.TextFrame.TextRange.ParagraphFormat.SpaceWithin = 1
                     End If
 
                 Case ITPChart.TpChartType.M2M
 
                     If isNewSlide Then
-                        sD.Left = 36
-                        sD.Top = 126
-                        sD.Width = 500
+                        answersShape.Left = 36
+                        answersShape.Top = 126
+                        answersShape.Width = 500
                     End If
 
                     ' Unlike the other chart types, M2M writes its spacing unconditionally,
                     ' without checking the current value first.
-                    sD.TextFrame.TextRange.ParagraphFormat.LineRuleAfter = MsoTriState.msoFalse
+                    answersShape.TextFrame.TextRange.ParagraphFormat.LineRuleAfter = MsoTriState.msoFalse
 
-                    sD.TextFrame.TextRange.ParagraphFormat.SpaceAfter = 0
+                    answersShape.TextFrame.TextRange.ParagraphFormat.SpaceAfter = 0
 
-                    sD.TextFrame.TextRange.ParagraphFormat.LineRuleBefore = MsoTriState.msoTrue
+                    answersShape.TextFrame.TextRange.ParagraphFormat.LineRuleBefore = MsoTriState.msoTrue
 
-                    sD.TextFrame.TextRange.ParagraphFormat.SpaceBefore = 0.2
+                    answersShape.TextFrame.TextRange.ParagraphFormat.SpaceBefore = 0.2
 
-                    sD.TextFrame.TextRange.ParagraphFormat.LineRuleWithin = MsoTriState.msoTrue
+                    answersShape.TextFrame.TextRange.ParagraphFormat.LineRuleWithin = MsoTriState.msoTrue
 
-                    sD.TextFrame.TextRange.ParagraphFormat.SpaceWithin = 1
+                    answersShape.TextFrame.TextRange.ParagraphFormat.SpaceWithin = 1
 
             End Select
 
         End If
-        Dim sQ = GetShape(slide, "TPQuestion")
+        Dim questionShape = GetShape(slide, "TPQuestion")
         ' The question shape is moved only on new slides. Offset charts start it at the very top
         ' to leave room for the answer box at 90.
-        If isNewSlide AndAlso sQ IsNot Nothing Then
+        If isNewSlide AndAlso questionShape IsNot Nothing Then
             Select Case ChartType
                 Case ITPChart.TpChartType.VERTICAL, ITPChart.TpChartType.M2M, ITPChart.TpChartType.HORIZONTAL, ITPChart.TpChartType.DOUGHNUT, ITPChart.TpChartType.PIE, ITPChart.TpChartType.DISTRIBUTEDPIE
-                    sQ.Top = 21.625
-                    sQ.Left = 36
+                    questionShape.Top = 21.625
+                    questionShape.Left = 36
 
                 Case ITPChart.TpChartType.OFFSET
-                    sQ.Top = 0
-                    sQ.Left = 36
+                    questionShape.Top = 0
+                    questionShape.Left = 36
             End Select
 
         End If

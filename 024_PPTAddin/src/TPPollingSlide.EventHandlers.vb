@@ -451,10 +451,10 @@ Partial Public MustInherit Class TPPollingSlide
             ' Acts only when the slide has exactly one countdown timer; with none or several,
             ' nothing is started.
             If slideObjects.Count = 1 Then
-                Dim tpctSlide As TPCountdownTimer
-                tpctSlide = slideObjects(0)
-                If Not tpctSlide Is Nothing Then
-                    tpctSlide.StartCountdownTimer(Me, SlideType)
+                Dim oCountdownTimer As TPCountdownTimer
+                oCountdownTimer = slideObjects(0)
+                If Not oCountdownTimer Is Nothing Then
+                    oCountdownTimer.StartCountdownTimer(Me, SlideType)
                 End If
             End If
             _startCountdown = False
@@ -469,10 +469,10 @@ Partial Public MustInherit Class TPPollingSlide
         Dim slideObjects As List(Of iTPSlideObject)
         slideObjects = GetSlideObject(iTPSlideObject.TpSlideObjectType.COUNTDOWN_TIMER)
         If slideObjects.Count = 1 Then
-            Dim tpctSlide As TPCountdownTimer
-            tpctSlide = slideObjects(0)
-            If Not tpctSlide Is Nothing Then
-                tpctSlide.StopCountdownTimer(Me, SlideType)
+            Dim oCountdownTimer As TPCountdownTimer
+            oCountdownTimer = slideObjects(0)
+            If Not oCountdownTimer Is Nothing Then
+                oCountdownTimer.StopCountdownTimer(Me, SlideType)
             End If
         End If
         _startCountdown = False
