@@ -520,17 +520,17 @@ Public Class frmImport
 
         Dim buf As String = ""
 
-        Dim S_Set As New System.Xml.XmlReaderSettings()
+        Dim readerSettings As New System.Xml.XmlReaderSettings()
 
         If Len(s) = 0 Then
             Return ""
         End If
 
-        S_Set.ConformanceLevel = System.Xml.ConformanceLevel.Fragment
+        readerSettings.ConformanceLevel = System.Xml.ConformanceLevel.Fragment
 
-        Using x_Read As System.Xml.XmlReader = System.Xml.XmlReader.Create(New System.IO.StringReader(s), S_Set)
-            x_Read.MoveToContent() 'The XmlReader moves forward to the ReadString method, and then the ReadString method moves forward to the next child content. It returns the string and the XmlReader stops prior to the new child content. Therefore, call MoveToContent method without calling Read method.
-            buf = x_Read.ReadString()
+        Using reader As System.Xml.XmlReader = System.Xml.XmlReader.Create(New System.IO.StringReader(s), readerSettings)
+            reader.MoveToContent() 'The XmlReader moves forward to the ReadString method, and then the ReadString method moves forward to the next child content. It returns the string and the XmlReader stops prior to the new child content. Therefore, call MoveToContent method without calling Read method.
+            buf = reader.ReadString()
         End Using
 
         Return buf
