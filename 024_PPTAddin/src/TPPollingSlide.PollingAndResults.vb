@@ -162,7 +162,7 @@ Partial Public MustInherit Class TPPollingSlide
     Public Sub EndPolling(Optional ByVal endSlideShow As Boolean = False, Optional ByVal autoAdvanceAfterObjects As Boolean = False, Optional ByVal fromCountdownExpire As Boolean = False)
         TTLog.LogTrace(TTLog.LogEventType.ActionEvent, "Started EndPolling", Nothing)
 
-        Dim m_oResults As TTResults = Nothing
+        Dim oResults As TTResults = Nothing
 
         'Close Question On Client
         Dim message As TTMessage = ControlModule.g_oPipeClient.GetData(ControlModule.g_oPipeClient.CreateMessage(Messages.ClientMessages.ClientMessage_EndPolling), 2000) '2 seconds is excessive but will allow the client to show results if applicable
@@ -187,7 +187,7 @@ Partial Public MustInherit Class TPPollingSlide
         ' A reply that times out after 2000 ms comes back as Nothing. The client's results are
         ' kept only as a fallback.
         If message IsNot Nothing Then
-            m_oResults = ControlModule.GetResults(message.Value("Results"))
+            oResults = ControlModule.GetResults(message.Value("Results"))
         End If
 
 
@@ -204,12 +204,12 @@ Partial Public MustInherit Class TPPollingSlide
             Dim result As TTResults = ControlModule.GetResults(message.Value("Results"))
             ' Server results replace client results only when they parse to a non-null value.
             If result IsNot Nothing Then
-                m_oResults = result
+                oResults = result
             End If
         End If
 
-        If m_oResults IsNot Nothing Then 'Always show the results on the slide.
-            ShowResults(m_oResults, False)
+        If oResults IsNot Nothing Then 'Always show the results on the slide.
+            ShowResults(oResults, False)
 
             If SlideType = ITPSlide.TPSlideType.WordCloudSlideV2 AndAlso _question.ShowResults Then
                 Common.ShowSlide(Me.PowerPointSlide.SlideIndex, 0.2F)
@@ -231,26 +231,26 @@ Partial Public MustInherit Class TPPollingSlide
         Dim shpCurrentStat As PowerPoint.Shape = TPStats.GetStatsShape(_slide, TPStats.TpStatsType.MEAN)
         Dim statmessage As TTMessage
         Dim requiredStat As Boolean = False
-        If m_oResults IsNot Nothing AndAlso shpCurrentStat IsNot Nothing Then
-            TPSlideObject.WriteTextImageToShape(shpCurrentStat, Common.DisplayString(My.Resources.Localization.MeanX, Common.MyFormatNumber(m_oResults.Mean, 2)))
+        If oResults IsNot Nothing AndAlso shpCurrentStat IsNot Nothing Then
+            TPSlideObject.WriteTextImageToShape(shpCurrentStat, Common.DisplayString(My.Resources.Localization.MeanX, Common.MyFormatNumber(oResults.Mean, 2)))
             requiredStat = True
         End If
 
         shpCurrentStat = TPStats.GetStatsShape(_slide, TPStats.TpStatsType.MEDIAN)
-        If m_oResults IsNot Nothing AndAlso shpCurrentStat IsNot Nothing Then
-            TPSlideObject.WriteTextImageToShape(shpCurrentStat, Common.DisplayString(My.Resources.Localization.MedianX, Common.MyFormatNumber(m_oResults.Median, 2)))
+        If oResults IsNot Nothing AndAlso shpCurrentStat IsNot Nothing Then
+            TPSlideObject.WriteTextImageToShape(shpCurrentStat, Common.DisplayString(My.Resources.Localization.MedianX, Common.MyFormatNumber(oResults.Median, 2)))
             requiredStat = True
         End If
 
         shpCurrentStat = TPStats.GetStatsShape(_slide, TPStats.TpStatsType.STANDARD_DEVIATION)
-        If m_oResults IsNot Nothing AndAlso shpCurrentStat IsNot Nothing Then
-            TPSlideObject.WriteTextImageToShape(shpCurrentStat, Common.DisplayString(My.Resources.Localization.StandardDeviationX, Common.MyFormatNumber(m_oResults.StandardDeviation, 2)))
+        If oResults IsNot Nothing AndAlso shpCurrentStat IsNot Nothing Then
+            TPSlideObject.WriteTextImageToShape(shpCurrentStat, Common.DisplayString(My.Resources.Localization.StandardDeviationX, Common.MyFormatNumber(oResults.StandardDeviation, 2)))
             requiredStat = True
         End If
 
         shpCurrentStat = TPStats.GetStatsShape(_slide, TPStats.TpStatsType.VARIANCE)
-        If m_oResults IsNot Nothing AndAlso shpCurrentStat IsNot Nothing Then
-            TPSlideObject.WriteTextImageToShape(shpCurrentStat, Common.DisplayString(My.Resources.Localization.VarianceX, Common.MyFormatNumber(m_oResults.Variance, 2)))
+        If oResults IsNot Nothing AndAlso shpCurrentStat IsNot Nothing Then
+            TPSlideObject.WriteTextImageToShape(shpCurrentStat, Common.DisplayString(My.Resources.Localization.VarianceX, Common.MyFormatNumber(oResults.Variance, 2)))
             requiredStat = True
         End If
 
@@ -267,7 +267,7 @@ Partial Public MustInherit Class TPPollingSlide
         ' Branching is skipped when the show is ending. A branch of 0 or less leaves any earlier
         ' m_BranchSlide value in place.
         If Not endSlideShow Then
-            branch = ConditionalBranching.CheckBranches(_slide, m_oResults)
+            branch = ConditionalBranching.CheckBranches(_slide, oResults)
             If branch > 0 Then
                 ControlModule.m_BranchSlide = branch
             End If
