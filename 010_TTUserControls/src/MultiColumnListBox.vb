@@ -130,20 +130,20 @@ Public Class MultiColumnListBox
     ''' throws.
     ''' </summary>
     Private Sub ChangeScrollBar(ByVal change As Integer)
-        Dim temp As Integer = verticalScrollbar.Value
+        Dim newValue As Integer = verticalScrollbar.Value
 
-        temp = verticalScrollbar.Value + change
-        If (temp < verticalScrollbar.Minimum) Then
+        newValue = verticalScrollbar.Value + change
+        If (newValue < verticalScrollbar.Minimum) Then
             verticalScrollbar.Value = verticalScrollbar.Minimum
             Return
         End If
 
-        If (temp > verticalScrollbar.Maximum) Then
+        If (newValue > verticalScrollbar.Maximum) Then
             verticalScrollbar.Value = verticalScrollbar.Maximum
             Return
         End If
 
-        verticalScrollbar.Value = temp
+        verticalScrollbar.Value = newValue
     End Sub
 
     Private Sub MultiColumnListBox_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
@@ -175,8 +175,6 @@ Public Class MultiColumnListBox
     End Sub
 
     Private Sub MultiColumnListBox_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseWheel
-
-        Dim temp As Integer = verticalScrollbar.Value
 
         If (e.Delta <> 0) Then
             ' Each wheel event moves one row, whatever the size of Delta. A negative Delta scrolls
@@ -382,13 +380,13 @@ Public Class MultiColumnListBox
     End Sub
 
     Private Sub MultiColumnListBox_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseClick
-        Dim int_X As Integer
-        Dim int_Y As Integer
+        Dim iColumn As Integer
+        Dim iRow As Integer
         ' Example: cell width 102 means a pitch of 108, so x = 250 falls in column 2. With height
         ' 50, y = 60 falls in row 1, giving iStart + 6 for 4 columns.
-        int_X = Math.Floor(e.Location.X / (Me.iCellWidth + kMINSPACE))
-        int_Y = Math.Floor(e.Location.Y / (Me.iCellHeight + kMINSPACE))
-        Dim position As Integer = iStart + int_X + int_Y * Me.iColumns
+        iColumn = Math.Floor(e.Location.X / (Me.iCellWidth + kMINSPACE))
+        iRow = Math.Floor(e.Location.Y / (Me.iCellHeight + kMINSPACE))
+        Dim position As Integer = iStart + iColumn + iRow * Me.iColumns
 
         SelectItem(position)
     End Sub
