@@ -56,14 +56,14 @@ Public Class MultiColumnListBoxHelpers
 
       Public Overrides ReadOnly Property State As AccessibleStates
          Get
-            Dim state_Renamed As AccessibleStates = AccessibleStates.Selectable
+            Dim itemState As AccessibleStates = AccessibleStates.Selectable
             ' Selection is matched by reference, so an equal but separate participant object never
             ' reports Selected.
             If (myListBox._selected Is part) Then
-               state_Renamed = state_Renamed Or AccessibleStates.Selected
+               itemState = itemState Or AccessibleStates.Selected
             End If
 
-            Return state_Renamed
+            Return itemState
          End Get
       End Property
 
@@ -86,7 +86,7 @@ Public Class MultiColumnListBoxHelpers
       Private mclParent As MultiColumnListBox = Nothing
 
       Public Sub New(Owner As MultiColumnListBox)
-         MyBase.New(DirectCast(Owner, Control))
+         MyBase.New(Owner)
          mclParent = Owner
       End Sub
 
@@ -136,7 +136,6 @@ Public Class MultiColumnListBoxHelpers
 
       ' Used to select items of the listbox.
       Friend Sub SelectChild(child As MultiColumnListItemAccessibleObject, selection As AccessibleSelection)
-         Dim id As Integer = child.ID
          ' Only TakeSelection is acted on; AddSelection, RemoveSelection and the other flags are
          ' ignored.
          If ((selection And AccessibleSelection.TakeSelection) <> 0) Then
