@@ -128,11 +128,11 @@ Public Class AnswerView
         Dim oAnswer As TTAnswer
         ' The question must be a MultiChoiceQuestion and must already be set by ShowQuestion.
         ' Otherwise the cast fails.
-        Dim ans=DirectCast(_Question, MultiChoiceQuestion)
-        If (ans.IsGraded) Then
-            oAnswer = ans.AddAnswer("", TTValueType.Incorrect)
+        Dim oMultiChoice=DirectCast(_Question, MultiChoiceQuestion)
+        If (oMultiChoice.IsGraded) Then
+            oAnswer = oMultiChoice.AddAnswer("", TTValueType.Incorrect)
         Else
-            oAnswer = ans.AddAnswer("", TTValueType.NoValue)
+            oAnswer = oMultiChoice.AddAnswer("", TTValueType.NoValue)
         End If
         ' A Nothing result means no answer was added, so no item is made.
         If oAnswer Is Nothing Then
@@ -235,12 +235,12 @@ Public Class AnswerView
     End Sub
 
     Private Sub oAVItem_ButtonClick(ByVal oAnswer As TTAnswer)
-        Dim ans=DirectCast(_Question, MultiChoiceQuestion)
+        Dim oMultiChoice=DirectCast(_Question, MultiChoiceQuestion)
         ' An answer is removed only if more than one would be left and the count is above
         ' HighestResponse + 1. For example, with HighestResponse 3 there must be at least 5
         ' answers. Otherwise the click is ignored.
         If (_Question.AnswerCount > 1) AndAlso (_Question.AnswerCount > oAnswer.Question.HighestResponse + 1) Then
-            ans.RemoveAnswer(oAnswer)
+            oMultiChoice.RemoveAnswer(oAnswer)
             UpdateQuestion()
         End If
     End Sub
@@ -319,7 +319,7 @@ Public Class AnswerView
                 If Not sender Is oCurrent Then
                     Exit Sub
                 End If
-                Dim oAnswerViewItemsEx As New Generic.List(Of AnswerViewItem)
+                Dim oReorderedItems As New Generic.List(Of AnswerViewItem)
                 ' The slot under the pointer is its distance below the control's top divided by
                 ' the first item's height, so every item must be the same height. For example,
                 ' with 30-pixel items a pointer 75 pixels down gives slot 2. Values above or below
@@ -351,29 +351,29 @@ Public Class AnswerView
                 ' original order until MouseUp.
                 For i = 0 To oAnswerViewItems.Count - 1
                     If i <> iOriginalPosition Then
-                        oAnswerViewItemsEx.Add(oAnswerViewItems(i))
+                        oReorderedItems.Add(oAnswerViewItems(i))
                     End If
                 Next
-                oAnswerViewItemsEx.Insert(iNewPosition, oAnswerViewItems(iOriginalPosition))
+                oReorderedItems.Insert(iNewPosition, oAnswerViewItems(iOriginalPosition))
                 SuspendLayout()
-                For i = 0 To oAnswerViewItemsEx.Count - 1
-                    oAnswerViewItemsEx(i).SuspendLayout()
-                    oAnswerViewItemsEx(i).ShowAnswer(i, oAnswerViewItemsEx(i).Answer)
+                For i = 0 To oReorderedItems.Count - 1
+                    oReorderedItems(i).SuspendLayout()
+                    oReorderedItems(i).ShowAnswer(i, oReorderedItems(i).Answer)
                     If (oAVItem.IsScaled) Then ''if answers not scaled, adjust the scaling of the table.
-                        oAnswerViewItemsEx(i).Top = i * oAVItem.Height
+                        oReorderedItems(i).Top = i * oAVItem.Height
                     Else
-                        oAnswerViewItemsEx(i).Top = i * oAVItem.Height * _scaleFactor.Height
+                        oReorderedItems(i).Top = i * oAVItem.Height * _scaleFactor.Height
                     End If
                 Next
                 ' After every item is put in its slot, the dragged item is moved back under the
                 ' pointer.
                 oCurrent.Top = iMousePointToClient
-                For i = 0 To oAnswerViewItemsEx.Count - 1
-                    oAnswerViewItemsEx(i).ResumeLayout()
+                For i = 0 To oReorderedItems.Count - 1
+                    oReorderedItems(i).ResumeLayout()
                 Next
                 ResumeLayout()
                 Application.DoEvents()
-                oAnswerViewItemsEx.Clear()
+                oReorderedItems.Clear()
             Catch
             Finally
                 bWorking = False
