@@ -235,15 +235,15 @@ Public Class frmAttendance
         btnAttended.Text = Common.DisplayString(My.Resources.Localization.PresentX, CStr(_attendedList.Count))
         _currentList.Sort(_sorter)
         Dim index = 0
-        Dim ret = 0
+        Dim comparison = 0
         While index < _currentList.Count
             If index >= lstParticipants.Count Then
                 lstParticipants.Add(_currentList(index))
             Else
-                ret = String.Compare(_currentList(index).DisplayName, lstParticipants(index).DisplayName)
-                If ret < 0 Then
+                comparison = String.Compare(_currentList(index).DisplayName, lstParticipants(index).DisplayName)
+                If comparison < 0 Then
                     lstParticipants.Insert(index, _currentList(index))
-                ElseIf ret > 0 Then ' greater than
+                ElseIf comparison > 0 Then ' greater than
                     lstParticipants.RemoveAt(index)
                     ' Cancels the increment below so the same current entry is compared with the
                     ' shown entry that moved into this slot.
