@@ -55,50 +55,49 @@ Public Class frmHelp
     End Sub
 
     Public Function LoadHelp() As Boolean
-        Dim helpFile As String = Nothing
+        Dim helpSection As String = Nothing
         ' Several screens share one guide section. eHelpType.None matches no case and leaves
-        ' helpFile Nothing.
+        ' helpSection Nothing.
         Select Case m_HelpType
             Case eHelpType.Polling
-                helpFile = kPollingHelp
+                helpSection = kPollingHelp
             Case eHelpType.SessionEditor
-                helpFile = kSessionEditorHelp
+                helpSection = kSessionEditorHelp
             Case eHelpType.QuestionListEditor
-                helpFile = kQuestionListEditorHelp
+                helpSection = kQuestionListEditorHelp
             Case eHelpType.Content
-                helpFile = kContentHelp
+                helpSection = kContentHelp
             Case eHelpType.Standards
-                helpFile = kStandardsHelp
+                helpSection = kStandardsHelp
             Case eHelpType.Manage_CourseSelected
-                helpFile = kResultsManagerHelp
+                helpSection = kResultsManagerHelp
             Case eHelpType.Manage_SpecialCourseSelected
                 ' The special course view opens the participant list section.
-                helpFile = kParticipantListsHelp
+                helpSection = kParticipantListsHelp
             Case eHelpType.Manage_SessionSelected
-                helpFile = kSessionsHelp
+                helpSection = kSessionsHelp
             Case eHelpType.Manage_NothingSelected
-                helpFile = kSessionsHelp
+                helpSection = kSessionsHelp
             Case eHelpType.ResultsManager
-                helpFile = kResultsManagerHelp
+                helpSection = kResultsManagerHelp
             Case eHelpType.Reports
-                helpFile = kReportingHelp
+                helpSection = kReportingHelp
             Case eHelpType.[ParticipantLists]
-                helpFile = kParticipantListsHelp
+                helpSection = kParticipantListsHelp
             Case eHelpType.Anywhere
-                helpFile = kAnywhereHelp
+                helpSection = kAnywhereHelp
             Case eHelpType.SelfPaced
-                helpFile = kSelfPacedHelp
+                helpSection = kSelfPacedHelp
             Case eHelpType.PowerPoint
-                helpFile = kPowerPointHelp
+                helpSection = kPowerPointHelp
         End Select
 
         Dim helpStream As IO.Stream
-        Dim currentLanguage As String = Thread.CurrentThread.CurrentUICulture.TwoLetterISOLanguageName
         ' The resource name is the namespace followed by the PDF file name. Renaming either makes
         ' this return Nothing.
         helpStream = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("TTUserControls." & kHelpDoc)
-        ' helpFile names the section of the guide to open.
-        Dim loaded As Boolean = pdfViewer.LoadPDF(helpStream, helpFile)
+        ' helpSection names the section of the guide to open.
+        Dim loaded As Boolean = pdfViewer.LoadPDF(helpStream, helpSection)
         If Not loaded AndAlso helpStream IsNot Nothing Then
             helpStream.Dispose()
         End If
