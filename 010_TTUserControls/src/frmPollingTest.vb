@@ -166,27 +166,27 @@ Public Class frmPollingTest
         Public Property CompareType() As ePollingTestSort
         Public Function Compare(x As Object, y As Object) As Integer Implements System.Collections.IComparer.Compare
             'Convert to listview items for more specific properties.
-            Dim iX As ListViewItem = CType(x, ListViewItem)
-            Dim iY As ListViewItem = CType(y, ListViewItem)
+            Dim oItemX As ListViewItem = CType(x, ListViewItem)
+            Dim oItemY As ListViewItem = CType(y, ListViewItem)
             'Can really only sort on the strings, so do that now.
-            Dim sort As Integer = 0
+            Dim iCompare As Integer = 0
             Select Case CompareType
                 Case ePollingTestSort.DeviceID
                     ' This is a text compare, so "10" sorts before "9".
-                    Return String.Compare(iX.SubItems(0).Text, iY.SubItems(0).Text)
+                    Return String.Compare(oItemX.SubItems(0).Text, oItemY.SubItems(0).Text)
                 Case ePollingTestSort.Source
-                    sort = String.Compare(iX.SubItems(1).Text, iY.SubItems(1).Text)
+                    iCompare = String.Compare(oItemX.SubItems(1).Text, oItemY.SubItems(1).Text)
                 Case ePollingTestSort.Response
-                    sort = String.Compare(iX.SubItems(2).Text, iY.SubItems(2).Text)
+                    iCompare = String.Compare(oItemX.SubItems(2).Text, oItemY.SubItems(2).Text)
                 Case Else
                     ' With None, every pair compares equal.
                     Return 0
             End Select
             ' Equal sources or responses fall back to device ID order.
-            If sort = 0 Then
-                Return String.Compare(iX.SubItems(0).Text, iY.SubItems(0).Text)
+            If iCompare = 0 Then
+                Return String.Compare(oItemX.SubItems(0).Text, oItemY.SubItems(0).Text)
             Else
-                Return sort
+                Return iCompare
             End If
         End Function
     End Class
