@@ -307,9 +307,9 @@ Public Class frmRegistration
 
     Private Sub PopulateInternalPages()
 
-        Dim iTellyCount As Integer = 0
-        Dim cPageCounter As Integer = 0
-        Dim cPartsPageList As List(Of TTParticipant) = Nothing
+        Dim iPagePosition As Integer = 0
+        Dim iParticipantIndex As Integer = 0
+        Dim oPageParticipants As List(Of TTParticipant) = Nothing
 
         ' CheckParticipants fills oList. Participants with no ID, or with no first name, last name
         ' or user info, never get a row and cannot be registered here.
@@ -317,34 +317,34 @@ Public Class frmRegistration
 
         ' Splits oList into pages of _participantsPerPage, in list order. For example, 23
         ' participants at ten per page give pages of 10, 10 and 3. An empty list gives no pages.
-        Do While cPageCounter <= (Me.oList.Count - 1)
+        Do While iParticipantIndex <= (Me.oList.Count - 1)
 
-            If iTellyCount = 0 Then
-                cPartsPageList = New List(Of TTParticipant)
+            If iPagePosition = 0 Then
+                oPageParticipants = New List(Of TTParticipant)
             End If
 
-            cPartsPageList.Add(Me.oList(cPageCounter))
+            oPageParticipants.Add(Me.oList(iParticipantIndex))
 
-            ' iTellyCount goes to -1, and the increment below brings it back to 0, so the next
+            ' iPagePosition goes to -1, and the increment below brings it back to 0, so the next
             ' participant starts a new page.
-            If iTellyCount = _participantsPerPage - 1 Then
-                iTellyCount = -1
-                Me.oPagesList.Add(cPartsPageList)
+            If iPagePosition = _participantsPerPage - 1 Then
+                iPagePosition = -1
+                Me.oPagesList.Add(oPageParticipants)
             End If
-            iTellyCount += 1
+            iPagePosition += 1
 
-            cPageCounter += 1
+            iParticipantIndex += 1
 
         Loop
 
         'adds an extra set of registers if the number of pages is incomplete
-        If cPartsPageList IsNot Nothing AndAlso cPartsPageList.Count > 0 Then
+        If oPageParticipants IsNot Nothing AndAlso oPageParticipants.Count > 0 Then
 
             ' A last page that filled exactly was already added inside the loop. Contains compares
             ' list references, so that page is not added twice; 20 participants give two pages,
             ' not three.
-            If Not Me.oPagesList.Contains(cPartsPageList) Then
-                Me.oPagesList.Add(cPartsPageList)
+            If Not Me.oPagesList.Contains(oPageParticipants) Then
+                Me.oPagesList.Add(oPageParticipants)
             End If
 
         End If
@@ -394,38 +394,38 @@ Public Class frmRegistration
         End If
 
         'makes sure we dont try to show more than 10 parts for a page
-        Dim pageCounter As Integer
-        Dim usedRowsCount As Integer
+        Dim iRow As Integer
+        Dim iLastRow As Integer
 
         ' A full page of ten puts its tenth participant on row 9, labelled 0 to match key 0 in
         ' SetDevice. The loop therefore stops at row 8.
         If Me.oPagesList(Me.iCurrentPage).Count = 10 Then
-            usedRowsCount = Me.oPagesList(Me.iCurrentPage).Count - 2
+            iLastRow = Me.oPagesList(Me.iCurrentPage).Count - 2
         Else
-            usedRowsCount = Me.oPagesList(Me.iCurrentPage).Count - 1
+            iLastRow = Me.oPagesList(Me.iCurrentPage).Count - 1
         End If
 
         ' Cleared first, so rows beyond a short page show blank and unhighlighted. With five per
         ' page, rows 5 to 9 always stay empty.
         Me.ClearPage()
 
-        For pageCounter = 0 To usedRowsCount
+        For iRow = 0 To iLastRow
 
-            Me.dgvRegistration.Rows(pageCounter).Cells(0).Value = pageCounter + 1
-            Me.dgvRegistration.Rows(pageCounter).Cells(1).Value = Me.oPagesList(Me.iCurrentPage)(pageCounter).FirstName & " " & Me.oPagesList(Me.iCurrentPage)(pageCounter).LastName
-            Me.dgvRegistration.Rows(pageCounter).Cells(2).Value = Me.oPagesList(Me.iCurrentPage)(pageCounter).Userinfo
+            Me.dgvRegistration.Rows(iRow).Cells(0).Value = iRow + 1
+            Me.dgvRegistration.Rows(iRow).Cells(1).Value = Me.oPagesList(Me.iCurrentPage)(iRow).FirstName & " " & Me.oPagesList(Me.iCurrentPage)(iRow).LastName
+            Me.dgvRegistration.Rows(iRow).Cells(2).Value = Me.oPagesList(Me.iCurrentPage)(iRow).Userinfo
 
-            If (Me.oPagesList(Me.iCurrentPage)(pageCounter).AssignedDeviceID IsNot Nothing) AndAlso (Me.oPagesList(Me.iCurrentPage)(pageCounter).AssignedDeviceID <> "") Then
-                Me.dgvRegistration.Rows(pageCounter).Cells(3).Value = Me.oPagesList(Me.iCurrentPage)(pageCounter).AssignedDeviceID
+            If (Me.oPagesList(Me.iCurrentPage)(iRow).AssignedDeviceID IsNot Nothing) AndAlso (Me.oPagesList(Me.iCurrentPage)(iRow).AssignedDeviceID <> "") Then
+                Me.dgvRegistration.Rows(iRow).Cells(3).Value = Me.oPagesList(Me.iCurrentPage)(iRow).AssignedDeviceID
                 'this is to highlight the row in the dgv if something is assigned there
-                Me.dgvRegistration.Rows(pageCounter).Cells(0).Style.BackColor = Color.FromArgb(196, 217, 244)
-                Me.dgvRegistration.Rows(pageCounter).Cells(1).Style.BackColor = Color.FromArgb(196, 217, 244)
-                Me.dgvRegistration.Rows(pageCounter).Cells(2).Style.BackColor = Color.FromArgb(196, 217, 244)
-                Me.dgvRegistration.Rows(pageCounter).Cells(3).Style.BackColor = Color.FromArgb(196, 217, 244)
-                Me.dgvRegistration.Rows(pageCounter).Cells(0).Style.SelectionBackColor = Color.FromArgb(196, 217, 244)
-                Me.dgvRegistration.Rows(pageCounter).Cells(1).Style.SelectionBackColor = Color.FromArgb(196, 217, 244)
-                Me.dgvRegistration.Rows(pageCounter).Cells(2).Style.SelectionBackColor = Color.FromArgb(196, 217, 244)
-                Me.dgvRegistration.Rows(pageCounter).Cells(3).Style.SelectionBackColor = Color.FromArgb(196, 217, 244)
+                Me.dgvRegistration.Rows(iRow).Cells(0).Style.BackColor = Color.FromArgb(196, 217, 244)
+                Me.dgvRegistration.Rows(iRow).Cells(1).Style.BackColor = Color.FromArgb(196, 217, 244)
+                Me.dgvRegistration.Rows(iRow).Cells(2).Style.BackColor = Color.FromArgb(196, 217, 244)
+                Me.dgvRegistration.Rows(iRow).Cells(3).Style.BackColor = Color.FromArgb(196, 217, 244)
+                Me.dgvRegistration.Rows(iRow).Cells(0).Style.SelectionBackColor = Color.FromArgb(196, 217, 244)
+                Me.dgvRegistration.Rows(iRow).Cells(1).Style.SelectionBackColor = Color.FromArgb(196, 217, 244)
+                Me.dgvRegistration.Rows(iRow).Cells(2).Style.SelectionBackColor = Color.FromArgb(196, 217, 244)
+                Me.dgvRegistration.Rows(iRow).Cells(3).Style.SelectionBackColor = Color.FromArgb(196, 217, 244)
             End If
 
         Next
@@ -433,23 +433,23 @@ Public Class frmRegistration
         'sets the number 10 if the page is full
         If Me.oPagesList(Me.iCurrentPage).Count = 10 Then
 
-            ' After the For loop, pageCounter is one past usedRowsCount, which is 9, so this
+            ' After the For loop, iRow is one past iLastRow, which is 9, so this
             ' writes the last grid row.
-            Me.dgvRegistration.Rows(pageCounter).Cells(0).Value = 0
-            Me.dgvRegistration.Rows(pageCounter).Cells(1).Value = Me.oPagesList(Me.iCurrentPage)(9).FirstName & " " & Me.oPagesList(Me.iCurrentPage)(9).LastName
-            Me.dgvRegistration.Rows(pageCounter).Cells(2).Value = Me.oPagesList(Me.iCurrentPage)(9).Userinfo
+            Me.dgvRegistration.Rows(iRow).Cells(0).Value = 0
+            Me.dgvRegistration.Rows(iRow).Cells(1).Value = Me.oPagesList(Me.iCurrentPage)(9).FirstName & " " & Me.oPagesList(Me.iCurrentPage)(9).LastName
+            Me.dgvRegistration.Rows(iRow).Cells(2).Value = Me.oPagesList(Me.iCurrentPage)(9).Userinfo
 
             If (Me.oPagesList(Me.iCurrentPage)(9).AssignedDeviceID IsNot Nothing) AndAlso (Me.oPagesList(Me.iCurrentPage)(9).AssignedDeviceID <> "") Then
-                Me.dgvRegistration.Rows(pageCounter).Cells(3).Value = Me.oPagesList(Me.iCurrentPage)(9).AssignedDeviceID
+                Me.dgvRegistration.Rows(iRow).Cells(3).Value = Me.oPagesList(Me.iCurrentPage)(9).AssignedDeviceID
                 'this is to highlight the row in the dgv if something is assigned there
                 Me.dgvRegistration.Rows(9).Cells(0).Style.BackColor = Color.FromArgb(196, 217, 244)
                 Me.dgvRegistration.Rows(9).Cells(1).Style.BackColor = Color.FromArgb(196, 217, 244)
                 Me.dgvRegistration.Rows(9).Cells(2).Style.BackColor = Color.FromArgb(196, 217, 244)
                 Me.dgvRegistration.Rows(9).Cells(3).Style.BackColor = Color.FromArgb(196, 217, 244)
-                Me.dgvRegistration.Rows(pageCounter).Cells(0).Style.SelectionBackColor = Color.FromArgb(196, 217, 244)
-                Me.dgvRegistration.Rows(pageCounter).Cells(1).Style.SelectionBackColor = Color.FromArgb(196, 217, 244)
-                Me.dgvRegistration.Rows(pageCounter).Cells(2).Style.SelectionBackColor = Color.FromArgb(196, 217, 244)
-                Me.dgvRegistration.Rows(pageCounter).Cells(3).Style.SelectionBackColor = Color.FromArgb(196, 217, 244)
+                Me.dgvRegistration.Rows(iRow).Cells(0).Style.SelectionBackColor = Color.FromArgb(196, 217, 244)
+                Me.dgvRegistration.Rows(iRow).Cells(1).Style.SelectionBackColor = Color.FromArgb(196, 217, 244)
+                Me.dgvRegistration.Rows(iRow).Cells(2).Style.SelectionBackColor = Color.FromArgb(196, 217, 244)
+                Me.dgvRegistration.Rows(iRow).Cells(3).Style.SelectionBackColor = Color.FromArgb(196, 217, 244)
             End If
 
         End If
@@ -458,21 +458,21 @@ Public Class frmRegistration
 
     Private Sub ClearPage()
 
-        For pageCounter = 0 To 9
+        For iRow = 0 To 9
 
-            Me.dgvRegistration.Rows(pageCounter).Cells(0).Value = ""
-            Me.dgvRegistration.Rows(pageCounter).Cells(1).Value = ""
-            Me.dgvRegistration.Rows(pageCounter).Cells(2).Value = ""
-            Me.dgvRegistration.Rows(pageCounter).Cells(3).Value = ""
+            Me.dgvRegistration.Rows(iRow).Cells(0).Value = ""
+            Me.dgvRegistration.Rows(iRow).Cells(1).Value = ""
+            Me.dgvRegistration.Rows(iRow).Cells(2).Value = ""
+            Me.dgvRegistration.Rows(iRow).Cells(3).Value = ""
             'this is to unhighlight the rows
-            Me.dgvRegistration.Rows(pageCounter).Cells(0).Style.BackColor = Color.White
-            Me.dgvRegistration.Rows(pageCounter).Cells(1).Style.BackColor = Color.White
-            Me.dgvRegistration.Rows(pageCounter).Cells(2).Style.BackColor = Color.White
-            Me.dgvRegistration.Rows(pageCounter).Cells(3).Style.BackColor = Color.White
-            Me.dgvRegistration.Rows(pageCounter).Cells(0).Style.SelectionBackColor = Color.White
-            Me.dgvRegistration.Rows(pageCounter).Cells(1).Style.SelectionBackColor = Color.White
-            Me.dgvRegistration.Rows(pageCounter).Cells(2).Style.SelectionBackColor = Color.White
-            Me.dgvRegistration.Rows(pageCounter).Cells(3).Style.SelectionBackColor = Color.White
+            Me.dgvRegistration.Rows(iRow).Cells(0).Style.BackColor = Color.White
+            Me.dgvRegistration.Rows(iRow).Cells(1).Style.BackColor = Color.White
+            Me.dgvRegistration.Rows(iRow).Cells(2).Style.BackColor = Color.White
+            Me.dgvRegistration.Rows(iRow).Cells(3).Style.BackColor = Color.White
+            Me.dgvRegistration.Rows(iRow).Cells(0).Style.SelectionBackColor = Color.White
+            Me.dgvRegistration.Rows(iRow).Cells(1).Style.SelectionBackColor = Color.White
+            Me.dgvRegistration.Rows(iRow).Cells(2).Style.SelectionBackColor = Color.White
+            Me.dgvRegistration.Rows(iRow).Cells(3).Style.SelectionBackColor = Color.White
 
         Next
 
