@@ -202,17 +202,17 @@ Partial Public Class TTQuestionSettings
 
         If bUpdating Then Exit Sub
 
-        Dim oTextBox As ComboBox = CType(sender, ComboBox)
+        Dim oComboBox As ComboBox = CType(sender, ComboBox)
         'name is like cboResponseWeightX where x is the answer index
-        Dim iAnswer As Integer = CInt(oTextBox.Name.Substring(17)) - 1
+        Dim iAnswer As Integer = CInt(oComboBox.Name.Substring(17)) - 1
 
         Dim iValue As Integer
         ' An empty weight is stored as 0 and written back so the box shows 0.
-        If oTextBox.Text = "" Then
+        If oComboBox.Text = "" Then
             iValue = 0
-            oTextBox.Text = CStr(0)
+            oComboBox.Text = CStr(0)
         Else
-            iValue = CInt(oTextBox.Text)
+            iValue = CInt(oComboBox.Text)
         End If
 
         SetResponseWeight(iAnswer, iValue)
