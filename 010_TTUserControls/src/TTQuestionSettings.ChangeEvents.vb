@@ -362,7 +362,7 @@ Partial Public Class TTQuestionSettings
         'If In DraleZa, certain things are different
         If bInDraleZa Then
             ' Only the exact string "False" unchecks the box. Any other value checks it.
-            If CStr(baseQuestion.TTProperty("AutoOpenPoll")) = "False" Then
+            If baseQuestion.TTProperty("AutoOpenPoll") = "False" Then
                 chkAutomaticallyOpenPolling.Checked = False
             Else
                 chkAutomaticallyOpenPolling.Checked = True

@@ -140,8 +140,8 @@ Partial Public Class TTQuestionSettings
 
     Private iTabIndex As Integer = 0
 
-    Private CorrectValueBackColor1 As Color = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(230, Byte), Integer), CType(CType(230, Byte), Integer), CType(CType(230, Byte), Integer))
-    Private CorrectValueBackColor2 As Color = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(179, Byte), Integer), CType(CType(179, Byte), Integer), CType(CType(179, Byte), Integer))
+    Private CorrectValueBackColor1 As Color = System.Drawing.Color.FromArgb(255, 230, 230, 230)
+    Private CorrectValueBackColor2 As Color = System.Drawing.Color.FromArgb(255, 179, 179, 179)
 
     Private matchingItems As New List(Of CYVIRO.TTDoubleBufferedPanel)
 

@@ -731,7 +731,7 @@ Partial Public Class TTQuestionSettings
         ' This assignment fires tbKeywords_TextChanged, which selects "correct" for any non-empty
         ' text, so the stored value type must be applied after it.
         tbKeywords.Text = sKeywords
-        chkEnforceCapitalization.Checked = CBool(oShortAnswer.IsCaseSensitive)
+        chkEnforceCapitalization.Checked = oShortAnswer.IsCaseSensitive
 
         If oShortAnswer.ScoringInfo.KeywordValueType = TTValueType.Correct Then
             cboCorrectValue.SelectedIndex = 1
