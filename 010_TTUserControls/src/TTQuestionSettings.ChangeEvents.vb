@@ -17,15 +17,15 @@ Partial Public Class TTQuestionSettings
         Dim oExisting = CType(Me.oQuestion, ITTMultiChoiceQuestion)
         Dim bShowAdvancedPoints As Boolean
         If oExisting IsNot Nothing Then
-            Dim oTemp = CType(oExisting.Base, MatchingQuestion)
+            Dim oMatching = CType(oExisting.Base, MatchingQuestion)
 
-            If oTemp IsNot Nothing Then
-                If oTemp.AllOrNothingScoring Then
+            If oMatching IsNot Nothing Then
+                If oMatching.AllOrNothingScoring Then
                     bShowAdvancedPoints = False
                 Else
                     'If any match points are overridden, show advanced points
-                    For i As Integer = 0 To oTemp.MatchCount - 1 Step 1
-                        If oTemp.Match(i).IsOverriden Then
+                    For i As Integer = 0 To oMatching.MatchCount - 1 Step 1
+                        If oMatching.Match(i).IsOverriden Then
                             bShowAdvancedPoints = True
                             Exit For
                         End If
@@ -46,28 +46,28 @@ Partial Public Class TTQuestionSettings
                     ' Each entry reads as bullet, ". ", then text, for example "A. Paris". The
                     ' array index equals the answer index, which SetMatchingControls relies on
                     ' when it sets SelectedIndex.
-                    answerChoices(j) = oTemp.GetBullet(j) & ". " & answerChoice
+                    answerChoices(j) = oMatching.GetBullet(j) & ". " & answerChoice
                 Next
 
-                For i As Integer = 0 To oTemp.MatchCount - 1 Step 1
+                For i As Integer = 0 To oMatching.MatchCount - 1 Step 1
                     ' Row y is i * 35 * scale height. For example, the third row (i = 2) at scale
                     ' 1.5 is at 105. The first argument is the 1-based row number used in the
                     ' control names.
                     AddMatch(CStr(i + 1), GetMatchDisplayBullet(i,
-                         oTemp.BulletStyle), i * 35 * _scaleFactor.Height, bShowAdvancedPoints,
+                         oMatching.BulletStyle), i * 35 * _scaleFactor.Height, bShowAdvancedPoints,
                          answerChoices)
                 Next
 
                 ' Rows beyond the current match count are only detached from the panel. They stay
                 ' in matchingItems so AddMatch can reuse them and re-attach them later.
-                For i As Integer = oTemp.MatchCount To matchingItems.Count - 1 Step 1
+                For i As Integer = oMatching.MatchCount To matchingItems.Count - 1 Step 1
                     If matchingItems(i).Parent Is pnlMatching Then
                         pnlMatching.Controls.Remove(matchingItems(i))
                     End If
                 Next
             End If
             'resize
-            pnlMatching.Height = CInt(oTemp.MatchCount * 35 * _scaleFactor.Height)
+            pnlMatching.Height = CInt(oMatching.MatchCount * 35 * _scaleFactor.Height)
             ' The control grows by the panel height plus a scaled 5-pixel gap. For example, 4
             ' matches at scale 1.0 give 140 + 5 = 145 pixels.
             Me.Height += pnlMatching.Height + (5 * _scaleFactor.Height)
