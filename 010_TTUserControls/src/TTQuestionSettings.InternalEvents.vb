@@ -212,9 +212,9 @@ Partial Public Class TTQuestionSettings
                 For c As Integer = 0 To oMatching.MatchCount - 1
                     ' In Visual Basic, + binds tighter than &, so the suffix is c + 1. Match 0
                     ' maps to controls named pnlMatch1, cboMatch1 and tbPointsPerMatch1.
-                    Dim tPnlPerMatch As CYVIRO.TTDoubleBufferedPanel = pnlMatching.Controls("pnlMatch" & c + 1)
-                    If tPnlPerMatch IsNot Nothing Then
-                        Dim cboMatch As ComboBox = tPnlPerMatch.Controls("cboMatch" & c + 1)
+                    Dim pnlMatch As CYVIRO.TTDoubleBufferedPanel = pnlMatching.Controls("pnlMatch" & c + 1)
+                    If pnlMatch IsNot Nothing Then
+                        Dim cboMatch As ComboBox = pnlMatch.Controls("cboMatch" & c + 1)
                         If cboMatch IsNot Nothing Then
                             ' The combo is 80 wide exactly when its points box is shown, and 145
                             ' wide when it is hidden.
@@ -224,7 +224,7 @@ Partial Public Class TTQuestionSettings
                                 cboMatch.Width = 145
                             End If
                         End If
-                        Dim tbPointsPerMatch As CYVIRO.TTNumericBox = tPnlPerMatch.Controls("tbPointsPerMatch" & c + 1)
+                        Dim tbPointsPerMatch As CYVIRO.TTNumericBox = pnlMatch.Controls("tbPointsPerMatch" & c + 1)
                         If tbPointsPerMatch IsNot Nothing Then
                             tbPointsPerMatch.Visible = enabled
                             If enabled Then
@@ -563,8 +563,8 @@ Partial Public Class TTQuestionSettings
     End Sub
 
     Private Sub cbkNarratives_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles cbkNarratives.CheckedChanged
-        Dim checkBoxType As System.Windows.Forms.CheckBox = DirectCast(sender, System.Windows.Forms.CheckBox)
-        Me.cmbNarratives.Visible = checkBoxType.Checked
+        Dim narrativeCheckBox As System.Windows.Forms.CheckBox = DirectCast(sender, System.Windows.Forms.CheckBox)
+        Me.cmbNarratives.Visible = narrativeCheckBox.Checked
         ' If the first narrative is already selected, assigning it again does not raise
         ' SelectedIndexChanged, so the narrative event is raised here directly.
         If (cbkNarratives.Checked And cmbNarratives.Items.Count > 0) Then
