@@ -282,7 +282,7 @@ Partial Public Class TTQuestionSettings
 
             'SHOW RESPONSE Grid
             chkResponseGrid.Visible = True
-            If multipleChoice.ResponseGrid <> 0 Then cboResponseGrid.Visible = True
+            If multipleChoice.ResponseGrid <> TTQuestion.TTResponseGrid.None Then cboResponseGrid.Visible = True
             SetMultipleChoiceControls()
         End If
     End Sub
@@ -345,7 +345,7 @@ Partial Public Class TTQuestionSettings
 
             'SHOW RESPONSE Grid
             chkResponseGrid.Visible = True
-            If shortAnswer.ResponseGrid <> 0 Then cboResponseGrid.Visible = True
+            If shortAnswer.ResponseGrid <> TTQuestion.TTResponseGrid.None Then cboResponseGrid.Visible = True
 
 
             'END VISIBILITY
@@ -401,7 +401,7 @@ Partial Public Class TTQuestionSettings
 
             'SHOW RESPONSE Grid
             chkResponseGrid.Visible = True
-            If numericResponse.ResponseGrid <> 0 Then cboResponseGrid.Visible = True
+            If numericResponse.ResponseGrid <> TTQuestion.TTResponseGrid.None Then cboResponseGrid.Visible = True
 
 
             'END VISIBILITY
@@ -447,7 +447,7 @@ Partial Public Class TTQuestionSettings
 
             'SHOW RESPONSE Grid
             chkResponseGrid.Visible = True
-            If oQuestion.Base.ResponseGrid <> 0 Then cboResponseGrid.Visible = True
+            If oQuestion.Base.ResponseGrid <> TTQuestion.TTResponseGrid.None Then cboResponseGrid.Visible = True
 
             'END VISIBILITY
             SetBaseControls()
@@ -493,7 +493,7 @@ Partial Public Class TTQuestionSettings
 
             'SHOW RESPONSE Grid
             chkResponseGrid.Visible = True
-            If oQuestion.Base.ResponseGrid <> 0 Then cboResponseGrid.Visible = True
+            If oQuestion.Base.ResponseGrid <> TTQuestion.TTResponseGrid.None Then cboResponseGrid.Visible = True
 
             SetBaseControls()
         End If
@@ -548,7 +548,7 @@ Partial Public Class TTQuestionSettings
 
             'SHOW RESPONSE Grid
             chkResponseGrid.Visible = True
-            If priorityRank.ResponseGrid <> 0 Then cboResponseGrid.Visible = True
+            If priorityRank.ResponseGrid <> TTQuestion.TTResponseGrid.None Then cboResponseGrid.Visible = True
 
             SetPriorityRankingControls()
 
@@ -597,7 +597,7 @@ Partial Public Class TTQuestionSettings
 
             'SHOW RESPONSE Grid
             chkResponseGrid.Visible = True
-            If matching.ResponseGrid <> 0 Then cboResponseGrid.Visible = True
+            If matching.ResponseGrid <> TTQuestion.TTResponseGrid.None Then cboResponseGrid.Visible = True
             'END VISIBILITY
             SetMatchingControls()
 
