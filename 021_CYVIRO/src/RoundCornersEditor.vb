@@ -21,7 +21,6 @@ Public Class RoundCornersEditor
     Public Overrides Function EditValue(ByVal context As ITypeDescriptorContext,
                                         ByVal provider As IServiceProvider,
                                         ByVal value As Object) As Object
-        Dim ReturnValue As Object = Nothing
         ' Anything other than the corners enum, or a missing provider, is handed back unchanged so
         ' the property keeps its old value.
         If Not (TypeOf value Is PillBoxForm.PillBoxFormCorners) OrElse (provider Is Nothing) Then
@@ -56,8 +55,7 @@ Public Class RoundCornersEditor
         Next
         listBox.Dispose()
         editorService.CloseDropDown()
-        ReturnValue = NewCorners
-        Return ReturnValue
+        Return NewCorners
     End Function
 
 End Class
