@@ -17,11 +17,11 @@ Public Class TTButtonRoundCornersEditor
   Public Overrides Function EditValue(context As ITypeDescriptorContext, provider As IServiceProvider, value As Object) As Object
     ' Without a Corners value or an editor service, the value is returned unchanged.
     If (Not value Is Nothing AndAlso TypeOf value Is Corners AndAlso Not provider Is Nothing) Then
-      Dim l_IWFES As IWindowsFormsEditorService = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
-      If (Not l_IWFES Is Nothing) Then
-        Dim l_CC As Corners = Nothing
-        Dim l_CLB As CheckedListBox = New CheckedListBox()
-        With l_CLB
+      Dim editorService As IWindowsFormsEditorService = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
+      If (Not editorService Is Nothing) Then
+        Dim newCorners As Corners = Nothing
+        Dim listBox As CheckedListBox = New CheckedListBox()
+        With listBox
           .BorderStyle = BorderStyle.None
           .CheckOnClick = True
           ' Initial checks are read from the Corners value being edited.
@@ -31,15 +31,15 @@ Public Class TTButtonRoundCornersEditor
           .Items.Add("BottomRight", ((CType(value, Corners) And Corners.BottomRight) = Corners.BottomRight))
         End With
         ' Blocks until the drop-down closes.
-        l_IWFES.DropDownControl(l_CLB)
-        For Each i As Object In l_CLB.CheckedItems
-          ' Item text must match Corners member names for Enum.Parse; with nothing checked, l_CC
+        editorService.DropDownControl(listBox)
+        For Each i As Object In listBox.CheckedItems
+          ' Item text must match Corners member names for Enum.Parse; with nothing checked, newCorners
           ' stays Nothing, which is zero.
-          l_CC = (l_CC Or CType([Enum].Parse(GetType(Corners), i.ToString), Corners))
+          newCorners = (newCorners Or CType([Enum].Parse(GetType(Corners), i.ToString), Corners))
         Next
-        l_CLB.Dispose()
-        l_IWFES.CloseDropDown()
-        Return l_CC
+        listBox.Dispose()
+        editorService.CloseDropDown()
+        Return newCorners
       End If
     End If
     Return value
