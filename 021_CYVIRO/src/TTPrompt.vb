@@ -23,7 +23,7 @@ Public Class TTPrompt
         Dim prompt As New TTPrompt(message, title, buttonOneText, buttonTwoText, buttonThreeText)
         prompt.ShowDialog(owner)
         ' Read before Dispose.
-        Dim result As Integer = prompt.m_Result
+        Dim result As ePromptResults = prompt.m_Result
         prompt.Dispose()
         Return result
     End Function
