@@ -10,12 +10,12 @@ Public Class FindDialog
     Private Shared originalText As String
 
     Public Shared Shadows Function ShowFind(ByRef text As TextBox, ByRef findText As String, ByRef matchCase As Boolean) As System.Windows.Forms.DialogResult
-        Dim sf As New FindDialog(text, findText, matchCase)
+        Dim dialog As New FindDialog(text, findText, matchCase)
 
-        Dim dr As DialogResult = sf.ShowDialog()
+        Dim dr As DialogResult = dialog.ShowDialog()
         If dr = Windows.Forms.DialogResult.OK Then
-            findText = sf.txtFind.Text
-            matchCase = sf.chkMatchCase.Checked
+            findText = dialog.txtFind.Text
+            matchCase = dialog.chkMatchCase.Checked
         End If
 
         Return dr

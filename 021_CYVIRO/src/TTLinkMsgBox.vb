@@ -22,11 +22,11 @@ Partial Public Class TTLinkMsgBox
             frmProgress.HideProgress()
             Dim msgBox As New TTLinkMsgBox With {.Text = Title}
             msgBox.ShowLinkText(Prompt)
-            Dim d = msgBox.ShowDialog
+            Dim result = msgBox.ShowDialog
             ' A form shown with ShowDialog is not disposed when it closes, so it is disposed here.
             msgBox.Dispose()
             frmProgress.RestoreProgress()
-            Return d
+            Return result
         Else
             Return DialogResult.Cancel
         End If
