@@ -17,8 +17,7 @@ Public Class frmColors
     Public Function ShowColorDialog() As Color
         Me.ShowDialog()
 
-        Dim retValue As Color = Me._SelectedColor
-        Return retValue
+        Return Me._SelectedColor
     End Function
 
     Private _SelectedColor As Color
