@@ -45,7 +45,7 @@ Partial Public Class TTMessageBox
         ' buttons at 0, 2 and 4. At least one action is needed, as zero gives -1, which
         ' ColumnCount rejects.
         ButtonTable.ColumnCount = (details.ActionButtons.Count * 2) - 1
-        Dim c = 0
+        Dim column = 0
         For Each action In details.ActionButtons
             Dim btn As New StandardButton
             If action.Text Is Nothing Then
@@ -62,12 +62,12 @@ Partial Public Class TTMessageBox
             btn.AutoSizeMode = AutoSizeMode.GrowAndShrink
             btn.AutoSize = True
             btn.MinimumSize = New Size(100, 0)
-            ButtonTable.Controls.Add(btn, c, 0)
+            ButtonTable.Controls.Add(btn, column, 0)
             ' ColumnStyles may hold fewer entries than ColumnCount, so only existing styles are
             ' set.
-            If ButtonTable.ColumnStyles.Count > c Then ButtonTable.ColumnStyles(c).SizeType = SizeType.AutoSize
+            If ButtonTable.ColumnStyles.Count > column Then ButtonTable.ColumnStyles(column).SizeType = SizeType.AutoSize
             AddHandler btn.Click, AddressOf ButtonClick
-            c += 2
+            column += 2
         Next
         ResumeLayout()
     End Sub
@@ -124,9 +124,9 @@ Partial Public Class TTMessageBox
     Public Sub CenterToScreen(ByVal oScreen As Screen)
         Me.StartPosition = FormStartPosition.Manual
         ' For example, screen height 1080 at top 0 and form height 200 give 440.
-        Dim nHeights As Integer = CInt(((oScreen.Bounds.Height - Me.Height) / 2) + oScreen.Bounds.Top)
-        Dim nWidths As Integer = CInt(((oScreen.Bounds.Width - Me.Width) / 2) + oScreen.Bounds.Left)
-        Me.Location = New Point(nWidths, nHeights)
+        Dim nTop As Integer = CInt(((oScreen.Bounds.Height - Me.Height) / 2) + oScreen.Bounds.Top)
+        Dim nLeft As Integer = CInt(((oScreen.Bounds.Width - Me.Width) / 2) + oScreen.Bounds.Left)
+        Me.Location = New Point(nLeft, nTop)
     End Sub
 
     Private Sub TTMessageBox_Load(sender As Object, e As EventArgs) Handles MyBase.Load
