@@ -102,8 +102,8 @@ Public Class frmCustomQuestion
         _Title = txtTitle.Text ' the title is just a question
 
         Dim i As Integer
-        Dim c As Integer
-        Dim sTemp As String = String.Empty
+        Dim iChoiceCount As Integer
+        Dim sChoices As String = String.Empty
 
         ' Loop through the body, which contains the "answer choices"
         ' Only consider lines that have content as a valid "answer choices"
@@ -114,10 +114,10 @@ Public Class frmCustomQuestion
             ' Only lines that are exactly empty are skipped. Whitespace-only lines count as
             ' choices, and lines are kept untrimmed.
             If Not txtBody.Lines(i).Equals(String.Empty) Then
-                sTemp &= Chr(13) & Chr(10) & txtBody.Lines(i)
-                c += 1
+                sChoices &= Chr(13) & Chr(10) & txtBody.Lines(i)
+                iChoiceCount += 1
                 ' Lines after the tenth kept choice are dropped without telling the user.
-                If c = 10 Then
+                If iChoiceCount = 10 Then
                     Exit For
                 End If
             End If
@@ -126,7 +126,7 @@ Public Class frmCustomQuestion
         ' The loop puts CR/LF before every choice, so dropping the first two characters leaves
         ' them only between choices: lines "A", "", "B" give "A" CR/LF "B". Start Polling checks
         ' that the body has non-blank text, so at least one line is kept here.
-        _Body = sTemp.Substring(2)
+        _Body = sChoices.Substring(2)
 
     End Sub
 
