@@ -287,14 +287,14 @@ Public Class frmProgress
             If _ThisInstance.Visible Then
                 ' make sure we have the dialog displayed for at least the
                 ' minumum time.
-                Dim oSpanTest As TimeSpan = Now() - _DisplayTime
+                Dim oElapsed As TimeSpan = Now() - _DisplayTime
 
                 ' If the dialog has been shown for 0.3 seconds, this waits about 0.7 seconds more
                 ' in 100 ms steps, pumping messages so the form still repaints.
-                While oSpanTest.TotalSeconds < DISPLAYTIME
+                While oElapsed.TotalSeconds < DISPLAYTIME
                     Application.DoEvents()
                     Threading.Thread.Sleep(100)
-                    oSpanTest = Now() - _DisplayTime
+                    oElapsed = Now() - _DisplayTime
                 End While
             End If
 
@@ -345,7 +345,7 @@ Public Class frmProgress
     ''' Handles the Tick event of the delay timer so it will cause the
     ''' dialog to show.
     ''' </summary>
-    Private Sub m_oDelayTimer_Tick(sender As Object, e As EventArgs) _
+    Private Sub _DelayTimer_Tick(sender As Object, e As EventArgs) _
             Handles _DelayTimer.Tick
         ' if the timer ticks before the Hide is called
         ' it will cause the Progress Dialog to be displayed
