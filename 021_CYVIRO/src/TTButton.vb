@@ -698,7 +698,7 @@ Description("The text for the button."), _
         ' The parent's background and paint are drawn into this control's Graphics, shifted by
         ' -Left/-Top so the parent's pixels line up behind the button. That is what lets the
         ' parent show through the cut-away rounded corners.
-        pevent.Graphics.TranslateTransform(-CInt(Left), -CInt(Top))
+        pevent.Graphics.TranslateTransform(-Left, -Top)
 
         Dim pe As New PaintEventArgs(pevent.Graphics, r)
         InvokePaintBackground(Parent, pe)

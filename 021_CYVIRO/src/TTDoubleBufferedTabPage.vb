@@ -109,7 +109,7 @@ Public Class TTDoubleBufferedTabPage
                 ' the image but not on the live control.
                 SetBlackout(True)
                 _Transition.Show()
-                _Transition.DrawToBitmap(CType(_TransitionImage, Bitmap), New Rectangle(0, 0, _Transition.Width, _Transition.Height))
+                _Transition.DrawToBitmap(_TransitionImage, New Rectangle(0, 0, _Transition.Width, _Transition.Height))
 
                 SetBlackout(False)
             End If
