@@ -143,18 +143,18 @@ Public Class TTForm
                 pevent.Graphics.FillRectangle(bg, ClientRectangle)
                 bg.Dispose()
 
-                Dim TPEdgeColor As Pen = New Pen(Color.Gray)
-                TPEdgeColor.Width = 1
+                Dim edgePen As Pen = New Pen(Color.Gray)
+                edgePen.Width = 1
                 'Forms and Pages and Stuff
-                TPEdgeColor.Alignment = Drawing.Drawing2D.PenAlignment.Inset
+                edgePen.Alignment = Drawing.Drawing2D.PenAlignment.Inset
                 ' Growing the rectangle one pixel up and down pushes the top and bottom of the
                 ' outline past the client area, leaving mainly the side edges visible.
                 Dim mappedRect As Rectangle = ClientRectangle
                 mappedRect.Inflate(0, 1)
                 Dim path As Drawing2D.GraphicsPath = RoundRectangle(mappedRect, 0, TPFormCorners.All)
-                pevent.Graphics.DrawPath(TPEdgeColor, path)
+                pevent.Graphics.DrawPath(edgePen, path)
                 path.Dispose()
-                TPEdgeColor.Dispose()
+                edgePen.Dispose()
 
                 Exit Sub
             End If
@@ -247,16 +247,15 @@ Public Class TTForm
             body_path.Dispose()
             roundedBodyPath.Dispose()
             pill_path.Dispose()
-            Dim brpen As Color = Drawing.Color.FromArgb(255, bottomGradientColor.R, bottomGradientColor.G, bottomGradientColor.B)
             ' The outline fades from white at the top to the darkened color at the bottom, using
             ' the same blend. It is drawn after the fills so it stays on top.
             Dim borderBrush As New Drawing2D.LinearGradientBrush(Me.ClientRectangle, Color.White, borderColor, Drawing2D.LinearGradientMode.Vertical) With {.Blend = bodyBlend}
-            Dim Epath As Pen = New Pen(borderBrush) With {.Width = 1}
+            Dim borderPen As Pen = New Pen(borderBrush) With {.Width = 1}
             'Drawpath is very important.
             Dim border_path As Drawing2D.GraphicsPath = RoundRectangle(Me.ClientRectangle, 0, TPFormCorners.All)
-            pevent.Graphics.DrawPath(Epath, border_path)
+            pevent.Graphics.DrawPath(borderPen, border_path)
             border_path.Dispose()
-            Epath.Dispose()
+            borderPen.Dispose()
             borderBrush.Dispose()
         End If
     End Sub
