@@ -350,9 +350,9 @@ Public Class TTPanel
                 pevent.Graphics.FillRectangle(backBrush, Me.ClientRectangle)
                 backBrush.Dispose()
 
-                Dim borderP As New Pen(Me.m_BorderColor)
-                borderP.Width = 1
-                borderP.Alignment = Drawing2D.PenAlignment.Inset
+                Dim borderPen As New Pen(Me.m_BorderColor)
+                borderPen.Width = 1
+                borderPen.Alignment = Drawing2D.PenAlignment.Inset
                 Dim topRect As Rectangle = Me.ClientRectangle
                 ' Grow the rectangle one pixel above and below. After RoundRectangle trims one
                 ' pixel, the top and bottom edges land just outside the client area and only the
@@ -360,9 +360,9 @@ Public Class TTPanel
                 ' visible rows are 0 to 39.
                 topRect.Inflate(0, 1)
                 Dim topPath As GraphicsPath = RoundRectangle(topRect, 0, TTFormCorners.All)
-                pevent.Graphics.DrawPath(borderP, topPath)
+                pevent.Graphics.DrawPath(borderPen, topPath)
 
-                borderP.Dispose()
+                borderPen.Dispose()
                 topPath.Dispose()
 
             Else
@@ -391,7 +391,7 @@ Public Class TTPanel
                 topHRect.Height = CInt(topRect.Height / 2 + PillGradientOffset)
 
                 Dim path As GraphicsPath = RoundRectangle(topRect, 0, TTFormCorners.All)
-                Dim pathh As GraphicsPath = RoundRectangle(topHRect, 0, TTFormCorners.All)
+                Dim highlightPath As GraphicsPath = RoundRectangle(topHRect, 0, TTFormCorners.All)
                 If FillArea Then
                     ' Writes the field directly instead of PillHeight, so painting raises no
                     ' Invalidate. Afterwards PillHeight reports the computed value. For a height
@@ -432,13 +432,13 @@ Public Class TTPanel
                 topGradientBrush.Blend = backColors
 
                 If DrawGlossGradient Then
-                    Dim backColorsx As Blend = New Blend()
+                    Dim glossBlend As Blend = New Blend()
                     ' Each factor is the share of brightColor at that height. A band at 10 to 20
                     ' percent stays near bright, the middle stays near BackColor, and the bottom
                     ' edge goes fully bright.
-                    backColorsx.Positions = {0.0F, 0.1F, 0.2F, 0.3F, 0.8F, 1.0F}
-                    backColorsx.Factors = {0F, 0.9F, 0.9F, 0.1F, 0.1F, 1.0F}
-                    backGradientBrush.Blend = backColorsx
+                    glossBlend.Positions = {0.0F, 0.1F, 0.2F, 0.3F, 0.8F, 1.0F}
+                    glossBlend.Factors = {0F, 0.9F, 0.9F, 0.1F, 0.1F, 1.0F}
+                    backGradientBrush.Blend = glossBlend
                     ' Later fills are drawn over earlier ones, so the order of these two calls
                     ' sets which gradient shows.
                     pevent.Graphics.FillPath(topGradientBrush, path)
@@ -468,11 +468,11 @@ Public Class TTPanel
                     pevent.Graphics.FillPath(backGradientBrush, path)
                 End If
                 If (DrawPill = True) Then
-                    Dim bPen As New Pen(pillGradientBrush)
+                    Dim pillPen As New Pen(pillGradientBrush)
                     ' Inset keeps the pen stroke inside the pill path.
-                    bPen.Alignment = Drawing2D.PenAlignment.Inset
-                    pevent.Graphics.DrawPath(bPen, pillPath)
-                    bPen.Dispose()
+                    pillPen.Alignment = Drawing2D.PenAlignment.Inset
+                    pevent.Graphics.DrawPath(pillPen, pillPath)
+                    pillPen.Dispose()
                 End If
 
                 If FillRectangle Then
@@ -495,10 +495,10 @@ Public Class TTPanel
                     Dim smallPillPath As GraphicsPath = RoundRectangle(smallRect, m_CornerRadius - 6, TTFormCorners.All)
                     ' The corner radius is passed as the pie diameter.
                     FillRoundedRectangle(pevent.Graphics, smallRect, m_CornerRadius, solidPillBrush)
-                    Dim sP As Pen = New Pen(solidPillBrush)
-                    sP.Width = 2
-                    pevent.Graphics.DrawPath(sP, smallPillPath)
-                    sP.Dispose()
+                    Dim solidPillPen As Pen = New Pen(solidPillBrush)
+                    solidPillPen.Width = 2
+                    pevent.Graphics.DrawPath(solidPillPen, smallPillPath)
+                    solidPillPen.Dispose()
                     smallPillPath.Dispose()
                     solidPillBrush.Dispose()
                 End If
@@ -507,7 +507,7 @@ Public Class TTPanel
                 highlightGradientBrush.Dispose()
                 pillGradientBrush.Dispose()
                 pillPath.Dispose()
-                pathh.Dispose()
+                highlightPath.Dispose()
                 path.Dispose()
             End If
 
