@@ -70,14 +70,14 @@ Public Class TTColorPicker
         Else
             ' A fresh palette form per click, seeded with the current index so it can show the
             ' current choice.
-            Dim oTempColors As New frmColors
-            oTempColors.ColorIndex = m_ColorIndex
-            oTempColors.ShowColorDialog()
+            Dim oColorsForm As New frmColors
+            oColorsForm.ColorIndex = m_ColorIndex
+            oColorsForm.ShowColorDialog()
 
-            Me.ForeColor = oTempColors.SelectedColor
+            Me.ForeColor = oColorsForm.SelectedColor
             ' Written to the field, not through ColorIndex, so the color is not looked up again
             ' and ColorChanged is not raised twice.
-            m_ColorIndex = oTempColors.ColorIndex
+            m_ColorIndex = oColorsForm.ColorIndex
             Me.Invalidate()
             RaiseEvent ColorChanged()
         End If

@@ -44,9 +44,9 @@ Public Class TTExpandButton
         _CollapsedImage = TurningControls.DrawingCommon.ScaleImage(_CollapsedImage, factor)
         _ExpandedImage = TurningControls.DrawingCommon.ScaleImage(_ExpandedImage, factor)
         Dim img = Me.Image
-        Dim x = TurningControls.DrawingCommon.ScaleImage(img, factor)
+        Dim scaledImage = TurningControls.DrawingCommon.ScaleImage(img, factor)
         Me.Image = img
-        Me.Image = x
+        Me.Image = scaledImage
     End Sub
 
     Protected Overrides Function CreateAccessibilityInstance() As AccessibleObject

@@ -93,17 +93,17 @@ Public Class TTSeparatorComboBox
     End Sub
 
     Protected Overrides Sub OnDrawItem(ByVal e As System.Windows.Forms.DrawItemEventArgs)
-        Dim theindex, thespot As Integer
+        Dim theindex, separatorPosition As Integer
         Dim FoundSeparator As Boolean : FoundSeparator = False
 
         ' An index of -1 means there is no item to draw.
         If (e.Index = -1) Then Return
         For theindex = 0 To Me._Separators.Count - 1
-            thespot = CType(Me._Separators(theindex), Integer)
+            separatorPosition = CType(Me._Separators(theindex), Integer)
             ' Example: with 5 items, -1 maps to index 4.
-            If (thespot < 0) Then thespot += Me.Items.Count
+            If (separatorPosition < 0) Then separatorPosition += Me.Items.Count
 
-            If (e.Index = thespot) Then FoundSeparator = True
+            If (e.Index = separatorPosition) Then FoundSeparator = True
         Next
 
         e.DrawBackground()

@@ -90,15 +90,15 @@ Partial Public Class TTTitleSeparator
             ' Two identical points cannot define a gradient, so nothing is drawn when text fills
             ' the whole width.
             If pt1 <> pt2 Then
-                Dim ol_Brush As New Drawing2D.LinearGradientBrush(pt1, pt2, ForeColor, Color.Transparent)
+                Dim fadeBrush As New Drawing2D.LinearGradientBrush(pt1, pt2, ForeColor, Color.Transparent)
 
-                Dim myPen As New Pen(ol_Brush)
+                Dim myPen As New Pen(fadeBrush)
                 myPen.Width = CSng(_LineThickness)
 
                 ' Draw a line to the screen.
                 e.Graphics.DrawLine(myPen, pt1, pt2)
                 myPen.Dispose()
-                ol_Brush.Dispose()
+                fadeBrush.Dispose()
             End If
         End If
     End Sub
