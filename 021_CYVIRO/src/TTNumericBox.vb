@@ -354,14 +354,14 @@ Public Class TTNumericBox
 
         If Asc(pstrChar) = 13 Then Return False
 
-        Dim p As Integer
+        Dim iSeparatorPos As Integer
 
         ' The separator is read on the first call from any box and kept from then on, so later
         ' culture changes are not seen.
-        Static l As String = String.Empty
+        Static sDecimalSeparator As String = String.Empty
 
-        If l = String.Empty Then
-            l = Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator
+        If sDecimalSeparator = String.Empty Then
+            sDecimalSeparator = Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator
         End If
 
         ' Non-numeric text other than a lone minus, such as a placeholder, is selected so that the
@@ -411,10 +411,10 @@ Public Class TTNumericBox
 
             ' A separator is refused when decimals are off or one is already present. InStr
             ' returns 0 when it is absent.
-            If Convert.ToString(pstrChar) = l Then
+            If Convert.ToString(pstrChar) = sDecimalSeparator Then
                 If Not AllowDecimal Then Return True
-                p = InStr(Sender.Text, l)
-                If p <> 0 Then Return True
+                iSeparatorPos = InStr(Sender.Text, sDecimalSeparator)
+                If iSeparatorPos <> 0 Then Return True
                 Return False
             Else
                 ' Backspace and digits pass. Every other character is refused.
