@@ -739,31 +739,31 @@ Description("The text for the button."), _
         Dim bkColor As Color
         Dim linBrush As LinearGradientBrush
         ' Highlight the button if BackColor was set
-        Dim bl As New Blend()
-        bl.Factors = New Single() {0.0F, 0.05F, 0.95F, 1.0F}
-        bl.Positions = New Single() {0.0F, 0.27F, 0.73F, 1.0F}
+        Dim fillBlend As New Blend()
+        fillBlend.Factors = New Single() {0.0F, 0.05F, 0.95F, 1.0F}
+        fillBlend.Positions = New Single() {0.0F, 0.27F, 0.73F, 1.0F}
 
         If ButtonState = CustomButtonState.Hot AndAlso DrawBGColor Then
             bkColor = LightenColor(BackColor, 30)
             linBrush = New LinearGradientBrush(newRect, bkColor, bkColor, LinearGradientMode.Vertical)
             If Me.ShowBorder = True Then
-                linBrush.Blend = bl
+                linBrush.Blend = fillBlend
             End If
         Else
             linBrush = New LinearGradientBrush(newRect, btnBkColor, brdrColor, LinearGradientMode.Vertical)
-            linBrush.Blend = bl
+            linBrush.Blend = fillBlend
         End If
 
         pevent.Graphics.FillPath(linBrush, path)
         linBrush.Dispose()
 
-        Dim fontBr As Color
+        Dim fontColor As Color
         ' If Parent is Nothing, the null-conditional comparison yields Nothing, which If treats as
         ' False. So a missing or non-opaque parent both fall back to the style's form back colour.
         If Me.Parent?.BackColor.A = 255 Then
-            fontBr = TTStyle.TextColor(Me.Parent.BackColor)
+            fontColor = TTStyle.TextColor(Me.Parent.BackColor)
         Else
-            fontBr = TTStyle.TextColor(tpStyle.FormBackColor)
+            fontColor = TTStyle.TextColor(tpStyle.FormBackColor)
         End If
 
         If Not DisplayMenuArrow = Common.MenuArrow.None Then
@@ -771,7 +771,7 @@ Description("The text for the button."), _
             pevent.Graphics.DrawImage(My.Resources.Phoenix_down_arrow_b_icon9x6, GetArrowLocation())
         End If
 
-        linBrush = New LinearGradientBrush(newRect, fontBr, brdrColor, LinearGradientMode.Vertical)
+        linBrush = New LinearGradientBrush(newRect, fontColor, brdrColor, LinearGradientMode.Vertical)
         linBrush.Dispose()
 
         Dim ready As Boolean = False
@@ -829,17 +829,17 @@ Description("The text for the button."), _
             'propert to False, otherwise the button will not draw properly as it 
             'cannot detect the actual box color. See the comment in TTGroupBox's OnPaint
             'method.
-            Dim tg As TTGroupBox = TryCast(Me.Parent, TTGroupBox)
-            If Not tg Is Nothing Then
-                pevent.Graphics.Clear(tg.BoxColor)
+            Dim parentGroupBox As TTGroupBox = TryCast(Me.Parent, TTGroupBox)
+            If Not parentGroupBox Is Nothing Then
+                pevent.Graphics.Clear(parentGroupBox.BoxColor)
             Else
                 If Not Parent.Parent Is Nothing Then
                     If Parent.Parent.BackColor <> Color.Transparent Then
                         pevent.Graphics.Clear(Parent.Parent.BackColor)
                     Else
-                        Dim tg2 As TTGroupBox = TryCast(Me.Parent.Parent, TTGroupBox)
-                        If Not tg2 Is Nothing Then
-                            pevent.Graphics.Clear(tg2.BoxColor)
+                        Dim grandparentGroupBox As TTGroupBox = TryCast(Me.Parent.Parent, TTGroupBox)
+                        If Not grandparentGroupBox Is Nothing Then
+                            pevent.Graphics.Clear(grandparentGroupBox.BoxColor)
                         Else
                             pevent.Graphics.Clear(SystemColors.Control)
 
@@ -862,7 +862,7 @@ Description("The text for the button."), _
         Else
             fill = TurningControls.Branding.DarkGrey
         End If
-        Dim textColor As Brush = New SolidBrush(Color.White)
+        Dim textBrush As Brush = New SolidBrush(Color.White)
 
         Using fillBrush As New SolidBrush(fill), fillPen As New Pen(fill)
             TurningControls.DrawingCommon.FillRoundedRectangle(pevent.Graphics, buttonRect, radius, fillBrush, TurningControls.Corners.All)
@@ -877,10 +877,10 @@ Description("The text for the button."), _
                 f = New Font(Font.FontFamily, Font.Size * 1.1F, Font.Style)
             End If
 
-            Dim painRect As Rectangle = buttonRect
-            painRect.Inflate(-4, -4)
-            painRect.Offset(-1, -1)
-            pevent.Graphics.DrawString(Text, f, textColor, painRect, TurningControls.Branding.ButtonStringFormat)
+            Dim paintRect As Rectangle = buttonRect
+            paintRect.Inflate(-4, -4)
+            paintRect.Offset(-1, -1)
+            pevent.Graphics.DrawString(Text, f, textBrush, paintRect, TurningControls.Branding.ButtonStringFormat)
             If f IsNot Font Then
                 f.Dispose()
             End If
@@ -891,9 +891,9 @@ Description("The text for the button."), _
             ' Focus cue is inset by one DPI-scaled pixel and shrunk by four, so it sits inside the
             ' filled face.
             buttonRect = New Rectangle(buttonRect.Left + CInt(1 * dx), buttonRect.Top + CInt(1 * dy), buttonRect.Width - CInt(4 * dx), buttonRect.Height - CInt(4 * dy))
-            ControlPaint.DrawFocusRectangle(pevent.Graphics, buttonRect, CType(textColor, SolidBrush).Color, Color.Black)
+            ControlPaint.DrawFocusRectangle(pevent.Graphics, buttonRect, CType(textBrush, SolidBrush).Color, Color.Black)
         End If
-        textColor.Dispose()
+        textBrush.Dispose()
     End Sub
 
     Protected Overrides Sub OnParentBackColorChanged(ByVal e As EventArgs)
@@ -934,9 +934,9 @@ Description("The text for the button."), _
         End If
 
         Dim imgloc As Point
-        Dim arrowOffets As Integer = 0
+        Dim arrowOffset As Integer = 0
         If Not Me.DisplayMenuArrow = MenuArrow.None Then
-            arrowOffets = CInt(My.Resources.Phoenix_down_arrow_b_icon9x6.Width * Me.AutoScaleFactor.Width)
+            arrowOffset = CInt(My.Resources.Phoenix_down_arrow_b_icon9x6.Width * Me.AutoScaleFactor.Width)
         End If
 
         Select Case Me.ImageAlign
@@ -949,7 +949,7 @@ Description("The text for the button."), _
             Case ContentAlignment.TopCenter
                 ' Centred positions use the whole control width, shifted left by the arrow's
                 ' width. Example: width 75, image 16 and no arrow gives X = 29.
-                imgloc.X = (Me.Width - _Image.Width) \ 2 - arrowOffets
+                imgloc.X = (Me.Width - _Image.Width) \ 2 - arrowOffset
                 imgloc.Y = contentRect.Top
 
                 textRect = New Rectangle(contentRect.X, contentRect.Y + _Image.Height - Me.Padding.Bottom, contentRect.Width, contentRect.Height - _Image.Height)
@@ -967,7 +967,7 @@ Description("The text for the button."), _
                 textRect = New Rectangle(contentRect.X + _Image.Width, contentRect.Y, contentRect.Width - _Image.Width, contentRect.Height)
                 Exit Select
             Case ContentAlignment.MiddleCenter
-                imgloc.X = (Me.Width - _Image.Width) \ 2 - arrowOffets
+                imgloc.X = (Me.Width - _Image.Width) \ 2 - arrowOffset
                 imgloc.Y = (Me.Height - _Image.Height) \ 2
 
                 textRect = contentRect
@@ -985,7 +985,7 @@ Description("The text for the button."), _
                 textRect = New Rectangle(contentRect.X + _Image.Width, contentRect.Y, contentRect.Width - _Image.Width, contentRect.Height)
                 Exit Select
             Case ContentAlignment.BottomCenter
-                imgloc.X = (Me.Width - _Image.Width) \ 2 - arrowOffets
+                imgloc.X = (Me.Width - _Image.Width) \ 2 - arrowOffset
                 imgloc.Y = contentRect.Bottom - _Image.Height
 
                 textRect = New Rectangle(contentRect.X, contentRect.Y, contentRect.Width, contentRect.Height - _Image.Height)
@@ -1012,13 +1012,13 @@ Description("The text for the button."), _
     End Sub
 
     Private Sub DrawText(ByVal g As Graphics)
-        Dim BackColor As Color = Nothing
+        Dim textColor As Color = Nothing
         If Me.UseTPStyle Then
-            BackColor = TTStyle.TextColor(Me.BackColor)
+            textColor = TTStyle.TextColor(Me.BackColor)
         Else
-            BackColor = Me.ForeColor
+            textColor = Me.ForeColor
         End If
-        Dim b As New SolidBrush(BackColor)
+        Dim b As New SolidBrush(textColor)
         Dim rec As RectangleF = CType(textRect, RectangleF)
 
         If Not Enabled Then
