@@ -180,22 +180,22 @@ Partial Public Class TPResizableLabel
         Dim yText As Integer = 5 + (CInt(Me.ClientRectangle.Height / 2) - iSize)
 
         'Set Up String to Measure
-        Dim TempText As String
+        Dim sMeasureText As String
         ' When a template is set, the font is sized to fit the template, while sText is what gets
         ' drawn.
         If (Me.sTemplate Is Nothing) OrElse (Me.sTemplate = String.Empty) Then
-            TempText = Me.sText
+            sMeasureText = Me.sText
         Else
-            TempText = sTemplate
+            sMeasureText = sTemplate
         End If
 
         If Me.fontBrush IsNot Nothing Then Me.fontBrush.Dispose()
         Me.fontBrush = New SolidBrush(Me.oColor)
 
         If eAlignment = LabelTextAlignment.MiddleLeft Then
-            PlotSize = e.Graphics.MeasureString(TempText, Me.oFont, New PointF(0, 1000), sf)
+            PlotSize = e.Graphics.MeasureString(sMeasureText, Me.oFont, New PointF(0, 1000), sf)
         Else
-            PlotSize = e.Graphics.MeasureString(TempText, Me.oFont, New PointF(1000, 1000), sf)
+            PlotSize = e.Graphics.MeasureString(sMeasureText, Me.oFont, New PointF(1000, 1000), sf)
         End If
 
         'if the label is less than 80% of the available width or Height then grow the font
@@ -203,12 +203,12 @@ Partial Public Class TPResizableLabel
             ' The new font is in points while Resize creates one in pixels. A 24 px font therefore
             ' becomes 25 pt here, about 33 px at 96 DPI.
             Me.oFont = New Font(Me.oFont.FontFamily, Me.oFont.Size + 1, Me.oFont.Style, GraphicsUnit.Point)
-            PlotSize = e.Graphics.MeasureString(TempText, Me.oFont, New SizeF(1000, 1000))
+            PlotSize = e.Graphics.MeasureString(sMeasureText, Me.oFont, New SizeF(1000, 1000))
         End While
         'if the label is greater than 100% of the available width then shrink the font
         While Me.oFont.Size > 1 AndAlso (PlotSize.Width / Me.Width > 1.0! Or PlotSize.Height / Me.Height > 1.0!)
             Me.oFont = New Font(Me.oFont.FontFamily, Me.oFont.Size - 1, Me.oFont.Style, GraphicsUnit.Point)
-            PlotSize = e.Graphics.MeasureString(TempText, Me.oFont, New SizeF(1000, 1000))
+            PlotSize = e.Graphics.MeasureString(sMeasureText, Me.oFont, New SizeF(1000, 1000))
         End While
 
         'plot the label
