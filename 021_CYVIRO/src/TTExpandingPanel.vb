@@ -293,20 +293,20 @@ Public Class TTExpandingPanel
 
     Private Sub _Timer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Timer.Tick
         SetTabStop(Me)
-        Dim _calcheight As Integer
+        Dim newHeight As Integer
         If Me.Expanded Then
             ' Milliseconds is the millisecond component of the remaining time. For example, with
             ' 100 expanded, 23 base and 125 ms left, the result is 100 - 77 * 125 / 250 = 61.5,
             ' which rounds to 62. After the deadline the value goes negative, the result exceeds
             ' ExpandedHeight, and the animation snaps and stops.
-            _calcheight = Math.Round(ExpandedHeight - ((ExpandedHeight - _BaseHeight) * (_TransitionEndTime - Now).Milliseconds * (1.0 / kTransitionTime)))
+            newHeight = Math.Round(ExpandedHeight - ((ExpandedHeight - _BaseHeight) * (_TransitionEndTime - Now).Milliseconds * (1.0 / kTransitionTime)))
             If Me.Height < ExpandedHeight Then
-                If _calcheight > ExpandedHeight Then
+                If newHeight > ExpandedHeight Then
                     Me.Height = ExpandedHeight
                     _Timer.Stop()
                     MyBase.AutoSize = _AutoSize
                 Else
-                    Me.Height = _calcheight
+                    Me.Height = newHeight
                 End If
             Else
                 Me.Height = ExpandedHeight
@@ -318,15 +318,15 @@ Public Class TTExpandingPanel
             ' is left. For example, with height 100, base 23 and 125 ms left, the result is 23 +
             ' 77 * 0.5 = 61.5, which rounds to 62. After the deadline the result falls below
             ' _BaseHeight and the animation snaps shut.
-            _calcheight = Math.Round(_BaseHeight + (Me.Height - _BaseHeight) * (_TransitionEndTime - Now).Milliseconds * (1.0 / kTransitionTime))
+            newHeight = Math.Round(_BaseHeight + (Me.Height - _BaseHeight) * (_TransitionEndTime - Now).Milliseconds * (1.0 / kTransitionTime))
             Me.TabStop = True
             If Me.Height > _BaseHeight Then
-                If _calcheight < _BaseHeight Then
+                If newHeight < _BaseHeight Then
                     Me.Height = _BaseHeight
                     _Timer.Stop()
                     MyBase.AutoSize = False
                 Else
-                    Me.Height = _calcheight
+                    Me.Height = newHeight
                 End If
             Else
                 Me.Height = _BaseHeight
