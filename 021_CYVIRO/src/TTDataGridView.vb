@@ -174,10 +174,10 @@ Partial Public Class TTDataGridView
     Private Sub HandleDragHover(ByVal e As DragEventArgs)
         ' Drag event coordinates are in screen space.
         Dim dropLocation As Point = Me.PointToClient(New Point(e.X, e.Y))
-        Dim row As DataGridView.HitTestInfo = Me.HitTest(dropLocation.X, dropLocation.Y)
-        Dim currentRowIndex As Integer = row.RowIndex
+        Dim hitInfo As DataGridView.HitTestInfo = Me.HitTest(dropLocation.X, dropLocation.Y)
+        Dim currentRowIndex As Integer = hitInfo.RowIndex
         Dim dropRow As DataGridViewRow = Nothing
-        Dim hoveringTop As Boolean = _hoveringTop
+        Dim previousHoveringTop As Boolean = _hoveringTop
 
         e.Effect = DragDropEffects.Move
         ' A drag is under way, so the following mouse-up must not collapse the selection.
@@ -188,7 +188,7 @@ Partial Public Class TTDataGridView
             ' The upper half of a row means insert before it and the lower half after it. Example:
             ' with RowY 100 and height 22, Y below 111 is the top half. Off any row the index
             ' becomes -1, which hides the marker and makes a drop do nothing.
-            If dropLocation.Y < row.RowY + (dropRow.Height / 2) Then
+            If dropLocation.Y < hitInfo.RowY + (dropRow.Height / 2) Then
                 _hoveringTop = True
             Else
                 _hoveringTop = False
@@ -197,7 +197,7 @@ Partial Public Class TTDataGridView
 
         ' The whole grid is repainted only when the row or the half changes, which erases the old
         ' marker.
-        If Not hoveringTop = _hoveringTop OrElse Not _currentHoverRowIndex = currentRowIndex Then
+        If Not previousHoveringTop = _hoveringTop OrElse Not _currentHoverRowIndex = currentRowIndex Then
             _currentHoverRowIndex = currentRowIndex
             Me.Invalidate()
         End If
