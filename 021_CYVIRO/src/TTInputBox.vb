@@ -233,8 +233,8 @@ Public Class TTInputBox : Inherits TTForm
         Dim DescSize As SizeF
         Dim StringSize As SizeF
 
-        Dim WidthNeeded As Integer
-        Dim WidthNeeded2 As Integer
+        Dim FormWidthNeeded As Integer
+        Dim InputWidthNeeded As Integer
 
         Graphics = Me.CreateGraphics
 
@@ -253,7 +253,7 @@ Public Class TTInputBox : Inherits TTForm
 
 
         ' Keeps the left margin on both sides, e.g. a 310-wide label at 13 needs 336.
-        WidthNeeded = lblDescription.Width + (lblDescription.Left * 2)
+        FormWidthNeeded = lblDescription.Width + (lblDescription.Left * 2)
 
 
         ' And so we know how much space the textbox requires. 
@@ -273,22 +273,22 @@ Public Class TTInputBox : Inherits TTForm
         End If
 
         If String.IsNullOrEmpty(lblPrompt.Text) Then
-            WidthNeeded2 = txtInput.Width
+            InputWidthNeeded = txtInput.Width
         Else
             lblPrompt.Width = CInt(Graphics.MeasureString(lblPrompt.Text, lblPrompt.Font).Width)
             ' 5 scaled pixels separate the prompt from the box.
-            WidthNeeded2 = CInt(lblPrompt.Width + (5 * _scaleFactor.Width) + txtInput.Width)
+            InputWidthNeeded = CInt(lblPrompt.Width + (5 * _scaleFactor.Width) + txtInput.Width)
         End If
 
         ' And see which one requires more width...
 
-        If WidthNeeded > WidthNeeded2 Then
+        If FormWidthNeeded > InputWidthNeeded Then
 
             ' Width adds the border size (Width minus client width) and 30 scaled pixels, e.g. 336
             ' + 16 + 30 = 382.
-            If WidthNeeded > pnlButtons.Width Then
+            If FormWidthNeeded > pnlButtons.Width Then
 
-                Me.Width = CInt(WidthNeeded + Me.Width - Me.ClientRectangle.Width + (30 * _scaleFactor.Width)) 'extra 30 for spacing around the form and windows borders ...
+                Me.Width = CInt(FormWidthNeeded + Me.Width - Me.ClientRectangle.Width + (30 * _scaleFactor.Width)) 'extra 30 for spacing around the form and windows borders ...
 
             Else
 
@@ -298,9 +298,9 @@ Public Class TTInputBox : Inherits TTForm
 
         Else
 
-            If WidthNeeded2 > pnlButtons.Width Then
+            If InputWidthNeeded > pnlButtons.Width Then
 
-                Me.Width = CInt(WidthNeeded2 + Me.Width - Me.ClientRectangle.Width + (30 * _scaleFactor.Width))
+                Me.Width = CInt(InputWidthNeeded + Me.Width - Me.ClientRectangle.Width + (30 * _scaleFactor.Width))
 
             Else
 
