@@ -1620,7 +1620,7 @@ Public Class TTChart
 
         ' The second gradient stop is the bar colour at 70% brightness, rounded. For example, (0,
         ' 128, 0) becomes (0, 90, 0).
-        _workingColor = Color.FromArgb(CType(CType(oColor.R, Byte) * 0.7, Integer), CType(CType(oColor.G, Byte) * 0.7, Integer), CType(CType(oColor.B, Byte) * 0.7, Integer))
+        _workingColor = Color.FromArgb(CType(oColor.R * 0.7, Integer), CType(oColor.G * 0.7, Integer), CType(oColor.B * 0.7, Integer))
 
         oNewOrigin = oOrigin
         If Not (dAngle = 0) Or Not (dDepth = 0) Then
@@ -1850,9 +1850,9 @@ Public Class TTChart
                     oPanel.Dock = DockStyle.Fill
 
                     oLabel = New Label
-                    oLabel.Anchor = CType((((AnchorStyles.Top Or AnchorStyles.Bottom) _
+                    oLabel.Anchor = (((AnchorStyles.Top Or AnchorStyles.Bottom) _
                                       Or AnchorStyles.Left) _
-                                      Or AnchorStyles.Right), AnchorStyles)
+                                      Or AnchorStyles.Right)
                     oLabel.Dock = DockStyle.Fill
 
                     If iIndex Mod 2 = 0 Then
