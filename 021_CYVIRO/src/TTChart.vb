@@ -537,7 +537,7 @@ Public Class TTChart
 
         oSize = New SizeF
 
-        Dim dElementsCount As Integer = m_oElements.Length
+        Dim iElementsCount As Integer = m_oElements.Length
         Dim dElementMaxValue As Double
         Dim oPath As New Drawing2D.GraphicsPath
 
@@ -674,7 +674,7 @@ Public Class TTChart
             bDrawBackRect = False
         End If
 
-        If dElementsCount >= 1 Then
+        If iElementsCount >= 1 Then
 
             ' The baseline starts 5 px above the panel's bottom. The left start is 5 px with axis
             ' labels and 30 px without.
@@ -699,11 +699,11 @@ Public Class TTChart
                     ' of that. dRowHeight / ((1 + m) / m) equals dRowHeight · m / (1 + m), and
                     ' with m = 1/3 that is 1/4. For width 832 and 4 answers: 176.8 − 44.2 = 132.6
                     ' px per bar.
-                    dRowHeight = dWidth * 0.85 / dElementsCount
+                    dRowHeight = dWidth * 0.85 / iElementsCount
                     dRowHeight -= (dRowHeight / (((1 + dBaseMarginMult) / dBaseMarginMult)))
                 Else
                     ' 2D bars share 80% of the width, so 832 px and 4 answers give 166.4 px each.
-                    dRowHeight = dWidth * 0.8 / dElementsCount
+                    dRowHeight = dWidth * 0.8 / iElementsCount
                 End If
 
                 ' Caps one bar at 15% of the primary screen's working-area width (288 px on a 1920
@@ -725,11 +725,11 @@ Public Class TTChart
             ' Leftover width becomes a gap of dColWidth on each side of every bar. With 832 px and
             ' 4 bars of 166.4 px, 166.4 px is left over, so dColWidth is 20.8. When the bars
             ' already fill the width, dColWidth stays 0.
-            If (dElementsCount * dRowHeight) < dWidth Then
-                dColWidth = (dWidth - (dElementsCount * dRowHeight)) / (dElementsCount * 2)
+            If (iElementsCount * dRowHeight) < dWidth Then
+                dColWidth = (dWidth - (iElementsCount * dRowHeight)) / (iElementsCount * 2)
             End If
 
-            For iIndex = 0 To dElementsCount - 1
+            For iIndex = 0 To iElementsCount - 1
                 oSize = oGraphics.MeasureString(m_oAxisLabels(iIndex), fntDisplayFont)
 
                 If oSize.Width > dMargin Then
@@ -786,13 +786,13 @@ Public Class TTChart
 
                     Dim oldColWidth As Double = dColWidth
 
-                    dColWidth = (dWidth - (dElementsCount * dRowHeight) + dHeightAdjustment + dColWidth) / (dElementsCount * 2)
+                    dColWidth = (dWidth - (iElementsCount * dRowHeight) + dHeightAdjustment + dColWidth) / (iElementsCount * 2)
                     If dColWidth < 0 Then
                         dColWidth = 0
                     End If
 
-                    dWidth -= (dElementsCount * 2) * (oldColWidth - dColWidth)
-                    oChartTopLeft.X = oChartTopLeft.X + ((dElementsCount * 2) * (oldColWidth - dColWidth))
+                    dWidth -= (iElementsCount * 2) * (oldColWidth - dColWidth)
+                    oChartTopLeft.X = oChartTopLeft.X + ((iElementsCount * 2) * (oldColWidth - dColWidth))
 
                 End If
 
@@ -845,7 +845,7 @@ Public Class TTChart
             Dim iSpaceNeeded As Integer = 0
             ' Finds the widest integer part among the labels, so that a string of that many zeros
             ' can be measured. Both "." and "," are accepted as the decimal separator.
-            For iIndex = 0 To dElementsCount - 1
+            For iIndex = 0 To iElementsCount - 1
                 'Find out which element is longest and take the length of that element
                 If aDataLabels(iIndex).Contains(".") Then
                     sDataLabel = aDataLabels(iIndex).Substring(0, aDataLabels(iIndex).IndexOf("."))
@@ -921,15 +921,15 @@ Public Class TTChart
 
             Dim iCount As Integer
 
-            If dElementsCount > 1 Then
-                iCount = dElementsCount - 1
+            If iElementsCount > 1 Then
+                iCount = iElementsCount - 1
             Else
                 iCount = 0
             End If
 
             ' Full floor width is every bar plus two gaps per bar. With 4 bars of 166.4 and gaps
             ' of 20.8: 665.6 + 41.6 + 124.8 = 832.
-            Dim dBaseWidth As Double = dRowHeight * dElementsCount + ((dColWidth * 2) + ((iCount * 2) * dColWidth))
+            Dim dBaseWidth As Double = dRowHeight * iElementsCount + ((dColWidth * 2) + ((iCount * 2) * dColWidth))
 
             If bChartType3D Then
                 dHeight -= Math.Abs(yTranslationForAngle(dAngle, dDepth) + 2)
@@ -983,7 +983,7 @@ Public Class TTChart
             ' Hit rectangles are rebuilt on every paint. A rectangle's list position equals the
             ' zero-based answer index that the mouse handler maps back to an answer.
             oSeriesPaths.Clear()
-            For iIndex = 0 To dElementsCount - 1
+            For iIndex = 0 To iElementsCount - 1
                 ' bFlip is never assigned after its initialiser in this class, so this bottom-up
                 ' branch is the one taken.
                 If bFlip Then
@@ -1028,7 +1028,7 @@ Public Class TTChart
 
                     If bChartType3D Then
 
-                        For iIndex = 0 To dElementsCount - 1
+                        For iIndex = 0 To iElementsCount - 1
                             oPath.Reset()
 
                             oMatrix.Reset()
@@ -1046,7 +1046,7 @@ Public Class TTChart
 
                     Else
 
-                        For iIndex = 0 To dElementsCount - 1
+                        For iIndex = 0 To iElementsCount - 1
                             oPath.Reset()
                             oMatrix.Reset()
 
@@ -1071,7 +1071,7 @@ Public Class TTChart
             oChartTopLeft.Y = oChartTopLeft.Y - dHeightNeeded
             Dim oBrush As New SolidBrush(Color.Black)
 
-            For iIndex = 0 To dElementsCount - 1
+            For iIndex = 0 To iElementsCount - 1
                 If bFlip Then
                     ' X adds dFontOffset, 10 px and LabelOffset. Y subtracts the bar height, so
                     ' the label follows the bar top.
@@ -1116,7 +1116,7 @@ Public Class TTChart
 
         oSize = New SizeF
 
-        Dim dElementsCount As Integer = m_oElements.Length
+        Dim iElementsCount As Integer = m_oElements.Length
 
         Dim dElementMaxValue As Double
         Dim dElement1MaxValue As Double
@@ -1131,9 +1131,9 @@ Public Class TTChart
 
         ' The slot count is the longer of the two series. Where the shorter series has no value,
         ' that bar is simply left out.
-        dElementsCount = IIf(m_oElements.Length < m_oElements2.Length, m_oElements2.Length, m_oElements.Length)
+        iElementsCount = IIf(m_oElements.Length < m_oElements2.Length, m_oElements2.Length, m_oElements.Length)
 
-        For iIndex = 0 To dElementsCount - 1
+        For iIndex = 0 To iElementsCount - 1
             Dim dCurrentElementValue As Double
             If iIndex < m_oElements.Length Then
                 dCurrentElementValue = m_oElements(iIndex)
@@ -1194,7 +1194,7 @@ Public Class TTChart
             bDrawBackRect = False
         End If
 
-        If dElementsCount >= 1 Then
+        If iElementsCount >= 1 Then
 
             If bFlip Then
 
@@ -1212,10 +1212,10 @@ Public Class TTChart
                 If bChartType3D Then
                     ' Each slot holds two bars, so the width is divided by twice the answer count.
                     ' 832 px and 4 answers give 83.2 px per 2D bar.
-                    dRowHeight = dWidth * 0.85 / (dElementsCount * 2)
+                    dRowHeight = dWidth * 0.85 / (iElementsCount * 2)
                     dRowHeight -= (dRowHeight / (((1 + dBaseMarginMult) / dBaseMarginMult)))
                 Else
-                    dRowHeight = dWidth * 0.8 / (dElementsCount * 2)
+                    dRowHeight = dWidth * 0.8 / (iElementsCount * 2)
                 End If
 
                 If dRowHeight > (Screen.PrimaryScreen.WorkingArea.Width * 0.15) Then
@@ -1230,11 +1230,11 @@ Public Class TTChart
             End If
 
             ' One dColWidth sits on each side of a bar pair.
-            If (((dElementsCount * 2) * dRowHeight) < dWidth) Then
-                dColWidth = (dWidth - ((dElementsCount * 2) * dRowHeight)) / (dElementsCount * 2)
+            If (((iElementsCount * 2) * dRowHeight) < dWidth) Then
+                dColWidth = (dWidth - ((iElementsCount * 2) * dRowHeight)) / (iElementsCount * 2)
             End If
 
-            For iIndex = 0 To dElementsCount - 1
+            For iIndex = 0 To iElementsCount - 1
                 If iIndex < m_oAxisLabels.Length Then
                     oSize = oGraphics.MeasureString(m_oAxisLabels(iIndex), fntDisplayFont)
 
@@ -1285,13 +1285,13 @@ Public Class TTChart
                 If (oChartTopLeft.X + dHeightAdjustment + dColWidth) < 0 And dColWidth > 0 Then
 
                     Dim oldColWidth As Double = dColWidth
-                    dColWidth = ((dWidth - ((dElementsCount * 2) * dRowHeight) + dHeightAdjustment + dColWidth) / (dElementsCount * 2))
+                    dColWidth = ((dWidth - ((iElementsCount * 2) * dRowHeight) + dHeightAdjustment + dColWidth) / (iElementsCount * 2))
                     If dColWidth < 0 Then
                         dColWidth = 0
                     End If
 
-                    dWidth = dWidth - (((dElementsCount * 2) * (oldColWidth - dColWidth)))
-                    oChartTopLeft.X = oChartTopLeft.X + (((dElementsCount * 2) * (oldColWidth - dColWidth)))
+                    dWidth = dWidth - (((iElementsCount * 2) * (oldColWidth - dColWidth)))
+                    oChartTopLeft.X = oChartTopLeft.X + (((iElementsCount * 2) * (oldColWidth - dColWidth)))
 
                 End If
 
@@ -1405,14 +1405,14 @@ Public Class TTChart
 
             Dim iCount As Integer
 
-            If dElementsCount > 1 Then
-                iCount = dElementsCount - 1
+            If iElementsCount > 1 Then
+                iCount = iElementsCount - 1
             Else
                 iCount = 0
             End If
 
             ' Floor width covers two bars per slot plus the gaps.
-            Dim dBaseWidth As Double = dRowHeight * 2 * dElementsCount + ((dColWidth * 2) + ((iCount * 2) * dColWidth))
+            Dim dBaseWidth As Double = dRowHeight * 2 * iElementsCount + ((dColWidth * 2) + ((iCount * 2) * dColWidth))
 
             If bChartType3D Then
                 dHeight = dHeight - Math.Abs(yTranslationForAngle(dAngle, dDepth) + 2)
@@ -1482,7 +1482,7 @@ Public Class TTChart
             oSeriesPaths.Clear()
             ' The rectangle kept for each slot is the last bar drawn there, which is the current
             ' question's bar when it exists. Clicks are ignored while a linked question is shown.
-            For iIndex = 0 To dElementsCount - 1
+            For iIndex = 0 To iElementsCount - 1
                 If bFlip Then
                     Dim dValue As Double = 0
                     Dim dBarWidth As Double = dRowHeight
@@ -1580,7 +1580,7 @@ Public Class TTChart
             oChartTopLeft.Y = oChartTopLeft.Y - dHeightNeeded
             lblChartToggle.Visible = False
 
-            For iIndex = 0 To dElementsCount - 1
+            For iIndex = 0 To iElementsCount - 1
                 If bFlip Then
                     If iIndex < aDataLabels.Length Then
                         ' The current question's value label is shifted one bar width right to
@@ -1615,12 +1615,12 @@ Public Class TTChart
         Dim oPath As New Drawing2D.GraphicsPath
         Dim oReturnRect As Rectangle
 
-        Dim _workingColor As New Color
+        Dim shadedColor As New Color
 
 
         ' The second gradient stop is the bar colour at 70% brightness, rounded. For example, (0,
         ' 128, 0) becomes (0, 90, 0).
-        _workingColor = Color.FromArgb(CType(oColor.R * 0.7, Integer), CType(oColor.G * 0.7, Integer), CType(oColor.B * 0.7, Integer))
+        shadedColor = Color.FromArgb(CType(oColor.R * 0.7, Integer), CType(oColor.G * 0.7, Integer), CType(oColor.B * 0.7, Integer))
 
         oNewOrigin = oOrigin
         If Not (dAngle = 0) Or Not (dDepth = 0) Then
@@ -1693,7 +1693,7 @@ Public Class TTChart
                 oBottomRight = New Point(CInt(oOrigin.X + dWidth), CInt(oOrigin.Y - dHeight))
 
                 Dim oRect As New RectangleF(oBottomLeft.X, oBackLeft.Y, oTopLeft.X - oBottomLeft.X, oTopRight.Y - oTopLeft.Y)
-                Dim oBrush As New LinearGradientBrush(oRect, oColor, _workingColor, LinearGradientMode.Vertical)
+                Dim oBrush As New LinearGradientBrush(oRect, oColor, shadedColor, LinearGradientMode.Vertical)
                 ' The outline traces the front edge, back side and top as one polygon. After it is
                 ' filled, the front face edges are drawn again over the fill.
                 Dim oPoints(6) As PointF
