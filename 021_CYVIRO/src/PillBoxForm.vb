@@ -470,27 +470,27 @@ Public Class PillBoxForm
             borderPen.Dispose()
         End If
 
-        Dim c As Color = Color.White
-        Dim s As SolidBrush = New SolidBrush(c)
+        Dim titleColor As Color = Color.White
+        Dim titleBrush As SolidBrush = New SolidBrush(titleColor)
         Dim drawFormat = New StringFormat(StringFormatFlags.NoClip Or StringFormatFlags.NoWrap)
         drawFormat.LineAlignment = StringAlignment.Center
 
-        Dim r As Rectangle = Me.ClientRectangle
+        Dim titleRect As Rectangle = Me.ClientRectangle
         ' The title box starts 25 pixels in and is 45 pixels narrower than the client, 317 wide
         ' for a 362-wide client.
-        r.Width = Me.ClientRectangle.Width - 15 - 15 - 15
-        r.Height = 15
-        r.Y = Me.ClientRectangle.Y + 5
-        r.X = Me.ClientRectangle.X + 25
-        Dim layoutRectangle As RectangleF = r
+        titleRect.Width = Me.ClientRectangle.Width - 15 - 15 - 15
+        titleRect.Height = 15
+        titleRect.Y = Me.ClientRectangle.Y + 5
+        titleRect.X = Me.ClientRectangle.X + 25
+        Dim layoutRectangle As RectangleF = titleRect
         ' In right-to-left mode TextRenderer draws from the box's top-left point only, so the
         ' width and StringFormat are not applied.
         If (Me.RightToLeft = Windows.Forms.RightToLeft.Yes) Then
-            TextRenderer.DrawText(pevent.Graphics, Me.FormTitle, m_titleFont, New Point(layoutRectangle.X, layoutRectangle.Y), c)
+            TextRenderer.DrawText(pevent.Graphics, Me.FormTitle, m_titleFont, New Point(layoutRectangle.X, layoutRectangle.Y), titleColor)
         Else
-            pevent.Graphics.DrawString(Me.FormTitle, m_titleFont, s, layoutRectangle, drawFormat)
+            pevent.Graphics.DrawString(Me.FormTitle, m_titleFont, titleBrush, layoutRectangle, drawFormat)
         End If
-        s.Dispose()
+        titleBrush.Dispose()
         drawFormat.Dispose()
         glossPath.Dispose()
         pillPath.Dispose()
@@ -506,24 +506,24 @@ Public Class PillBoxForm
 
         DrawText(e.Graphics)
 
-        Dim c As Color = Color.White
-        Dim s As SolidBrush = New SolidBrush(c)
+        Dim titleColor As Color = Color.White
+        Dim titleBrush As SolidBrush = New SolidBrush(titleColor)
         Dim drawFormat = New StringFormat(StringFormatFlags.NoClip Or StringFormatFlags.NoWrap)
         drawFormat.Alignment = StringAlignment.Near
         drawFormat.LineAlignment = StringAlignment.Center
 
-        Dim r As Rectangle = Me.ClientRectangle
-        r.Width = Me.ClientRectangle.Width - 15 - 15 - 15
-        r.Height = 15
-        r.Y = 5
-        r.X = 25
-        Dim layoutRectangle As RectangleF = r
+        Dim titleRect As Rectangle = Me.ClientRectangle
+        titleRect.Width = Me.ClientRectangle.Width - 15 - 15 - 15
+        titleRect.Height = 15
+        titleRect.Y = 5
+        titleRect.X = 25
+        Dim layoutRectangle As RectangleF = titleRect
         If (Me.RightToLeft = Windows.Forms.RightToLeft.Yes) Then
-            TextRenderer.DrawText(e.Graphics, Me.FormTitle, m_titleFont, New Point(layoutRectangle.X, layoutRectangle.Y), c)
+            TextRenderer.DrawText(e.Graphics, Me.FormTitle, m_titleFont, New Point(layoutRectangle.X, layoutRectangle.Y), titleColor)
         Else
-            e.Graphics.DrawString(Me.FormTitle, m_titleFont, s, layoutRectangle, drawFormat)
+            e.Graphics.DrawString(Me.FormTitle, m_titleFont, titleBrush, layoutRectangle, drawFormat)
         End If
-        s.Dispose()
+        titleBrush.Dispose()
         drawFormat.Dispose()
         MyBase.OnPaint(e)
     End Sub
