@@ -306,9 +306,7 @@ Partial Public Class TTSelectionBox
     Private Function ReturnInput() As Boolean
         ' SelectedItem is Nothing when nothing is chosen, and this function always reports
         ' success.
-        Dim ReturnString As String = CStr(cboInput.SelectedItem)
-
-        _ValueToReturn = ReturnString
+        _ValueToReturn = CStr(cboInput.SelectedItem)
         Return True
     End Function
 
