@@ -55,22 +55,22 @@ Public Class TTSplitLabel
     Private Sub TTSplitLabel_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         ' With UserPaint nothing else clears the surface, so the background is painted here first.
         e.Graphics.Clear(Me.BackColor)
-        Dim WidthValues As Double
+        Dim SplitWidth As Double
 
         ' BalanceWidth is a percentage of the control width. Example: Width 200, BalanceWidth 50
         ' gives a split at 100 pixels.
-        WidthValues = (Me.Width * BalanceWidth) / 100
+        SplitWidth = (Me.Width * BalanceWidth) / 100
 
         If Not String.IsNullOrEmpty(_first & _second) Then
             Using FirstPartFmt As New StringFormat, TextBrush As New SolidBrush(Me.ForeColor)
                 FirstPartFmt.Alignment = StringAlignment.Far
                 FirstPartFmt.Trimming = StringTrimming.Character
-                e.Graphics.DrawString(_first, Me.Font, TextBrush, New Rectangle(0, 0, CInt(WidthValues), Me.Height), FirstPartFmt)
+                e.Graphics.DrawString(_first, Me.Font, TextBrush, New Rectangle(0, 0, CInt(SplitWidth), Me.Height), FirstPartFmt)
 
                 FirstPartFmt.Alignment = StringAlignment.Near
                 ' The second part starts 5 pixels left of the split so the two parts sit close
                 ' together.
-                e.Graphics.DrawString(_second, Me.Font, TextBrush, New Rectangle(CInt(WidthValues - 5), 0, Me.Width - CInt(WidthValues - 5), Me.Height), FirstPartFmt)
+                e.Graphics.DrawString(_second, Me.Font, TextBrush, New Rectangle(CInt(SplitWidth - 5), 0, Me.Width - CInt(SplitWidth - 5), Me.Height), FirstPartFmt)
             End Using
         Else
             ' Everything after the first " of " becomes the second part.
@@ -80,10 +80,10 @@ Public Class TTSplitLabel
                 Using FirstPartFmt As New StringFormat, TextBrush As New SolidBrush(Me.ForeColor)
                     FirstPartFmt.Alignment = StringAlignment.Far
                     FirstPartFmt.Trimming = StringTrimming.Character
-                    e.Graphics.DrawString(FirstPart, Me.Font, TextBrush, New Rectangle(0, 0, CInt(WidthValues), Me.Height), FirstPartFmt)
+                    e.Graphics.DrawString(FirstPart, Me.Font, TextBrush, New Rectangle(0, 0, CInt(SplitWidth), Me.Height), FirstPartFmt)
 
                     FirstPartFmt.Alignment = StringAlignment.Near
-                    e.Graphics.DrawString(SecondPart, Me.Font, TextBrush, New Rectangle(CInt(WidthValues - 5), 0, Me.Width - CInt(WidthValues - 5), Me.Height), FirstPartFmt)
+                    e.Graphics.DrawString(SecondPart, Me.Font, TextBrush, New Rectangle(CInt(SplitWidth - 5), 0, Me.Width - CInt(SplitWidth - 5), Me.Height), FirstPartFmt)
                 End Using
             Else
                 Using TextBrush As New SolidBrush(Me.ForeColor)
