@@ -102,9 +102,9 @@ Public Class TPMenuStrip
         ' The brush holds a GDI+ handle, so it is released as soon as the fill is done.
         gradientBrush.Dispose()
 
-        Dim Iterations As Boolean = False
-        While Not Iterations AndAlso (rect.Width >= 1 AndAlso rect.Height >= 1)
-            Iterations = (path.IsVisible(rect.Left, rect.Top) _
+        Dim ready As Boolean = False
+        While Not ready AndAlso (rect.Width >= 1 AndAlso rect.Height >= 1)
+            ready = (path.IsVisible(rect.Left, rect.Top) _
                           AndAlso path.IsVisible(rect.Right, rect.Top) _
                           AndAlso path.IsVisible(rect.Left, rect.Bottom) _
                           AndAlso path.IsVisible(rect.Right, rect.Bottom))
