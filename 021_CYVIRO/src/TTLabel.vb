@@ -7,8 +7,8 @@ Public Class TTLabel : Inherits Label
         InitializeComponent()
         ' Text colour comes from TTStyle.TextColor for the style's form back colour, and is
         ' assigned only when it differs.
-        Dim fc As Color = TTStyle.TextColor(tpStyle.FormBackColor)
-        If (fc <> Me.ForeColor) Then Me.ForeColor = fc
+        Dim newForeColor As Color = TTStyle.TextColor(tpStyle.FormBackColor)
+        If (newForeColor <> Me.ForeColor) Then Me.ForeColor = newForeColor
     End Sub
 
     Private Sub handleBackColorChanged(newColor As Color) Handles tpStyle.BackColorChanged
