@@ -1133,10 +1133,10 @@ Module ControlModule
     ''' by the answer texts; then comes one row per slide, labelled first and second. Missing
     ''' questions give an empty "ComparisonData".
     ''' </summary>
-    Private Function BuildComparativeLinkResults(ByVal oMSg As TTMessage) As TTMessage
+    Private Function BuildComparativeLinkResults(ByVal oMsg As TTMessage) As TTMessage
         Dim oResponse As TTMessage
-        Dim oQuestion1 As MultiChoiceQuestion = Nothing
-        Dim oQuestion2 As MultiChoiceQuestion = Nothing
+        Dim oPrimaryQuestion As MultiChoiceQuestion = Nothing
+        Dim oSecondaryQuestion As MultiChoiceQuestion = Nothing
         Dim oResults As TTResults
         Dim iSlideIndex As Integer
         Dim iResultIndex As Integer
@@ -1146,29 +1146,29 @@ Module ControlModule
         Dim sQuestionLabel As String
         Dim iDataFormat As TTChart.ITTChartSettings.DataValueFormat
 
-        oQuestion1 = FindQuestionByLastRepoll(New Guid(oMSg.Value("PrimaryGUID")))
-        oQuestion2 = FindQuestionByLastRepoll(New Guid(oMSg.Value("SecondaryGUID")))
-        iDataFormat = CType(oMSg.Value("NumberFormat"), TTChart.ITTChartSettings.DataValueFormat)
+        oPrimaryQuestion = FindQuestionByLastRepoll(New Guid(oMsg.Value("PrimaryGUID")))
+        oSecondaryQuestion = FindQuestionByLastRepoll(New Guid(oMsg.Value("SecondaryGUID")))
+        iDataFormat = CType(oMsg.Value("NumberFormat"), TTChart.ITTChartSettings.DataValueFormat)
         oResponse = g_oPipeServer.CreateMessage(
-            ServerMessages.Slide_ComparativeLinkResults, oMSg.ID())
+            ServerMessages.Slide_ComparativeLinkResults, oMsg.ID())
         oResponse.Value("ComparisonData") = ""
 
-        If oQuestion2 Is Nothing OrElse oQuestion1 Is Nothing Then
+        If oSecondaryQuestion Is Nothing OrElse oPrimaryQuestion Is Nothing Then
             Return oResponse
         End If
 
-        ReDim aAnswers(oQuestion1.AnswerCount - 1)
-        For iResultIndex = 0 To oQuestion1.AnswerCount - 1
-            aAnswers(iResultIndex) = oQuestion1.Answers(iResultIndex).Text
+        ReDim aAnswers(oPrimaryQuestion.AnswerCount - 1)
+        For iResultIndex = 0 To oPrimaryQuestion.AnswerCount - 1
+            aAnswers(iResultIndex) = oPrimaryQuestion.Answers(iResultIndex).Text
         Next
 
         ' The header holds as many answers as the longer question. Where both questions have an
         ' answer, the second question's text replaces the first's.
-        If oQuestion2.AnswerCount > aAnswers.Length Then
-            ReDim Preserve aAnswers(oQuestion2.AnswerCount - 1)
+        If oSecondaryQuestion.AnswerCount > aAnswers.Length Then
+            ReDim Preserve aAnswers(oSecondaryQuestion.AnswerCount - 1)
         End If
-        For iResultIndex = 0 To oQuestion2.AnswerCount - 1
-            aAnswers(iResultIndex) = oQuestion2.Answers(iResultIndex).Text
+        For iResultIndex = 0 To oSecondaryQuestion.AnswerCount - 1
+            aAnswers(iResultIndex) = oSecondaryQuestion.Answers(iResultIndex).Text
         Next
 
 
@@ -1180,9 +1180,9 @@ Module ControlModule
         For iSlideIndex = 0 To 1
             sResults = ""
             If iSlideIndex = 0 Then
-                oResults = oQuestion1.GetResults()
+                oResults = oPrimaryQuestion.GetResults()
             Else
-                oResults = oQuestion2.GetResults()
+                oResults = oSecondaryQuestion.GetResults()
             End If
 
             Dim sResult As String = String.Empty
@@ -1890,9 +1890,9 @@ Module ControlModule
                     PollQuestion(oMsg)
                     DisplayedQuestion = Nothing
 
-                    Dim oMsgResponse2 As TTMessage
-                    oMsgResponse2 = g_oPipeServer.CreateMessage(ServerMessages.Slide_ClosePollingPP)
-                    g_oPipeServer.SendMessage(oMsgResponse2)
+                    Dim oMsgResponse As TTMessage
+                    oMsgResponse = g_oPipeServer.CreateMessage(ServerMessages.Slide_ClosePollingPP)
+                    g_oPipeServer.SendMessage(oMsgResponse)
 
                 Case ClientMessages.Client_SetCountdownTimer
                     _powerpointCountdownTime = CInt(oMsg.Value("SECONDS"))
@@ -2785,9 +2785,9 @@ Module ControlModule
     Private Sub tmrPeriodic_Elapsed(sender As Object, e As ElapsedEventArgs) Handles tmrPeriodic.Elapsed
         ' Static locals keep their values between ticks for the life of the module, across every
         ' timer created by InitTimer.
-        Static dMarker As DateTime = Now
+        Static dLiveResultsMarker As DateTime = Now
         Static dStatusMarker As DateTime = Now
-        Static dStatusMarker2 As DateTime = Now
+        Static dStatusMessageMarker As DateTime = Now
         Static iResultsPage As Integer = 0
         Static oLastM2M As M2MQuestion = Nothing
 
@@ -2803,9 +2803,9 @@ Module ControlModule
                 If bResponsesChanged = True AndAlso LiveResults Then
                     'Sending too many results was actually crashing powerpoint
                     'so we need enforce a minimum amount of time between sendings
-                    If (Now - dMarker).TotalMilliseconds > _LiveResultsTime Then
+                    If (Now - dLiveResultsMarker).TotalMilliseconds > _LiveResultsTime Then
                         bResponsesChanged = False
-                        dMarker = Now
+                        dLiveResultsMarker = Now
                         oMsg = g_oPipeServer.CreateMessage(ServerMessages.Slide_PollingUpdatedResults)
                         oMsg.Value("Results") = m_oSession.CurrentQuestion.GetResults().Save()
                         g_oPipeServer.SendMessage(oMsg)
@@ -2820,9 +2820,9 @@ Module ControlModule
                     dStatusMarker = Now
                 End If
 
-                If (Now - dStatusMarker2).TotalMilliseconds > 500 Then
+                If (Now - dStatusMessageMarker).TotalMilliseconds > 500 Then
                     g_oPipeServer.SendMessage(BuildStatusMessage())
-                    dStatusMarker2 = Now
+                    dStatusMessageMarker = Now
                 End If
 
 
