@@ -427,16 +427,16 @@ Module Common
         ElseIf TypeOf oContainer Is System.Windows.Forms.TabControl Then
             CType(oContainer, System.Windows.Forms.TabControl).RightToLeftLayout = m_bRightToLeft
         ElseIf TypeOf oContainer Is System.Windows.Forms.SplitContainer Then
-            Dim oContainer2 As System.Windows.Forms.SplitContainer = CType(oContainer, System.Windows.Forms.SplitContainer)
+            Dim oSplitContainer As System.Windows.Forms.SplitContainer = CType(oContainer, System.Windows.Forms.SplitContainer)
 
             If m_bRightToLeft Then
                 ' SplitContainer panels are only recursed into, and the panels themselves are not
                 ' repositioned.
-                RTLAlignContainer_Internal(oContainer2.Panel1)
-                RTLAlignContainer_Internal(oContainer2.Panel2)
+                RTLAlignContainer_Internal(oSplitContainer.Panel1)
+                RTLAlignContainer_Internal(oSplitContainer.Panel2)
             Else
-                RTLAlignContainer_Internal(oContainer2.Panel1)
-                RTLAlignContainer_Internal(oContainer2.Panel2)
+                RTLAlignContainer_Internal(oSplitContainer.Panel1)
+                RTLAlignContainer_Internal(oSplitContainer.Panel2)
             End If
             Exit Sub
         End If
