@@ -203,7 +203,6 @@ Namespace TPFileHandler
 			Optional ByVal sInitialDirectory As String = "", Optional ByRef sFileName As String = "", Optional ByRef sSavePath As String = "") As Boolean
 
 			Dim oSaveDialog As New SaveFileDialog
-			Dim Result As Boolean = False
 
 			oSaveDialog.Filter = GetDialogFilter(eType)
 			' The cleaned name is handed back through the ByRef sFileName as well as suggested in
@@ -231,8 +230,7 @@ Namespace TPFileHandler
 								sFileName = sSavePath.Substring(sSavePath.LastIndexOf("\") + 1)
 								sFileName = sFileName.Remove(sFileName.LastIndexOf("."))
 							End If
-							Result = WriteXML(oDoc, oSaveDialog.FileName)
-							Return Result
+							Return WriteXML(oDoc, oSaveDialog.FileName)
 						Else
 							Return False
 						End If
