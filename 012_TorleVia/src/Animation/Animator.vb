@@ -110,10 +110,10 @@ Namespace Animation
         End Property
 
         Private Sub reverse()
-            Dim tmp = propStartValue
-            Dim tmp2 = propEndValue
-            propStartValue = tmp2
-            propEndValue = tmp
+            Dim oldStartValue = propStartValue
+            Dim oldEndValue = propEndValue
+            propStartValue = oldEndValue
+            propEndValue = oldStartValue
             propDelta = propStartValue - propEndValue
         End Sub
 
