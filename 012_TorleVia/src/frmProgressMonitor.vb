@@ -831,14 +831,14 @@ Public Class frmProgressMonitor
         End If
 
         ' Determine the Overall Average Answered
-        Dim iResponseCountAverage As Double
+        Dim dResponseCountAverage As Double
         If m_oSession.RespondedVersionCount = 0 Then
-            iResponseCountAverage = 0
+            dResponseCountAverage = 0
         Else
             ' The whole-test average answered is the sum of the per-version averages divided by
             ' the number of versions that have responses. For example, 6 and 8 over 2 versions
             ' give 7.
-            iResponseCountAverage = CDbl(iResponseCountTotal) / CDbl(m_oSession.RespondedVersionCount)
+            dResponseCountAverage = CDbl(iResponseCountTotal) / CDbl(m_oSession.RespondedVersionCount)
         End If
 
         'I found this later in the Adament Thread code, and figured I fix it here
@@ -851,20 +851,20 @@ Public Class frmProgressMonitor
 
             UpdateAverageScore(ControlModule.DisplayString(My.Resources.Localization.AverageScoreNumber, CStr(Math.Round(dScoreTotal * 100, 2))))
 
-            UpdateAverageAnswered(ControlModule.DisplayString(My.Resources.Localization.AvgNumberAnsQuestionsColon, Format(iResponseCountAverage, "0.##") & " / " & CStr(m_oSession.HighestQuestionCount)))
+            UpdateAverageAnswered(ControlModule.DisplayString(My.Resources.Localization.AvgNumberAnsQuestionsColon, Format(dResponseCountAverage, "0.##") & " / " & CStr(m_oSession.HighestQuestionCount)))
 
         Else
 
             ' Invoke takes its arguments as an Object array, and a String array is passed in that
-            ' place as the array itself, so arg1(0) becomes the sScore parameter and arg2(0) the
+            ' place as the array itself, so sScoreArgs(0) becomes the sScore parameter and sAnsweredArgs(0) the
             ' sAnswered parameter. Each array must hold exactly one element to match the delegate.
-            Dim arg1(0) As String
-            Dim arg2(0) As String
+            Dim sScoreArgs(0) As String
+            Dim sAnsweredArgs(0) As String
 
-            arg1(0) = ControlModule.DisplayString(My.Resources.Localization.AverageScoreNumber, CStr(Math.Round(dScoreTotal * 100, 2)))
-            Me.Invoke(oUpdateAverageScore, arg1)
-            arg2(0) = ControlModule.DisplayString(My.Resources.Localization.AvgNumberAnsQuestionsColon, Format(iResponseCountAverage, "0.##") & " / " & CStr(m_oSession.HighestQuestionCount))
-            Me.Invoke(oUpdateAverageAnswered, arg2)
+            sScoreArgs(0) = ControlModule.DisplayString(My.Resources.Localization.AverageScoreNumber, CStr(Math.Round(dScoreTotal * 100, 2)))
+            Me.Invoke(oUpdateAverageScore, sScoreArgs)
+            sAnsweredArgs(0) = ControlModule.DisplayString(My.Resources.Localization.AvgNumberAnsQuestionsColon, Format(dResponseCountAverage, "0.##") & " / " & CStr(m_oSession.HighestQuestionCount))
+            Me.Invoke(oUpdateAverageAnswered, sAnsweredArgs)
 
         End If
 
@@ -1032,31 +1032,31 @@ Public Class frmProgressMonitor
 
             ' Removing a row moves every later row up by one, so stored positions above iRow are
             ' decremented. For example, removing row 2 of 5 turns 3 and 4 into 2 and 3.
-            Dim oNewTable2 As New SortedList(Of Integer, Integer)
+            Dim oNewRowLookup As New SortedList(Of Integer, Integer)
             For Each Key As Integer In Me.oTableLookup.Keys
                 'why was I using CStr(OldTable1.Key)?  That was not needed for odl code.  Just changed these to Ints (same as before)
                 If Me.oTableLookup.Item(Key) > iRow Then
-                    oNewTable2.Add(Key, Me.oTableLookup.Item(Key) - 1)
+                    oNewRowLookup.Add(Key, Me.oTableLookup.Item(Key) - 1)
                 Else
-                    oNewTable2.Add(Key, Me.oTableLookup.Item(Key))
+                    oNewRowLookup.Add(Key, Me.oTableLookup.Item(Key))
                 End If
             Next
 
-            Me.oTableLookup = oNewTable2
+            Me.oTableLookup = oNewRowLookup
 
             'Now do the device versions
             Me._tableDeviceLookup.Remove(sDeviceID)
 
-            Dim oNewTable1 As New SortedList(Of String, Integer)
+            Dim oNewDeviceLookup As New SortedList(Of String, Integer)
             For Each Key As String In Me._tableDeviceLookup.Keys
                 If Me._tableDeviceLookup.Item(Key) > iRow Then
-                    oNewTable1.Add(Key, Me._tableDeviceLookup.Item(Key) - 1)
+                    oNewDeviceLookup.Add(Key, Me._tableDeviceLookup.Item(Key) - 1)
                 Else
-                    oNewTable1.Add(Key, Me._tableDeviceLookup.Item(Key))
+                    oNewDeviceLookup.Add(Key, Me._tableDeviceLookup.Item(Key))
                 End If
             Next
 
-            Me._tableDeviceLookup = oNewTable1
+            Me._tableDeviceLookup = oNewDeviceLookup
 
 
         End If
