@@ -172,13 +172,13 @@ Public Class frmProgressMonitor
         Me.Text = My.Resources.Localization.LiveResultsMonitor
         ' These characters must match the ones AddResponse writes and CellFormatting compares
         ' against.
-        lblCheckmark.Text = CStr(ChrW(&H2713).ToString)
+        lblCheckmark.Text = ChrW(&H2713).ToString
         lblCheckmark.ForeColor = Color.Lime
 
-        lblX.Text = CStr(ChrW(&H2717).ToString)
+        lblX.Text = ChrW(&H2717).ToString
         lblX.ForeColor = Color.Red
 
-        lblCircleSlash.Text = CStr(ChrW(&H2298).ToString)
+        lblCircleSlash.Text = ChrW(&H2298).ToString
         lblCircleSlash.ForeColor = Color.Gray
 
         Me.btnIndividual.ButtonText = My.Resources.Localization.IndividualProgress
