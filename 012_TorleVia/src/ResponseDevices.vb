@@ -1217,15 +1217,15 @@ Module ResponseDevices
                         ' has at least one valid choice character, or is empty. Input with no
                         ' valid characters does not clear the stored answer first.
                         If Not String.IsNullOrEmpty(data) Then
-                            Dim temp As String = ""
+                            Dim sValidChoices As String = ""
                             Dim mq As MultiChoiceQuestion = CType(q, MultiChoiceQuestion)
                             For i As Integer = 0 To data.Length - 1
                                 If mq.Valid.Contains(data.Chars(i)) Then
-                                    temp &= data.Chars(i)
+                                    sValidChoices &= data.Chars(i)
                                 End If
                             Next
 
-                            If Not String.IsNullOrEmpty(temp) Then
+                            If Not String.IsNullOrEmpty(sValidChoices) Then
                                 newResponse = q.Responses(userId)
                                 If (Not newResponse Is Nothing) Then
                                     newResponse.Remove()
@@ -1284,13 +1284,13 @@ Module ResponseDevices
             Dim iStart As Integer = 0
             Dim sUserResponse As String
             Dim lUserResponses As New List(Of String)
-            Dim iCurrentQuestionNo As String
+            Dim sCurrentQuestionNo As String
             Dim oDevice As TTResponder
 
             Dim newId As String = LTrimZeros(e.DeviceId)
             oDevice = oTest.Responder(newId)
             If Not oDevice Is Nothing Then
-                iCurrentQuestionNo = "1"
+                sCurrentQuestionNo = "1"
 
                 ' e.Status is the number of data bytes. A byte value of 28 ends one answer, and
                 ' the next answer starts after it. For example, the bytes A, 28, B give the two
@@ -1299,7 +1299,7 @@ Module ResponseDevices
                     If e.Data(iSub) = 28 Then
                         sResponse = Trim(m_oResponseSource.BuildString(e.Data, m_oResponseSource.GetNXTMap(e.DeviceId), iStart, iSub - iStart))
                         lUserResponses.Add(sResponse)
-                        iCurrentQuestionNo = CStr(CDbl(iCurrentQuestionNo) + 1)
+                        sCurrentQuestionNo = CStr(CDbl(sCurrentQuestionNo) + 1)
                         iStart = iSub + 1
                     End If
                 Next
