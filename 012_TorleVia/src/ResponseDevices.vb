@@ -1531,7 +1531,7 @@ Module ResponseDevices
         eStudentIDRequest = CType(StudentIDRequest, StudentIDMode)
         ' iTestComplete is compared against NXTTestComplete, so the stored setting must follow
         ' that enum's order from 0 to 4.
-        iTestComplete = CType(TestComplete, Integer)
+        iTestComplete = TestComplete
         ' With no completion result the device is sent NoResults. Otherwise the prompt setting
         ' chooses between confirmation per question and automatic progression.
         If iTestComplete = NXTTestComplete.None Then
