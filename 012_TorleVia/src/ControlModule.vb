@@ -128,9 +128,9 @@ Module ControlModule
 
             Dim hasEssay As Boolean = False
             For Each q As TTQuestion In m_oSession.Questions
-                ' Any question of type 5 adds the PulseEssayWarning text once; the loop keeps
+                ' Any essay question adds the PulseEssayWarning text once; the loop keeps
                 ' going but the result is the same.
-                If q.TPQuestionType = 5 Then
+                If q.TPQuestionType = TTQuestionType.Essay Then
                     hasEssay = True
                 End If
             Next
