@@ -354,9 +354,9 @@ Module ControlModule
         Dim sName As String
         If Not m_oSession.IsAnonymous Then
             'look up the name associated with this dude.
-            Dim oTemp As TTParticipant = m_oSession.ParticipantList.Participants(DeviceID)
-            If Not oTemp Is Nothing AndAlso oTemp.Userinfo <> "" Then
-                sName = oTemp.Userinfo
+            Dim oParticipant As TTParticipant = m_oSession.ParticipantList.Participants(DeviceID)
+            If Not oParticipant Is Nothing AndAlso oParticipant.Userinfo <> "" Then
+                sName = oParticipant.Userinfo
             Else
                 sName = DisplayString(My.Resources.Localization.DeviceIdX, PublicMethods.LTrimZeros(DeviceID))
             End If
