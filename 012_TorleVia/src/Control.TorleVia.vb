@@ -942,22 +942,22 @@ Friend Class TTRestrictedTextBox
             Return
         End If
 
-        Dim TempText = Me.Text
+        Dim FilteredText = Me.Text
         Dim CursorPos = Me.SelectionStart
         Dim RemovedChars = 0
 
-        For Each tmpChr As Char In Me.Text
+        For Each TextChar As Char In Me.Text
             ' Contains is ordinal and case-sensitive, so "a" does not admit "A".
-            If Not _ValidCharacters.Contains(tmpChr.ToString) Then
+            If Not _ValidCharacters.Contains(TextChar.ToString) Then
                 ' Removes the first remaining occurrence. Earlier copies of the same character
                 ' were already removed in order, so this one matches the character being visited.
-                TempText = TempText.Remove(TempText.IndexOf(tmpChr), 1)
+                FilteredText = FilteredText.Remove(FilteredText.IndexOf(TextChar), 1)
                 RemovedChars += 1
             End If
         Next
 
         ' Assigning Text raises TextChanged and re-enters this method. That pass removes nothing.
-        Me.Text = TempText
+        Me.Text = FilteredText
         If RemovedChars > 0 Then
             ' The caret moves back by every removed character, including ones after it, and never
             ' goes below 0. Example: "ab#c" with the caret at 4 becomes "abc" with the caret at 3.
