@@ -505,7 +505,7 @@ Friend Class TPStyle
                 Next
             Next
         End With
-        Return New Bitmap(CType(oBitmap, Image))
+        Return New Bitmap(oBitmap)
     End Function
 
     ''' <summary>
@@ -534,7 +534,7 @@ Friend Class TPStyle
             Next
         End With
         ' Returns a further copy of the recoloured bitmap.
-        Return New Bitmap(CType(oBitmap, Image))
+        Return New Bitmap(oBitmap)
     End Function
 End Class
 
