@@ -16,15 +16,15 @@ Partial Public Class frmMainSelfPaced
         If oTest IsNot Nothing Then
             Dim intCount As Integer
 
-            Dim tempName As Object = ControlModule.m_QuestionListName
+            Dim oListName As Object = ControlModule.m_QuestionListName
 
             ' An empty list name is replaced by a single space, so the label is never given empty
             ' text.
-            If tempName = "" Then
-                tempName = " "
+            If oListName = "" Then
+                oListName = " "
             End If
 
-            lblTestName.Text = tempName
+            lblTestName.Text = oListName
 
             If oTest.Description <> "" Then
                 txtDescription.Visible = True
