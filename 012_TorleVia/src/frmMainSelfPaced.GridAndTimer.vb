@@ -196,11 +196,10 @@ Partial Public Class frmMainSelfPaced
                 imgReceived.Save(stream, Drawing.Imaging.ImageFormat.Png)
                 imgbytesComplete = stream.ToArray()
             End If
-            Dim bytes() As Byte = imgbytesComplete
             If dRow IsNot Nothing Then
                 dRow.Cells(5).ToolTipText = My.Resources.Localization.TestReceived
             End If
-            Return bytes
+            Return imgbytesComplete
         ElseIf oParticipant.TestSubmitStatus = TTSubmitStatus.SubmitInvalid Then
             Dim imgInvalid As Image = ilInvalid.Images(1)
             Dim stream As MemoryStream = Nothing
@@ -210,8 +209,7 @@ Partial Public Class frmMainSelfPaced
                 imgInvalid.Save(stream, Drawing.Imaging.ImageFormat.Png)
                 imgbytesInvalid = stream.ToArray()
             End If
-            Dim bytes() As Byte = imgbytesInvalid
-            Return bytes
+            Return imgbytesInvalid
 
         ElseIf oParticipant.TestSubmitStatus = TTSubmitStatus.InProgress Then
             If CInt(ResponseDevices.PollingState) = 0 Then
@@ -223,7 +221,6 @@ Partial Public Class frmMainSelfPaced
                     imgLogin.Save(stream, Drawing.Imaging.ImageFormat.Png)
                     imgbytesLogin = stream.ToArray()
                 End If
-                Dim bytes() As Byte = imgbytesLogin
                 If dRow IsNot Nothing Then
                     dRow.Cells(5).ToolTipText = My.Resources.Localization.LoggedIn
                 End If
@@ -232,7 +229,7 @@ Partial Public Class frmMainSelfPaced
                 ' ProcessLoginCount.
                 ProcessLoginCount(oParticipant)
 
-                Return bytes
+                Return imgbytesLogin
 
             Else
                 Dim imgInProgress As Image = ilComplete.Images(4)
@@ -243,12 +240,11 @@ Partial Public Class frmMainSelfPaced
                     imgInProgress.Save(stream, Drawing.Imaging.ImageFormat.Png)
                     imgbytesProgress = stream.ToArray()
                 End If
-                Dim bytes() As Byte = imgbytesProgress
                 If dRow IsNot Nothing Then
                     dRow.Cells(5).ToolTipText = My.Resources.Localization.InProgress
                 End If
                 ProcessLoginCount(oParticipant)
-                Return bytes
+                Return imgbytesProgress
             End If
         Else
             Dim imgStatusEmpty As Image = ilComplete.Images(0)
@@ -259,11 +255,10 @@ Partial Public Class frmMainSelfPaced
                 imgStatusEmpty.Save(stream, Drawing.Imaging.ImageFormat.Png)
                 imgbytesEmpty = stream.ToArray()
             End If
-            Dim bytes() As Byte = imgbytesEmpty
             If dRow IsNot Nothing Then
                 dRow.Cells(5).ToolTipText = ""
             End If
-            Return bytes
+            Return imgbytesEmpty
         End If
 
     End Function
