@@ -163,7 +163,7 @@ Partial Public Class frmMainSelfPaced
         ElseIf oParticipant.TestSubmitStatus = TTSubmitStatus.SubmitInvalid Then
             Return 2
         ElseIf oParticipant.TestSubmitStatus = TTSubmitStatus.InProgress Then
-            If CInt(ResponseDevices.PollingState) = 0 Then
+            If ResponseDevices.PollingState = TTPollingState.AcceptingLogins Then
                 Return 3
             Else
                 Return 4
@@ -212,7 +212,7 @@ Partial Public Class frmMainSelfPaced
             Return imgbytesInvalid
 
         ElseIf oParticipant.TestSubmitStatus = TTSubmitStatus.InProgress Then
-            If CInt(ResponseDevices.PollingState) = 0 Then
+            If ResponseDevices.PollingState = TTPollingState.AcceptingLogins Then
                 Dim imgLogin As Image = ilComplete.Images(3)
                 Dim stream As MemoryStream = Nothing
                 Dim imgbytesLogin() As Byte = Nothing

@@ -290,9 +290,9 @@ Partial Public Class frmMainSelfPaced
 			End If
 		End If
 
-		' PollingState 0 starts the test, PollingOpen ends it, and PollingClosed saves it.
+		' AcceptingLogins starts the test, PollingOpen ends it, and PollingClosed saves it.
 		' EndPolling sets PollingClosed, so after ending, the next click saves.
-		If PollingState = 0 Then
+		If PollingState = TTPollingState.AcceptingLogins Then
 			If m_oResponseSource.HasResponseWare AndAlso Not ResponseWare.ReadyToStart Then
 				frmContentWarning.DisplayDialog()
 				If Not ResponseWare.ReadyToStart Then Exit Sub
