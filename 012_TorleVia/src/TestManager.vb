@@ -188,7 +188,6 @@ Public Class TestClient
     ''' one when there is no UserId, or use the participant preassigned to the UserId.
     ''' </summary>
     Public Function AssignTest(ByVal assignVersion As ITTQuestionList) As Boolean
-        Dim bSuccess As Boolean
         Dim assigned As Boolean = False
         If Not Participant Is Nothing Then
             ' second version assigned to the same user
@@ -230,8 +229,7 @@ Public Class TestClient
         ' unchanged.
         Version = CType(assignVersion, TTVersion)
         Commit()
-        bSuccess = assigned
-        Return bSuccess
+        Return assigned
     End Function
 
     ''' <summary>
