@@ -101,7 +101,7 @@ Public Class UILoadTest
     If oTestResponder Is Nothing And e_DeviceID <> "" Then
       oTestResponder = New TTResponder(m_oSession)
       oTestResponder.DeviceID = e_DeviceID
-      oTestResponder.DeviceTestIndex = CInt(Val(1))
+      oTestResponder.DeviceTestIndex = 1
       If oTestResponder.Version IsNot Nothing Then oTestResponder.Version.Code = 0
       m_oSession.AddResponder(oTestResponder.DeviceID, oTestResponder.FirstName, oTestResponder.LastName, oTestResponder.UserID, "")
       If oIndexBuffer.ContainsKey(e_DeviceID) Then
