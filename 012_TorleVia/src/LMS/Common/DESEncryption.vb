@@ -3,7 +3,7 @@ Imports System.Security.Cryptography
 
 Namespace LMS.Common
 
-    Class KPAE
+    Class DESEncryption
 
         Private m_des As New DESCryptoServiceProvider()
         Private m_utf8 As New UTF8Encoding()
