@@ -335,8 +335,8 @@ Partial Public Class frmMainSelfPaced
     End Sub
 
     Private Sub ProcessLoginCount(ByVal Participant As TTParticipant)
-        Dim bAdd As Boolean = False
-        Dim bLoggedIn As Integer
+        Dim bAlreadyListed As Boolean = False
+        Dim iLastIndex As Integer
         Dim iIndex As Integer
         Dim sDeviceID As String
         sDeviceID = Participant.AssignedDeviceID
@@ -348,20 +348,20 @@ Partial Public Class frmMainSelfPaced
                 ' aLogins works as a set keyed by device ID, or by anonymous name in anonymous
                 ' sessions. A key already present is never added twice.
                 If aLogins(b) = sDeviceID Then
-                    bAdd = True
+                    bAlreadyListed = True
                     Exit For
                 End If
             Next b
-            ' bLoggedIn holds the upper bound, which is -1 for an empty list, so the new slot is
+            ' iLastIndex holds the upper bound, which is -1 for an empty list, so the new slot is
             ' always at Length. For example, with 3 logins UBound is 2, the new index is 3 and the
             ' count becomes 4.
-            bLoggedIn = UBound(aLogins)
+            iLastIndex = UBound(aLogins)
         Else
             ReDim aLogins(-1)
-            bLoggedIn = -1
+            iLastIndex = -1
         End If
-        If bAdd = False Then
-            iIndex = bLoggedIn + 1
+        If bAlreadyListed = False Then
+            iIndex = iLastIndex + 1
             ReDim Preserve aLogins(iIndex)
             aLogins(iIndex) = sDeviceID
             iLoggedIn = aLogins.Length
