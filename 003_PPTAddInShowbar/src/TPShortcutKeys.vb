@@ -198,9 +198,9 @@ Friend Module TPShortcutKeys
         If g_oResponseSource.IsPolling = True Then
             ' Focus is read before the grid is toggled and restored only if the main form had it,
             ' so showing the grid does not keep focus away from the toolbar.
-            Dim oFormFocused As Boolean = ControlModule.m_ofrmMain.Focused
+            Dim bFormFocused As Boolean = ControlModule.m_ofrmMain.Focused
             ResponseGrids.ToggleResponseGrid(TTQuestion.TTResponseGrid.TABLE)
-            If oFormFocused Then ControlModule.m_ofrmMain.Focus()
+            If bFormFocused Then ControlModule.m_ofrmMain.Focus()
         End If
 
 
