@@ -199,9 +199,9 @@ Public Class frmDataSlicingBar
 	''' right 300 and label 5 + 80 give Left 95 and Width 205.
 	''' </summary>
 	Private Sub lblSlicedBy_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblSlicedBy.SizeChanged
-		Dim old As Integer = Me.cboDemographic.Left + Me.cboDemographic.Width
+		Dim iRightEdge As Integer = Me.cboDemographic.Left + Me.cboDemographic.Width
 		Me.cboDemographic.Left = Me.lblSlicedBy.Left + Me.lblSlicedBy.Width + 10
-		Me.cboDemographic.Width = old - Me.cboDemographic.Left
+		Me.cboDemographic.Width = iRightEdge - Me.cboDemographic.Left
 		
 	End Sub
 End Class
