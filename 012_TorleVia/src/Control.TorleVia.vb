@@ -282,9 +282,9 @@ Friend Class TPStyle
 
         If TypeOf cntrl Is CYVIRO.TTButton Then
             ' Rounded ends
-            Dim cast As CYVIRO.TTButton = cntrl
-            cast.CornerRadius = 0
-            cast.RoundCorners = CYVIRO.Common.Corners.RoundAll
+            Dim oButton As CYVIRO.TTButton = cntrl
+            oButton.CornerRadius = 0
+            oButton.RoundCorners = CYVIRO.Common.Corners.RoundAll
         End If
 
         ' customize flat style
