@@ -498,28 +498,28 @@ Module Common
     End Sub
 
     Public Function RTLAlignHTML(ByVal sHTML As String) As String
-        Dim sTemp As String
+        Dim sAlignedHTML As String
 
         If m_bRightToLeft = False Then
             Return sHTML
         End If
 
-        sTemp = sHTML
+        sAlignedHTML = sHTML
         ' Swapping through short placeholders keeps the second replacement from undoing the first.
         ' Only these exact spellings match, with one space and a semicolon. Any "text-align: l;"
         ' or "border-r:" already in the input is converted too.
-        sTemp = sTemp.Replace("text-align: right;", "text-align: l;")
-        sTemp = sTemp.Replace("text-align: left;", "text-align: r;")
+        sAlignedHTML = sAlignedHTML.Replace("text-align: right;", "text-align: l;")
+        sAlignedHTML = sAlignedHTML.Replace("text-align: left;", "text-align: r;")
 
-        sTemp = sTemp.Replace("text-align: r;", "text-align: right;")
-        sTemp = sTemp.Replace("text-align: l;", "text-align: left;")
+        sAlignedHTML = sAlignedHTML.Replace("text-align: r;", "text-align: right;")
+        sAlignedHTML = sAlignedHTML.Replace("text-align: l;", "text-align: left;")
 
-        sTemp = sTemp.Replace("border-left:", "border-r:")
-        sTemp = sTemp.Replace("border-right:", "border-l:")
+        sAlignedHTML = sAlignedHTML.Replace("border-left:", "border-r:")
+        sAlignedHTML = sAlignedHTML.Replace("border-right:", "border-l:")
 
-        sTemp = sTemp.Replace("border-r:", "border-right:")
-        sTemp = sTemp.Replace("border-l:", "border-left:")
+        sAlignedHTML = sAlignedHTML.Replace("border-r:", "border-right:")
+        sAlignedHTML = sAlignedHTML.Replace("border-l:", "border-left:")
 
-        Return sTemp
+        Return sAlignedHTML
     End Function
 End Module

@@ -68,13 +68,13 @@ Public Class frmAnonymousQuestion
     ''' window is asked to place itself again. bIgnoreForms skips both.
     ''' </summary>
     Public Sub SetPosition(ByVal Vertical As eTopOrBottom, ByVal Horizontal As eLeftOrRight, Optional ByVal bIgnoreForms As Boolean = False)
-        Dim sTemp As Screen
-        sTemp = Screen.FromControl(Me)
+        Dim oScreen As Screen
+        oScreen = Screen.FromControl(Me)
         Me.eVert = Vertical
         Me.eHorz = Horizontal
         Select Case Vertical
             Case eTopOrBottom.Top
-                Me.Top = sTemp.Bounds.Top
+                Me.Top = oScreen.Bounds.Top
                 If bIgnoreForms = False AndAlso Not m_ofrmConnectionInfo Is Nothing AndAlso m_ofrmConnectionInfo.IsDisposed = False AndAlso m_ofrmConnectionInfo.Visible = True Then
                     If m_ofrmConnectionInfo.eVert = frmConnectionInfo.eTopOrBottom.Top Then
                         If Horizontal = m_ofrmConnectionInfo.eHorz Then
@@ -85,7 +85,7 @@ Public Class frmAnonymousQuestion
                     End If
                 End If
             Case eTopOrBottom.Bottom
-                Me.Top = sTemp.Bounds.Bottom - Me.Height
+                Me.Top = oScreen.Bounds.Bottom - Me.Height
                 If bIgnoreForms = False AndAlso Not m_ofrmConnectionInfo Is Nothing AndAlso m_ofrmConnectionInfo.IsDisposed = False AndAlso m_ofrmConnectionInfo.Visible = True Then
                     If m_ofrmConnectionInfo.eVert = frmConnectionInfo.eTopOrBottom.Bottom Then
                         If Horizontal = m_ofrmConnectionInfo.eHorz Then
@@ -98,12 +98,12 @@ Public Class frmAnonymousQuestion
         End Select
         Select Case Horizontal
             Case eLeftOrRight.Left
-                Me.Left = sTemp.Bounds.Left
+                Me.Left = oScreen.Bounds.Left
             Case eLeftOrRight.Right
-                Me.Left = sTemp.Bounds.Right - Me.Width
+                Me.Left = oScreen.Bounds.Right - Me.Width
             Case eLeftOrRight.Center
                 ' Bounds 0 to 1920 and Width 400 give Left 760.
-                Me.Left = (sTemp.Bounds.Left + sTemp.Bounds.Right - Me.Width) / 2
+                Me.Left = (oScreen.Bounds.Left + oScreen.Bounds.Right - Me.Width) / 2
         End Select
         bLocked = True
     End Sub

@@ -43,15 +43,15 @@ Public Class frmDataSlicingBar
 	Public Shared Sub Keystoke(ByVal sKey As String)
         If oForm IsNot Nothing AndAlso oForm.IsDisposed = False Then
             If oForm.Visible = True Then
-                Dim iTemp As Integer
+                Dim iIndex As Integer
                 Select Case LCase(sKey)
                     Case "n"
                         oForm.cboDemographic.SelectedIndex = 0
                     Case "g"
                         ' Steps through the groups and wraps from the last one back to None.
-                        iTemp = (oForm.cboDemographic.SelectedIndex + 1)
-                        If oForm.cboDemographic.Items.Count > iTemp Then
-                            oForm.cboDemographic.SelectedIndex = iTemp
+                        iIndex = (oForm.cboDemographic.SelectedIndex + 1)
+                        If oForm.cboDemographic.Items.Count > iIndex Then
+                            oForm.cboDemographic.SelectedIndex = iIndex
 
                         Else
                             oForm.cboDemographic.SelectedIndex = 0
@@ -61,9 +61,9 @@ Public Class frmDataSlicingBar
                         ' An upper-case "D" prefix is stripped, so "D3" and "3" both select item
                         ' 3, and 0 selects None. Text that is not a number makes CInt throw.
                         If sKey.StartsWith("D") Then sKey = sKey.Substring(1)
-                        iTemp = CInt(sKey)
-                        If iTemp <= oForm._Demo.GroupCount Then
-                            oForm.cboDemographic.SelectedIndex = iTemp
+                        iIndex = CInt(sKey)
+                        If iIndex <= oForm._Demo.GroupCount Then
+                            oForm.cboDemographic.SelectedIndex = iIndex
 
                         End If
                 End Select

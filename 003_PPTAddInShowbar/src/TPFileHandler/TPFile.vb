@@ -125,10 +125,10 @@ Namespace TPFileHandler
 			Get
 				' The text after the last backslash, minus the extension: "C:\Data\Week1.tpz"
 				' gives "Week1". Returns "" when no path is stored.
-				Dim sTemp As String = _FileSavePath.Substring(_FileSavePath.LastIndexOf("\") + 1)
-				If sTemp <> "" Then
-					If sTemp.LastIndexOf(".") < 0 Then Return sTemp
-					Return sTemp.Remove(sTemp.LastIndexOf("."))
+				Dim sFileName As String = _FileSavePath.Substring(_FileSavePath.LastIndexOf("\") + 1)
+				If sFileName <> "" Then
+					If sFileName.LastIndexOf(".") < 0 Then Return sFileName
+					Return sFileName.Remove(sFileName.LastIndexOf("."))
 				Else
 					Return ""
 				End If
