@@ -49,10 +49,10 @@ Public Class UILoadTest
     Dim oParticipant As TTParticipant = m_oSession.Participants(ldeviceid)
 
     ' get the first participant with this ID. Remember that they get added to the Queue in order
-    Dim ovalue As String
+    Dim sUserInfo As String
     If oParticipant IsNot Nothing Then
-      ovalue = oParticipant.Userinfo
-      If IsNumeric(ovalue) Then
+      sUserInfo = oParticipant.Userinfo
+      If IsNumeric(sUserInfo) Then
       End If
     End If
     ' Only &HF1 registers a responder and its participant, and &HF3 queues the participant again.

@@ -408,10 +408,10 @@ Partial Public Class frmMainSelfPaced
 
         lblTestName.Text = My.Resources.Localization.NoTestLoaded
 
-        Dim sTemp As String = My.Resources.Localization.NA
+        Dim sSessionID As String = My.Resources.Localization.NA
 
         If g_oResponseSource.SessionID <> "" Then
-            sTemp = g_oResponseSource.SessionID
+            sSessionID = g_oResponseSource.SessionID
         End If
 
 

@@ -594,7 +594,7 @@ Public Class frmProgressMonitor
         If e.RowIndex >= 0 AndAlso dgvIndividual.Columns.Count > 0 AndAlso e.ColumnIndex >= 10 Then
             Dim resp As TTResponse = Nothing
             Dim p As TTParticipant
-            Dim strTmp As String = "-"
+            Dim strResponse As String = "-"
 
             ' A font with wide Unicode coverage is needed for the check, X and circled slash
             ' characters.
@@ -613,14 +613,14 @@ Public Class frmProgressMonitor
                         If p.ValidVersionRef.Questions(e.ColumnIndex - 10) IsNot Nothing Then
                             resp = p.ValidVersionRef.Questions(e.ColumnIndex - 10).Responses(p.AssignedDeviceID)
                             If resp IsNot Nothing Then
-                                strTmp = Join(resp.Answers(True, False, True, True), ", ")
+                                strResponse = Join(resp.Answers(True, False, True, True), ", ")
                             End If
                         End If
                     Else
                         If m_oSession.Question(e.ColumnIndex - 10) IsNot Nothing Then
                             resp = m_oSession.Question(e.ColumnIndex - 10).Responses(p.AssignedDeviceID)
                             If resp IsNot Nothing Then
-                                strTmp = Join(resp.Answers(False, False, True, True), ", ")
+                                strResponse = Join(resp.Answers(False, False, True, True), ", ")
                             End If
                         End If
                     End If
@@ -628,13 +628,13 @@ Public Class frmProgressMonitor
                     ' The tooltip text is cut to 100 characters, trailing spaces are trimmed, and
                     ' "..." is appended. A 150-character answer list becomes 100 characters plus
                     ' "...".
-                    If strTmp Is Nothing Then
-                        strTmp = ""
-                    ElseIf strTmp.Length > 100 Then
-                        strTmp = Trim(strTmp.Substring(0, 100)) & "..."
+                    If strResponse Is Nothing Then
+                        strResponse = ""
+                    ElseIf strResponse.Length > 100 Then
+                        strResponse = Trim(strResponse.Substring(0, 100)) & "..."
                     End If
 
-                    dgvIndividual.Rows(e.RowIndex).Cells(e.ColumnIndex).ToolTipText = ControlModule.DisplayString(My.Resources.Localization.ResponseX, strTmp)
+                    dgvIndividual.Rows(e.RowIndex).Cells(e.ColumnIndex).ToolTipText = ControlModule.DisplayString(My.Resources.Localization.ResponseX, strResponse)
                 End If
 
                 'A response can have an assigned answer row and correct and value and have different bits of data to show,
