@@ -88,13 +88,13 @@ namespace com.belrabex.editor {
 		public void joinMe(BoxStyleInterface style) {
 			// Only properties marked set in the incoming style overwrite this one; unset ones
 			// leave the current value.
-			if (style.isFlagMask(1))
+			if (style.isFlagMask(COLOR_FLAG))
 				color = style.getColor();
-			if (style.isFlagMask(2))
+			if (style.isFlagMask(SCRIPT_LEVEL_FLAG))
 				scriptLevel = style.getScriptLevel();
 			if (style.isFlagMask(DISPLAY_STYLE_FLAG))
 				displayStyle = style.getDisplayStyle();
-			if (style.isFlagMask(4))
+			if (style.isFlagMask(PROPORTIONAL_SIZE_FLAG))
 				p = style.getP();
 			if (style.isFlagMask(PIXELS_SIZE_FLAG))
 				fontSize = style.getFontSize();
@@ -106,7 +106,7 @@ namespace com.belrabex.editor {
 			flags = copyFlags(flags, style.getFlags(), style.getFlagsMask());
 			// The high half of the incoming mask names properties to drop, e.g. REMOVE_BOLD_FLAG
 			// 1048576 >> 16 = 16, so bold is unset in both mask and flags.
-			int removeFlagsMask = style.getFlagsMask() >> 16;
+			int removeFlagsMask = style.getFlagsMask() >> BIT_REMOVE_FLAG;
 			if (removeFlagsMask != 0) {
 				flagsMask &= ~removeFlagsMask;
 				flags &= ~removeFlagsMask;

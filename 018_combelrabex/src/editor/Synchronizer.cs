@@ -145,18 +145,18 @@ namespace com.belrabex.editor {
 				return;
 			}
 			// Flag 16 is read as bold and flag 8 as italic by the toggles below.
-			bool newValue = style.isFlag (16);
+			bool newValue = style.isFlag (BoxStyle.BOLD_FLAG);
 			if (force || newValue != lastBold) {
 				toolbarModel.setActionToggled ("bold", newValue);
 				lastBold = newValue;
 			}
-			newValue = style.isFlag (8);
+			newValue = style.isFlag (BoxStyle.ITALIC_FLAG);
 			if (force || newValue != lastItalic) {
 				toolbarModel.setActionToggled ("italic", newValue);
 				lastItalic = newValue;
 			}
             //autoItalic when the font style is not masked.
-            newValue = !style.isFlagMask (8);
+            newValue = !style.isFlagMask (BoxStyle.ITALIC_FLAG);
             if (force || newValue != lastAutoItalic) {
                 toolbarModel.setActionToggled ("autoItalic", newValue);
                 lastAutoItalic = newValue;

@@ -111,8 +111,8 @@ namespace com.belrabex.editor.formula
 			originalDefaultStyles.setFontSize(16);
 			originalDefaultStyles.setColor(0);
 			originalDefaultStyles.setFontFamily("SansSerif");
-			originalDefaultStyles.setFlag(8,false);
-			originalDefaultStyles.setFlag(16,false);
+			originalDefaultStyles.setFlag(BoxStyle.ITALIC_FLAG,false);
+			originalDefaultStyles.setFlag(BoxStyle.BOLD_FLAG,false);
 			originalDefaultStyles.setDisplayStyle(true);
 
 			// Every model starts with an empty TokensBox wrapped in a TopBox and clear undo/redo
@@ -797,11 +797,11 @@ namespace com.belrabex.editor.formula
 			// Tag "mi" gets flag 8 on, the flag setItalic toggles. Every other tag has flags 8 and
 			// 16 cleared.
 			if(a.Equals("mi")) {
-				m.setFlag(8,true);
-				m.setFlag(16,false);
+				m.setFlag(BoxStyle.ITALIC_FLAG,true);
+				m.setFlag(BoxStyle.BOLD_FLAG,false);
 			}else{
-				m.setFlag(8,false);
-				m.setFlag(16,false);
+				m.setFlag(BoxStyle.ITALIC_FLAG,false);
+				m.setFlag(BoxStyle.BOLD_FLAG,false);
 			}
 
 			AbstractBox parent=b.getParent();
@@ -962,20 +962,20 @@ namespace com.belrabex.editor.formula
 		 * Sets font bold (should be called "strong" for compatibility with mathml tags)
 		 */
 		public void setBold() {
-			setFlag(16);
+			setFlag(BoxStyle.BOLD_FLAG);
 		}
 
 		/**
 		 * Sets font italic
 		 */
 		public void setItalic() {
-			setFlag(8);
+			setFlag(BoxStyle.ITALIC_FLAG);
 		}
 
 		public void setFontFamily(String str) {
 			BoxStyle bs=new BoxStyle();
 			if(str.ToLower().Equals("inherit")) {
-				bs.setFlag(8388608,false);
+				bs.setFlag(BoxStyle.REMOVE_FONT_FAMILY_FLAG,false);
 			} else {
 				bs.setFontFamily(str);
 			}
@@ -985,7 +985,7 @@ namespace com.belrabex.editor.formula
 		public void setFontSize(int i) {
 			BoxStyle bs=new BoxStyle();
 			if(i<0) {
-				bs.setFlag(2097152,false);
+				bs.setFlag(BoxStyle.REMOVE_PIXELS_SIZE_FLAG,false);
 			} else {
 				bs.setFontSize(i);
 			}
@@ -1012,14 +1012,14 @@ namespace com.belrabex.editor.formula
 		/// </summary>
 		public void setAutoItalic() {
 			BoxStyle current=currentStyles;
-			if(getCurrentStyles().isFlagMask(8))
+			if(getCurrentStyles().isFlagMask(BoxStyle.ITALIC_FLAG))
 			{
-				setFlag(524288);
+				setFlag(BoxStyle.REMOVE_ITALIC_FLAG);
 			}
 			else
 			{
-				getCurrentStyles().setFlag(8,true);
-				setFlag(8);
+				getCurrentStyles().setFlag(BoxStyle.ITALIC_FLAG,true);
+				setFlag(BoxStyle.ITALIC_FLAG);
 			}
 		}
 

@@ -399,7 +399,7 @@ namespace com.belrabex.editor.formula {
 				d = BoxStyle.join(d, currentStyle);
 				// Display mode is removed from the merged inherited style, so every box compares
 				// display mode against currentStyle only.
-				d.removeFromFlag(64);
+				d.removeFromFlag(BoxStyle.DISPLAY_STYLE_FLAG);
 				a = (BoxStyleInterface)d;
 			} else {
 				a = currentStyle;
@@ -411,10 +411,10 @@ namespace com.belrabex.editor.formula {
 			s = normalizeBoldItalic(s, a);
 			
 			bool hasBold = false, bold = false, italic = false;
-			if (s.isFlagMask(16) || s.isFlagMask(8)) {
+			if (s.isFlagMask(BoxStyle.BOLD_FLAG) || s.isFlagMask(BoxStyle.ITALIC_FLAG)) {
 				hasBold = true;
-				bold = s.isFlag(16);
-				italic = s.isFlag(8);
+				bold = s.isFlag(BoxStyle.BOLD_FLAG);
+				italic = s.isFlag(BoxStyle.ITALIC_FLAG);
 			}		
 			string mathVariant;
 			if (hasBold) {
@@ -445,12 +445,12 @@ namespace com.belrabex.editor.formula {
 			}
 			string mathVariant2 = exchangeString("mathvariant", mathVariant, "");
 			string color = "";
-			if (s.isFlagMask(1)) {
+			if (s.isFlagMask(BoxStyle.COLOR_FLAG)) {
 				color = "#" + WInteger.toHex(s.getColor(), 6);
 			}
 			color = exchangeString("mathcolor", color, "");
 			string display = "";
-			if (s.isFlagMask(64)) {
+			if (s.isFlagMask(BoxStyle.DISPLAY_STYLE_FLAG)) {
 				display = s.getDisplayStyle() ? "true" : "false"; 
 			}
 			display = exchangeString("displaystyle", display, "");
@@ -468,8 +468,8 @@ namespace com.belrabex.editor.formula {
 				if (hasBold) {
 					// A variant flag is stored only when it differs from the inherited style, or
 					// when there is none.
-					if (a == null || a.isFlag(8) != italic) s.setFlag(8, italic);
-					if (a == null || a.isFlag(16) != bold) s.setFlag(16, bold);
+					if (a == null || a.isFlag(BoxStyle.ITALIC_FLAG) != italic) s.setFlag(BoxStyle.ITALIC_FLAG, italic);
+					if (a == null || a.isFlag(BoxStyle.BOLD_FLAG) != bold) s.setFlag(BoxStyle.BOLD_FLAG, bold);
 				}
 				if (color.Length > 0) {
 					s.setColor(WInteger.parseHex(color.Substring(1)));
@@ -499,15 +499,15 @@ namespace com.belrabex.editor.formula {
 		/// </summary>
 		private BoxStyle normalizeBoldItalic(BoxStyleInterface b1, BoxStyleInterface b2) {
 			BoxStyle b1b = BoxStyle.newBoxStyle(b1);
-			if (b1.isFlagMask(8)) {
-				if (!b1.isFlagMask(16)) {
-					bool bold = (b2 == null) ? false : b2.isFlag(16);
-					b1b.setFlag(16, bold);
+			if (b1.isFlagMask(BoxStyle.ITALIC_FLAG)) {
+				if (!b1.isFlagMask(BoxStyle.BOLD_FLAG)) {
+					bool bold = (b2 == null) ? false : b2.isFlag(BoxStyle.BOLD_FLAG);
+					b1b.setFlag(BoxStyle.BOLD_FLAG, bold);
 				}
 			} else {
-				if (b1.isFlagMask(16)) {
-					bool italic = (b2 == null) ? false : b2.isFlag(8);
-					b1b.setFlag(8, italic);
+				if (b1.isFlagMask(BoxStyle.BOLD_FLAG)) {
+					bool italic = (b2 == null) ? false : b2.isFlag(BoxStyle.ITALIC_FLAG);
+					b1b.setFlag(BoxStyle.ITALIC_FLAG, italic);
 				}
 			}
 			return b1b;

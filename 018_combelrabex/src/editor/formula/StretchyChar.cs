@@ -108,7 +108,7 @@ namespace com.belrabex.editor.formula
         {
 			BoxStyleInterface oldStyle = gc.getStyle();
 			BoxStyle newStyle = BoxStyle.newBoxStyle(oldStyle);
-			newStyle.setFlag(8, false);
+			newStyle.setFlag(BoxStyle.ITALIC_FLAG, false);
 			gc.setStyle(newStyle);
 			
 			if (c==WCharacter.ROOT)

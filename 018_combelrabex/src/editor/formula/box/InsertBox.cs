@@ -286,7 +286,7 @@ namespace com.belrabex.editor.formula.box
 			if (tb1.type == TextBox.TEXT_MI && tb2.type == TextBox.TEXT_MI)
 			{
 				// Flag 8 on the first run's actual styles stops the join of two plain mi runs.
-				if (JOIN_NORMAL_MI && tb1.styles.equalStyle(tb2.styles) && !tb1.actualStyles.isFlag(8))
+				if (JOIN_NORMAL_MI && tb1.styles.equalStyle(tb2.styles) && !tb1.actualStyles.isFlag(BoxStyle.ITALIC_FLAG))
 				{
 					return true;
 				}
@@ -378,7 +378,7 @@ namespace com.belrabex.editor.formula.box
 						// run at i.
 						tb.delete(i + 1, x0 - i - 1);
 						atb.setText(text);
-						atb.styles.setFlag(8, false);
+						atb.styles.setFlag(BoxStyle.ITALIC_FLAG, false);
 						atb.notifyStylesChanged();
 					}
 				}

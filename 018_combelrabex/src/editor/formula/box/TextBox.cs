@@ -73,9 +73,9 @@ namespace com.belrabex.editor.formula.box
 			
 			// Flag 8 adds a small trailing gap, but only on the last box of a run that carries it;
 			// this depends on the right sibling.
-			if(actualStyles.isFlag(8)) {
+			if(actualStyles.isFlag(BoxStyle.ITALIC_FLAG)) {
 				rightBrother = this.getBrother(1);
-				if(rightBrother == null || !rightBrother.actualStyles.isFlag(8)) {
+				if(rightBrother == null || !rightBrother.actualStyles.isFlag(BoxStyle.ITALIC_FLAG)) {
 					width += gc.getLength(0.05);
 				}
 			}
@@ -118,7 +118,7 @@ namespace com.belrabex.editor.formula.box
 			}
 			
 			if(rightBrother != this.getBrother(1) &&
-            actualStyles.isFlag(8)) {
+            actualStyles.isFlag(BoxStyle.ITALIC_FLAG)) {
 				gc.setStyle(this.actualStyles);
 				this.onCalc(gc);
 				changed = true;

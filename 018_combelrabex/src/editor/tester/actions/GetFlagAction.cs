@@ -43,15 +43,15 @@ namespace com.belrabex.editor.tester.actions
 			if (style == null) style = new BoxStyle();
 			if (flag.Equals("bold"))
 			{
-				t.ass.testAssert(style.isFlag(16) == value.Equals("true"), "Bold flag");
+				t.ass.testAssert(style.isFlag(BoxStyle.BOLD_FLAG) == value.Equals("true"), "Bold flag");
 			}
 			else if (flag.Equals("italic"))
 			{
-				t.ass.testAssert(style.isFlag(8) == value.Equals("true"), "Italic flag");
+				t.ass.testAssert(style.isFlag(BoxStyle.ITALIC_FLAG) == value.Equals("true"), "Italic flag");
 			}
 			else if (flag.Equals("autoItalic"))
 			{
-				t.ass.testAssert(!style.isFlagMask(8) == value.Equals("true"), "Auto italic flag");
+				t.ass.testAssert(!style.isFlagMask(BoxStyle.ITALIC_FLAG) == value.Equals("true"), "Auto italic flag");
 			}
 			else
 			{
