@@ -85,10 +85,10 @@ namespace com.belrabex.editor.formula
 
 		public FormulaModel() {
 		
-			// Serializes a blank instance of each box type once in mode 0 before any real formula
+			// Serializes a blank instance of each box type once in INIT_MODE before any real formula
 			// is read or written.
 			Serializer s = new Serializer();
-			s.setMode(0);
+			s.setMode(Serializer.INIT_MODE);
 			(new com.belrabex.editor.formula.box.FractionBox()).onSerialize(s);
 			(new com.belrabex.editor.formula.box.TextBox()).onSerialize(s);
 			(new com.belrabex.editor.formula.box.TokensBox()).onSerialize(s);
@@ -731,7 +731,7 @@ namespace com.belrabex.editor.formula
 		public Xml getBoxXml(AbstractBox b) {
 			Serializer s=new Serializer();
 			s.setDefaultStylesProvider(this);
-			s.setMode(1);
+			s.setMode(Serializer.WRITE_MODE);
 			Xml xml=s.toXml(b);
 			xml=standardMathML.formulaToStandard(xml);
 			return xml;
@@ -740,7 +740,7 @@ namespace com.belrabex.editor.formula
 		public AbstractBox getBoxFromXml(Xml xml) {
 			Serializer s=new Serializer();
 			s.setDefaultStylesProvider(this);
-			s.setMode(2);
+			s.setMode(Serializer.READ_MODE);
 			xml=standardMathML.standardToFormula(xml);
 			AbstractBox c=s.fromXml(xml);
 			return c;

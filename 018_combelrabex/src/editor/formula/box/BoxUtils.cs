@@ -550,13 +550,13 @@ namespace com.belrabex.editor.formula.box
         }
         
         /// <summary>
-        /// Serializer modes are used as numbers here: 3 initializes a box, 5 then 4 copy attributes
-        /// from src to dest, 6 stores the tag and 7 stores box info.
+        /// Serializer modes: DEFAULT_READ_MODE initializes a box, INIT_WRITE_MODE then INIT_READ_MODE copy
+        /// attributes from src to dest, GET_TAG_MODE stores the tag and GET_BOX_INFO stores box info.
         /// </summary>
         public static void initBox(AbstractBox b)
         {
             Serializer s = new Serializer();
-            s.setMode(3);
+            s.setMode(Serializer.DEFAULT_READ_MODE);
             s.serializeBox(b);
         }
 
@@ -564,15 +564,15 @@ namespace com.belrabex.editor.formula.box
         public static void copyAttributes(AbstractBox src, AbstractBox dest)
         {
             Serializer s = new Serializer();
-            s.setMode(5);
+            s.setMode(Serializer.INIT_WRITE_MODE);
             s.serializeBox(src);
-            s.setMode(4);
+            s.setMode(Serializer.INIT_READ_MODE);
             s.serializeBox(dest);
         }
 
         public static String getTag(AbstractBox ab) {
             Serializer s = new Serializer();
-            s.setMode(6);
+            s.setMode(Serializer.GET_TAG_MODE);
             s.serializeBox(ab);
             return s.getStoreTag();
         }
@@ -590,7 +590,7 @@ namespace com.belrabex.editor.formula.box
             SelectableBox cursor= null;
             while(aux != null) {
                 Serializer serializer = new Serializer();
-                serializer.setMode(7);
+                serializer.setMode(Serializer.GET_BOX_INFO);
                 serializer.serializeBox(aux);
                 BoxInfo info = serializer.geStoreBoxInfo();
                 if(aux is SelectableBox) 

@@ -33,7 +33,7 @@ namespace com.belrabex.editor.formula.box
 		
 		public AbstractSelection insertBox(AbstractSelection sel, AbstractBox top, AbstractBox box, BoxStyle styles, int reason)
 		{
-			if (styles != null) setStyles(box, styles, reason == 2, true);
+			if (styles != null) setStyles(box, styles, reason == FormulaModel.STYLES_REASON, true);
 			return insertBoxImpl(sel, top, box);
 		}
 
@@ -197,7 +197,7 @@ namespace com.belrabex.editor.formula.box
 		public void trimTextBox(AbstractBox b, int x0, int x1, int reason)
 		{
 			trimTextBox1(b, x0, reason, true);
-			if (reason == 2)
+			if (reason == FormulaModel.STYLES_REASON)
 			{
 				for (int x = x0 + 1; x < x1; x++)
 				{
@@ -243,7 +243,7 @@ namespace com.belrabex.editor.formula.box
 
 				// Reserved words are merged only for reason 0 and only at a position that is not
 				// the start of the range.
-				if (reason == 0 && !begin)
+				if (reason == FormulaModel.INSERT_REASON && !begin)
 				{
 					reservedWord(tbb, pos.x);
 				}
