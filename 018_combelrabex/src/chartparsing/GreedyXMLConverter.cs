@@ -26,7 +26,7 @@ namespace com.belrabex.chartparsing
 					{
 						// For "<mi>", the characters from 1 to Length-2 give "mi".
 						string trimmed = str.Substring(1, str.Length - 2);
-						terminals[i].value = new XMLToken(trimmed, 0);
+						terminals[i].value = new XMLToken(trimmed, XMLToken.BEGIN_ELEMENT);
 					}
 					else
 						if (GreedyXMLConverter.e2.match(str))
@@ -34,24 +34,24 @@ namespace com.belrabex.chartparsing
 							// An unclosed opening tag such as "<mi" keeps everything after the
 							// '<', giving "mi".
 							string trimmed = str.Substring(1);
-							terminals[i].value = new XMLToken(trimmed, 6);
+							terminals[i].value = new XMLToken(trimmed, XMLToken.BEGIN_TAG_ELEMENT);
 						}
 						else
 							if (GreedyXMLConverter.e3.match(str))
 							{
 								// For "</mi>", the characters from 2 to Length-3 give "mi".
 								string trimmed = str.Substring(2, str.Length - 3);
-								terminals[i].value = new XMLToken(trimmed, 1);
+								terminals[i].value = new XMLToken(trimmed, XMLToken.END_ELEMENT);
 							}
 							else
 								if (str.Equals("\""))
 								{
-									terminals[i].value = new XMLToken(str, 8);
+									terminals[i].value = new XMLToken(str, XMLToken.QUOTE);
 								}
 								else
 									if (str.Equals(">"))
 									{
-										terminals[i].value = new XMLToken(str, 7);
+										terminals[i].value = new XMLToken(str, XMLToken.END_TAG_ELEMENT);
 									}
 									else
 									{

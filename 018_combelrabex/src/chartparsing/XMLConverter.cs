@@ -31,10 +31,10 @@ namespace com.belrabex.chartparsing {
                         int n = name.Length;
                         if (!name.StartsWith("</")) {
                             name = name.Substring(1, n - 2);
-                            ts[i].value = new com.belrabex.tokens.XMLToken(name, 0);
+                            ts[i].value = new com.belrabex.tokens.XMLToken(name, com.belrabex.tokens.XMLToken.BEGIN_ELEMENT);
                         } else {
                             name = name.Substring(2, n - 3);
-                            ts[i].value = new com.belrabex.tokens.XMLToken(name, 1);
+                            ts[i].value = new com.belrabex.tokens.XMLToken(name, com.belrabex.tokens.XMLToken.END_ELEMENT);
                         }
                     }
                 }
@@ -56,7 +56,7 @@ namespace com.belrabex.chartparsing {
             for (int i = 0; i < rn; i++) {
                 Terminal t;
                 bool attr = false;
-                int state = 0;
+                int state = BEGIN_ATTR;
                 Rule r = g.rules[i];
                 for (int j = 0; j < r.rhs.Length; j++) {
                     if (g.isTerminalCategory(r.rhs[j])) {
@@ -69,32 +69,32 @@ namespace com.belrabex.chartparsing {
                     // then goes back to 0.
                     if (attr) {
                         switch (state) {
-                            case 0: {
+                            case BEGIN_ATTR: {
                                 if (t != null && t.value.Equals(">")) {
-                                    change(g, r, j, new com.belrabex.tokens.XMLToken(">", 7));
+                                    change(g, r, j, new com.belrabex.tokens.XMLToken(">", com.belrabex.tokens.XMLToken.END_TAG_ELEMENT));
                                     attr = false;
                                 } else {
-                                    state = 1;
+                                    state = EQUAL_SIGN;
                                 }
                                 break;
                             }
-                            case 1: {
+                            case EQUAL_SIGN: {
                                 // A terminal other than "=" after an attribute name throws; a
                                 // nonterminal there throws a NullReferenceException.
                                 check(t, "=");
-                                state = 2;
+                                state = OPEN_QUOTE;
                                 break;
                             }
-                            case 2: {
+                            case OPEN_QUOTE: {
                                 check(t, "\"");
-                                state = 3;
-                                change(g, r, j, new com.belrabex.tokens.XMLToken("\"", 8));
+                                state = ATTRIBUTE_VALUE;
+                                change(g, r, j, new com.belrabex.tokens.XMLToken("\"", com.belrabex.tokens.XMLToken.OPEN_QUOTE));
                                 break;
                             }
                             default: {
                                 if (t != null && t.value.Equals("\"")) {
-                                    state = 0;
-                                    change(g, r, j, new com.belrabex.tokens.XMLToken("\"", 8));
+                                    state = BEGIN_ATTR;
+                                    change(g, r, j, new com.belrabex.tokens.XMLToken("\"", com.belrabex.tokens.XMLToken.CLOSE_QUOTE));
                                 }
                                 break;
                             }
@@ -105,7 +105,7 @@ namespace com.belrabex.chartparsing {
                             string s = (string) t.value;
                             if (s.StartsWith("<") && !s.EndsWith(">") && s.Length > 1 && com.belrabex.std.Character.isLetter(s[1])) {
                                 // 't' or 'a' or 'img'...
-                                change(g, r, j, new com.belrabex.tokens.XMLToken(s.Substring(1), 6));
+                                change(g, r, j, new com.belrabex.tokens.XMLToken(s.Substring(1), com.belrabex.tokens.XMLToken.BEGIN_TAG_ELEMENT));
                                 attr = true;
                             }
                         }
