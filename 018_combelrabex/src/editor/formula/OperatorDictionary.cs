@@ -1234,7 +1234,7 @@ namespace com.belrabex.editor.formula {
 			oa.fence = (flags&MASK_FENCE) != 0;
 			oa.largeop = (flags&MASK_LARGEOP) != 0;
 			// Stored as an int: 1 when the bit is set, 0 otherwise.
-			oa.linebreakstyle = (flags&MASK_LINEBREAKSTYLE_AFTER) != 0 ? 1 : 0;
+			oa.linebreakstyle = (flags&MASK_LINEBREAKSTYLE_AFTER) != 0 ? OperatorAttributes.LINEBREAKSTYLE_AFTER : OperatorAttributes.LINEBREAKSTYLE_BEFORE;
 			oa.moveablelimits = (flags&MASK_MOVEABLELIMITS) != 0;
 			oa.separator = (flags&MASK_SEPARATOR) != 0;
 			oa.stretchy = (flags&MASK_STRETCHY) != 0;
