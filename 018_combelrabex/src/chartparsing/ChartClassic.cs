@@ -98,9 +98,9 @@ namespace com.belrabex.chartparsing {
 		}
 
 		public void change(EdgeArray[][] ea, Edge e, int i) {
-			Edge aux = ea[e.start][e.stop].array[i];
+			Edge replaced = ea[e.start][e.stop].array[i];
 			ea[e.start][e.stop].array[i] = e;
-			e.id = aux.id;
+			e.id = replaced.id;
 			edges.set(e.id, e);
 		}
 		

@@ -35,12 +35,12 @@ namespace com.belrabex.chartparsing {
 		 */
 		private void allocate() {
 			if (array == null || n >= array.Length) {
-				Edge[] aux = array;
+				Edge[] oldArray = array;
 				// Grows by 10 slots at a time, e.g. 10 to 20. The array is null until the first
 				// add, so read n before array.
 				array = new Edge[n + 10];
-				if (aux != null)
-					Array.Copy(aux, 0, array, 0, n);
+				if (oldArray != null)
+					Array.Copy(oldArray, 0, array, 0, n);
 			}
 		}
 		

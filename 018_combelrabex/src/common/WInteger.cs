@@ -27,8 +27,8 @@ namespace com.belrabex.common {
         public static string toHex(int x, int digits) {
             string hex = "";
             while (x != 0 && digits-- > 0) {
-                int tmp = (x & 0xf);
-                hex = Std.fromCharCode(tmp + (tmp >= 10 ? 0x37 : 0x30)) + hex;
+                int digit = (x & 0xf);
+                hex = Std.fromCharCode(digit + (digit >= 10 ? 0x37 : 0x30)) + hex;
                 x >>= 4;
             }
             while (digits-- > 0) {

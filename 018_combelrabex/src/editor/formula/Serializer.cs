@@ -284,7 +284,7 @@ namespace com.belrabex.editor.formula {
 		}
 		
 		public void serializeChildren(AbstractBox box) {
-			bool tmp = isTopBox;
+			bool wasTopBox = isTopBox;
 			isTopBox = false;
 			if (mode == Serializer.WRITE_MODE) {
 				for (int i = 0; i < box.getCount(); i++) {
@@ -297,7 +297,7 @@ namespace com.belrabex.editor.formula {
 					if (b != null) box.appendBox(b);
 				} while (b != null);
 			}
-			isTopBox = tmp;
+			isTopBox = wasTopBox;
 		}
 		
 		/// <summary>

@@ -517,21 +517,21 @@ namespace com.belrabex.editor.formula.box
             p = getPointFromPosition(a, findBoxPosition(a, k));
             for (i = 0; i < n; i++) 
             {
-                BoxPosition tmp = bp;
+                BoxPosition position = bp;
 
                 if (i + 1 < n)
                 {
-                    bp = tmp.next();
+                    bp = position.next();
                     BoxPosition s = findBoxPosition(a, i + 1);
 
                     if (!(bp.b == s.b && bp.x == s.x))
                     {
-                        bp = tmp.next();
+                        bp = position.next();
                     }
                 }
-               if (!isEditable(tmp, selection)) continue;
+               if (!isEditable(position, selection)) continue;
                 
-                Point q = getPointFromPosition(a, tmp);
+                Point q = getPointFromPosition(a, position);
                 
                 if (!((up && q.y < p.y) || (!up && q.y > p.y))) continue;
                 
@@ -586,21 +586,21 @@ namespace com.belrabex.editor.formula.box
 
         public static Array<BoxInfo> getPathsOfBoxes(AbstractBox box) {
             Array<BoxInfo> array = new Array<BoxInfo>();
-            AbstractBox aux = box;
+            AbstractBox current = box;
             SelectableBox cursor= null;
-            while(aux != null) {
+            while(current != null) {
                 Serializer serializer = new Serializer();
                 serializer.setMode(Serializer.GET_BOX_INFO);
-                serializer.serializeBox(aux);
+                serializer.serializeBox(current);
                 BoxInfo info = serializer.geStoreBoxInfo();
-                if(aux is SelectableBox) 
-                    cursor=(SelectableBox)aux;
+                if(current is SelectableBox) 
+                    cursor=(SelectableBox)current;
 
                 // Position of the nearest selectable box seen so far on the walk up, possibly null
                 // before one is met.
                 info.position=getPositionToTop(cursor);
                 array.push(info);
-                aux = aux.getParent();
+                current = current.getParent();
             }
             return array;
         }

@@ -16,13 +16,13 @@ namespace com.belrabex.editor.tester.actions
 		{
 			// The value must be "position,length", e.g. "3,0" puts the caret at 3 with no
 			// selection.
-			string[] aux = value.Split(',');
-			t.ass.testAssert(aux.Length == 2, "Expected \"&lt;position>,&lt;length>\" format but \"" + value + "\" found.");
+			string[] parts = value.Split(',');
+			t.ass.testAssert(parts.Length == 2, "Expected \"&lt;position>,&lt;length>\" format but \"" + value + "\" found.");
 			// The assertion may not stop the test, so the action returns here to avoid a bad
 			// parse.
-			if(aux.Length!=2) return;
-			int pos = Std.parseInt(aux[0]);
-			int len = Std.parseInt(aux[1]);
+			if(parts.Length!=2) return;
+			int pos = Std.parseInt(parts[0]);
+			int len = Std.parseInt(parts[1]);
 			EditorTest.editor.setCaret(pos,len);
 		}
 		
