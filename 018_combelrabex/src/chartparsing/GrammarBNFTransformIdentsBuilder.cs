@@ -34,7 +34,7 @@ namespace com.belrabex.chartparsing
 			if (node.isEqual("rule")) {
 				// Replaces the pushed name with its part before the first unescaped colon, so
 				// categories never include the part name.
-				string[] split = splitName((string)nonTerminals.pop());
+				string[] split = splitName(nonTerminals.pop());
 				nonTerminals.push(split[0]);
 			}
 		}

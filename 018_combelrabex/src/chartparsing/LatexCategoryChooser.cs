@@ -24,7 +24,7 @@ namespace com.belrabex.chartparsing
 			if (t is String) 
 			{
 				String str = (String) t;
-				if (isInteger((string) str))
+				if (isInteger(str))
 				{
 					return n >= 0? pairCategory(integer, n): singleCategory(integer);
 				}

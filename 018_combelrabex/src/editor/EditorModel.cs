@@ -69,7 +69,7 @@ namespace com.belrabex.editor {
 				// Names not handled above are looked up in the configured actions; an action whose
 				// command is not "insertion" is run again by its command name, and unknown names
 				// do nothing apart from dispatching events.
-				Action a = (Action) actions.get(actionName);
+				Action a = actions.get(actionName);
 				if (a != null) {
 					if (a.command.Equals("insertion")) {
 						if (a.isMathML)

@@ -29,7 +29,7 @@ namespace com.belrabex.editor {
 			if (r != null) return r;
 
 			for(int i = 0; i < fonts.Length; i++) {
-				DeviceFont df = (DeviceFont) fonts.get(i);
+				DeviceFont df = fonts.get(i);
 				if (df.canDisplay(s, c)) return(df.name);
 			}
 			
@@ -72,7 +72,7 @@ namespace com.belrabex.editor {
 		}
 		
 		public static DeviceFont getFont(string name) {
-			return (DeviceFont) hashFont.get(name);
+			return hashFont.get(name);
 		}
 		
 		public void beginIterateFont(BoxStyleInterface s, string str) {

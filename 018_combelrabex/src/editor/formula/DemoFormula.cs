@@ -42,8 +42,8 @@ namespace com.belrabex.editor.formula
 			AbstractBox fb = new FractionBox();
 			
 			// The numerator is child 0 of each sample fraction, so each becomes a nested fraction.
-			fb.insertBox(0, ((AbstractBox) fm0.getBox().getChild(0)));
-			fb.insertBox(1, ((AbstractBox) fm1.getBox().getChild(0)));
+			fb.insertBox(0, fm0.getBox().getChild(0));
+			fb.insertBox(1, fm1.getBox().getChild(0));
 			
 			FormulaModel fm = new FormulaModel();
 			fm.setBox(fb);

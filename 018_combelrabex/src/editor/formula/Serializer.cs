@@ -78,7 +78,7 @@ namespace com.belrabex.editor.formula {
 		public int getMode() { return mode; }
 		
 		public string exchangeString(string name, string s, string dflt) {
-			return (string)exchangeObject(name, s, dflt, "string");
+			return exchangeObject(name, s, dflt, "string");
 		}
 		
 		public Hash<string> exchangeStyle(string name, Hash<string> h, Hash<string> dflt) {
@@ -125,14 +125,14 @@ namespace com.belrabex.editor.formula {
 		}
 		
 		public bool exchangeBoolean(string name, bool b, bool dflt) {
-			string a = (string) exchangeObject(name, StdBoolean.valueOf(b), StdBoolean.valueOf(dflt), "boolean");
+			string a = exchangeObject(name, StdBoolean.valueOf(b), StdBoolean.valueOf(dflt), "boolean");
 			// Any stored text other than "true" reads as false; only a missing value falls back to
 			// dflt.
 			if (a == null) return dflt; else return StdBoolean.valueOf(a.Equals("true")).booleanValue();
 		}
 		
 		public int exchangeInteger(string name, int b, int dflt) {
-			string a = (string) exchangeObject(name, (int)b, (int)dflt, "integer");
+			string a = exchangeObject(name, b, dflt, "integer");
 			if (a == null) return dflt; else return Std.parseInt(a);
 		}
 		
@@ -400,7 +400,7 @@ namespace com.belrabex.editor.formula {
 				// Display mode is removed from the merged inherited style, so every box compares
 				// display mode against currentStyle only.
 				d.removeFromFlag(BoxStyle.DISPLAY_STYLE_FLAG);
-				a = (BoxStyleInterface)d;
+				a = d;
 			} else {
 				a = currentStyle;
 			}

@@ -26,7 +26,7 @@ namespace com.belrabex.editor.toolbar
 				Iterator<string> it = this.options.keys();
 				if (it.hasNext())
 				{
-					this.value = (string)it.next();
+					this.value = it.next();
 				}
 			}
 		}

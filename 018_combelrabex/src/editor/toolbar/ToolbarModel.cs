@@ -84,7 +84,7 @@ namespace com.belrabex.editor.toolbar
 				Iterator<Tab> it = this.tabs.iterator();
 				while (it.hasNext())
 				{
-					Tab tab = (Tab)it.next();
+					Tab tab = it.next();
 					Panel panel = tab.panel;
 					int numberOfSections = panel.getNumberOfSections();
 					for (int i = 0; i < numberOfSections; i++)
@@ -206,7 +206,7 @@ namespace com.belrabex.editor.toolbar
 			Iterator<Component> it = this.getComponentsByAction(action).iterator();
 			while (it.hasNext())
 			{
-				Component component = (Component)it.next();
+				Component component = it.next();
 				((Button)component).setToggled(toggled);
 			}
 		}

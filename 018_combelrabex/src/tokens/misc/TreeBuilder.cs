@@ -89,8 +89,8 @@ namespace com.belrabex.tokens.misc
                     // A "!" before a value becomes a unary node.
                     if (!isOperant(r) && Equals(l, "!"))
                     {
-                        object ob1 = (object)(l);
-                        object[] ob2 = new object[] { (object)(r) };
+                        object ob1 = l;
+                        object[] ob2 = new object[] { r };
                         findEvaluateDone(ob1, ob2, j, n);
                         // After a reduction the new node takes the place of the consumed items. j
                         // is moved back one so the next pass reads that node as the right operand.
@@ -113,7 +113,7 @@ namespace com.belrabex.tokens.misc
                     {
                         // Two adjacent values are read as a function application, so "f x" gives
                         // app(f, x).
-                        findEvaluateDone("app", new object[] { (object)(l), (object)(r) }, j, n);
+                        findEvaluateDone("app", new object[] { l, r }, j, n);
                         j++;
                         continue;
                     }
@@ -129,7 +129,7 @@ namespace com.belrabex.tokens.misc
                         }
                         if (b)
                         {
-                            findEvaluateDone((object)(l), new object[] { r }, j, n);
+                            findEvaluateDone(l, new object[] { r }, j, n);
                             j++;
                             continue;
                         }
@@ -143,7 +143,7 @@ namespace com.belrabex.tokens.misc
                             Equals(l, "*") || Equals(l, "/") ||
                             Equals(l, "^") || Equals(l, ",")))
                         {
-                            findEvaluateDone((object)(l), new object[] { s, r }, j, n);
+                            findEvaluateDone(l, new object[] { s, r }, j, n);
                             j++;
                             continue;
                         }

@@ -39,7 +39,7 @@ namespace com.belrabex.tokens.system
             XmlReader reader = XmlReader.Create(input, readerSettings);
             // The tokens need line information. If the reader does not give it, li is null and
             // addToken throws.
-            System.Object li = ((System.Object)reader) is IXmlLineInfo ? (IXmlLineInfo)reader : null;
+            System.Object li = reader is IXmlLineInfo ? (IXmlLineInfo)reader : null;
             vector = new Array<object>();
             pm = new PositionsMap();
 

@@ -18,7 +18,7 @@ namespace com.belrabex.editor.formula.box
 		{
 			if(getCount()>0)
 			{
-				AbstractBox child = (AbstractBox)getChild(0);
+				AbstractBox child = getChild(0);
 				
 				this.height = child.height;
 				this.width = child.width;

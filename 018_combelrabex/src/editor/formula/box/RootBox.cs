@@ -38,7 +38,7 @@ namespace com.belrabex.editor.formula.box
 			if (this.type == NROOT) {
 				// An index wider than 60% of the root sign widens the left part; a narrower one is
 				// shifted right by the gap, so it ends at that 60% mark.
-				int diff = ((AbstractBox) this.getChild(0)).width - (int)Math.Round(System.Convert.ToDouble(this.leftWidth) * 0.6);
+				int diff = this.getChild(0).width - (int)Math.Round(System.Convert.ToDouble(this.leftWidth) * 0.6);
 
 				if (diff > 0) {
 					this.leftWidth += diff;
@@ -68,8 +68,8 @@ namespace com.belrabex.editor.formula.box
 				
 				
 				/* Now, position the root carefully inside rootchar */
-				int diffe = topLine - (this.rootCharHeight - ((AbstractBox) this.getChild(cn)).height);
-				int internalBase = ((AbstractBox) this.getChild(cn)).baseline - diffe;
+				int diffe = topLine - (this.rootCharHeight - this.getChild(cn).height);
+				int internalBase = this.getChild(cn).baseline - diffe;
 				
 				/* The inside syntax tree must be aligned with the bottom of root char */
 				int currentBase = internalBase + this.getChild(0).underBaseline();
@@ -89,14 +89,14 @@ namespace com.belrabex.editor.formula.box
         {
 			int cn = type == RootBox.NROOT?1:0;
 			
-			int diff = this.rootCharHeight - ((AbstractBox) this.getChild(cn)).height;
+			int diff = this.rootCharHeight - this.getChild(cn).height;
 			StretchyChar f = new StretchyChar();
 			
 			/* Now, paint the root sign */
 			f.draw(gc, WCharacter.ROOT, 0, this.getChild(cn).y - diff, this.rootCharHeight - epsilon, this.leftWidth, this.rootCharHeight);
 			
 			/* Finally, draw the line above the child */
-			gc.drawHorizontalLine(1, this.leftWidth, ((AbstractBox)this.getChild(cn)).y - diff, this.width - this.leftWidth);
+			gc.drawHorizontalLine(1, this.leftWidth, this.getChild(cn).y - diff, this.width - this.leftWidth);
 		}
 		
 		public override void  onSerialize(Serializer s) 

@@ -374,7 +374,7 @@ namespace com.belrabex.editor.formula.box
 		private AbstractBox getBrother(int i) 
         {
 			if(childPos + i < getParent().getCount() && childPos + i >= 0) {
-				return (AbstractBox) getParent().getChild(childPos + 1);
+				return getParent().getChild(childPos + 1);
 			}else return null;
 		}
 		

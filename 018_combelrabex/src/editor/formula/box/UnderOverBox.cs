@@ -40,14 +40,14 @@ namespace com.belrabex.editor.formula.box
 			
 			BoxUtils.onVerticalAlignHelper(gc, this, UnderOverBox.center, cn, 0);
 			
-			AbstractBox center = (AbstractBox) this.getChild(cn);
+			AbstractBox center = this.getChild(cn);
 			
 			int upH = 0;
 			int downH = 0;
 			
 			if(this.type == OVER || this.type == UNDER_OVER)
             {
-				AbstractBox upBox = (AbstractBox) this.getChild(0);
+				AbstractBox upBox = this.getChild(0);
 				
 				// A box's own top offset, code 7, lets the over-script overlap it by up to its
 				// height; a leftover gap pushes the over-script down.
@@ -64,7 +64,7 @@ namespace com.belrabex.editor.formula.box
 			
 			if(this.type == UNDER || this.type == UNDER_OVER)
             {
-				AbstractBox downBox = (AbstractBox) this.getChild(this.type == UNDER ? 1:2);
+				AbstractBox downBox = this.getChild(this.type == UNDER ? 1:2);
 
 				downH = center.getBoxOffset(gc, 5);
 				downBox.y += -upH + downH;
@@ -115,7 +115,7 @@ namespace com.belrabex.editor.formula.box
 			// getStretchyWidth.
 			for (int i = 0; i < getCount(); i++)
             {
-				AbstractBox child = (AbstractBox) getChild(i);
+				AbstractBox child = getChild(i);
 				if (child.isCalcValid) child.invalidateCalc();
 			}
 		}
