@@ -137,11 +137,11 @@ namespace com.belrabex.util.test {
 		/// first; the counter then moves to 8.
 		/// </summary>
 		public virtual System.String getFile(System.String ext) {
-			System.String storageDir = (System.String) (basePath + "/" + output + "/" + id);
+			System.String storageDir = basePath + "/" + output + "/" + id;
 			com.belrabex.system.Storage store = com.belrabex.system.Storage.newStorage(storageDir);
 			store.mkdirs();
-			fullFile = (System.String) (basePath + "/" + output + "/" + id + "/" + counter + ext);
-			relativeFile = (System.String) (output + "/" + id + "/" + counter + ext);
+			fullFile = basePath + "/" + output + "/" + id + "/" + counter + ext;
+			relativeFile = output + "/" + id + "/" + counter + ext;
 			counter++;
 			return fullFile;
 		}

@@ -33,7 +33,7 @@ namespace com.belrabex.util.test {
 			System.String[] files = path.list();
 			setName(name);
 			for(int i = 0; i < files.Length; i++) {
-				System.String file = (System.String) files[i];
+				System.String file = files[i];
 				if(file.EndsWith(".xml")) {
 					loadTest(path, files[i]);
 				}
@@ -57,7 +57,7 @@ namespace com.belrabex.util.test {
 		public virtual void execute() {
 			com.belrabex.system.Storage dir = com.belrabex.system.Storage.newStorage(output);
 			dir.mkdirs();
-			System.String page = (System.String) (output + "/" + qualifiedName + ".html");
+			System.String page = output + "/" + qualifiedName + ".html";
 			com.belrabex.system.Storage fileXml = com.belrabex.system.Storage.newStorage(output + "/" + qualifiedName + ".xml");
 			com.belrabex.system.Storage file = com.belrabex.system.Storage.newStorage(page);
 			fileXml.write("<test-results>");
@@ -108,7 +108,7 @@ namespace com.belrabex.util.test {
 				file.append(" " + (System.Object) assertions.errors + "/" + (System.Object) assertions.n + " ");
 				file.append("<br>");
 				for(int i = 0; i < assertions.v.Length; i++) {
-					System.String s = (System.String) assertions.v[i];
+					System.String s = assertions.v[i];
 					file.append("&nbsp;&nbsp;");
 					// Empty messages are shown as a placeholder so the line is not left blank.
 					if(s.Length > 0) file.append(s); else file.append("Undefined error");

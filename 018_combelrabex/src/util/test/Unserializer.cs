@@ -14,7 +14,7 @@ namespace com.belrabex.util.test {
 		public virtual System.Object unserialize(com.belrabex.std.Xml xml) {
 			com.belrabex.std.Iterator<com.belrabex.std.Xml> iterator = xml.elements();
 			while(iterator.hasNext()) {
-				com.belrabex.std.Xml child = (com.belrabex.std.Xml) iterator.next();
+				com.belrabex.std.Xml child = iterator.next();
 				if(child.nodeType == com.belrabex.std.Xml.Element) {
 					return loadElement(child);
 				}
@@ -32,19 +32,19 @@ namespace com.belrabex.util.test {
 			// are passed on.
 			if(iterator.hasNext()) {
 				while(iterator.hasNext()) {
-					com.belrabex.std.Xml child = (com.belrabex.std.Xml) iterator.next();
+					com.belrabex.std.Xml child = iterator.next();
 					addChildren(obj, child);
 				}
 			} else {
 				iterator = xml.iterator();
 				while(iterator.hasNext()) {
-					com.belrabex.std.Xml child = (com.belrabex.std.Xml) iterator.next();
+					com.belrabex.std.Xml child = iterator.next();
 					addChildren(obj, child);
 				}
 			}
 			com.belrabex.std.Iterator<System.String> att = xml.attributes();
 			while(att.hasNext()) {
-				System.String a = (System.String) att.next();
+				System.String a = att.next();
 				// Attribute "name" calls setName with the string value; if no such member exists
 				// an error is thrown.
 				System.String m = "set" + (System.Object) uppercase(a);
@@ -131,7 +131,7 @@ namespace com.belrabex.util.test {
 				com.belrabex.std.StringBuf sb = new com.belrabex.std.StringBuf();
 				com.belrabex.std.Iterator<com.belrabex.std.Xml> iterator = xml.iterator();
 				while(iterator.hasNext()) {
-					sb.add(((com.belrabex.std.Xml) iterator.next()).ToString());
+					sb.add(iterator.next().ToString());
 				}
 				return sb.ToString();
 			}

@@ -98,11 +98,11 @@ namespace com.belrabex.util.test {
 			System.String[] att2 = getAttributes(xml2);
 			for(int i = 0; i < att1.Length; i++) {
 				bool found = false;
-				System.String v1 = (System.String) xml1.get(att1[i]);
+				System.String v1 = xml1.get(att1[i]);
 				for(int j = 0; j < att2.Length; j++) {
 					if(att1[i].Equals(att2[j])) {
 						found = true;
-						System.String v2 = (System.String) xml2.get(att2[j]);
+						System.String v2 = xml2.get(att2[j]);
 						if(v1.Equals(v2)) {
 							xml.set(att1[i], v1);
 						} else {
@@ -126,7 +126,7 @@ namespace com.belrabex.util.test {
 				}
 				if(!found) {
 					equal = false;
-					xml.set("right:" + att2[j], (System.String) xml2.get(att2[j]));
+					xml.set("right:" + att2[j], xml2.get(att2[j]));
 				}
 			}
 		}
@@ -145,7 +145,7 @@ namespace com.belrabex.util.test {
 			inner = iterator.hasNext();
 			iterator = xml.iterator();
 			while(iterator.hasNext()) {
-				com.belrabex.std.Xml child = (com.belrabex.std.Xml) iterator.next();
+				com.belrabex.std.Xml child = iterator.next();
 				if(child.nodeType == com.belrabex.std.Xml.Element) {
 					v.push(child);
 				}
@@ -174,7 +174,7 @@ namespace com.belrabex.util.test {
 			iterator = xml.attributes();
 			n = 0;
 			while(iterator.hasNext()) {
-				v[n++] = (System.String) iterator.next();
+				v[n++] = iterator.next();
 			}
 			return v;
 		}
@@ -189,13 +189,13 @@ namespace com.belrabex.util.test {
 				if(xml.nodeType == com.belrabex.std.Xml.Element) result = doc.createElement(ns + xml.nodeName); else result = com.belrabex.std.Xml.createDocument();
 				com.belrabex.std.Iterator<com.belrabex.std.Xml> iterator = xml.iterator();
 				while(iterator.hasNext()) {
-					com.belrabex.std.Xml child = (com.belrabex.std.Xml) iterator.next();
+					com.belrabex.std.Xml child = iterator.next();
 					result.addChild(cloneXml(ns, child));
 				}
 				com.belrabex.std.Iterator<System.String> iatt = xml.attributes();
 				while(iatt.hasNext()) {
-					System.String nm = (System.String) iatt.next();
-					result.set(ns + nm, (System.String) xml.get(nm));
+					System.String nm = iatt.next();
+					result.set(ns + nm, xml.get(nm));
 				}
 				return result;
 			} else if(xml.nodeType == com.belrabex.std.Xml.PCData) {
@@ -247,7 +247,7 @@ namespace com.belrabex.util.test {
 					str += "&lt" + name;
 					com.belrabex.std.Iterator<System.String> itr = xml.attributes();
 					while(itr.hasNext()) {
-						System.String att0 = (System.String) itr.next();
+						System.String att0 = itr.next();
 						System.String att = att0;
 						if(att0.StartsWith("right:")) {
 							str += "<font color='red'>";
@@ -257,7 +257,7 @@ namespace com.belrabex.util.test {
 							str += "<font color='green'>";
 							att = att0.Substring(5);
 						}
-						str += " " + att + "=\"" + (System.String) xml.get(att0) + "\"";
+						str += " " + att + "=\"" + xml.get(att0) + "\"";
 						if(att0.StartsWith("right:")) {
 							str += "</font>";
 						}

@@ -29,7 +29,7 @@ namespace com.belrabex.util.xml {
 			if(xml.nodeType == com.belrabex.std.Xml.Document) {
 				com.belrabex.std.Iterator<com.belrabex.std.Xml> iterator = xml.elements();
 				while(iterator.hasNext()) {
-					com.belrabex.std.Xml child = (com.belrabex.std.Xml) iterator.next();
+					com.belrabex.std.Xml child = iterator.next();
 					process(child, sb);
 				}
 			} else if(xml.nodeType == com.belrabex.std.Xml.Element) {
@@ -47,14 +47,14 @@ namespace com.belrabex.util.xml {
 				appendXml(sb, "<" + xml.nodeName);
 				com.belrabex.std.Iterator<System.String> satt = xml.attributes();
 				while(satt.hasNext()) {
-					System.String att = (System.String) satt.next();
+					System.String att = satt.next();
 					sb.add(" ");
 					if(att.StartsWith("right:")) {
 						sb.add("<span class='right'>");
 					}
 					appendXml(sb, att);
 					sb.add("=\"");
-					appendXml(sb, (System.String) xml.get(att));
+					appendXml(sb, xml.get(att));
 					sb.add("\"");
 					if(att.StartsWith("right:")) {
 						sb.add("</span>");
@@ -64,7 +64,7 @@ namespace com.belrabex.util.xml {
 				indent++;
 				previousElement = true;
 				while(iterator.hasNext()) {
-					com.belrabex.std.Xml child = (com.belrabex.std.Xml) iterator.next();
+					com.belrabex.std.Xml child = iterator.next();
 					process(child, sb);
 				}
 				appendXml(sb, "</" + xml.nodeName + ">");
