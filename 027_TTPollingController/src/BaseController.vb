@@ -745,7 +745,7 @@ Public MustInherit Class BaseController
     Public Overridable Sub Initialize(ByVal responseSource As TTResponseSource, settings As ITTControllerSettings)
         ' _responseSource must be assigned before ReadSettings, which reads it together with
         ' _session and _settings.
-        _session = New TTSession(CType(-500, TTSessionType))
+        _session = New TTSession(TTSessionType.Unknown)
         _participants = New TTParticipantList
         _responseSource = responseSource
         _responseSource.RIDeviceStart()
