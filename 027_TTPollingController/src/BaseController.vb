@@ -1070,7 +1070,7 @@ Public MustInherit Class BaseController
                 End If
             End If
 
-            ' Only add the device if it is valid and it is not already in the list of valid devices.[E2058]
+            ' Only add the device if it is valid and it is not already in the list of valid devices.
             If valid Then
                 _validDevices.Add(deviceID, "")
             End If
