@@ -392,9 +392,7 @@ Public MustInherit Class BaseController
 
                 ' Pending window and device messages run here while the state is still Closing.
                 Application.DoEvents()
-                Dim stopTime As Date = Now()
-
-                _stopTime = stopTime
+                _stopTime = Now()
                 _pollingState = ITTPollingController.PollingState.Closed
                 ' _lastQuestion is updated only when responses arrived. After an empty question it
                 ' still refers to the earlier one, or is Nothing.
