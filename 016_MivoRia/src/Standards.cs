@@ -83,55 +83,55 @@ namespace MivoRia
 					// case-sensitively like every other element name below.
 					if (Operators.CompareString(xmlNode.Name, "standards", false) == 0)
 					{
-						foreach (XmlNode xn in xmlNode.ChildNodes)
+						foreach (XmlNode xnSection in xmlNode.ChildNodes)
 						{
-							string text = xn.Name;
-							if (Operators.CompareString(text, "settings", false) == 0)
+							string sectionName = xnSection.Name;
+							if (Operators.CompareString(sectionName, "settings", false) == 0)
 							{
-								foreach (XmlNode xn2 in xn.ChildNodes)
+								foreach (XmlNode xnSetting in xnSection.ChildNodes)
 								{
-									string text2 = xn2.Name;
-									if (Operators.CompareString(text2, "defaultstate", false) == 0)
+									string settingName = xnSetting.Name;
+									if (Operators.CompareString(settingName, "defaultstate", false) == 0)
 									{
-										g_DefaultStandardState = xn2.InnerText;
+										g_DefaultStandardState = xnSetting.InnerText;
 									}
-									else if (Operators.CompareString(text2, "defaulttopic", false) == 0)
+									else if (Operators.CompareString(settingName, "defaulttopic", false) == 0)
 									{
-										g_DefaultStandardTopic = xn2.InnerText;
+										g_DefaultStandardTopic = xnSetting.InnerText;
 									}
-									else if (Operators.CompareString(text2, "defaultsubject", false) == 0)
+									else if (Operators.CompareString(settingName, "defaultsubject", false) == 0)
 									{
-										g_DefaultStandardSubject = xn2.InnerText;
+										g_DefaultStandardSubject = xnSetting.InnerText;
 									}
-									else if (Operators.CompareString(text2, "defaultgrade", false) == 0)
+									else if (Operators.CompareString(settingName, "defaultgrade", false) == 0)
 									{
-										g_DefaultStandardGrade = xn2.InnerText;
+										g_DefaultStandardGrade = xnSetting.InnerText;
 									}
-									else if (Operators.CompareString(text2, "promptforupdate", false) == 0)
+									else if (Operators.CompareString(settingName, "promptforupdate", false) == 0)
 									{
 										// ToBoolean accepts the "True"/"False" text written by
 										// WriteStandardsSettings, and also numeric strings; any other text
 										// throws and stops the load.
-										g_PromptForStandardUpdate = Conversions.ToBoolean(xn2.InnerText);
+										g_PromptForStandardUpdate = Conversions.ToBoolean(xnSetting.InnerText);
 									}
-									else if (Operators.CompareString(text2, "autoupdate", false) == 0)
+									else if (Operators.CompareString(settingName, "autoupdate", false) == 0)
 									{
-										g_AutomaticallyUpdateStandards = Conversions.ToBoolean(xn2.InnerText);
+										g_AutomaticallyUpdateStandards = Conversions.ToBoolean(xnSetting.InnerText);
 									}
 								}
 							}
-							else if (Operators.CompareString(text, "standardslist", false) == 0)
+							else if (Operators.CompareString(sectionName, "standardslist", false) == 0)
 							{
-								foreach (XmlNode xn3 in xn.ChildNodes)
+								foreach (XmlNode xnEntry in xnSection.ChildNodes)
 								{
-									string text3 = xn3.Name;
-									if (Operators.CompareString(text3, "standard", false) == 0)
+									string entryName = xnEntry.Name;
+									if (Operators.CompareString(entryName, "standard", false) == 0)
 									{
 										Standard standard = new Standard();
 										// A standard element without a statecode attribute makes
 										// Attributes["statecode"] null and throws here, ending the
 										// load with the list only partly filled.
-										standard.StateCode = xn3.Attributes["statecode"].Value;
+										standard.StateCode = xnEntry.Attributes["statecode"].Value;
 										try
 										{
 											// Conversions.ToDate parses with the current culture,
@@ -139,7 +139,7 @@ namespace MivoRia
 											// file written under one regional date format may fail
 											// to parse under another and fall back to the default
 											// below.
-											standard.UpdateDate = Conversions.ToDate(xn3.Attributes["updatedate"].Value);
+											standard.UpdateDate = Conversions.ToDate(xnEntry.Attributes["updatedate"].Value);
 										}
 										catch (Exception ex)
 										{
@@ -201,234 +201,234 @@ namespace MivoRia
 		public static string StateNameFromAbbrev(string abbrev)
 		{
 			string result;
-			string text = abbrev.ToLower();
+			string code = abbrev.ToLower();
 			// "cc" is not a region but the shared Common Core set, so it is listed with the state
 			// codes.
-			if (Operators.CompareString(text, "cc", false) == 0)
+			if (Operators.CompareString(code, "cc", false) == 0)
 			{
 				result = "Common Core";
 			}
-			else if (Operators.CompareString(text, "al", false) == 0)
+			else if (Operators.CompareString(code, "al", false) == 0)
 			{
 				result = "Alabama";
 			}
-			else if (Operators.CompareString(text, "ak", false) == 0)
+			else if (Operators.CompareString(code, "ak", false) == 0)
 			{
 				result = "Alaska";
 			}
-			else if (Operators.CompareString(text, "az", false) == 0)
+			else if (Operators.CompareString(code, "az", false) == 0)
 			{
 				result = "Arizona";
 			}
-			else if (Operators.CompareString(text, "ar", false) == 0)
+			else if (Operators.CompareString(code, "ar", false) == 0)
 			{
 				result = "Arkansas";
 			}
-			else if (Operators.CompareString(text, "ca", false) == 0)
+			else if (Operators.CompareString(code, "ca", false) == 0)
 			{
 				result = "California";
 			}
-			else if (Operators.CompareString(text, "co", false) == 0)
+			else if (Operators.CompareString(code, "co", false) == 0)
 			{
 				result = "Colorado";
 			}
-			else if (Operators.CompareString(text, "ct", false) == 0)
+			else if (Operators.CompareString(code, "ct", false) == 0)
 			{
 				result = "Connecticut";
 			}
-			else if (Operators.CompareString(text, "de", false) == 0)
+			else if (Operators.CompareString(code, "de", false) == 0)
 			{
 				result = "Delaware";
 			}
-			else if (Operators.CompareString(text, "dc", false) == 0)
+			else if (Operators.CompareString(code, "dc", false) == 0)
 			{
 				result = "District of Columbia";
 			}
-			else if (Operators.CompareString(text, "fl", false) == 0)
+			else if (Operators.CompareString(code, "fl", false) == 0)
 			{
 				result = "Florida";
 			}
-			else if (Operators.CompareString(text, "ga", false) == 0)
+			else if (Operators.CompareString(code, "ga", false) == 0)
 			{
 				result = "Georgia";
 			}
-			else if (Operators.CompareString(text, "hi", false) == 0)
+			else if (Operators.CompareString(code, "hi", false) == 0)
 			{
 				result = "Hawaii";
 			}
-			else if (Operators.CompareString(text, "id", false) == 0)
+			else if (Operators.CompareString(code, "id", false) == 0)
 			{
 				result = "Idaho";
 			}
-			else if (Operators.CompareString(text, "il", false) == 0)
+			else if (Operators.CompareString(code, "il", false) == 0)
 			{
 				result = "Illinois";
 			}
-			else if (Operators.CompareString(text, "in", false) == 0)
+			else if (Operators.CompareString(code, "in", false) == 0)
 			{
 				result = "Indiana";
 			}
-			else if (Operators.CompareString(text, "ia", false) == 0)
+			else if (Operators.CompareString(code, "ia", false) == 0)
 			{
 				result = "Iowa";
 			}
-			else if (Operators.CompareString(text, "ks", false) == 0)
+			else if (Operators.CompareString(code, "ks", false) == 0)
 			{
 				result = "Kansas";
 			}
-			else if (Operators.CompareString(text, "ky", false) == 0)
+			else if (Operators.CompareString(code, "ky", false) == 0)
 			{
 				result = "Kentucky";
 			}
-			else if (Operators.CompareString(text, "la", false) == 0)
+			else if (Operators.CompareString(code, "la", false) == 0)
 			{
 				result = "Louisiana";
 			}
-			else if (Operators.CompareString(text, "me", false) == 0)
+			else if (Operators.CompareString(code, "me", false) == 0)
 			{
 				result = "Maine";
 			}
-			else if (Operators.CompareString(text, "md", false) == 0)
+			else if (Operators.CompareString(code, "md", false) == 0)
 			{
 				result = "Maryland";
 			}
-			else if (Operators.CompareString(text, "ma", false) == 0)
+			else if (Operators.CompareString(code, "ma", false) == 0)
 			{
 				result = "Massachusetts";
 			}
-			else if (Operators.CompareString(text, "mi", false) == 0)
+			else if (Operators.CompareString(code, "mi", false) == 0)
 			{
 				result = "Michigan";
 			}
-			else if (Operators.CompareString(text, "mn", false) == 0)
+			else if (Operators.CompareString(code, "mn", false) == 0)
 			{
 				result = "Minnesota";
 			}
-			else if (Operators.CompareString(text, "ms", false) == 0)
+			else if (Operators.CompareString(code, "ms", false) == 0)
 			{
 				result = "Mississippi";
 			}
-			else if (Operators.CompareString(text, "mo", false) == 0)
+			else if (Operators.CompareString(code, "mo", false) == 0)
 			{
 				result = "Missouri";
 			}
-			else if (Operators.CompareString(text, "mt", false) == 0)
+			else if (Operators.CompareString(code, "mt", false) == 0)
 			{
 				result = "Montana";
 			}
-			else if (Operators.CompareString(text, "ne", false) == 0)
+			else if (Operators.CompareString(code, "ne", false) == 0)
 			{
 				result = "Nebraska";
 			}
-			else if (Operators.CompareString(text, "nv", false) == 0)
+			else if (Operators.CompareString(code, "nv", false) == 0)
 			{
 				result = "Nevada";
 			}
-			else if (Operators.CompareString(text, "nh", false) == 0)
+			else if (Operators.CompareString(code, "nh", false) == 0)
 			{
 				result = "New Hampshire";
 			}
-			else if (Operators.CompareString(text, "nj", false) == 0)
+			else if (Operators.CompareString(code, "nj", false) == 0)
 			{
 				result = "New Jersey";
 			}
-			else if (Operators.CompareString(text, "nm", false) == 0)
+			else if (Operators.CompareString(code, "nm", false) == 0)
 			{
 				result = "New Mexico";
 			}
-			else if (Operators.CompareString(text, "ny", false) == 0)
+			else if (Operators.CompareString(code, "ny", false) == 0)
 			{
 				result = "New York";
 			}
-			else if (Operators.CompareString(text, "nc", false) == 0)
+			else if (Operators.CompareString(code, "nc", false) == 0)
 			{
 				result = "North Carolina";
 			}
-			else if (Operators.CompareString(text, "nd", false) == 0)
+			else if (Operators.CompareString(code, "nd", false) == 0)
 			{
 				result = "North Dakota";
 			}
-			else if (Operators.CompareString(text, "oh", false) == 0)
+			else if (Operators.CompareString(code, "oh", false) == 0)
 			{
 				result = "Ohio";
 			}
-			else if (Operators.CompareString(text, "ok", false) == 0)
+			else if (Operators.CompareString(code, "ok", false) == 0)
 			{
 				result = "Oklahoma";
 			}
-			else if (Operators.CompareString(text, "or", false) == 0)
+			else if (Operators.CompareString(code, "or", false) == 0)
 			{
 				result = "Oregon";
 			}
-			else if (Operators.CompareString(text, "pa", false) == 0)
+			else if (Operators.CompareString(code, "pa", false) == 0)
 			{
 				result = "Pennsylvania";
 			}
-			else if (Operators.CompareString(text, "pr", false) == 0)
+			else if (Operators.CompareString(code, "pr", false) == 0)
 			{
 				result = "Puerto Rico";
 			}
-			else if (Operators.CompareString(text, "ri", false) == 0)
+			else if (Operators.CompareString(code, "ri", false) == 0)
 			{
 				result = "Rhode Island";
 			}
-			else if (Operators.CompareString(text, "sc", false) == 0)
+			else if (Operators.CompareString(code, "sc", false) == 0)
 			{
 				result = "South Carolina";
 			}
-			else if (Operators.CompareString(text, "sd", false) == 0)
+			else if (Operators.CompareString(code, "sd", false) == 0)
 			{
 				result = "South Dakota";
 			}
-			else if (Operators.CompareString(text, "tn", false) == 0)
+			else if (Operators.CompareString(code, "tn", false) == 0)
 			{
 				result = "Tennessee";
 			}
-			else if (Operators.CompareString(text, "tx", false) == 0)
+			else if (Operators.CompareString(code, "tx", false) == 0)
 			{
 				result = "Texas";
 			}
-			else if (Operators.CompareString(text, "ut", false) == 0)
+			else if (Operators.CompareString(code, "ut", false) == 0)
 			{
 				result = "Utah";
 			}
-			else if (Operators.CompareString(text, "vt", false) == 0)
+			else if (Operators.CompareString(code, "vt", false) == 0)
 			{
 				result = "Vermont";
 			}
-			else if (Operators.CompareString(text, "va", false) == 0)
+			else if (Operators.CompareString(code, "va", false) == 0)
 			{
 				result = "Virginia";
 			}
-			else if (Operators.CompareString(text, "wa", false) == 0)
+			else if (Operators.CompareString(code, "wa", false) == 0)
 			{
 				result = "Washington";
 			}
-			else if (Operators.CompareString(text, "wv", false) == 0)
+			else if (Operators.CompareString(code, "wv", false) == 0)
 			{
 				result = "West Virginia";
 			}
-			else if (Operators.CompareString(text, "wi", false) == 0)
+			else if (Operators.CompareString(code, "wi", false) == 0)
 			{
 				result = "Wisconsin";
 			}
-			else if (Operators.CompareString(text, "wy", false) == 0)
+			else if (Operators.CompareString(code, "wy", false) == 0)
 			{
 				result = "Wyoming";
 			}
-			else if (Operators.CompareString(text, "au", false) == 0)
+			else if (Operators.CompareString(code, "au", false) == 0)
 			{
 				result = "Australia";
 			}
-			else if (Operators.CompareString(text, "cn", false) == 0)
+			else if (Operators.CompareString(code, "cn", false) == 0)
 			{
 				result = "Canada";
 			}
-			else if (Operators.CompareString(text, "ie", false) == 0)
+			else if (Operators.CompareString(code, "ie", false) == 0)
 			{
 				result = "Ireland";
 			}
-			else if (Operators.CompareString(text, "uk", false) == 0)
+			else if (Operators.CompareString(code, "uk", false) == 0)
 			{
 				result = "United Kingdom";
 			}
