@@ -44,7 +44,7 @@ Public Module RegisterAddIn
         Dim guidKey As Microsoft.Win32.RegistryKey
         ' Keeps the first three parts of the running runtime version, e.g. 4.0.30319.42000 becomes
         ' "v4.0.30319".
-        Dim ttVersion As String = "v" + System.Environment.Version.ToString(3)
+        Dim runtimeVersion As String = "v" + System.Environment.Version.ToString(3)
 
         Try
             'Legacy Version
@@ -134,7 +134,7 @@ Public Module RegisterAddIn
                     guidKey.SetValue("Class", "PPTAddin.PPTAddinTaskPane")
                     guidKey.SetValue("CodeBase", New Uri(sAppPath & "\DraleZaAddin.dll").AbsoluteUri)
                     guidKey.SetValue("ThreadingModel", "Both", Microsoft.Win32.RegistryValueKind.String)
-                    guidKey.SetValue("RuntimeVersion", ttVersion, Microsoft.Win32.RegistryValueKind.String)
+                    guidKey.SetValue("RuntimeVersion", runtimeVersion, Microsoft.Win32.RegistryValueKind.String)
                     guidKey.Close()
                 End If
                 Using progIdKey As Microsoft.Win32.RegistryKey = tpKey.CreateSubKey("ProgID")
@@ -600,10 +600,10 @@ Public Module RegisterAddIn
     ''' </summary>
     Public ReadOnly Property isPPTx64() As Boolean
         Get
-            Dim fClippy As IntPtr
+            Dim binaryType As IntPtr
             Try
-                GetBinaryType(GetPPTPath(powerPointLaunchPath), fClippy)
-                If fClippy = SCS_64BIT_BINARY Then
+                GetBinaryType(GetPPTPath(powerPointLaunchPath), binaryType)
+                If binaryType = SCS_64BIT_BINARY Then
                     Return True
                 End If
             Catch exception As Exception
