@@ -335,7 +335,7 @@ Partial Public Class TTMessageControl
         _everyone.IsSelected = True
     End Sub
 
-    Private Sub lstParticipants_SelectionChanged(sender As Object, e As System.Windows.Controls.SelectionChangedEventArgs) Handles lstRecipients.SelectionChanged
+    Private Sub lstRecipients_SelectionChanged(sender As Object, e As System.Windows.Controls.SelectionChangedEventArgs) Handles lstRecipients.SelectionChanged
         If lstRecipients.SelectedItem IsNot Nothing Then
             lstRecipients.SelectedItem.IsSelected = True
         Else
@@ -437,7 +437,7 @@ Partial Public Class TTMessageControl
 
     Private Sub PlaceNewestSenderAtTop(newestSender As Recipient)
         ' Remove and Insert briefly leave the list with no selected item. _sorting stops
-        ' lstParticipants_SelectionChanged from jumping to Everyone, and the panel is reapplied
+        ' lstRecipients_SelectionChanged from jumping to Everyone, and the panel is reapplied
         ' afterwards if the moved sender is the one shown.
         _sorting = True
         Recipient.Recipients.Remove(newestSender)
@@ -530,7 +530,7 @@ Partial Public Class TTMessageControl
 
     Private Sub SelectSearchItem()
         If lstSearch.SelectedItem IsNot Nothing Then
-            ' Selecting in lstRecipients goes through lstParticipants_SelectionChanged, so a
+            ' Selecting in lstRecipients goes through lstRecipients_SelectionChanged, so a
             ' search pick switches the conversation the same way a click does.
             lstRecipients.SelectedItem = lstSearch.SelectedItem
         End If
