@@ -3,7 +3,7 @@ Public Class RENRENOErrorPrompt
   ''' <summary>
   ''' Uses the product name as the title and the stock information icon as the image.
   ''' </summary>
-  Private Sub frmPDFErrorPrompt_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+  Private Sub RENRENOErrorPrompt_Load(sender As Object, e As EventArgs) Handles MyBase.Load
     Me.Text = My.Application.Info.ProductName
     Me.pbIcon.Image = SystemIcons.Information.ToBitmap
   End Sub
