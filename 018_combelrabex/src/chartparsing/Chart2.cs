@@ -357,8 +357,7 @@ namespace com.belrabex.chartparsing {
 		private com.belrabex.std.Array<int> expected;
 		
 		public override com.belrabex.std.Array<string> getExpectedTerminals() {
-			com.belrabex.std.Array<string> ret = new com.belrabex.std.Array<string>();
-			return ret;
+			return new com.belrabex.std.Array<string>();
 		}
 	}
 	

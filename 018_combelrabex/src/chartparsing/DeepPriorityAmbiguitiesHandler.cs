@@ -23,8 +23,7 @@ namespace com.belrabex.chartparsing {
 			object priority1 = r1.getProperty("deep_priorities");
 			if (priority == null || priority1 == null)
 				return Constants.UNKNOWN;
-			int pos = computePriorities(e0, e1, tdp);
-			return pos;
+			return computePriorities(e0, e1, tdp);
 		}
 		
 		/// <summary>

@@ -32,8 +32,7 @@ namespace com.belrabex.chartparsing
 		
 		public ChartNode getTree()
 		{
-			ChartNode cn = ct.getTree(resultEdge);
-			return cn;
+			return ct.getTree(resultEdge);
 		}
 		
 		public Boolean parserFinished()

@@ -304,8 +304,7 @@ namespace com.belrabex.tokens
 			if (this.tokens.Length > 0)
 				return pm.getOutter(a, b);
 			// With no tokens the answer is [0, 0], because an empty map has nothing to look up.
-			long[] res = new long[2];
-			return res;
+			return new long[2];
 		}
 		
 		public string toStringPosition(long a, long b)

@@ -742,8 +742,7 @@ namespace com.belrabex.editor.formula
 			s.setDefaultStylesProvider(this);
 			s.setMode(Serializer.READ_MODE);
 			xml=standardMathML.standardToFormula(xml);
-			AbstractBox c=s.fromXml(xml);
-			return c;
+			return s.fromXml(xml);
 		}
 
 		public Xml getXml() {

@@ -57,8 +57,7 @@ namespace com.belrabex.editor.formula
 		{
 			int charHeight = graphicsContext.getHeight("x");
 			BoxStyleInterface currentStyle = graphicsContext.getStyle();
-			BoxStyle newStyle = BoxStyle.newFontSizeP(height * currentStyle.getP() / charHeight);
-			return newStyle;
+			return BoxStyle.newFontSizeP(height * currentStyle.getP() / charHeight);
 		}
 
 		public static int getSize(GraphicsContext gc, string name, int dflt)

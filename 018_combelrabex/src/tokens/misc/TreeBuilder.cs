@@ -236,8 +236,7 @@ namespace com.belrabex.tokens.misc
 
         public System.Object operate(System.Object op, System.Object[] args)
         {
-            TreeNode result = new TreeNode(op, args);
-            return result;
+            return new TreeNode(op, args);
         }
 
         public void setOper(Operator op)

@@ -24,8 +24,7 @@ namespace com.belrabex.editor.examples.actions {
 		public override string serviceMathml(string latex) {
 			PublicServicesInterface s = PublicServices.getInstance();
 			try {
-				string result = s.latex2mathml(latex, false, null);
-				return result;
+				return s.latex2mathml(latex, false, null);
 			} catch (ServicesException ex) {
 				return "error: " + ex.Message;
 			}

@@ -193,8 +193,7 @@ namespace com.belrabex.editor.formula.box
 				}
 				else
 					s = columnspacing[i - 1];
-				int sp = Styles.parseSize(gc, s);
-				return sp;
+				return Styles.parseSize(gc, s);
 			}
 			else
 				return gc.getLength(0.4);
@@ -215,8 +214,7 @@ namespace com.belrabex.editor.formula.box
 				}
 				else
 					s = rowspacing[i - 1];
-				int sp = Styles.parseSize(gc, s);
-				return sp;
+				return Styles.parseSize(gc, s);
 			}
 			else
 				return gc.getLength(0.25);

@@ -78,8 +78,7 @@ namespace com.belrabex.editor.formula.box
 			// Returns null when this is the first child, and layout then falls back to fixed
 			// defaults.
 			if(this.childPos> 0) {
-				AbstractBox prev = this.getParent().getChild(this.childPos - 1);
-					return prev;
+				return this.getParent().getChild(this.childPos - 1);
 			}
 			return null;
 		}
