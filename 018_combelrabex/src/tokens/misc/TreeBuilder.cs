@@ -89,9 +89,7 @@ namespace com.belrabex.tokens.misc
                     // A "!" before a value becomes a unary node.
                     if (!isOperant(r) && Equals(l, "!"))
                     {
-                        object ob1 = l;
-                        object[] ob2 = new object[] { r };
-                        findEvaluateDone(ob1, ob2, j, n);
+                        findEvaluateDone(l, new object[] { r }, j, n);
                         // After a reduction the new node takes the place of the consumed items. j
                         // is moved back one so the next pass reads that node as the right operand.
                         j++;
