@@ -1010,7 +1010,6 @@ namespace com.belrabex.editor.formula
 		/// current styles before being toggled.
 		/// </summary>
 		public void setAutoItalic() {
-			BoxStyle current=currentStyles;
 			if(getCurrentStyles().isFlagMask(BoxStyle.ITALIC_FLAG))
 			{
 				setFlag(BoxStyle.REMOVE_ITALIC_FLAG);
