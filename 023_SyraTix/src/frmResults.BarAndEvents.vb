@@ -506,18 +506,18 @@ Partial Public Class frmResults
         ' iAnswerCorrect is 1-based, matching the i + 1 stored by the mouse handler, hence the -
         ' 1.
         If m_oQuestion IsNot Nothing AndAlso TTQuestionExtensions.Answers(m_oQuestion, iAnswerCorrect - 1) IsNot Nothing Then
-            ' Toggles between Correct and the -1 value. This never sets Incorrect.
+            ' Toggles between Correct and Incorrect.
             If TTQuestionExtensions.Answers(m_oQuestion, iAnswerCorrect - 1).ValueType = Lorvonia.TTSessionLibrary.TTValueType.Correct Then
-                TTQuestionExtensions.Answers(m_oQuestion, iAnswerCorrect - 1).ValueType = CType(-1, Lorvonia.TTSessionLibrary.TTValueType)
+                TTQuestionExtensions.Answers(m_oQuestion, iAnswerCorrect - 1).ValueType = Lorvonia.TTSessionLibrary.TTValueType.Incorrect
             Else
                 TTQuestionExtensions.Answers(m_oQuestion, iAnswerCorrect - 1).ValueType = Lorvonia.TTSessionLibrary.TTValueType.Correct
             End If
-            ' After the toggle, every answer still marked Incorrect is reset to -1, so only
-            ' Correct and -1 remain. The question is then rescored and the chart repainted with
-            ' the new scores.
+            ' After the toggle, every answer marked Incorrect is set to Incorrect (-1) again,
+            ' which leaves it as it was. The question is then rescored and the chart repainted
+            ' with the new scores.
             For j = 0 To TTQuestionExtensions.AnswerCount(m_oQuestion.Base) - 1
                 If TTQuestionExtensions.Answers(m_oQuestion, j).ValueType = Lorvonia.TTSessionLibrary.TTValueType.Incorrect Then
-                    TTQuestionExtensions.Answers(m_oQuestion, j).ValueType = CType(-1, Lorvonia.TTSessionLibrary.TTValueType)
+                    TTQuestionExtensions.Answers(m_oQuestion, j).ValueType = Lorvonia.TTSessionLibrary.TTValueType.Incorrect
                 End If
             Next
             m_oQuestion.Score()
