@@ -963,15 +963,15 @@ Partial Public Class TTSession
     ''' </summary>
     Public ReadOnly Property CompletedTests() As Integer
         Get
-            Dim tempCount As Integer = 0
+            Dim completedCount As Integer = 0
             For Each oParticipant In ParticipantList._participants
 
                 If (oParticipant.TestSubmitStatus = TTSubmitStatus.SubmitInvalid OrElse
                         oParticipant.TestSubmitStatus = TTSubmitStatus.SubmitValid) Then
-                    tempCount += 1
+                    completedCount += 1
                 End If
             Next
-            Return (tempCount)
+            Return (completedCount)
         End Get
     End Property
 
@@ -1144,12 +1144,12 @@ Partial Public Class TTSession
         Dim keys(ParticipantList.Count - 1) As String
         Dim partScore As Double
         Dim responseCount As Integer
-        Dim tempParticipant As TTParticipant()
+        Dim topParticipants As TTParticipant()
         Dim responseToQuestion As TTResponse = Nothing
         If count > ParticipantList.Count Then
             count = ParticipantList.Count
         End If
-        ReDim tempParticipant(0 To count - 1)
+        ReDim topParticipants(0 To count - 1)
         For counter = 0 To ParticipantList.Count - 1
             If IsNothing(specificQuestion) Then
                 totals(counter) = Me.ParticipantList.Participants(counter).TotalPoints
@@ -1170,9 +1170,9 @@ Partial Public Class TTSession
         Array.Reverse(keys)
 
         For responseCount = 0 To count - 1
-            tempParticipant(responseCount) = ParticipantList.Participants(keys(responseCount))
+            topParticipants(responseCount) = ParticipantList.Participants(keys(responseCount))
         Next
-        Return (tempParticipant)
+        Return (topParticipants)
     End Function
 
 #End Region
@@ -1363,13 +1363,13 @@ Partial Public Class TTSession
         End If
         Directory.CreateDirectory(extractDirectory)
 
-        Dim tempSession As New TTSession(TTSessionType.QuestionList)
+        Dim extractedSession As New TTSession(TTSessionType.QuestionList)
 
         Dim saveStream As MemoryStream = SaveQuestionList()
         saveStream.Position = 0
-        tempSession.LoadQuestionList(saveStream)
+        extractedSession.LoadQuestionList(saveStream)
 
-        For Each q In tempSession.Questions
+        For Each q In extractedSession.Questions
             'Copy files
             For Each f In q.Files
                 f = Replace(f, "/", "\")
@@ -1381,9 +1381,9 @@ Partial Public Class TTSession
                 End If
             Next
             If q.BaseQuestionType = TTQuestionType.HotSpot Then
-                Dim tempFile As String = Replace(CType(q, HotSpotQuestion).Image, "/", "\")
-                If IsFileInFolder(WorkingDirectory, tempFile) AndAlso IsFileInFolder(extractDirectory, tempFile) Then
-                    Common.CopyFile(WorkingDirectory & tempFile, extractDirectory, tempFile)
+                Dim imageFile As String = Replace(CType(q, HotSpotQuestion).Image, "/", "\")
+                If IsFileInFolder(WorkingDirectory, imageFile) AndAlso IsFileInFolder(extractDirectory, imageFile) Then
+                    Common.CopyFile(WorkingDirectory & imageFile, extractDirectory, imageFile)
                 End If
             End If
             ' Answer files are copied only for single-response questions.
@@ -1402,9 +1402,9 @@ Partial Public Class TTSession
         Next
 
         ' Set last, after copying, so the copy points at the extracted files.
-        tempSession.WorkingDirectory = extractDirectory
+        extractedSession.WorkingDirectory = extractDirectory
 
-        Return tempSession
+        Return extractedSession
 
     End Function
 
@@ -1694,9 +1694,9 @@ Partial Public Class TTSession
             End If
             If _tags.Count > 0 Then
                 xWriter.WriteStartElement("tags")
-                Dim tempTag As String
-                For Each tempTag In _tags
-                    XMLMethods.SimpleNode(xWriter, "tag", tempTag)
+                Dim singleTag As String
+                For Each singleTag In _tags
+                    XMLMethods.SimpleNode(xWriter, "tag", singleTag)
                 Next
                 xWriter.WriteEndElement()
             End If
@@ -2870,12 +2870,12 @@ Partial Public Class TTSession
 #Region "Thread Safe Attendance Poll handlers"
 
     Public Function AddAttendance() As TTAttendance
-        Dim tempPoll As New TTAttendance(Me)
-        _attendance.Add(tempPoll)
+        Dim newPoll As New TTAttendance(Me)
+        _attendance.Add(newPoll)
         ' The poll number in the event is 1-based.
         Dim tEvent As ITTEvent = New AttendanceOpenEvent(_attendance.Count)
         AddEvent(tEvent)
-        Return tempPoll
+        Return newPoll
     End Function
 
 
