@@ -1147,11 +1147,11 @@ Public MustInherit Class TTQuestion
         ''' True is the default.  Setting to false will have the effect of including all responders on the participant list.
         ''' </param>
         ''' <returns></returns>
-        Dim forder As New List(Of TTParticipant)
+        Dim fastestParticipants As New List(Of TTParticipant)
         ' Slots for empty responses keep the Date default and a Nothing ID. Array.Sort puts
         ' those first, and the loops below skip Nothing IDs. With no responses the arrays are
         ' empty and an empty list comes back.
-        Dim iSortValue(ResponseCount - 1) As Date
+        Dim responseTimes(ResponseCount - 1) As Date
         Dim strPartID(ResponseCount - 1) As String
         Dim i As Integer
         If IsGraded Then
@@ -1160,10 +1160,10 @@ Public MustInherit Class TTQuestion
                     ' When correctRespondersOnly is set, graded questions test Points > 0
                     ' rather than the Correct state.
                     If Not correctRespondersOnly OrElse Responses(i).Points > 0 Then
-                        iSortValue(i) = Responses(i).Time
+                        responseTimes(i) = Responses(i).Time
                         strPartID(i) = If(Anonymous, String.Empty, Responses(i).Responder.DeviceID)
                     Else
-                        iSortValue(i) = Nothing
+                        responseTimes(i) = Nothing
                         strPartID(i) = Nothing
                     End If
                 End If
@@ -1171,7 +1171,7 @@ Public MustInherit Class TTQuestion
         Else
             For i = 0 To ResponseCount - 1
                 If Responses(i).Response <> String.Empty Then
-                    iSortValue(i) = Responses(i).Time
+                    responseTimes(i) = Responses(i).Time
                     If Anonymous Then
                         ' String.Empty marks a counted anonymous response without an identity,
                         ' so it passes the IsNot Nothing test below.
@@ -1182,23 +1182,23 @@ Public MustInherit Class TTQuestion
                 End If
             Next
         End If
-        Array.Sort(iSortValue, strPartID)
+        Array.Sort(responseTimes, strPartID)
         ' In the anonymous case participants are taken from ParticipantList by position i, not
         ' by device ID.
         If Anonymous Then
             For i = 0 To strPartID.Length - 1
                 If strPartID(i) IsNot Nothing Then
-                    forder.Add(Parent.ParticipantList.Participants(i))
+                    fastestParticipants.Add(Parent.ParticipantList.Participants(i))
                 End If
             Next
         Else
             For i = 0 To strPartID.Length - 1
                 If strPartID(i) IsNot Nothing Then
-                    forder.Add(Parent.ParticipantList.Participants(strPartID(i)))
+                    fastestParticipants.Add(Parent.ParticipantList.Participants(strPartID(i)))
                 End If
             Next
         End If
-        Return forder
+        Return fastestParticipants
     End Function
 
     Public Function GetParticipantLeaderboard(top As Integer, iParticipantDisplay As Integer) As TTResults

@@ -29,8 +29,8 @@ Public Class TTRankingData
     ''' <param name="oGUID"></param>
     ''' <returns></returns>
     Friend Function FindItemByGuid(oGUID As Guid) As TTRankingItem
-        For Each rango As TTRankingItem In _items
-            If rango.ID = oGUID Then Return rango
+        For Each rankingItem As TTRankingItem In _items
+            If rankingItem.ID = oGUID Then Return rankingItem
         Next
         Return Nothing
     End Function
