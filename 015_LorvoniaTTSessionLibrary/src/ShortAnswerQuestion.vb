@@ -70,10 +70,10 @@ Public Class ShortAnswerQuestion
             ' A Nothing response also compares equal to String.Empty here. An empty repeat is
             ' recorded in the history but leaves the stored answer unchanged.
             If response <> String.Empty Then
-                Dim _result As TTResponse = _responses.Item(deviceID)
-                _result.Response = response.Trim
-                _result.Time = timeStamp
-                Return _result
+                Dim oExistingResponse As TTResponse = _responses.Item(deviceID)
+                oExistingResponse.Response = response.Trim
+                oExistingResponse.Time = timeStamp
+                Return oExistingResponse
             Else
                 'Cannot create a new blank response here
                 'AddResponse-type functions create blank responses, but they do so directly
@@ -88,23 +88,23 @@ Public Class ShortAnswerQuestion
 
             If Not Me.Parent._responders.ContainsKey(deviceID) Then Me.AddResponder(deviceID)
 
-            Dim oResult As TTResponse = Me.GetNewResponseObject
-            oResult.Responder = Me.AddResponder(deviceID)
-            oResult.Question = Me
-            oResult.Response = response.Trim
+            Dim oNewResponse As TTResponse = Me.GetNewResponseObject
+            oNewResponse.Responder = Me.AddResponder(deviceID)
+            oNewResponse.Question = Me
+            oNewResponse.Response = response.Trim
 
             ' Replaces any earlier entry for this question in the responder's map, so each
             ' responder keeps at most one response per question.
-            If oResult.Responder._responses.ContainsKey(Me.Key) Then
-                oResult.Responder._responses.Item(Me.Key) = oResult
+            If oNewResponse.Responder._responses.ContainsKey(Me.Key) Then
+                oNewResponse.Responder._responses.Item(Me.Key) = oNewResponse
             Else
-                oResult.Responder._responses.Add(Me.Key, oResult)
+                oNewResponse.Responder._responses.Add(Me.Key, oNewResponse)
             End If
-            oResult.Time = timeStamp
+            oNewResponse.Time = timeStamp
 
-            _responses.Add(deviceID, oResult)
+            _responses.Add(deviceID, oNewResponse)
 
-            Return oResult
+            Return oNewResponse
         End If
         ' An empty or Nothing first response from a device creates nothing.
         Return Nothing
@@ -241,34 +241,34 @@ Public Class ShortAnswerQuestion
     ''' </summary>
     Public Overrides Function GetResults(ByVal oList As ICollection(Of TTParticipant)) As TTResults
         Dim _retList As SortedList(Of String, TTResult) = New SortedList(Of String, TTResult)
-        Dim _result As TTResponse
-        Dim _tResult As TTResult
+        Dim oResponse As TTResponse
+        Dim oResult As TTResult
         Dim _currentTotal As Double = 0
 
         Dim retVal As New TTResults
         retVal.Title = Me.Text
         Dim sAnswer As String = String.Empty
 
-        For Each _result In GetRestrictedResponseSet(oList)
+        For Each oResponse In GetRestrictedResponseSet(oList)
             If IsCaseSensitive Then
-                sAnswer = _result.Response
+                sAnswer = oResponse.Response
             Else
-                sAnswer = UCase(_result.Response)
+                sAnswer = UCase(oResponse.Response)
             End If
             If Not _retList.ContainsKey(sAnswer) Then
-                _tResult = New TTResult(sAnswer, Nothing, 0)
-                _tResult.Key = sAnswer
-                _retList.Add(sAnswer, _tResult)
+                oResult = New TTResult(sAnswer, Nothing, 0)
+                oResult.Key = sAnswer
+                _retList.Add(sAnswer, oResult)
                 ' A group takes its ValueType from the first response that created it.
-                _tResult.ValueType = _result.State
+                oResult.ValueType = oResponse.State
             End If
-            _retList.Item(sAnswer).Count += _result.VotingWeight
-            _currentTotal += _result.VotingWeight
-            If _result.State = TTValueType.Correct Then retVal.TotalCorrect += 1
+            _retList.Item(sAnswer).Count += oResponse.VotingWeight
+            _currentTotal += oResponse.VotingWeight
+            If oResponse.State = TTValueType.Correct Then retVal.TotalCorrect += 1
         Next
 
-        For Each _tResult In _retList.Values
-            retVal.AddResult(_tResult.Key, _tResult)
+        For Each oResult In _retList.Values
+            retVal.AddResult(oResult.Key, oResult)
         Next
         retVal.CorrectValues = Join(_keywords.ToArray, ";")
 
