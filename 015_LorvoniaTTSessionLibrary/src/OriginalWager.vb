@@ -72,7 +72,7 @@ Public Class OriginalWager
             ' Scales the base points by the share of the question window still left. In a 20000 ms
             ' window, an answer 5000 ms before the end gives a factor of 0.25. The wager amount is
             ' added afterwards and is not scaled.
-            oResponse._points *= CDbl((_question.EndTime - oResponse.Time).TotalMilliseconds / (_question.EndTime - _question.StartTime).TotalMilliseconds)
+            oResponse._points *= (_question.EndTime - oResponse.Time).TotalMilliseconds / (_question.EndTime - _question.StartTime).TotalMilliseconds
         End If
         oResponse._points = dPoints + oResponse.Points
         Return oResponse.Points

@@ -76,7 +76,7 @@ Public Class TTParticipant
             If iRight = 0 Then
                 Return 0.0
             Else
-                Return CDbl(iRight / iTotal)
+                Return iRight / iTotal
             End If
         End Get
     End Property

@@ -604,18 +604,18 @@ Public Class TTSessionMetaData
     Get
       Dim dTotal As Double = 0.0
       Dim oGradeEntry As TTGradeEntry
-      Dim dSet As Integer = 0
+      Dim iScoredCount As Integer = 0
       For index1 = 0 To GradeEntryCount - 1
         oGradeEntry = GradeEntry(index1)
         If oGradeEntry IsNot Nothing AndAlso oGradeEntry.HasScore Then
           dTotal += GradeEntry(index1).Total
-          dSet += 1
+          iScoredCount += 1
         End If
       Next
-      If dSet = 0 Then
+      If iScoredCount = 0 Then
         Return 0.0
       Else
-        Return CDbl(dTotal / dSet)
+        Return dTotal / iScoredCount
       End If
     End Get
   End Property
@@ -646,7 +646,7 @@ Public Class TTSessionMetaData
 
     _Name = oSession.Name
     _Description = oSession.Description
-    _SessionType = CType(oSession.SessionType, TTSessionType)
+    _SessionType = oSession.SessionType
     _DateCreated = oSession.CreationDate
     _QuestionCount = oSession.QuestionCount
     _PerformancePoints = oSession.CalculatedPoints
