@@ -60,7 +60,7 @@ Public Class TTImportRTF
     End Function
 
     Private Function LoadConversionObject(ByVal oData As TTRTFConverter) As TTSession
-        Dim oSession As New TTSession(-500)
+        Dim oSession As New TTSession(TTSessionType.Unknown)
         oSession.WorkingDirectory = WorkingQuestionListPath
         For I As Integer = 0 To oData.QuestionCount - 1
             ' An exception while building one question ends work on that question only, and

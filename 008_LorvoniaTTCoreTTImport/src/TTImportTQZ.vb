@@ -189,7 +189,7 @@ Public Class TTImportTQZ
                     Dim oA As TTAnswer
                     For Each oAnswer In oChild.ChildNodes
                         Dim oANode As XmlElement = CType(oAnswer, XmlElement)
-                        oA = oQ.AddAnswer(oANode.GetElementsByTagName("answertext").Item(0).InnerText, 0)
+                        oA = oQ.AddAnswer(oANode.GetElementsByTagName("answertext").Item(0).InnerText, TTValueType.NoValue)
                         If Common.ReadBoolean(Common.GetAttrValue(oANode.Attributes("iscorrect"))) Then
                             oA.ValueType = TTValueType.Correct
                         Else
