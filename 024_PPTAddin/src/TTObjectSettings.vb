@@ -453,7 +453,7 @@ Public Class TTObjectSettings
                     End Select
                 Else
                     'Set a default
-                    m_oTPChartShape.Tags.Add("NumberFormat", CInt(0))
+                    m_oTPChartShape.Tags.Add("NumberFormat", CInt(TTTPSettings.DataValueFormat.PER_0_DEC))
 
                     cboChartValue.SelectedIndex = 1
                 End If
@@ -551,13 +551,13 @@ Public Class TTObjectSettings
                                 Case Is = 0
                                     ' The setting is the scheme index, a line break, then the
                                     ' DefinedColors list, e.g. "1" & vbCrLf & "3,5,7,...".
-                                    sColorSetting = CInt(0) & vbCrLf
+                                    sColorSetting = CInt(TTTPSettings.TPChartColorType.POWERPOINT_SCHEME) & vbCrLf
                                     sColorSetting &= m_oTPChartShape.Tags("DefinedColors")
                                 Case Is = 1
-                                    sColorSetting = CInt(1) & vbCrLf
+                                    sColorSetting = CInt(TTTPSettings.TPChartColorType.DEFINED) & vbCrLf
                                     sColorSetting &= m_oTPChartShape.Tags("DefinedColors")
                                 Case Is = 2
-                                    sColorSetting = CInt(2) & vbCrLf
+                                    sColorSetting = CInt(TTTPSettings.TPChartColorType.CORRECT_INCORRECT) & vbCrLf
                                     sColorSetting &= m_oTPChartShape.Tags("DefinedColors")
                             End Select
 
@@ -717,7 +717,7 @@ Public Class TTObjectSettings
             ' The slide is updated only when the Defined scheme is selected. Otherwise the new
             ' colors are just kept in the RGBColors tag.
             If Me.cboChartColors.SelectedIndex = 1 AndAlso m_oTPSlide.IsResultSlide Then
-                m_oTPSlide.ApplySetting("TPChartColors", CInt(1) & vbCrLf & Join(TempColorArray, ","))
+                m_oTPSlide.ApplySetting("TPChartColors", CInt(TTTPSettings.TPChartColorType.DEFINED) & vbCrLf & Join(TempColorArray, ","))
             End If
         End If
 
