@@ -203,7 +203,7 @@ Friend Class TPDemographicSlide
     ''' </summary>
     Private Function GetBlankData() As String
         Dim strData As String = "", i As Integer
-        Dim strGroups() As String, x As String
+        Dim strGroups() As String, strRow As String
 
         '1. Get Groups
         strGroups = _Demo.Groups.ToArray
@@ -246,15 +246,15 @@ Friend Class TPDemographicSlide
             ' Groups read by Load were never sanitized, so tabs are stripped again here before
             ' the group becomes a row label.
             strGroups(i) = Replace(strGroups(i), vbTab, "")
-            x = ""
+            strRow = ""
             Dim j As Integer
             ' Writes one fewer tab-terminated value than there are answers, then a final value
             ' without a tab. Each row matches the header's column count.
             For j = 0 To UBound(strAnswers) - 1
-                x &= sOne & vbTab
+                strRow &= sOne & vbTab
             Next
-            x &= sOne
-            strData &= strGroups(i) & vbTab & x & vbCrLf
+            strRow &= sOne
+            strData &= strGroups(i) & vbTab & strRow & vbCrLf
         Next
 
         Return strData
