@@ -119,10 +119,10 @@ Partial Public Module ControlModule
             ' PowerPoint 2003 keeps a single shared pane under whichever key was first stored.
             ' Later versions keep one pane per document window, keyed by HWND. Stale entries are
             ' cleaned out before the lookup so a reused handle does not return a deleted pane.
-            Dim tmpCTP As Microsoft.Office.Core.CustomTaskPane = Nothing
+            Dim oCTP As Microsoft.Office.Core.CustomTaskPane = Nothing
             If PowerPointVersion = POWERPOINT2003 Then
                 If customTaskPanes.Count = 0 Then
-                    tmpCTP = ControlModule.BuildCustomTaskPane(PPApp.ActiveWindow.HWND)
+                    oCTP = ControlModule.BuildCustomTaskPane(PPApp.ActiveWindow.HWND)
                 Else
                     Return customTaskPanes.First.Value
                 End If
@@ -130,17 +130,17 @@ Partial Public Module ControlModule
                 Try
                     CleanTaskPanes()
                     If (customTaskPanes.ContainsKey(PPApp.ActiveWindow.HWND)) Then
-                        tmpCTP = customTaskPanes.Item(PPApp.ActiveWindow.HWND)
+                        oCTP = customTaskPanes.Item(PPApp.ActiveWindow.HWND)
                     Else
                         TTLog.LogMessage(TTLog.LogEventType.DataEvent, "Creating TaskPane", PPApp.ActiveWindow.HWND)
-                        tmpCTP = ControlModule.BuildCustomTaskPane(PPApp.ActiveWindow.HWND)
+                        oCTP = ControlModule.BuildCustomTaskPane(PPApp.ActiveWindow.HWND)
                     End If
                 Catch
                     'if we have a cross-thread problem accessing customTaskPane.ContentControl.Visible - assume visible is true so we can create a NEW task pane
                 End Try
             End If
             ' Nothing is returned when the lookup throws, so callers must allow for no pane.
-            Return tmpCTP
+            Return oCTP
         End Get
     End Property
 
