@@ -507,7 +507,7 @@ Public Class TPTeamWinnerSlide
         _slide.TimeLine.MainSequence.AddEffect(imageShape, Interop.PowerPoint.MsoAnimEffect.msoAnimEffectAppear, Interop.PowerPoint.MsoAnimateByLevel.msoAnimateLevelNone, Interop.PowerPoint.MsoAnimTriggerType.msoAnimTriggerOnPageClick)
 
         Dim oResults As TTResults
-        Dim index2 As Integer
+        Dim winnerNumber As Integer
 
         Dim oMessage As TTMessage = g_oPipeClient.CreateMessage(ClientMessages.RequestGraphScoreData)
         oMessage.Value("Count") = _dataPoints
@@ -522,24 +522,24 @@ Public Class TPTeamWinnerSlide
             For index = 0 To oResults.Results.Count - 1
                 ' Every team equal to the highest count is a winner, so a tie gives several boxes.
                 If oResults.Results(index).Count = oResults.Highest.Count Then
-                    index2 += 1
+                    winnerNumber += 1
 
                     ' All winner boxes share one position. Each later click fades the previous box
                     ' out, then shows the next box after it.
                     currentTeam = _slide.Shapes.AddTextbox(Core.MsoTextOrientation.msoTextOrientationHorizontal, 0, imageShape.Top + imageShape.Height + margin, Common.PPApp.ActivePresentation.PageSetup.SlideWidth, textboxtitle.Height)
-                    currentTeam.Name = "Team" & index2
+                    currentTeam.Name = "Team" & winnerNumber
                     currentTeam.TextFrame.TextRange.ParagraphFormat.Alignment = Interop.PowerPoint.PpParagraphAlignment.ppAlignCenter
                     currentTeam.TextFrame.TextRange.Text = oResults.Results.Item(index).Name & ": " & Math.Round(oResults.Results.Item(index).Count, 2)
                     currentTeam.TextFrame.TextRange.Font.Name = textboxtitle.TextFrame.TextRange.Font.Name
                     currentTeam.TextFrame.TextRange.Font.Size = textboxtitle.TextFrame.TextRange.Font.Size
                     currentTeam.TextFrame.TextRange.Font.Bold = Core.MsoTriState.msoTrue
 
-                    If index2 = 1 Then
+                    If winnerNumber = 1 Then
                         _slide.TimeLine.MainSequence.AddEffect(currentTeam, Interop.PowerPoint.MsoAnimEffect.msoAnimEffectAppear, Interop.PowerPoint.MsoAnimateByLevel.msoAnimateLevelNone, Interop.PowerPoint.MsoAnimTriggerType.msoAnimTriggerWithPrevious)
                     Else
                         ' The & operator binds looser than -, so this finds "Team" followed by
-                        ' index2 - 1, for example "Team2" when index2 is 3.
-                        previousTeam = Common.GetShape(_slide, "Team" & index2 - 1)
+                        ' winnerNumber - 1, for example "Team2" when winnerNumber is 3.
+                        previousTeam = Common.GetShape(_slide, "Team" & winnerNumber - 1)
                         If previousTeam IsNot Nothing Then
                             _slide.TimeLine.MainSequence.AddEffect(previousTeam, Interop.PowerPoint.MsoAnimEffect.msoAnimEffectFade, Interop.PowerPoint.MsoAnimateByLevel.msoAnimateLevelNone, Interop.PowerPoint.MsoAnimTriggerType.msoAnimTriggerOnPageClick).Exit = Core.MsoTriState.msoTrue
                             _slide.TimeLine.MainSequence.AddEffect(currentTeam, Interop.PowerPoint.MsoAnimEffect.msoAnimEffectAppear, Interop.PowerPoint.MsoAnimateByLevel.msoAnimateLevelNone, Interop.PowerPoint.MsoAnimTriggerType.msoAnimTriggerAfterPrevious)
