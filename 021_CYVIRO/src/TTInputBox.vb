@@ -231,7 +231,6 @@ Public Class TTInputBox : Inherits TTForm
         Dim Graphics As Graphics
 
         Dim DescSize As SizeF
-        Dim StringSize As SizeF
 
         Dim FormWidthNeeded As Integer
         Dim InputWidthNeeded As Integer
