@@ -65,10 +65,7 @@ Public Class TPMenuStrip
         If Me.ClientRectangle.Width = 0 Or Me.ClientRectangle.Height = 0 Then Exit Sub
 
         pevent.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
-        Dim p1shadow As Color = Me.DarkenColor(Me.BackColor, 10)
-        Dim p2shadow As Color = Me.DarkenColor(Me.BackColor, 25)
         Dim h1Color As Color = Me.LightenColor(Me.BackColor, 25)
-        Dim h2Color As Color = Me.LightenColor(Me.BackColor, 50)
         Dim centerColor As Color = h1Color
         Dim edgeColor As Color = h1Color
 

@@ -719,10 +719,7 @@ Description("The text for the button."), _
 
         pevent.Graphics.SmoothingMode = SmoothingMode.AntiAlias
 
-        Dim brightBorder As Color = DarkenColor(BackColor, 10)
         Dim borderColor As Color = DarkenColor(BackColor, 25)
-        Dim LightBackColor As Color = LightenColor(BackColor, 25)
-        Dim brightBackColor As Color = LightenColor(BackColor, 60)
         Dim btnBkColor As Color
         Dim brdrColor As Color
         If ButtonState = CustomButtonState.Hot AndAlso m_Highlight Then
