@@ -350,8 +350,6 @@ Public Class PillBoxForm
         If ClientRectangle.Width = 0 Then Return
         If ClientRectangle.Height = 0 Then Return
 
-        Dim isRTL As Boolean = (RightToLeft = RightToLeft.Yes)
-
         ' Every colour derives from BackColor, so changing it retints the whole form.
         Dim darkColor = DarkenColor(BackColor, 10)
         Dim borderColor = DarkenColor(BackColor, 25)
