@@ -176,9 +176,6 @@ Partial Public Class TPResizableLabel
             sf.LineAlignment = StringAlignment.Center
         End If
 
-        Dim xText As Integer = CInt(Me.Width / 2 - 5)
-        Dim yText As Integer = 5 + (CInt(Me.ClientRectangle.Height / 2) - iSize)
-
         'Set Up String to Measure
         Dim sMeasureText As String
         ' When a template is set, the font is sized to fit the template, while sText is what gets
