@@ -32,7 +32,7 @@ Public Class TTColorPicker
     ''' <summary>
     ''' One frmColors shared by every picker. Here it only maps palette indexes to colors.
     ''' </summary>
-    Private Shared m_TempColorPicker As New frmColors
+    Private Shared m_PaletteForm As New frmColors
     ''' <summary>
     ''' Stays -1 until an index is set or chosen from the limited palette.
     ''' </summary>
@@ -44,7 +44,7 @@ Public Class TTColorPicker
         Set(ByVal NewValue As Integer)
             Me.m_ColorIndex = NewValue
             ' Setting the index also sets Color, so ColorChanged is raised from here too.
-            Me.Color = m_TempColorPicker.GetColorFromIndex(m_ColorIndex)
+            Me.Color = m_PaletteForm.GetColorFromIndex(m_ColorIndex)
         End Set
     End Property
     ''' <summary>
@@ -52,7 +52,7 @@ Public Class TTColorPicker
     ''' </summary>
     Public Shared ReadOnly Property GetColorValue(ByVal index As Integer) As Integer
         Get
-            Return m_TempColorPicker.GetColorFromIndex(index).ToArgb
+            Return m_PaletteForm.GetColorFromIndex(index).ToArgb
         End Get
     End Property
     Private Sub TTColorPicker_Click(sender As Object, e As EventArgs) Handles Me.Click
