@@ -32,32 +32,32 @@ namespace com.belrabex.editor.formula
 		private static int[][] verticals =
 		{
 			new int[]{WCharacter.ROUND_BRACKET_LEFT, 
-				(int)'\u239b', (int)'\u239c', (int)'\u239d', 0},
+				'\u239b', '\u239c', '\u239d', 0},
 			new int[]{WCharacter.ROUND_BRACKET_RIGHT, 
-				(int)'\u239e', (int)'\u239f', (int)'\u23a0', 0},
+				'\u239e', '\u239f', '\u23a0', 0},
 			new int[]{WCharacter.SQUARE_BRACKET_LEFT, 
-				(int)'\u23a1', (int)'\u23a2', (int)'\u23a3', 0},
+				'\u23a1', '\u23a2', '\u23a3', 0},
 			new int[]{WCharacter.SQUARE_BRACKET_RIGHT, 
-				(int)'\u23a4', (int)'\u23a5', (int)'\u23a6', 0},
+				'\u23a4', '\u23a5', '\u23a6', 0},
 			new int[]{WCharacter.CURLY_BRACKET_LEFT,
-				(int)'\u23a7', (int)'\u23aa', (int)'\u23a9', (int)'\u23a8'},
+				'\u23a7', '\u23aa', '\u23a9', '\u23a8'},
 			new int[]{WCharacter.CURLY_BRACKET_RIGHT,
-				(int)'\u23ab', (int)'\u23ae', (int)'\u23ad', (int)'\u23ac'},
+				'\u23ab', '\u23ae', '\u23ad', '\u23ac'},
 			new int[]{WCharacter.VERTICAL_BAR, 0, 124, 0, 0}
 		};
 		
 		private static int[][] horizontals =
 		{
 			new int[]{WCharacter.CURLY_BRACKET_TOP, 
-				(int)'\uf302', (int)'\u23af', (int)'\uf303', (int)'\uf305'},
+				'\uf302', '\u23af', '\uf303', '\uf305'},
 			new int[]{WCharacter.CURLY_BRACKET_BOTTOM, 
-				(int)'\uf300', (int)'\u23af', (int)'\uf301', (int)'\uf304'},
+				'\uf300', '\u23af', '\uf301', '\uf304'},
 			new int[]{WCharacter.LEFTWARDS_ARROW, 
-				(int)'\uf201', (int)'\u23af', 0, 0},
+				'\uf201', '\u23af', 0, 0},
 			new int[]{WCharacter.RIGHTWARDS_ARROW, 
-				0, (int)'\u23af', (int)'\uf200', 0},
+				0, '\u23af', '\uf200', 0},
 			new int[]{WCharacter.LEFTRIGHT_ARROW, 
-				(int)'\uf201', (int)'\u23af', (int)'\uf200', 0}
+				'\uf201', '\u23af', '\uf200', 0}
 		};
 		/// <summary>
 		/// Compute the height of the id <code>c</code> with the default styles given in gc.
