@@ -85,7 +85,7 @@ namespace com.belrabex.util.test {
 					res = false;
 				}
 				com.belrabex.std.Date t = com.belrabex.std.Date.now();
-				System.Console.WriteLine("Time: " + (System.Object) (t.getTime() - startTest.getTime()) + " ms");
+				System.Console.WriteLine("Time: " + (t.getTime() - startTest.getTime()) + " ms");
 				fileXml.append("<test-result id=\"" + (name) + "\">");
 				System.String str;
 				// A test fails if it threw or recorded any assertion error, even when it returned
@@ -96,8 +96,8 @@ namespace com.belrabex.util.test {
 				} else {
 					str = "ok";
 				}
-				fileXml.append("<ntests>" + (System.Object) assertions.n + "</ntests>");
-				fileXml.append("<nerrors>" + (System.Object) assertions.errors + "</nerrors>");
+				fileXml.append("<ntests>" + assertions.n + "</ntests>");
+				fileXml.append("<nerrors>" + assertions.errors + "</nerrors>");
 				fileXml.append("<status>" + (str) + "</status>");
 				file.append("<b>" + (name) + "</b> ");
 				if(str.Equals("ok")) {
@@ -105,7 +105,7 @@ namespace com.belrabex.util.test {
 				} else {
 					file.append("<font color='red'>failed</font>");
 				}
-				file.append(" " + (System.Object) assertions.errors + "/" + (System.Object) assertions.n + " ");
+				file.append(" " + assertions.errors + "/" + assertions.n + " ");
 				file.append("<br>");
 				for(int i = 0; i < assertions.v.Length; i++) {
 					System.String s = assertions.v[i];

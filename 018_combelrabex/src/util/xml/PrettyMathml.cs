@@ -86,7 +86,7 @@ namespace com.belrabex.util.xml {
 			if(current - last > 60) newLine(sb);
 			int j = str.Length;
 			for(int i = 0; i < j; i++) {
-				int ch = (int) str[i];
+				int ch = str[i];
 				// Only '<' is escaped, which is enough to stop the browser from reading the markup
 				// as tags.
 				if(ch == 60) sb.add("&lt;"); else sb.addChar(ch);
