@@ -237,9 +237,7 @@ namespace com.belrabex.editor
 				defaultValue = "#000000"; // black
 			}
 
-			ColorChooser cc = new ColorChooser(toolbar, action, description, defaultValue);
-			
-			return cc;
+			return new ColorChooser(toolbar, action, description, defaultValue);
 		}
 		
 		private static Hash<object> createLink(Hash<object> linkDefinition, ImageFactory imageFactory, Hash<string> translation)
@@ -328,9 +326,7 @@ namespace com.belrabex.editor
 				}
 			}
 
-			Select s = new Select(toolbar, action, description, options, selected);
-			
-			return s;
+			return new Select(toolbar, action, description, options, selected);
 		}
 		
 		public static ToolbarModel createToolbar(Hash<object> toolbarDefinition, Hash<Action> actionList, ImageFactory imageFactory, Hash<string> parameters)

@@ -27,8 +27,7 @@ namespace com.belrabex.editor.examples.actions {
 			head += "<!--[if IE]>\n<link rel=\"stylesheet\" type=\"text/css\" href=\"../../style-ie.css\" />\n<![endif]-->";
 			head += this.getCustomHead();
 			head += "</head>";
-			string pre = doc + "<html>" + head + "<body><div class=\"main-examples\">";
-			return pre;
+			return doc + "<html>" + head + "<body><div class=\"main-examples\">";
 		}
 
 		public virtual string getCustomHead() {
@@ -36,8 +35,7 @@ namespace com.belrabex.editor.examples.actions {
 		}
 
 		public string getPost() {
-			string post = "</div><script src=\"../../resources/google_analytics.js\" type=\"text/javaScript\"></script></body></html>";
-			return post;
+			return "</div><script src=\"../../resources/google_analytics.js\" type=\"text/javaScript\"></script></body></html>";
 		}
 
 		/// <summary>
