@@ -32,7 +32,7 @@ Public Module RegisterAddIn
     Private Const DRALEZA_WEB_CONNECT As String = "_DraleZaWebAddin.Connect"
 
     Private Declare Function GetBinaryType Lib "kernel32" _
-   Alias "GetBinaryTypeA" (ByVal lpApplicationName As String, ByRef hWnd As IntPtr) As Long
+   Alias "GetBinaryTypeA" (ByVal lpApplicationName As String, ByRef lpBinaryType As IntPtr) As Long
 
     ''' <summary>
     ''' Writes the ProgID and CLSID entries for the connect class and the task pane under mainKey.
