@@ -310,12 +310,11 @@ partial class HIDReceiver
             }
 
             mRay = new PacketData();
-            var pd = mRay;
-            pd.Buffer = new byte[2048];
-            pd.Length = 0;
-            pd.FinalLength = 0;
-            pd.PacketCount = -1;
-            oLargePackets.Add(xVal, pd);
+            mRay.Buffer = new byte[2048];
+            mRay.Length = 0;
+            mRay.FinalLength = 0;
+            mRay.PacketCount = -1;
+            oLargePackets.Add(xVal, mRay);
         }
         else
         {
@@ -356,8 +355,7 @@ partial class HIDReceiver
 
             mRay.FinalLength = ((cBuffer[0] * 16 + cBuffer[1]) * 16 + cBuffer[2]) * 16 + cBuffer[3];
             mRay.Code = System.Text.Encoding.ASCII.GetString(cBuffer, 4, 6);
-            var pd = mRay;
-            pd.Buffer = new byte[pd.FinalLength + 16];
+            mRay.Buffer = new byte[mRay.FinalLength + 16];
         }
         else if (iBytes == 65535)
         {
@@ -495,8 +493,7 @@ partial class HIDReceiver
                     }
                     while (k < 16);
 
-                    var hmm = mRay;
-                    hmm.Length = hmm.Length + 16;
+                    mRay.Length = mRay.Length + 16;
                 }
                 else if (j < iBytes)
                 {
@@ -541,13 +538,12 @@ partial class HIDReceiver
             if (!oLargePackets.ContainsKey(xVal))
             {
                 mRay = new PacketData();
-                var pd = mRay;
-                pd.Buffer = new byte[2048];
-                pd.Length = 0;
-                pd.FinalLength = 0;
-                pd.Location = 0;
-                pd.PacketCount = -1;
-                oLargePackets.Add(xVal, pd);
+                mRay.Buffer = new byte[2048];
+                mRay.Length = 0;
+                mRay.FinalLength = 0;
+                mRay.Location = 0;
+                mRay.PacketCount = -1;
+                oLargePackets.Add(xVal, mRay);
             }
             else
             {
@@ -569,8 +565,7 @@ partial class HIDReceiver
                 if (!Int32.TryParse(System.Text.Encoding.ASCII.GetString(cBuffer, 8, 4), out mRay.FinalLength))
                     mRay.FinalLength = 0;
                 mRay.Location = cBuffer[12];
-                var pd = mRay;
-                pd.Buffer = new byte[pd.FinalLength + 16];
+                mRay.Buffer = new byte[mRay.FinalLength + 16];
             }
             else
             {
@@ -630,8 +625,7 @@ partial class HIDReceiver
                                 }
                                 while (k < 16);
 
-                                var hmm = mRay;
-                                hmm.Length = hmm.Length + 16;
+                                mRay.Length = mRay.Length + 16;
                             }
                             else if (j < iBytes)
                             {
@@ -809,12 +803,11 @@ partial class HIDReceiver
         if (!oLargePackets.ContainsKey(xVal))
         {
             mRay = new PacketData();
-            var pd = mRay;
-            pd.Buffer = new byte[2048];
-            pd.Length = 0;
-            pd.FinalLength = 0;
+            mRay.Buffer = new byte[2048];
+            mRay.Length = 0;
+            mRay.FinalLength = 0;
 
-            oLargePackets.Add(xVal, pd);
+            oLargePackets.Add(xVal, mRay);
         }
         else
         {
@@ -835,8 +828,7 @@ partial class HIDReceiver
             mRay.PacketCount = 0;
             if (!Int32.TryParse(System.Text.Encoding.ASCII.GetString(cBuffer, 8, 4), out mRay.FinalLength))
                 mRay.FinalLength = 0;
-            var pd = mRay;
-            pd.Buffer = new byte[pd.FinalLength + 16];
+            mRay.Buffer = new byte[mRay.FinalLength + 16];
         }
         else
         {
@@ -942,8 +934,7 @@ partial class HIDReceiver
                             }
                         }
 
-                        var pd = mRay;
-                        pd.Length = pd.Length + 16;
+                        mRay.Length = mRay.Length + 16;
                     }
                     else
                     {
@@ -974,11 +965,10 @@ partial class HIDReceiver
         if (!oLargePackets.ContainsKey(xVal))
         {
             mRay = new PacketData();
-            var pd = mRay;
-            pd.Buffer = new byte[2048];
-            pd.Length = 0;
-            pd.FinalLength = 0;
-            oLargePackets.Add(xVal, pd);
+            mRay.Buffer = new byte[2048];
+            mRay.Length = 0;
+            mRay.FinalLength = 0;
+            oLargePackets.Add(xVal, mRay);
         }
         else
         {
@@ -1001,8 +991,7 @@ partial class HIDReceiver
                 mRay.FinalLength = 0;
 
             mRay.Code = System.Text.Encoding.ASCII.GetString(cBuffer, 12, 8);
-            var pd = mRay;
-            pd.Buffer = new byte[pd.FinalLength + 16];
+            mRay.Buffer = new byte[mRay.FinalLength + 16];
         }
         else
         {
@@ -1063,8 +1052,7 @@ partial class HIDReceiver
                                 }
                                 while (i < 16);
 
-                                var hmm = mRay;
-                                hmm.Length = hmm.Length + 16;
+                                mRay.Length = mRay.Length + 16;
                             }
                             else
                             {
@@ -1102,11 +1090,10 @@ partial class HIDReceiver
         if (!oLargePackets.ContainsKey(xVal))
         {
             mRay = new PacketData();
-            var pd = mRay;
-            pd.Buffer = new byte[2048];
-            pd.Length = 0;
-            pd.FinalLength = 0;
-            oLargePackets.Add(xVal, pd);
+            mRay.Buffer = new byte[2048];
+            mRay.Length = 0;
+            mRay.FinalLength = 0;
+            oLargePackets.Add(xVal, mRay);
         }
         else
         {
@@ -1128,8 +1115,7 @@ partial class HIDReceiver
             if (!Int32.TryParse(System.Text.Encoding.ASCII.GetString(cBuffer, 8, 4), out mRay.FinalLength))
                 mRay.FinalLength = 0;
             mRay.Code = System.Text.Encoding.ASCII.GetString(cBuffer, 12, 8);
-            var pd = mRay;
-            pd.Buffer = new byte[pd.FinalLength + 16];
+            mRay.Buffer = new byte[mRay.FinalLength + 16];
         }
         else
         {
@@ -1226,8 +1212,7 @@ partial class HIDReceiver
                             }
                             while (i < 16);
 
-                            var hmm = mRay;
-                            hmm.Length = hmm.Length + 16;
+                            mRay.Length = mRay.Length + 16;
                         }
                         else if (iVal < iBytes)
                         {
