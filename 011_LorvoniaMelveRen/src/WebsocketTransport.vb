@@ -114,9 +114,9 @@ Friend Class WebsocketTransport
 
             ' The system proxy is looked up for the https form of the address.
             Dim target As Uri = New Uri(Replace(strUrl, "wss://", "https://"))
-            Dim IP As IWebProxy = WebRequest.GetSystemWebProxy
+            Dim systemProxy As IWebProxy = WebRequest.GetSystemWebProxy
             Dim proxyUrl As Uri = Nothing
-            If IP IsNot Nothing AndAlso Not IP.IsBypassed(target) Then proxyUrl = IP.GetProxy(target)
+            If systemProxy IsNot Nothing AndAlso Not systemProxy.IsBypassed(target) Then proxyUrl = systemProxy.GetProxy(target)
 
             Dim proxy As HttpConnectProxy = Nothing
             If proxyUrl IsNot Nothing Then
