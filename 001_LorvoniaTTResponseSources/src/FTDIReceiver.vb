@@ -206,10 +206,10 @@ Friend Class FTDIReceiver
 #Region "Constructors"
     Friend Sub New(ByVal Index As Integer, ByVal oRIDevice As RIDevices)
         Parent = oRIDevice
-        Dim Description As String = Space(64)
-        Dim SerialNumber As String = Space(64)
-        Dim ID As String = Space(64)
-        Dim Location As String = Space(64)
+        Dim Manufacturer As String = Space(64)
+        Dim ManufacturerID As String = Space(64)
+        Dim DeviceDescription As String = Space(64)
+        Dim DeviceSerialNumber As String = Space(64)
         Dim FTData As FTDIAccess.FT_PROGRAM_DATA
         FTData.Signature1 = 0
         FTData.Signature2 = &HFFFFFFFF
@@ -238,7 +238,7 @@ Friend Class FTDIReceiver
         End If
         Thread.Sleep(100)
         Try
-            FTDIAccess.FT_Status = FTDIAccess.FT_EE_ReadEx(Handle, FTData, Description, SerialNumber, ID, Location)
+            FTDIAccess.FT_Status = FTDIAccess.FT_EE_ReadEx(Handle, FTData, Manufacturer, ManufacturerID, DeviceDescription, DeviceSerialNumber)
         Catch ex As Exception
         End Try
         FTDIAccess.FT_Status = FTDIAccess.FT_Close(Handle)
@@ -248,8 +248,8 @@ Friend Class FTDIReceiver
         End If
         _Index = Index
         _Handle = Handle
-        _Description = ID
-        _USBSerialNumber = Location
+        _Description = DeviceDescription
+        _USBSerialNumber = DeviceSerialNumber
         _RcvEvent = FTDIAccess.CreateEvent(0, 0, 0, "")
         _StopEvent = FTDIAccess.CreateEvent(0, 0, 0, "")
         _ExitEvent = FTDIAccess.CreateEvent(0, 0, 0, "")
