@@ -22,12 +22,12 @@ Public Class frmProxySettings
             Me.txtAddress.Text = Common.m_oSettings.ProxyInfo.Address
             Me.txtPort.Text = Common.m_oSettings.ProxyInfo.Port
             If Common.m_oSettings.ProxyInfo.Auth <> "" Then
-                Dim scred As String = Me.MasterCrypto.Decrypt(Common.m_oSettings.ProxyInfo.Auth)
+                Dim sCredentials As String = Me.MasterCrypto.Decrypt(Common.m_oSettings.ProxyInfo.Auth)
                 Me.chkAuth.Checked = True
-                Dim crederesults() As String = Split(scred, "||")
-                Me.txtuser.Text = crederesults(0)
-                Me.txtpass.Text = crederesults(1)
-                Me.txtdomain.Text = crederesults(2)
+                Dim sCredentialParts() As String = Split(sCredentials, "||")
+                Me.txtuser.Text = sCredentialParts(0)
+                Me.txtpass.Text = sCredentialParts(1)
+                Me.txtdomain.Text = sCredentialParts(2)
             End If
         End If
     End Sub
@@ -114,8 +114,8 @@ Public Class frmProxySettings
                         Me.txtPort.Text = "80"
                     End If
                 End If
-                Dim meAddress As New Uri(sConnection & ":" & Me.txtPort.Text)
-                oProxy.Address = meAddress
+                Dim proxyAddress As New Uri(sConnection & ":" & Me.txtPort.Text)
+                oProxy.Address = proxyAddress
                 oProxy.Credentials = Nothing
 
                 oProxy.BypassProxyOnLocal = True
