@@ -64,11 +64,11 @@ Public Class frmSessionOptions
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub frmSessionOptions_Load(sender As Object, e As System.EventArgs) Handles Me.Load
-        Dim rr As ResponseWareResult
+        Dim rwResult As ResponseWareResult
         'get session options from tt server
-        rr = _responseWareServer.GetSessionOptions()
+        rwResult = _responseWareServer.GetSessionOptions()
         ' SessionOptions is read only after a successful fetch.
-        If rr.Success Then
+        If rwResult.Success Then
             'set forms with server options
             SetOptions(_responseWareServer.SessionOptions)
             ' Licensed sessions also show the require-login option; the first name, last name and
@@ -79,7 +79,7 @@ Public Class frmSessionOptions
                 ShowNonConcurrent()
             End If
         Else
-            Select Case rr.Failure
+            Select Case rwResult.Failure
                 ' A timeout closes with Abort and every other failure closes with Cancel, so the
                 ' caller can tell a timeout from other errors.
                 Case (ErrorCodes.TIME_OUT)
@@ -111,9 +111,9 @@ Public Class frmSessionOptions
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
 
         'send changes to server
-        Dim rr As ResponseWareResult
-        rr = _responseWareServer.UpdateSessionOptions(BuildOptions())
-        If rr.Success Then
+        Dim rwResult As ResponseWareResult
+        rwResult = _responseWareServer.UpdateSessionOptions(BuildOptions())
+        If rwResult.Success Then
             ' The local text-only choice is stored only after the server accepts the update, so a
             ' failed save leaves it unchanged.
             Repository.Repository.Settings.ResponseWareTextOnly = rdoTextOnly.Checked
@@ -121,7 +121,7 @@ Public Class frmSessionOptions
             Me.Close()
 
         Else
-            Select Case rr.Failure
+            Select Case rwResult.Failure
                 ' A missing JSON reply or an unknown error keeps the form open, so the user can
                 ' retry the save without losing their edits.
                 Case ErrorCodes.INVALID_RESPONSE
@@ -164,14 +164,14 @@ Public Class frmSessionOptions
     Private Sub btnRestoreDefaults_Click(sender As Object, e As EventArgs) Handles btnRestoreDefaults.Click
 
         'send changes to server
-        Dim rr As ResponseWareResult
-        rr = _responseWareServer.DefaultSessionOptions()
+        Dim rwResult As ResponseWareResult
+        rwResult = _responseWareServer.DefaultSessionOptions()
         ' A Nothing result ends the click without any message, and the form keeps its current
         ' values.
-        If rr Is Nothing Then
+        If rwResult Is Nothing Then
             Exit Sub
         Else
-            If rr.Success Then
+            If rwResult.Success Then
                 ' This must be set before SetOptions below, because SetOptions reads it first and
                 ' would otherwise show the server's question display choice.
                 Repository.Repository.Settings.ResponseWareTextOnly = True 'default for text only
@@ -181,7 +181,7 @@ Public Class frmSessionOptions
                 Me.Refresh()
 
             Else
-                Select Case rr.Failure
+                Select Case rwResult.Failure
                     Case ErrorCodes.INVALID_RESPONSE
                         CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.ServerErrorMessage, MsgBoxStyle.OkOnly, My.Resources.Localization.ServerErrorTitle, Me, "OK")
                     ' A timeout while restoring defaults closes the dialog with Abort, the same as
