@@ -248,27 +248,27 @@ Partial Public Class frmMain
 
     Private Sub HideCollapsedControls()
         ' Hold all children.
-        Dim tempControl As Control
+        Dim oControl As Control
 
-        For Each tempControl In ControlModule.m_ofrmMain.Controls
+        For Each oControl In ControlModule.m_ofrmMain.Controls
             ' Controls are matched by name string, so renaming any of these five lets it be hidden
             ' in the collapsed bar.
-            If tempControl.Name <> "gbExpand" AndAlso tempControl.Name <> "btnFormIcon" AndAlso tempControl.Name <> "lblSeparatorTop" AndAlso tempControl.Name <> "btnClose" AndAlso tempControl.Name <> "btnMinimize" Then
-                tempControl.Visible = False
+            If oControl.Name <> "gbExpand" AndAlso oControl.Name <> "btnFormIcon" AndAlso oControl.Name <> "lblSeparatorTop" AndAlso oControl.Name <> "btnClose" AndAlso oControl.Name <> "btnMinimize" Then
+                oControl.Visible = False
             End If
         Next
     End Sub
 
     Private Sub ShowExpandedControls()
         ' Show all parent losing item children.
-        Dim tempControl As Control
+        Dim oControl As Control
 
-        For Each tempControl In ControlModule.m_ofrmMain.Controls
+        For Each oControl In ControlModule.m_ofrmMain.Controls
             ' pnlQuestionInfo is skipped because its visibility is set elsewhere.
-            If tempControl.Name = "pnlQuestionInfo" Then
+            If oControl.Name = "pnlQuestionInfo" Then
                 ' Don't show the question logo!  Question Info will handle this.
             Else
-                tempControl.Visible = True
+                oControl.Visible = True
             End If
         Next
     End Sub
