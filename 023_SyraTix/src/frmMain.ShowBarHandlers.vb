@@ -718,22 +718,22 @@ Partial Public Class frmMain
         'set width so as not to overlap minimize button
         trect.Width = CInt(trect.Width - (trect.Width - btnMinimize.Left) * (length / btnMinimize.Left))
         'center text on its new size
-        Dim str As New StringFormat
-        str.Alignment = StringAlignment.Center
-        str.LineAlignment = StringAlignment.Center
+        Dim oTitleFormat As New StringFormat
+        oTitleFormat.Alignment = StringAlignment.Center
+        oTitleFormat.LineAlignment = StringAlignment.Center
         ' trect was narrowed by (Width - btnMinimize.Left) * length / btnMinimize.Left. With width
         ' 300, the button at 250 and a title 100 wide, that is 300 - 50 * 0.4 = 280, so the
         ' centred title shifts left of the button.
         Dim oTextBrush As New SolidBrush(Color.FromArgb(190, 190, 190))
-        e.Graphics.DrawString(FormTitle, oBoldFont, oTextBrush, trect, str)
+        e.Graphics.DrawString(FormTitle, oBoldFont, oTextBrush, trect, oTitleFormat)
         oTextBrush.Dispose()
         oBoldFont.Dispose()
-        str.Dispose()
+        oTitleFormat.Dispose()
 
         'form background
-        Dim lgb As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(New Point(brect.X, brect.Y), New Point(brect.X, brect.Y + brect.Height), Color.FromArgb(215, 217, 215), Color.FromArgb(180, 180, 180))
-        e.Graphics.FillRectangle(lgb, brect)
-        lgb.Dispose()
+        Dim oFormBrush As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(New Point(brect.X, brect.Y), New Point(brect.X, brect.Y + brect.Height), Color.FromArgb(215, 217, 215), Color.FromArgb(180, 180, 180))
+        e.Graphics.FillRectangle(oFormBrush, brect)
+        oFormBrush.Dispose()
 
         'form border
         Dim oBorderPen As New Pen(Color.FromArgb(136, 136, 136))
