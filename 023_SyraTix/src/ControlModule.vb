@@ -388,7 +388,7 @@ Module ControlModule
 
         Dim sData As Byte()
         Dim m As MemoryStream
-        Dim zip1 As ZipFile = Nothing
+        Dim oZip As ZipFile = Nothing
         Dim bAdded As Boolean = False
         ' Nothing is saved until a session exists and SetBackupFile has chosen a name. Any
         ' exception in the steps below is caught and ignored, so the caller gets no signal
@@ -414,21 +414,21 @@ Module ControlModule
             File.WriteAllBytes(m_oSession.WorkingDirectory & "TTSession.dat", Encoding.ASCII.GetBytes(m_oSession.RepositoryID.ToString))
 
             'Zip the directory into the repository backup directory
-            zip1 = New ZipFile()
-            zip1.ZipErrorAction = ZipErrorAction.Skip
-            zip1.AddDirectory(m_oSession.WorkingDirectory)
+            oZip = New ZipFile()
+            oZip.ZipErrorAction = ZipErrorAction.Skip
+            oZip.AddDirectory(m_oSession.WorkingDirectory)
             ' The loop walks backwards so that removing an entry does not shift the indices
             ' still to be visited. Zip entry names use forward slashes, which is why the
             ' prefix is "Screenshots/".
-            For I1 As Integer = zip1.Entries.Count - 1 To 0 Step -1
-                If zip1.Item(I1).FileName.StartsWith("Screenshots/") Then zip1.RemoveEntry(zip1.Item(I1))
+            For i As Integer = oZip.Entries.Count - 1 To 0 Step -1
+                If oZip.Item(i).FileName.StartsWith("Screenshots/") Then oZip.RemoveEntry(oZip.Item(i))
             Next
             ' The name comes from SetBackupFile, so later saves overwrite the same backup
             ' archive rather than creating new ones.
-            zip1.Save(Repository.Repository.RepositoryBackupDirectory & m_BackupFile)
-            zip1.Dispose()
+            oZip.Save(Repository.Repository.RepositoryBackupDirectory & m_BackupFile)
+            oZip.Dispose()
         Catch ex As Exception
-            If zip1 IsNot Nothing Then zip1.Dispose()
+            If oZip IsNot Nothing Then oZip.Dispose()
         End Try
 
     End Sub
