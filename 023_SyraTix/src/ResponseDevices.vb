@@ -519,40 +519,40 @@ Module ResponseDevices
     ''' </summary>
     Public ReadOnly Property LoginInfo() As String
         Get
-            Dim sTemp As String
+            Dim sInfo As String
             Dim oReceiver As TPReceiverInfo
 
             If m_oResponseSource.UseSimulated Then
                 Return My.Resources.Localization.Simulated
             Else
-                sTemp = m_oResponseSource.SessionID
-                If sTemp <> "" Then
-                    sTemp = My.Resources.Localization.SessionID & " = " & sTemp
+                sInfo = m_oResponseSource.SessionID
+                If sInfo <> "" Then
+                    sInfo = My.Resources.Localization.SessionID & " = " & sInfo
                 End If
 
                 If m_oResponseSource.ChannelManager.RFReceivers.Count = 1 Then
-                    If sTemp <> "" Then
-                        sTemp = sTemp & vbNewLine
+                    If sInfo <> "" Then
+                        sInfo = sInfo & vbNewLine
                     End If
-                    sTemp = sTemp & My.Resources.Localization.Channel & " " & m_oResponseSource.ChannelManager.RFReceivers.Item(0).Channel
+                    sInfo = sInfo & My.Resources.Localization.Channel & " " & m_oResponseSource.ChannelManager.RFReceivers.Item(0).Channel
                 ElseIf m_oResponseSource.ChannelManager.RFReceivers.Count > 0 Then
-                    If sTemp <> "" Then
-                        sTemp = sTemp & vbNewLine
+                    If sInfo <> "" Then
+                        sInfo = sInfo & vbNewLine
                     End If
-                    sTemp = sTemp & My.Resources.Localization.Channels
+                    sInfo = sInfo & My.Resources.Localization.Channels
                     For Each oReceiver In m_oResponseSource.ChannelManager.RFReceivers
-                        sTemp = sTemp & " " & oReceiver.Channel
+                        sInfo = sInfo & " " & oReceiver.Channel
                     Next
                 End If
 
-                If sTemp = "" Then
+                If sInfo = "" Then
                     If m_oResponseSource.ChannelManager.IRReceivers.Count > 0 Then
                         Return My.Resources.Localization.IROnly
                     Else
                         Return My.Resources.Localization.NoResponseSource
                     End If
                 End If
-                Return sTemp
+                Return sInfo
             End If
         End Get
     End Property
@@ -1026,14 +1026,14 @@ Module ResponseDevices
     ''' </summary>
     Private Sub MarkCorrectAnswer()
         Dim iIndex As Integer
-        Dim Testmulti As MultiChoiceQuestion = Nothing
+        Dim oMultiChoiceQ As MultiChoiceQuestion = Nothing
 
         If Not IsPolling Then
             If ControlModule.oResultsForm IsNot Nothing AndAlso ControlModule.oResultsForm.Visible Then
                 If Not ControlModule.m_oSession.CurrentQuestion Is Nothing AndAlso (ControlModule.m_oSession.CurrentQuestion.TPQuestionType = eQuestionType.MultipleChoice Or ControlModule.m_oSession.CurrentQuestion.TPQuestionType = eQuestionType.MultipleResponse) Then
-                    Testmulti = CType(ControlModule.m_oSession.CurrentQuestion, MultiChoiceQuestion)
+                    oMultiChoiceQ = CType(ControlModule.m_oSession.CurrentQuestion, MultiChoiceQuestion)
 
-                    If Testmulti.Team Or Testmulti.GroupAssignment Then
+                    If oMultiChoiceQ.Team Or oMultiChoiceQ.GroupAssignment Then
                         Exit Sub
                     End If
                     If _isCurrentQuestionReadOnly = True Then
