@@ -389,12 +389,12 @@ Partial Public Class frmResults
 			End If
 
 			nBarMaxLength = 0
-			Dim sTestLabel2 As String
+			Dim sValueLabel As String
 			For nCounter3 = 0 To m - 1										' ** TO BUILD SAFETY BLANKETS OUT OF ENCOMPASSING BOUNDARIES
-				sTestLabel2 = lPercentTrends(nCounter3)
+				sValueLabel = lPercentTrends(nCounter3)
 
-				If sTestLabel2.Length > nBarMaxLength Then
-					nBarMaxLength = sTestLabel2.Length
+				If sValueLabel.Length > nBarMaxLength Then
+					nBarMaxLength = sValueLabel.Length
 				End If
 			Next
 
@@ -402,39 +402,39 @@ Partial Public Class frmResults
 			' at six, so the width does not depend on which digits appear.
 			Select Case nBarMaxLength
 				Case 1
-					sTestLabel2 = "0"
+					sValueLabel = "0"
 				Case 2
-					sTestLabel2 = "00"
+					sValueLabel = "00"
 				Case 3
-					sTestLabel2 = "000"
+					sValueLabel = "000"
 				Case 4
-					sTestLabel2 = "0000"
+					sValueLabel = "0000"
 				Case 5
-					sTestLabel2 = "00000"
+					sValueLabel = "00000"
 				Case Else
-					sTestLabel2 = "000000"
+					sValueLabel = "000000"
 			End Select
 
 			' Edit mode draws one symbol instead of a value, so the width of one digit is
 			' measured.
 			If m_bEditMode Then
-				sTestLabel2 = "0"
+				sValueLabel = "0"
 			End If
 
 			' Formats outside these four cases leave nSizeOfLabel at the size of the last axis
 			' label measured above.
 			Select Case m_Settings.AWChartValueFormat
 				Case TTChart.ITTChartSettings.DataValueFormat.NoDecimal
-					nSizeOfLabel = e.Graphics.MeasureString(sTestLabel2, nFont)
+					nSizeOfLabel = e.Graphics.MeasureString(sValueLabel, nFont)
 
 				Case TTChart.ITTChartSettings.DataValueFormat.[Integer]
-					nSizeOfLabel = e.Graphics.MeasureString(sTestLabel2, nFont)
+					nSizeOfLabel = e.Graphics.MeasureString(sValueLabel, nFont)
 
 				Case TTChart.ITTChartSettings.DataValueFormat.[Double]
-					nSizeOfLabel = e.Graphics.MeasureString(sTestLabel2, nFont)
+					nSizeOfLabel = e.Graphics.MeasureString(sValueLabel, nFont)
 
 				Case TTChart.ITTChartSettings.DataValueFormat.TwoDecimals
-					nSizeOfLabel = e.Graphics.MeasureString(sTestLabel2, nFont)
+					nSizeOfLabel = e.Graphics.MeasureString(sValueLabel, nFont)
 			End Select
 
 			nMaxTextWidth = nSizeOfLabel.Width

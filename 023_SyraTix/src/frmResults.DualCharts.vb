@@ -275,12 +275,12 @@ Partial Public Class frmResults
         End If
 
         Dim iMaxLabelLength As Integer = 0
-        Dim s As String
+        Dim sValueLabel As String
 
         For i = 0 To sDataLabels.Length - 1
-            s = sDataLabels(i)
-            If s.Length > iMaxLabelLength Then
-                iMaxLabelLength = s.Length
+            sValueLabel = sDataLabels(i)
+            If sValueLabel.Length > iMaxLabelLength Then
+                iMaxLabelLength = sValueLabel.Length
             End If
         Next
 
@@ -288,38 +288,38 @@ Partial Public Class frmResults
         ' label, capped at six. An empty first series has length 0 and falls to six zeros.
         Select Case iMaxLabelLength
             Case 1
-                s = "0"
+                sValueLabel = "0"
             Case 2
-                s = "00"
+                sValueLabel = "00"
             Case 3
-                s = "000"
+                sValueLabel = "000"
             Case 4
-                s = "0000"
+                sValueLabel = "0000"
             Case 5
-                s = "00000"
+                sValueLabel = "00000"
             Case Else
-                s = "000000"
+                sValueLabel = "000000"
         End Select
 
         ' Edit mode sizes the value label for a single digit whatever the data.
         If m_bEditMode Then
-            s = "0"
+            sValueLabel = "0"
         End If
 
 
         Select Case m_Settings.AWChartValueFormat
 
             Case TTChart.ITTChartSettings.DataValueFormat.COUNT
-                oLabelSize = e.Graphics.MeasureString(s, oLabelFont)
+                oLabelSize = e.Graphics.MeasureString(sValueLabel, oLabelFont)
 
             Case TTChart.ITTChartSettings.DataValueFormat.NONE
-                oLabelSize = e.Graphics.MeasureString(s, oLabelFont)
+                oLabelSize = e.Graphics.MeasureString(sValueLabel, oLabelFont)
 
             Case TTChart.ITTChartSettings.DataValueFormat.PERCENT
-                oLabelSize = e.Graphics.MeasureString(s, oLabelFont)
+                oLabelSize = e.Graphics.MeasureString(sValueLabel, oLabelFont)
 
             Case TTChart.ITTChartSettings.DataValueFormat.SCORE
-                oLabelSize = e.Graphics.MeasureString(s, oLabelFont)
+                oLabelSize = e.Graphics.MeasureString(sValueLabel, oLabelFont)
         End Select
 
 
@@ -384,18 +384,18 @@ Partial Public Class frmResults
                 dHeight_Multiplier = iHeight / dMaxCombined
                 dHeight_Multiplier2 = iHeight / dMaxCombined
             Else
-                Dim d1 As Double
-                Dim d2 As Double
+                Dim dScaledMax As Double
+                Dim dScaledMax2 As Double
 
-                d1 = dMaxDataValue / m_oDivisor
-                d2 = dMaxDataValue2 / m_oDivisor2
+                dScaledMax = dMaxDataValue / m_oDivisor
+                dScaledMax2 = dMaxDataValue2 / m_oDivisor2
 
-                If d1 > d2 OrElse dMaxDataValue2 = 0 Then
+                If dScaledMax > dScaledMax2 OrElse dMaxDataValue2 = 0 Then
                     dHeight_Multiplier = iHeight / dMaxDataValue
-                    If dMaxDataValue2 > 0 Then dHeight_Multiplier2 = (iHeight * (d2 / d1)) / dMaxDataValue2
+                    If dMaxDataValue2 > 0 Then dHeight_Multiplier2 = (iHeight * (dScaledMax2 / dScaledMax)) / dMaxDataValue2
                 Else
                     dHeight_Multiplier2 = iHeight / dMaxDataValue2
-                    If dMaxDataValue > 0 Then dHeight_Multiplier = (iHeight * (d1 / d2)) / dMaxDataValue
+                    If dMaxDataValue > 0 Then dHeight_Multiplier = (iHeight * (dScaledMax / dScaledMax2)) / dMaxDataValue
                 End If
 
             End If
