@@ -65,10 +65,10 @@ Partial Public Class frmResults
         'empty the table
         ClearLeaderBoardTable()
 
-        For Each t As TTResult In res.Results
+        For Each oTeamResult As TTResult In res.Results
 
             ' Scores always show two decimals. For example, 3.5 shows as "3.50".
-            PopulateLeaderBoardItem(i, t.Count.ToString("0.00"), t.Name)
+            PopulateLeaderBoardItem(i, oTeamResult.Count.ToString("0.00"), oTeamResult.Name)
             i += 1
 
         Next
