@@ -257,10 +257,10 @@ Partial Public Class frmLMS
 #End Region
 
 #Region "Properties"
-		Private ok As Integer
+		Private _result As Integer
 		Public ReadOnly Property Result As Integer
 			Get
-				Return ok
+				Return _result
 			End Get
 		End Property
 		Public ReadOnly Property InstituteError As Exception
@@ -280,7 +280,7 @@ Partial Public Class frmLMS
 			Try
 				errorMessage = Nothing
 				InstList = form.objILMSService.getInstitutions(lms)
-				ok = InstList.Count
+				_result = InstList.Count
 			Catch ex As LMSException
 				errorMessage = ex.Message
 				Me.ex = ex
@@ -329,10 +329,10 @@ Partial Public Class frmLMS
 #End Region
 
 #Region "Properties"
-		Private ok As Integer
+		Private _result As Integer
 		Public ReadOnly Property Result As Integer
 			Get
-				Return ok
+				Return _result
 			End Get
 		End Property
 		Public ReadOnly Property ImportParticipantError As Exception
@@ -350,7 +350,7 @@ Partial Public Class frmLMS
 			Try
 				errorMessage = Nothing
 				form.objPartList = form.objILMSService.getParticipantList(form.oDescriptor, form.selected_institute.ToString, form.chkcourseid.ToString, form.chkcoursename.ToString)
-				ok = InstList.Count
+				_result = InstList.Count
 			Catch ex As LMSException
 				Me.ex = ex
 			End Try
@@ -388,10 +388,10 @@ Partial Public Class frmLMS
 #End Region
 
 #Region "Properties"
-		Private ok As Boolean
+		Private _result As Boolean
 		Public ReadOnly Property Result As Boolean
 			Get
-				Return ok
+				Return _result
 			End Get
 		End Property
 		Public ReadOnly Property UpdateParticipantError As Exception
@@ -413,7 +413,7 @@ Partial Public Class frmLMS
 				Dim courseNameArr As String() = Split(_CourseName, "(")
 				If Not String.IsNullOrEmpty(CourseidArr(0).ToString) OrElse Not String.IsNullOrEmpty(inst) Then
 					form.objPartList = form.objILMSService.getParticipantList(lms, inst, CourseidArr(0).ToString, Trim(courseNameArr(0).ToString))
-					ok = True
+					_result = True
 				End If
 			Catch ex As LMSException
 				Me.ex = ex
@@ -455,10 +455,10 @@ Partial Public Class frmLMS
 #End Region
 
 #Region "Properties"
-		Private ok As String
+		Private _result As String
 		Public ReadOnly Property Result As String
 			Get
-				Return ok
+				Return _result
 			End Get
 		End Property
 		Public ReadOnly Property ExportSessionError As Exception
@@ -474,7 +474,7 @@ Partial Public Class frmLMS
 			If form.objILMSService IsNot Nothing Then
 				Try
 					ex = Nothing
-					ok = form.objILMSService.ExportSessionData(lms, _ExportSessionXmlData)
+					_result = form.objILMSService.ExportSessionData(lms, _ExportSessionXmlData)
 				Catch ex As LMSException
 					Me.ex = ex
 				End Try
@@ -507,10 +507,10 @@ Partial Public Class frmLMS
 #End Region
 
 #Region "Properties"
-		Private ok As Boolean = False
+		Private _result As Boolean = False
 		Public ReadOnly Property Result As Boolean
 			Get
-				Return ok
+				Return _result
 			End Get
 		End Property
 		Public ReadOnly Property LoginError As Exception
@@ -525,7 +525,7 @@ Partial Public Class frmLMS
 		Protected Overrides Sub Work()
 			Try
 				ex = Nothing
-				ok = form.CheckURLExist(url)
+				_result = form.CheckURLExist(url)
 			Catch ex As LMSException
 				Me.ex = ex
 			End Try
@@ -559,10 +559,10 @@ Partial Public Class frmLMS
 #End Region
 
 #Region "Properties"
-		Private ok As Boolean
+		Private _result As Boolean
 		Public ReadOnly Property Result As Boolean
 			Get
-				Return ok
+				Return _result
 			End Get
 		End Property
 		Public ReadOnly Property UpdateParticipantError As Exception
@@ -579,7 +579,7 @@ Partial Public Class frmLMS
 				errorMessage = Nothing
 				If Not String.IsNullOrEmpty(_partlist) Then
 					Dim updateClass As New LMS.Services.WRT.WRT_ServiceAdapter
-					ok = updateClass.UpdateParticipantListWRT(_partlist, _course, Trim(form.txtServerName.Text), UpdatedCount)
+					_result = updateClass.UpdateParticipantListWRT(_partlist, _course, Trim(form.txtServerName.Text), UpdatedCount)
 				End If
 			Catch ex As LMSException
 				Me.ex = ex
@@ -623,10 +623,10 @@ Partial Public Class frmLMS
 #End Region
 
 #Region "Properties"
-		Private ok As Boolean = False
+		Private _result As Boolean = False
 		Public ReadOnly Property Result As Boolean
 			Get
-				Return ok
+				Return _result
 			End Get
 		End Property
 		Public ReadOnly Property LoginError As Exception
@@ -642,7 +642,7 @@ Partial Public Class frmLMS
 			If form.objILMSService IsNot Nothing Then
 				Try
 					ex = Nothing
-					ok = form.objILMSService.login(lms)
+					_result = form.objILMSService.login(lms)
 				Catch ex As LMSException
 					Me.ex = ex
 				End Try
@@ -676,10 +676,10 @@ Partial Public Class frmLMS
 #End Region
 
 #Region "Properties"
-		Private ok As Boolean = False
+		Private _result As Boolean = False
 		Public ReadOnly Property Result As Boolean
 			Get
-				Return ok
+				Return _result
 			End Get
 		End Property
 		Public ReadOnly Property LoginError As Exception
