@@ -319,13 +319,13 @@ Namespace LMS.Services.PerformanceMatters
                 Dim participant As Lorvonia.TTSessionLibrary.TTParticipant = Nothing
 
 
-                For Each tmp As System.Xml.XmlNode In students
-                    pmStudentId = tmp.SelectSingleNode("PMStudentId").InnerText
-                    SISStudentId = tmp.SelectSingleNode("SISStudentId").InnerText
-                    Lastname = tmp.SelectSingleNode("lastName").InnerText
-                    Firstname = tmp.SelectSingleNode("firstName").InnerText
-                    If Not IsNothing(tmp.SelectSingleNode("device_id")) Then
-                        register_id = tmp.SelectSingleNode("device_id").InnerText
+                For Each studentNode As System.Xml.XmlNode In students
+                    pmStudentId = studentNode.SelectSingleNode("PMStudentId").InnerText
+                    SISStudentId = studentNode.SelectSingleNode("SISStudentId").InnerText
+                    Lastname = studentNode.SelectSingleNode("lastName").InnerText
+                    Firstname = studentNode.SelectSingleNode("firstName").InnerText
+                    If Not IsNothing(studentNode.SelectSingleNode("device_id")) Then
+                        register_id = studentNode.SelectSingleNode("device_id").InnerText
                     Else
                         ' The value is reset for every student so a device from the previous
                         ' student is not carried over. An empty device_id counts as no device at
