@@ -157,8 +157,8 @@ Friend Module LMSRestRequester
             '          until a performance problem is actually reported from the wire.
             If webRequest.Headers("Content-Encoding") <> "gzip" Then
                 Dim reqStream As IO.Stream = webRequest.GetRequestStream()
-                Dim byts As Byte() = Encoding.UTF8.GetBytes(body)
-                reqStream.Write(byts, 0, byts.Length)
+                Dim bodyBytes As Byte() = Encoding.UTF8.GetBytes(body)
+                reqStream.Write(bodyBytes, 0, bodyBytes.Length)
                 reqStream.Close()
             End If
         End Sub
@@ -197,9 +197,9 @@ Friend Module LMSRestRequester
         ''' </summary>
         Public Sub AddCookie(cookie As Net.Cookie)
             If Not _domaincookies.ContainsKey(cookie.Name) Then
-                For Each k As Cookie In _cookies
-                    If k.Name = cookie.Name AndAlso k.Domain = cookie.Domain Then
-                        k.Value = cookie.Value
+                For Each storedCookie As Cookie In _cookies
+                    If storedCookie.Name = cookie.Name AndAlso storedCookie.Domain = cookie.Domain Then
+                        storedCookie.Value = cookie.Value
                         Return
                     End If
                 Next
