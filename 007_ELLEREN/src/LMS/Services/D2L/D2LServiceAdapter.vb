@@ -116,7 +116,7 @@ Partial Public Class D2LServiceAdapter
 
     Function getInstitutions(ByVal lmsType As LMSDescriptor.LMSDescriptor) As List(Of LMS.API.ILMSInstitution) Implements ILMSServiceAdapter.getInstitutions
 
-        Dim iList As New List(Of LMS.API.ILMSInstitution)
+        Dim institutions As New List(Of LMS.API.ILMSInstitution)
         host = lmsType.LMSUrl
         Dim strXML As String = ""
         Try
@@ -132,7 +132,7 @@ Partial Public Class D2LServiceAdapter
                 Dim id As String = xel.ChildNodes(0).InnerText
                 Dim name As String = xel.ChildNodes(1).InnerText
                 Dim inst As New LMS.API.LMSInstitution(id, name)
-                iList.Add(inst)
+                institutions.Add(inst)
             Next
         Catch webEx As WebException
             Throw New LMSException(My.Resources.Localization.LMSServices_UnableConnect, webEx, LMSException.Type.LMSGeneral)
@@ -148,12 +148,12 @@ Partial Public Class D2LServiceAdapter
             Throw New LMSException(exString, xEx, LMSException.Type.LMSGeneral)
         End Try
 
-        Return iList
+        Return institutions
     End Function
 
     Function GetCourse(ByVal lmsType As LMSDescriptor.LMSDescriptor, ByVal institutionid As String) As List(Of ILMSCourse) Implements ILMSServiceAdapter.GetCourse
         host = lmsType.LMSUrl
-        Dim cList As New List(Of ILMSCourse)
+        Dim courses As New List(Of ILMSCourse)
 
         Dim strXML As String = ""
         Try
@@ -172,7 +172,7 @@ Partial Public Class D2LServiceAdapter
                 ' and the whole list is lost, not just that course.
                 If CBool(xel.ChildNodes(2).InnerText) Then 'course explicitly enabled
                     Dim course As New LMS.API.LMSCourse(courseid, coursename)
-                    cList.Add(course)
+                    courses.Add(course)
                 End If
             Next
         Catch webEx As WebException
@@ -184,7 +184,7 @@ Partial Public Class D2LServiceAdapter
             Throw New LMSException(My.Resources.Localization.LMSServices_UnableGetCourses, xEx, LMSException.Type.LMSGeneral)
 
         End Try
-        Return cList
+        Return courses
     End Function
 
     Public Function getParticipantList(ByVal lmsType As ELLEREN.LMSDescriptor.LMSDescriptor, ByVal institutionid As String, ByVal courseid As String, ByVal coursename As String) As TTSessionLibrary.TTParticipantList Implements ELLEREN.LMSServiceAdapter.ILMSServiceAdapter.getParticipantList
@@ -384,7 +384,7 @@ Partial Public Class D2LServiceAdapter
     End Function
 
     Public Function GetLDAPData(ByVal lmsType As LMSDescriptor.LMSDescriptor) As Hashtable Implements ILMSServiceAdapter.GetLDAPData
-        Dim strhash As New Hashtable
+        Dim ldapData As New Hashtable
         Try
             host = lmsType.LMSUrl
             Dim service As getLdapDetailsResponse = getD2LService.getLdapDetails
@@ -417,25 +417,25 @@ Partial Public Class D2LServiceAdapter
                 ' The values are added only when all six are present, so callers never get part of
                 ' a set.
                 If stringsuccess = True Then
-                    strhash.Add("values", "Y")
-                    strhash.Add("type", loginType.InnerText)
-                    strhash.Add("portaladdress", portalAddress.InnerText)
-                    strhash.Add("port", strPort.InnerText)
-                    strhash.Add("appid", strAppId.InnerText)
-                    strhash.Add("appkey", strAppKey.InnerText)
-                    strhash.Add("matchingurl", strMatchingURL.InnerText)
+                    ldapData.Add("values", "Y")
+                    ldapData.Add("type", loginType.InnerText)
+                    ldapData.Add("portaladdress", portalAddress.InnerText)
+                    ldapData.Add("port", strPort.InnerText)
+                    ldapData.Add("appid", strAppId.InnerText)
+                    ldapData.Add("appkey", strAppKey.InnerText)
+                    ldapData.Add("matchingurl", strMatchingURL.InnerText)
                 Else
-                    strhash.Add("values", "C")
+                    ldapData.Add("values", "C")
                 End If
             Else
-                strhash.Add("values", "N")
+                ldapData.Add("values", "N")
             End If
         Catch ex As WebException
-            strhash.Add("values", "I")
+            ldapData.Add("values", "I")
         Catch ex As Exception
-            strhash.Add("values", "N")
+            ldapData.Add("values", "N")
         End Try
-        Return strhash
+        Return ldapData
     End Function
 End Class
 End Namespace
