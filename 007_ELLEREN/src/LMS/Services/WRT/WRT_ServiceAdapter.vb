@@ -190,16 +190,16 @@ Public Class WRT_ServiceAdapter
             WRTService.Url = sUrl + endpointURLPath
         End If
 
-        Dim maxcon As ServicePoint
-        maxcon = System.Net.ServicePointManager.FindServicePoint(New Uri(WRTService.Url))
-        maxcon.ConnectionLimit = 1
+        Dim wrtServicePoint As ServicePoint
+        wrtServicePoint = System.Net.ServicePointManager.FindServicePoint(New Uri(WRTService.Url))
+        wrtServicePoint.ConnectionLimit = 1
         ' A lease timeout of 0 closes each connection after its request instead of keeping it in
         ' the pool.
-        maxcon.ConnectionLeaseTimeout = 0
-        maxcon.MaxIdleTime = 0
+        wrtServicePoint.ConnectionLeaseTimeout = 0
+        wrtServicePoint.MaxIdleTime = 0
 
         ' This replaces the limit of 1 set above, so the final limit is 10.
-        maxcon.ConnectionLimit = 10
+        wrtServicePoint.ConnectionLimit = 10
 
         Return WRTService
     End Function
