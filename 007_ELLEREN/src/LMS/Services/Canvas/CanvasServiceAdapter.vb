@@ -261,17 +261,17 @@ Public Class CanvasServiceAdapter
             host = lmsType.LMSUrl
             strHost = getCanvasService.Url
 
-            Dim ret As String = ""
+            Dim exportResult As String = ""
 
             ' attempting to export based on grade information from LMS
-            ret = getCanvasService.exportGrade(lmsType.Password, strxmlsessiondata, lmsType.UserName)
+            exportResult = getCanvasService.exportGrade(lmsType.Password, strxmlsessiondata, lmsType.UserName)
 
-            If ret Is Nothing Then
+            If exportResult Is Nothing Then
                 Return False
             End If
 
             Dim xmlreturn As New XmlDocument With {.XmlResolver = Nothing}
-            xmlreturn.LoadXml(ret)
+            xmlreturn.LoadXml(exportResult)
 
             ' SUCCESS and FAIL are compared without regard to case. A missing status node or any
             ' other value gives Exceptional.
