@@ -1135,7 +1135,7 @@ Public Class frmProgressMonitor
                 Dim varRespQuestion As ITTMultiChoiceQuestion = Nothing  'For Participation Scoring in Individual Visual Data
 
                 If oResponse IsNot Nothing Then  'For Participation Scoring in Individual Visual Data
-                    If oResponse.Question IsNot Nothing AndAlso ((CType(oResponse.Question.BaseQuestionType, TTQuestionType) = TTQuestionType.SingleResponse) Or (CType(oResponse.Question.BaseQuestionType, TTQuestionType) = TTQuestionType.SingleResponse)) Then
+                    If oResponse.Question IsNot Nothing AndAlso ((oResponse.Question.BaseQuestionType = TTQuestionType.SingleResponse) Or (oResponse.Question.BaseQuestionType = TTQuestionType.SingleResponse)) Then
                         varRespQuestion = oResponse.Question
                     End If
 
