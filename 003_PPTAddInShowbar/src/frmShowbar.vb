@@ -218,7 +218,7 @@ Public Class frmShowbar
             End If
             tsbResponseGrid.Enabled = False
             tsbCountdownTimer.Enabled = False
-            If ControlModule.TPSlideType = ControlModule.eTPSlideType.ComparativeLinkSlide OrElse ControlModule.TPSlideType = ControlModule.eTPSlideType.DemographicComparisonSlide OrElse ControlModule.TPSlideType = ControlModule.eTPSlideType.FastestResponderSlide OrElse ControlModule.TPSlideType = ControlModule.eTPSlideType.ParticipantLeaderboardSlide OrElse ControlModule.TPSlideType = 0 OrElse ControlModule.TPSlideType = ControlModule.eTPSlideType.RankingChartSlide OrElse ControlModule.TPSlideType = ControlModule.eTPSlideType.TeamLeaderboardSlide OrElse ControlModule.TPSlideType = ControlModule.eTPSlideType.TeamMVPSlide OrElse ControlModule.TPSlideType = ControlModule.eTPSlideType.RacingSlide Then
+            If ControlModule.TPSlideType = ControlModule.eTPSlideType.ComparativeLinkSlide OrElse ControlModule.TPSlideType = ControlModule.eTPSlideType.DemographicComparisonSlide OrElse ControlModule.TPSlideType = ControlModule.eTPSlideType.FastestResponderSlide OrElse ControlModule.TPSlideType = ControlModule.eTPSlideType.ParticipantLeaderboardSlide OrElse ControlModule.TPSlideType = ControlModule.eTPSlideType.PowerPointSlide OrElse ControlModule.TPSlideType = ControlModule.eTPSlideType.RankingChartSlide OrElse ControlModule.TPSlideType = ControlModule.eTPSlideType.TeamLeaderboardSlide OrElse ControlModule.TPSlideType = ControlModule.eTPSlideType.TeamMVPSlide OrElse ControlModule.TPSlideType = ControlModule.eTPSlideType.RacingSlide Then
                 tsbRepoll.Enabled = False
             Else
                 tsbRepoll.Enabled = True
