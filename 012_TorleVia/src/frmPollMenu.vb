@@ -169,11 +169,11 @@ Public Class frmPollMenu
     Private Sub cboTimeLimit_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboTimeLimit.SelectedIndexChanged
         'Show or hide controls for setting polling duration
         Select Case cboTimeLimit.SelectedIndex
-            Case 1 'Duration
+            Case ITTTKSettings.TimeLimit.DURATION
                 pnlDuration.Visible = True
                 pnlEndTime.Visible = False
 
-            Case 2 'End Time
+            Case ITTTKSettings.TimeLimit.END_TIME
                 pnlDuration.Visible = False
                 pnlEndTime.Visible = True
                 ' MinDate is refreshed to the time of selection because the dialog may have been

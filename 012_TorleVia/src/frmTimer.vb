@@ -174,9 +174,9 @@ Public Class frmTimer
             txtMinutes.Text = CStr(m_LocalSettings.Minutes)
 
             Select Case m_LocalSettings.TimeLimit
-                Case 0 : rdoNoTimer.Checked = True
-                Case 1 : rdoDuration.Checked = True
-                Case 2 : rdoEndTime.Checked = True
+                Case ITTTKSettings.TimeLimit.NONE : rdoNoTimer.Checked = True
+                Case ITTTKSettings.TimeLimit.DURATION : rdoDuration.Checked = True
+                Case ITTTKSettings.TimeLimit.END_TIME : rdoEndTime.Checked = True
             End Select
         Else
             txtHours.Text = CStr(g_oSettings.TKHours)
