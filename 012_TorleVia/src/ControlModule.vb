@@ -370,21 +370,21 @@ Module ControlModule
         'The purpose of this function is to strip out non-standard
         'text characters like tab and return.
         'Use Trim characters (space) instead.
-        Dim myString As String = sText
+        Dim sCleanText As String = sText
 
         Try
             If Not (sText Is Nothing) Then
-                myString = myString.Replace(ControlChars.Tab, " ")
+                sCleanText = sCleanText.Replace(ControlChars.Tab, " ")
                 ' Only CrLf pairs are replaced; a lone CR or LF stays. Null characters are removed
                 ' instead of spaced.
-                myString = myString.Replace(ControlChars.CrLf, " ")
-                myString = myString.Replace(ControlChars.VerticalTab, " ")
-                myString = myString.Replace((Chr(0).ToString), "")
+                sCleanText = sCleanText.Replace(ControlChars.CrLf, " ")
+                sCleanText = sCleanText.Replace(ControlChars.VerticalTab, " ")
+                sCleanText = sCleanText.Replace((Chr(0).ToString), "")
             End If
-            Return myString
+            Return sCleanText
         Catch ex As Exception
             ' On any failure the partly processed string is returned instead of throwing.
-            Return myString
+            Return sCleanText
         End Try
     End Function
 
