@@ -340,12 +340,12 @@ Module ResponseDevices
                     ' The message is expected as "a|b", and the event takes the second part first.
                     ' "123|ABC" becomes (ABC, 123). A message without "|" gives ("", whole
                     ' message).
-                    Dim aString As String() = Message.Split("|")
-                    If aString.Length > 0 Then
-                        If aString.Length > 1 Then
-                            ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadFeedbackEvent(aString(1), aString(0)))
+                    Dim aMessageParts As String() = Message.Split("|")
+                    If aMessageParts.Length > 0 Then
+                        If aMessageParts.Length > 1 Then
+                            ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadFeedbackEvent(aMessageParts(1), aMessageParts(0)))
                         Else
-                            ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadFeedbackEvent("", aString(0)))
+                            ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadFeedbackEvent("", aMessageParts(0)))
                         End If
                     Else
                         ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadFeedbackEvent("", ""))
@@ -353,12 +353,12 @@ Module ResponseDevices
                 End If
             Case Lorvonia.TTResponseSources.TTResponseSourceCodes.BadResponse   '2003
                 If ControlModule.m_oSession IsNot Nothing Then
-                    Dim aString As String() = Message.Split("|")
-                    If aString.Length > 0 Then
-                        If aString.Length > 1 Then
-                            ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadResponseEvent(aString(1), aString(0)))
+                    Dim aMessageParts As String() = Message.Split("|")
+                    If aMessageParts.Length > 0 Then
+                        If aMessageParts.Length > 1 Then
+                            ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadResponseEvent(aMessageParts(1), aMessageParts(0)))
                         Else
-                            ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadResponseEvent("", aString(0)))
+                            ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadResponseEvent("", aMessageParts(0)))
                         End If
                     Else
                         ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadResponseEvent("", ""))
@@ -366,12 +366,12 @@ Module ResponseDevices
                 End If
             Case Lorvonia.TTResponseSources.TTResponseSourceCodes.BadUserInfo  '2004
                 If ControlModule.m_oSession IsNot Nothing Then
-                    Dim aString As String() = Message.Split("|")
-                    If aString.Length > 0 Then
-                        If aString.Length > 1 Then
-                            ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadUserInfoEvent(aString(1), aString(0)))
+                    Dim aMessageParts As String() = Message.Split("|")
+                    If aMessageParts.Length > 0 Then
+                        If aMessageParts.Length > 1 Then
+                            ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadUserInfoEvent(aMessageParts(1), aMessageParts(0)))
                         Else
-                            ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadUserInfoEvent("", aString(0)))
+                            ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadUserInfoEvent("", aMessageParts(0)))
                         End If
                     Else
                         ControlModule.m_oSession.AddEvent(New Lorvonia.TTSessionLibrary.TTEvents.BadUserInfoEvent("", ""))
