@@ -69,11 +69,11 @@ Public Class frmTPStandards
                 If sQuestion = "" Then
                     sQuestion = oQuestion.EmptyQuestionText
                 End If
-                Dim lvTempQuestion As New ListViewItem(New String() {"", i + 1 & ". " & sQuestion})
+                Dim lvQuestion As New ListViewItem(New String() {"", i + 1 & ". " & sQuestion})
 
                 'Loading the standards icon for questions that have standards already aligned to them
-                If oQuestion.Standards.Count > 0 Then lvTempQuestion.ImageIndex = 0
-                lstvQuestions.Items.Add(lvTempQuestion)
+                If oQuestion.Standards.Count > 0 Then lvQuestion.ImageIndex = 0
+                lstvQuestions.Items.Add(lvQuestion)
             Next
             lstvQuestions.EndUpdate()
 
