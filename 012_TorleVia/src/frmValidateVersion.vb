@@ -75,12 +75,12 @@ Public Class frmValidateVersion
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         Dim strResponses As New List(Of String)
         Dim strCode As String = cboVersions.SelectedItem.ToString
-        Dim sResp As TTResponse
+        Dim oResponse As TTResponse
 
         strCode = strCode.Substring(strCode.LastIndexOf(" ") + 1) 'Version Name
 
-        For Each sResp In oParticipant.Responses
-            strResponses.Add(sResp.Response)
+        For Each oResponse In oParticipant.Responses
+            strResponses.Add(oResponse.Response)
         Next
 
         Me.Close()
