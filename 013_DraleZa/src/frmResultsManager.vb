@@ -1305,7 +1305,6 @@ Friend Class frmResultsManager
         If CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.DeleteAllRemovedWarning, MsgBoxStyle.OkCancel, My.Resources.Localization.DeleteAllRemoved, Me, My.Resources.Localization._Delete) = DialogResult.Cancel Then Exit Sub
         Dim oRemovedPart As Lorvonia.TTSessionLibrary.TTParticipant
         Dim oUnassignedPart As Lorvonia.TTSessionLibrary.TTParticipant
-        Dim ge As Lorvonia.TTSessionLibrary.TTGradeEntry
         Dim unassignedge As Lorvonia.TTSessionLibrary.TTGradeEntry
         While _Course.RemovedList.Count > 0
             oRemovedPart = _Course.RemovedList.Participants(0)
