@@ -1146,7 +1146,7 @@ Friend Class frmResultsManager
     ''' </summary>
     Private Sub AddManualColumn()
         Dim oAdd As frmAddManualSession
-        Dim intPoints As Double
+        Dim dblPoints As Double
         Dim dtNow As Date
         Dim dblWeight As Double
         Dim colPosition As Integer = -1
@@ -1169,14 +1169,14 @@ Friend Class frmResultsManager
         ' The string "1" converts to the Double 1.
         dblWeight = "1"
         dtNow = Now
-        intPoints = _Course.DefAttendancePoints
+        dblPoints = _Course.DefAttendancePoints
         oAdd = New frmAddManualSession
 
         ' Cancel leaves the course unchanged.
-        If oAdd.Display(True, strPointName, strDescription, dblWeight, intPoints, dtNow) = DialogResult.Cancel Then Exit Sub
+        If oAdd.Display(True, strPointName, strDescription, dblWeight, dblPoints, dtNow) = DialogResult.Cancel Then Exit Sub
 
         Dim oInfo As Turning.Repository.TTSessionInfo
-        oInfo = _Course.Info.AddManual(strPointName, strDescription, dblWeight, intPoints, dtNow)
+        oInfo = _Course.Info.AddManual(strPointName, strDescription, dblWeight, dblPoints, dtNow)
 
         If colPosition > -1 Then
             _Course.MoveSession(_Course.SessionCount - 1, colPosition)
