@@ -186,10 +186,10 @@ Public Class frmExportSession
         ' The output folder is re-read and trimmed for every session, matching the trim in
         ' btnExport_Click.
         Dim outputDirectory As String = Trim(txtOutputDirectory.Text)
-        Dim courSessionPath As String = Path.Combine(outputDirectory, courseName)
+        Dim courseFolderPath As String = Path.Combine(outputDirectory, courseName)
         ' The target path is <output>\<course>\<session>.tpzx, so sessions with the same cleaned
         ' name in one course share a file.
-        Dim sessionFilePath As String = Path.Combine(courSessionPath, sessionName) & SESSION_FILE_EXTENSION
+        Dim sessionFilePath As String = Path.Combine(courseFolderPath, sessionName) & SESSION_FILE_EXTENSION
         ' If the user declines the overwrite, the result is Ignore, which the caller treats as
         ' "skip this session and go on".
         If File.Exists(sessionFilePath) AndAlso CYVIRO.TTMsgBox.ShowForm(Common.DisplayString(My.Resources.Localization.FileXExists_Overwrite, Path.GetFileName(sessionFilePath)), MsgBoxStyle.YesNo, My.Resources.Localization.FileAlreadyExists, Me, "OK") <> Windows.Forms.DialogResult.Yes Then
