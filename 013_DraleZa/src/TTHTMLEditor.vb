@@ -458,12 +458,12 @@ Public Class TTHTMLEditor
     End Sub
 
     Private Function ConvertImagePathsToRelative(ByVal html As String) As String
-        Dim f As New Uri(System.IO.Path.Combine(DirectCast(CObj(_question).Parent, ITTQuestionList).BaseSession.WorkingDirectory, "images\"))
+        Dim imagesFolderUri As New Uri(System.IO.Path.Combine(DirectCast(CObj(_question).Parent, ITTQuestionList).BaseSession.WorkingDirectory, "images\"))
 
-        html = html.Replace(f.AbsolutePath.Replace("/", "\"), "images/")
-        html = html.Replace(f.LocalPath, "images/")
-        html = html.Replace("file:///" + f.LocalPath.Replace("\", "/"), "images/")
-        html = html.Replace(f.AbsoluteUri, "images/")
+        html = html.Replace(imagesFolderUri.AbsolutePath.Replace("/", "\"), "images/")
+        html = html.Replace(imagesFolderUri.LocalPath, "images/")
+        html = html.Replace("file:///" + imagesFolderUri.LocalPath.Replace("\", "/"), "images/")
+        html = html.Replace(imagesFolderUri.AbsoluteUri, "images/")
 
         Return html
     End Function
@@ -526,8 +526,8 @@ Public Class TTHTMLEditor
                 Try
 
                     'Create png image using the equation string
-                    Dim peq As com.belrabex.editor.services.PublicServices = New com.belrabex.editor.services.PublicServices()
-                    Dim img As Byte() = peq.renderPng(equationString, Nothing, New Dictionary(Of String, String), Nothing)
+                    Dim equationServices As com.belrabex.editor.services.PublicServices = New com.belrabex.editor.services.PublicServices()
+                    Dim img As Byte() = equationServices.renderPng(equationString, Nothing, New Dictionary(Of String, String), Nothing)
 
 
                     'Write the file.
