@@ -267,8 +267,7 @@ Public Class frmStudentReportOptions
             ' Generate pdf.  
             converter.SavePdfFromHtmlStringToFile(_reportBrowser.DocumentText, fullPath)
         Catch ex As Exception
-            Dim outCome As String
-            outCome = CYVIRO.TTMsgBox.ShowForm(ex.Message, MsgBoxStyle.OkOnly, "DraleZa", Nothing, "OK")
+            CYVIRO.TTMsgBox.ShowForm(ex.Message, MsgBoxStyle.OkOnly, "DraleZa", Nothing, "OK")
             Return False
         Finally
             bodyFont.Dispose()
