@@ -650,11 +650,11 @@ Public Class QuestionBlade
                 ' Answers are compared by reference. A match whose answer is no longer in the list
                 ' is shown as the first bullet.
                 If mc.Answers(s) Is q.Match(A).Answer Then
-                    correctText &= CType(q, MultiChoiceQuestion).GetBullet(s)
+                    correctText &= q.GetBullet(s)
                     Exit For
                 End If
                 If s = mc.AnswerCount - 1 Then
-                    correctText &= CType(q, MultiChoiceQuestion).GetBullet(0)
+                    correctText &= q.GetBullet(0)
                     Exit For
                 End If
             Next
@@ -690,7 +690,7 @@ Public Class QuestionBlade
         Next
         Dim correctAnswers As String() = correct.Split(DELIMITERS.ToCharArray(), StringSplitOptions.RemoveEmptyEntries)
         If correctAnswers.Length > 0 Then
-            UpdateCorrectAnswers(correctAnswers, CType(q, MultiChoiceQuestion).BulletStyle, mc.AnswerCount)
+            UpdateCorrectAnswers(correctAnswers, q.BulletStyle, mc.AnswerCount)
         End If
 
         For Index As Integer = 0 To q.MatchCount - 1
@@ -700,7 +700,7 @@ Public Class QuestionBlade
             ' ones left: "A; Z; B" gives match 0 to A and match 1 to B. Matches with no entry, or
             ' with an out-of-range one, fall back to the first answer, which must exist.
             If correctAnswers.Length > Index Then
-                newAnswerIndex = GetAnswerIndex(correctAnswers(Index), CType(q, MultiChoiceQuestion).BulletStyle)
+                newAnswerIndex = GetAnswerIndex(correctAnswers(Index), q.BulletStyle)
             End If
             If newAnswerIndex > -1 And newAnswerIndex < mc.AnswerCount Then
                 newAnswer = mc.Answers(newAnswerIndex)
