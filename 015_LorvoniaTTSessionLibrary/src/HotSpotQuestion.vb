@@ -678,10 +678,12 @@ Public Class HotSpotQuestion
         Parent.BuildHTMLStart(retVal)
         BuildHTMLQuestion(retVal)
 
-        ' Uri turns the combined path into a file URL for the img source.
-        Dim imagePath As String = New Uri(Path.Combine(Parent.WorkingDirectory, _image)).ToString()
+        ' Uri turns the checked full path into a file URL for the img source. A name that leaves
+        ' the working directory gives an empty source.
+        Dim fullPath = ImageFullPath()
+        Dim imagePath As String = If(fullPath Is Nothing, "", New Uri(fullPath).ToString())
 
-        retVal.AppendLine("<div><img style='max-width: 100%; max-height: 80%;' src='" & imagePath & "' /></div>")
+        retVal.AppendLine("<div><img style='max-width: 100%; max-height: 80%;' src='" & System.Web.HttpUtility.HtmlEncode(imagePath) & "' /></div>")
 
         Parent.BuildHTMLEnd(retVal)
 

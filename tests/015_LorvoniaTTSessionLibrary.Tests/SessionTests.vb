@@ -201,6 +201,16 @@ Public Class SessionTests
     End Sub
 
     <Fact>
+    Public Sub HotSpotPageKeepsAnImageFolderWithAnApostrophe()
+        Dim s As New TTSession(TTSessionType.DraleZa) With {.WorkingDirectory = Path.Combine(Path.GetTempPath(), "O'Neil " & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar}
+        Dim hs = DirectCast(s.AddQuestion(TTQuestionType.HotSpot), HotSpotQuestion)
+        hs.SaveHotSpotImage(New Drawing.Bitmap(8, 8))
+        Dim html = hs.GetPresentationHTML()
+        Directory.Delete(s.WorkingDirectory, True)
+        Assert.Contains("src='" & New Uri(Path.Combine(s.WorkingDirectory, hs.Image)).ToString().Replace("'", "&#39;") & "'", html)
+    End Sub
+
+    <Fact>
     Public Sub ParticipantListLoadsSavesAndAssignsDevices()
         Dim pl = NamedList("P1:Ann:Lee:AA11", "P2:Bob:Ray:")
         Dim team = pl.AddGroupHeader("Team", True)
