@@ -367,9 +367,11 @@ Public Class HotSpotQuestion
                 lastImageQuestion = Me
             Else
                 lastImage = Nothing
+                lastImageQuestion = Nothing
             End If
 
         End If
+        If lastImage Is Nothing Then Return Nothing
         Return CompressImage(lastImage)
     End Function
 

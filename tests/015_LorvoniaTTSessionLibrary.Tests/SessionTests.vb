@@ -201,6 +201,12 @@ Public Class SessionTests
     End Sub
 
     <Fact>
+    Public Sub HotSpotWithoutAnImageLoadsNone()
+        Dim s As New TTSession(TTSessionType.DraleZa)
+        Assert.Null(DirectCast(s.AddQuestion(TTQuestionType.HotSpot), HotSpotQuestion).LoadHotSpotImage())
+    End Sub
+
+    <Fact>
     Public Sub HotSpotPageKeepsAnImageFolderWithAnApostrophe()
         Dim s As New TTSession(TTSessionType.DraleZa) With {.WorkingDirectory = Path.Combine(Path.GetTempPath(), "O'Neil " & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar}
         Dim hs = DirectCast(s.AddQuestion(TTQuestionType.HotSpot), HotSpotQuestion)
