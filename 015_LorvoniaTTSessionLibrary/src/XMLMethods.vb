@@ -172,12 +172,14 @@ Module XMLMethods
             For ctrCount = 0 To content.Length - 1
                 currentChar = AscW(content(ctrCount))
                 ' strip out anything that will not parse as valid xml, replace it with a '$' character.
+                ' [#x10000-#x10FFFF] arrives as a high and low surrogate pair; both halves are kept.
                 If currentChar = &H9 OrElse
                     currentChar = &HA OrElse
                     currentChar = &HD OrElse
                     (currentChar >= &H20 AndAlso currentChar <= &HD7FF) OrElse
                     (currentChar >= &HE000 AndAlso currentChar <= &HFFFD) OrElse
-                    (currentChar >= &H10000 AndAlso currentChar <= &H10FFFF) Then
+                    Char.IsSurrogatePair(content, ctrCount) OrElse
+                    (ctrCount > 0 AndAlso Char.IsSurrogatePair(content, ctrCount - 1)) Then
                     output.Append(content(ctrCount))
                 Else
                     output.Append("$")

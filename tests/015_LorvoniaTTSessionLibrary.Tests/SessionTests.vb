@@ -196,6 +196,13 @@ Public Class SessionTests
     End Sub
 
     <Fact>
+    Public Sub QuestionTextKeepsAnEmojiThroughReload()
+        Dim s As New TTSession(TTSessionType.DraleZa)
+        s.AddQuestion(TTQuestionType.Essay).Text = "Well done " & Char.ConvertFromUtf32(&H1F600)
+        Assert.Equal("Well done " & Char.ConvertFromUtf32(&H1F600), Reload(s).Question(0).Text)
+    End Sub
+
+    <Fact>
     Public Sub NarrativeCleanUpKeepsTextWithAnUnclosedAngleBracket()
         Assert.Equal("<p>Score</p> x < y", HTMLUtilities.HtmlCleanUp("<p>Score</p> x < y", "", False, False))
     End Sub
