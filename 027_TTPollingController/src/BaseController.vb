@@ -519,8 +519,8 @@ Public MustInherit Class BaseController
 
             If _session.CurrentQuestion.TPQuestionType = TTQuestionType.Hotspot Then
                 Dim whichImage As Image = CType(_session.CurrentQuestion, Lorvonia.TTSessionLibrary.HotSpotQuestion).LoadHotSpotImage()
-                ' A hotspot image is sent to the responders as JPEG bytes.
-                _responseSource.StartPolling(_session.CurrentQuestion, Nothing, ImageToByteArray(whichImage))
+                ' A hotspot image is sent to the responders as JPEG bytes; a question without one sends none.
+                _responseSource.StartPolling(_session.CurrentQuestion, Nothing, If(whichImage Is Nothing, Nothing, ImageToByteArray(whichImage)))
             Else
                 _responseSource.StartPolling(_session.CurrentQuestion, Nothing, Nothing)
             End If

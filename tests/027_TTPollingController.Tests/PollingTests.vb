@@ -59,6 +59,14 @@ Public Class PollingTests
     End Sub
 
     <Fact>
+    Public Sub HotSpotQuestionWithoutAnImageOpensPolling()
+        Start()
+        _c.StartPolling(New TTSession(TTSessionType.DraleZa).AddQuestion(TTQuestionType.HotSpot))
+
+        Assert.Equal({"Presentation:Opening", "Presentation:Open"}, _states)
+    End Sub
+
+    <Fact>
     Public Sub KeypressFromADeviceIsAddedToTheQuestion()
         Start()
         _c.StartPolling(Question("Red", "Blue"))
