@@ -77,6 +77,8 @@ Partial Public Class frmResults
 
 
         Dim hotSpotImage = hotSpot.LoadHotSpotImage
+        ' A question without a picture has nothing to draw the points on.
+        If hotSpotImage Is Nothing Then Return
         ' The overlay is generated at the question picture's exact size, so the points line up
         ' when the two images are merged.
         Dim resultImage = hotSpotGen.GenerateImage(Nothing, New Size(hotSpotImage.Width, hotSpotImage.Height),
