@@ -41,4 +41,23 @@ Public Class ChartTests
             Assert.InRange(bars(2).Height, 2 * bars(0).Height - 3, 2 * bars(0).Height + 3)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub PairedPercentChart_LinkedQuestionWithNoResponsesStillDraws()
+        Dim s As New TTSession(TTSessionType.DraleZa)
+        Dim t0 As New Date(2024, 3, 1, 9, 0, 0)
+        Dim q = DirectCast(s.AddQuestion(TTQuestionType.SingleResponse), MultiChoiceQuestion)
+        q.AddAnswer("Yes", TTValueType.Correct)
+        q.AddAnswer("No", TTValueType.Incorrect)
+        q.StartTime = t0 : q.EndTime = t0.AddSeconds(30)
+        q.AddResponse("1A", "1", t0.AddSeconds(3))
+        q.Score()
+        Dim linked = DirectCast(s.AddQuestion(TTQuestionType.SingleResponse), MultiChoiceQuestion)
+        linked.AddAnswer("Yes", TTValueType.Correct)
+        linked.AddAnswer("No", TTValueType.Incorrect)
+
+        Using chart As New TTChart(), bmp = chart.GetChartBitmap(q, linked, 300, 200)
+            Assert.NotNull(bmp)
+        End Using
+    End Sub
 End Class
