@@ -40,4 +40,13 @@ Public Class ParsingTests
         Assert.Equal(New Long() {0, 0}, span.Result)
     End Sub
 
+    <Fact>
+    Public Sub FileThatImportsItselfIsReadOnce()
+        Dim dir = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
+        IO.File.WriteAllText(IO.Path.Combine(dir, "g.txt"), "a" & vbLf & "@import g.txt" & vbLf & "b")
+        Dim tokens As New StorageTokens(com.belrabex.system.Storage.newStorage(IO.Path.Combine(dir, "g.txt")))
+        IO.Directory.Delete(dir, True)
+        Assert.Equal("a b", PlainTokens.toString2(tokens.getVector(), True))
+    End Sub
+
 End Class
