@@ -815,7 +815,7 @@ Public Class QuestionBlade
                 Case TTQuestionType.ShortAnswer
                     ' Same split as the Keywords setter, but it does not switch keyword scoring to
                     ' Point and it raises CorrectText instead of Keywords.
-                    Dim st As ShortAnswerQuestion = _question
+                    Dim st As ShortAnswerQuestion = _question.Base
                     st.SetKeywords(Split(value, ";"))
                     _question.Base.Parent.MakeDirty()
                     NotifyPropertyChanged("CorrectText")

@@ -286,6 +286,15 @@ Public Class QuestionListTests
     End Sub
 
     <Fact>
+    Public Sub Versions_ShortAnswerRowOfAVersion_CorrectTextSetsTheKeywords()
+        Dim oList As New TTSession(TTSessionType.QuestionList)
+        Dim oQuestion As ShortAnswerQuestion = CType(oList.AddQuestion(TTQuestionType.ShortAnswer), ShortAnswerQuestion)
+        Dim oBlade As New QuestionBlade(oList.AddVersion("1").AddQuestion(oQuestion))
+        oBlade.CorrectText = "cat;dog"
+        Assert.Equal({"cat", "dog"}, oQuestion.Keywords.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub Versions_RenameEditedThenCancelled_ListStaysUnchanged()
         Dim oList As TTSession = TwoQuestions()
         oList.AddVersion("1")
