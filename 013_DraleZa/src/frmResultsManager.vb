@@ -1081,9 +1081,9 @@ Friend Class frmResultsManager
         ' If the selected cell or row is now hidden, the grid is rebuilt through
         ' btnOverview_Click.
         If oRMGrid.SelectionMode = DataGridViewSelectionMode.CellSelect Then
-            If Not oRMGrid.SelectedCells(0).Visible Then btnOverview_Click(Nothing, Nothing)
+            If oRMGrid.SelectedCells.Count > 0 AndAlso Not oRMGrid.SelectedCells(0).Visible Then btnOverview_Click(Nothing, Nothing)
         ElseIf oRMGrid.SelectionMode = DataGridViewSelectionMode.FullRowSelect Then
-            If Not oRMGrid.SelectedRows(0).Visible Then btnOverview_Click(Nothing, Nothing)
+            If oRMGrid.SelectedRows.Count > 0 AndAlso Not oRMGrid.SelectedRows(0).Visible Then btnOverview_Click(Nothing, Nothing)
         End If
 
         btnDeleteAll.Visible = chkRemoved.Checked

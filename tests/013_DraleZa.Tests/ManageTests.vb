@@ -182,6 +182,19 @@ Public Class ManageTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ResultsManager_ShowRemovedTickedWithNoRowShown_ShowsTheRemovedList()
+        Dim oCourse As TTCourse = NewCourse()
+        Common.g_oSettings.ShowRemovedList = False
+        Using oForm As frmResultsManager = ShowResults(oCourse)
+            ' With no row shown nothing is selected (Mono selects the hidden section row, so the selection is cleared here).
+            oForm.oRMGrid.ClearSelection()
+            oForm.chkRemoved.Checked = True
+            Assert.True(oForm.btnDeleteAll.Visible)
+        End Using
+        Common.g_oSettings.ShowRemovedList = False
+    End Sub
+
     ''' <summary>The main window (never shown) that the page hands its pages to: one per process, as in the program.</summary>
     Private Shared Function MainWindow() As frmMain
         If Common.g_frmMainNew Is Nothing Then
