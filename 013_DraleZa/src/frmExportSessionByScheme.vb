@@ -18,6 +18,7 @@ Public Class frmExportSessionByScheme
     Private _exportString As StringBuilder
     Private _participantSkipped As Boolean = False
     Private _lineDelimiter As String = Nothing
+    Private _datawiseScheme As TTExportScheme = Nothing
 
     Private Const DOUBLE_FORMAT_TWO_DECIMALS As String = "0.##"
     Private Const DOUBLE_FORMAT_FOUR_DECIMALS As String = "0.####"
@@ -692,19 +693,23 @@ Public Class frmExportSessionByScheme
 #Region "DataWise Export"
 
     Private Function HandleDatawiseExport() As Boolean
-        ' The vendor layout is built onto the selected scheme. Header and row columns are added in
-        ' matching order, comma-delimited: First Name, Last Name, ID, then Q1 to Qn. Row codes 3,
-        ' 4 and 5 are first name, last name and Userinfo.
+        ' The vendor layout is built onto the selected scheme, once per scheme: a later attempt in
+        ' the same dialog finds it already there. Header and row columns are added in matching
+        ' order, comma-delimited: First Name, Last Name, ID, then Q1 to Qn. Row codes 3, 4 and 5
+        ' are first name, last name and Userinfo.
         _selectedScheme.Delimiter = ","
-        _selectedScheme.AddHeaderColumn(TTSchemeColumn.eColumnType.ConstantString, "First Name")
-        _selectedScheme.AddHeaderColumn(TTSchemeColumn.eColumnType.ConstantString, "Last Name")
-        _selectedScheme.AddHeaderColumn(TTSchemeColumn.eColumnType.ConstantString, "ID")
-        _selectedScheme.AddHeaderColumn(TTSchemeColumn.eColumnType.QuestionResponses, "Q[TTIndex]")
+        If _datawiseScheme IsNot _selectedScheme Then
+            _selectedScheme.AddHeaderColumn(TTSchemeColumn.eColumnType.ConstantString, "First Name")
+            _selectedScheme.AddHeaderColumn(TTSchemeColumn.eColumnType.ConstantString, "Last Name")
+            _selectedScheme.AddHeaderColumn(TTSchemeColumn.eColumnType.ConstantString, "ID")
+            _selectedScheme.AddHeaderColumn(TTSchemeColumn.eColumnType.QuestionResponses, "Q[TTIndex]")
 
-        _selectedScheme.AddColumn(TTSchemeColumn.eColumnType.BuiltInParticipantField, CStr(3)) 'First Name
-        _selectedScheme.AddColumn(TTSchemeColumn.eColumnType.BuiltInParticipantField, CStr(4)) 'Last Name
-        _selectedScheme.AddColumn(TTSchemeColumn.eColumnType.BuiltInParticipantField, CStr(5)) 'Identifier
-        _selectedScheme.AddColumn(TTSchemeColumn.eColumnType.QuestionResponses, "") 'All question responses
+            _selectedScheme.AddColumn(TTSchemeColumn.eColumnType.BuiltInParticipantField, CStr(3)) 'First Name
+            _selectedScheme.AddColumn(TTSchemeColumn.eColumnType.BuiltInParticipantField, CStr(4)) 'Last Name
+            _selectedScheme.AddColumn(TTSchemeColumn.eColumnType.BuiltInParticipantField, CStr(5)) 'Identifier
+            _selectedScheme.AddColumn(TTSchemeColumn.eColumnType.QuestionResponses, "") 'All question responses
+            _datawiseScheme = _selectedScheme
+        End If
 
         'NOTE: then need to have a session object
         If _selectedScheme.RequiresSession Then

@@ -317,6 +317,34 @@ Public Class ManageTests
         Assert.StartsWith("Who", File.ReadAllText(sFile))
     End Sub
 
+    <Fact>
+    Public Sub ResultsManager_DatawiseExportAgainAfterAFailedWrite_HeadersOnce()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        Dim oSession As TTSession = NewSession("Week 6", oCourse.MasterList)
+        oSession.QuestionListSource("testid") = "T6"
+        Assert.True(Repository.SaveSessionFile(oSession, Nothing, oSession.FileName, False))
+        Dim oInfo As TTSessionInfo = oCourse.Info.AddSession(oSession)
+        Directory.CreateDirectory(Repository.SchemesDirectory)
+        Dim sScheme As String = Path.Combine(Repository.SchemesDirectory, "datawise-test.tpex")
+        File.WriteAllText(sScheme, "<scheme version='1.2'><export include='true'><guid>C9677E09AD72445497B62C96451B33FC</guid>" &
+                          "<extension>csv</extension><hardcoded>true</hardcoded></export></scheme>")
+        Dim sFile As String = Path.Combine(_dir, "datawise.csv")
+        ' The first file can't be written (/proc takes no new files); Export is clicked again for the second.
+        AnswerSaveAs("/proc/datawise.csv")
+        _answers(GetType(frmExportSessionByScheme)) = Sub(f)
+                                                           DirectCast(f, frmExportSessionByScheme).btnExport.PerformClick()
+                                                           AnswerSaveAs(sFile)
+                                                           DirectCast(f, frmExportSessionByScheme).btnExport.PerformClick()
+                                                           If f.Visible Then f.Close()
+                                                       End Sub
+        Using oForm As frmResultsManager = ShowResults(oCourse)
+            oForm.SelectSession(oInfo.RepositoryID, False)
+            oForm.SessionToolStripMenuItem.PerformClick()
+        End Using
+        File.Delete(sScheme)
+        Assert.Equal("First Name,Last Name,ID,Q1", File.ReadAllLines(sFile)(2))
+    End Sub
+
     ''' <summary>Answers the import prompt with the button of that text, noting the prompt's text; the summary's rows are kept.</summary>
     Private Function AnswerImport(ByVal sChoice As String, ByVal oPrompts As List(Of String)) As List(Of String)
         Dim oRows As New List(Of String)
