@@ -137,9 +137,11 @@ Public Class frmExportSessionByScheme
             Exit Sub
         End If
 
-        ' A fresh buffer for each attempt. The export is built fully in memory and written only
-        ' once every step succeeded, so a failed step leaves no file.
+        ' A fresh buffer, and no line ending left from a failed attempt, for each attempt. The
+        ' export is built fully in memory and written only once every step succeeded, so a failed
+        ' step leaves no file.
         _exportString = New StringBuilder("")
+        _lineDelimiter = Nothing
 
         'Do we have a scheme file? If so, process
         If Not _selectedScheme.Hardcoded Then

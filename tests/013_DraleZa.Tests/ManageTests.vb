@@ -345,6 +345,38 @@ Public Class ManageTests
         Assert.Equal("First Name,Last Name,ID,Q1", File.ReadAllLines(sFile)(2))
     End Sub
 
+    <Fact>
+    Public Sub ResultsManager_OtherSchemeAfterAFailedDatawiseExport_RowsEndPlain()
+        Dim oCourse As TTCourse = NewCourse("Ann")
+        Dim oSession As TTSession = NewSession("Week 7", oCourse.MasterList)
+        oSession.QuestionListSource("testid") = "T7"
+        Assert.True(Repository.SaveSessionFile(oSession, Nothing, oSession.FileName, False))
+        Dim oInfo As TTSessionInfo = oCourse.Info.AddSession(oSession)
+        Directory.CreateDirectory(Repository.SchemesDirectory)
+        ' Datawise needs every field, and Ann has no last name: its export fails.
+        Dim sSchemes As String() = {Path.Combine(Repository.SchemesDirectory, "a-datawise.tpex"), Path.Combine(Repository.SchemesDirectory, "b-points.tpex")}
+        File.WriteAllText(sSchemes(0), "<scheme version='1.2'><export include='true'><guid>C9677E09AD72445497B62C96451B33FC</guid>" &
+                          "<allexportfieldsrequired>true</allexportfieldsrequired><extension>csv</extension><hardcoded>true</hardcoded></export></scheme>")
+        File.WriteAllText(sSchemes(1), "<scheme version='1.2'><export include='true'><guid>77777777777777777777777777777777</guid>" &
+                          "<delimiter>,</delimiter><extension>csv</extension><columns><column type='TotalPointsPossible'/></columns></export></scheme>")
+        Dim sFile As String = Path.Combine(_dir, "points.csv")
+        AnswerSaveAs(sFile)
+        _answers(GetType(frmExportSessionByScheme)) = Sub(f)
+                                                           Dim oDialog = DirectCast(f, frmExportSessionByScheme)
+                                                           oDialog.cboExportScheme.SelectedItem = oDialog.cboExportScheme.Items.Cast(Of Object).Single(Function(o) o.Name = "a-datawise")
+                                                           oDialog.btnExport.PerformClick()
+                                                           oDialog.cboExportScheme.SelectedItem = oDialog.cboExportScheme.Items.Cast(Of Object).Single(Function(o) o.Name = "b-points")
+                                                           oDialog.btnExport.PerformClick()
+                                                           If f.Visible Then f.Close()
+                                                       End Sub
+        Using oForm As frmResultsManager = ShowResults(oCourse)
+            oForm.SelectSession(oInfo.RepositoryID, False)
+            oForm.SessionToolStripMenuItem.PerformClick()
+        End Using
+        Array.ForEach(sSchemes, AddressOf File.Delete)
+        Assert.DoesNotContain(",,,", File.ReadAllText(sFile))
+    End Sub
+
     ''' <summary>Answers the import prompt with the button of that text, noting the prompt's text; the summary's rows are kept.</summary>
     Private Function AnswerImport(ByVal sChoice As String, ByVal oPrompts As List(Of String)) As List(Of String)
         Dim oRows As New List(Of String)
