@@ -613,7 +613,7 @@ Public Class TTPresenterWare
         Dim xmlReturn As New XmlDocument
         Dim oXMLChapString As XmlElement
         Dim byteCommandText As Byte()
-        If oCommandNode.Attributes.Item("code") IsNot Nothing AndAlso oCommandNode.Attributes.Item("code").Value <> "" Then
+        If oCommandNode.Attributes("code") IsNot Nothing AndAlso oCommandNode.Attributes("code").Value <> "" Then
             Try
                 oXMLChapString = xmlReturn.CreateElement("challengeaccepted")
                 If PollingApp = ePollingApp.TPADDIN Then
@@ -624,7 +624,7 @@ Public Class TTPresenterWare
                 xmlReturn.AppendChild(oXMLChapString)
                 byteCommandText = Encoding.ASCII.GetBytes(xmlReturn.InnerXml)
                 Me.Send(byteCommandText)
-                Me.AuthenticationCode = oCommandNode.Attributes.Item("code").Value
+                Me.AuthenticationCode = oCommandNode.Attributes("code").Value
                 bWaitingForAuthentication = True
                 RaiseEvent EnableUI()
             Catch ex As Exception

@@ -47,6 +47,24 @@ Public Class NetworkTests
         Loop
     End Function
 
+    ''' <summary>Sends a PresenterWare command and reads the replies (with the keep-alives) until one of the given texts has come, or for up to 6 s.</summary>
+    Private Shared Function Tell(stream As NetworkStream, command As String, ParamArray untilAny() As String) As String
+        Dim bytes = Encoding.ASCII.GetBytes(command)
+        stream.Write(bytes, 0, bytes.Length)
+        Dim text As String = ""
+        Dim buffer(4095) As Byte
+        Dim deadline = Date.Now.AddSeconds(6)
+        stream.ReadTimeout = 6000
+        While Date.Now < deadline AndAlso Not untilAny.Any(Function(t) text.Contains(t))
+            Try
+                text &= Encoding.ASCII.GetString(buffer, 0, stream.Read(buffer, 0, buffer.Length))
+            Catch ex As IO.IOException
+                Exit While
+            End Try
+        End While
+        Return text
+    End Function
+
     <Fact>
     Public Sub RemotePollClientGetsTheQuestionAndItsResponseArrivesFromRemotePoll()
         Dim got As New List(Of String)
@@ -126,6 +144,29 @@ Public Class NetworkTests
                 Dim command = Encoding.ASCII.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><moveforward />")
                 client.GetStream().Write(command, 0, command.Length)
                 Assert.True(moved.Wait(5000))
+            End Using
+        Finally
+            pw.AcceptData = False
+        End Try
+    End Sub
+    <Fact>
+    Public Sub PresenterWareAcceptsTheChallengeOfANewDevice()
+        Dim pw = _rs.PresenterWare
+        pw.LocalPort = SourceFixture.FreePort()
+        pw.AcceptData = True
+        Try
+            Using client As New TcpClient()
+                Dim deadline = Date.Now.AddSeconds(5)
+                Do
+                    Try
+                        client.Connect(IPAddress.Loopback, pw.LocalPort)
+                    Catch ex As SocketException When Date.Now < deadline
+                        Thread.Sleep(50)
+                    End Try
+                Loop Until client.Connected
+                Assert.Contains("<challengeaccepted", Tell(client.GetStream(), "<challenge code=""4821"" />", "<challengeaccepted"))
+                Assert.Contains("<challengewaiting />", Tell(client.GetStream(), "<challengestatus />", "<challengewaiting />"))
+                Assert.Equal("4821", pw.AuthenticationCode)
             End Using
         Finally
             pw.AcceptData = False
