@@ -527,7 +527,8 @@ Public Class TTPresenterWare
                 End If
                 Me.Disconnect()
             Case "continue"
-                ' We have successfully authenticated the connection.
+                ' We have successfully authenticated the connection, unless a challenge was issued and the code is not confirmed yet.
+                If bWaitingForAuthentication AndAlso Not oClient.Authenticated Then Exit Select
                 bWaitingForAuthentication = False
                 oClient.Authenticated = True
                 Me.SendACK()

@@ -172,4 +172,28 @@ Public Class NetworkTests
             pw.AcceptData = False
         End Try
     End Sub
+    <Fact>
+    Public Sub PresenterWareContinueBeforeTheChallengeIsMetDoesNotAuthenticate()
+        Dim pw = _rs.PresenterWare
+        pw.LocalPort = SourceFixture.FreePort()
+        pw.AcceptData = True
+        Try
+            Using client As New TcpClient()
+                Dim deadline = Date.Now.AddSeconds(5)
+                Do
+                    Try
+                        client.Connect(IPAddress.Loopback, pw.LocalPort)
+                    Catch ex As SocketException When Date.Now < deadline
+                        Thread.Sleep(50)
+                    End Try
+                Loop Until client.Connected
+                Tell(client.GetStream(), "<challenge code=""4821"" />", "<challengeaccepted")
+                Tell(client.GetStream(), "<continue />", "<acknowledge />")
+                Assert.Contains("<challengewaiting />", Tell(client.GetStream(), "<challengestatus />", "<challengewaiting />", "<challengemet />"))
+                Assert.False(pw.oClient.Authenticated)
+            End Using
+        Finally
+            pw.AcceptData = False
+        End Try
+    End Sub
 End Class
