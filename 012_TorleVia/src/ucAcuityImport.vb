@@ -21,6 +21,11 @@ Friend Class ucAcuityImport
     ''' </summary>
     Private bWorkCompleted As Boolean
     ''' <summary>
+    ''' The userState of the request the last Try* function started. The completion handlers ignore
+    ''' the reply of any other request, such as one that comes after its wait timed out.
+    ''' </summary>
+    Private oPendingRequest As Object
+    ''' <summary>
     ''' Timeout in seconds. The wait loops poll ten times per second.
     ''' </summary>
     Private Const kTimeOutLength As Integer = 10
@@ -32,7 +37,7 @@ Friend Class ucAcuityImport
     Private oCurrentContainer As nameIdContainerVO
     ''' <summary>
     ''' Written only by the completion handlers and read by the Try* functions after their wait. It
-    ''' holds whichever reply arrived last, so only one request may be in flight at a time.
+    ''' holds the reply to the request started last.
     ''' </summary>
     Private oCallbackContainer As nameIdContainerVO
     Private oCallbackTestSession As testSessionInfoVO
@@ -618,9 +623,10 @@ Friend Class ucAcuityImport
     ''' </summary>
     Private Function TryFindDistricts() As Boolean
         bWorkCompleted = False
+        oPendingRequest = New Object
         Dim passes As Integer = 0
         Try
-            wsAcuity.getDistrictListByUserAsync(oAcuityService.UserID)
+            wsAcuity.getDistrictListByUserAsync(oAcuityService.UserID, oPendingRequest)
         Catch ex As Exception
             oCallbackContainer = Nothing
             bWorkCompleted = True
@@ -660,9 +666,10 @@ Friend Class ucAcuityImport
 
     Private Function TryFindSchools(ByVal lDistrictID As Long) As Boolean
         bWorkCompleted = False
+        oPendingRequest = New Object
         Dim passes As Integer = 0
         Try
-            wsAcuity.getSchoolListByUserAndDistrictAsync(oAcuityService.UserID, lDistrictID)
+            wsAcuity.getSchoolListByUserAndDistrictAsync(oAcuityService.UserID, lDistrictID, oPendingRequest)
         Catch ex As Exception
             oCallbackContainer = Nothing
             bWorkCompleted = True
@@ -697,9 +704,10 @@ Friend Class ucAcuityImport
 
     Private Function TryFindClasses(ByVal lSchoolID As Long) As Boolean
         bWorkCompleted = False
+        oPendingRequest = New Object
         Dim passes As Integer = 0
         Try
-            wsAcuity.getClassListByUserAndSchoolAsync(oAcuityService.UserID, lSchoolID)
+            wsAcuity.getClassListByUserAndSchoolAsync(oAcuityService.UserID, lSchoolID, oPendingRequest)
         Catch ex As Exception
             oCallbackContainer = Nothing
             bWorkCompleted = True
@@ -734,9 +742,10 @@ Friend Class ucAcuityImport
 
     Private Function TryFindSubjects(ByVal lClassID As Long) As Boolean
         bWorkCompleted = False
+        oPendingRequest = New Object
         Dim passes As Integer = 0
         Try
-            wsAcuity.getSubjectsByUserAndClassAsync(oAcuityService.UserID, lClassID)
+            wsAcuity.getSubjectsByUserAndClassAsync(oAcuityService.UserID, lClassID, oPendingRequest)
         Catch ex As Exception
             oCallbackContainer = Nothing
             bWorkCompleted = True
@@ -774,9 +783,10 @@ Friend Class ucAcuityImport
     ''' </summary>
     Private Function TryFindAssessments(ByVal lClassID As Long, ByVal lSubjectID As Long) As Boolean
         bWorkCompleted = False
+        oPendingRequest = New Object
         Dim passes As Integer = 0
         Try
-            wsAcuity.getAssessmentListAsync(lClassID, lSubjectID)
+            wsAcuity.getAssessmentListAsync(lClassID, lSubjectID, oPendingRequest)
         Catch ex As Exception
             oCallbackContainer = Nothing
             bWorkCompleted = True
@@ -811,9 +821,10 @@ Friend Class ucAcuityImport
 
     Private Function TryFindAssignments(ByVal lClassID As Long, ByVal lSubjectID As Long, ByVal sAssessmentID As String) As Boolean
         bWorkCompleted = False
+        oPendingRequest = New Object
         Dim passes As Integer = 0
         Try
-            wsAcuity.getAssignmentListAsync(lClassID, lSubjectID, sAssessmentID)
+            wsAcuity.getAssignmentListAsync(lClassID, lSubjectID, sAssessmentID, oPendingRequest)
         Catch ex As Exception
             bWorkCompleted = True
             oCallbackContainer = Nothing
@@ -852,9 +863,10 @@ Friend Class ucAcuityImport
     ''' </summary>
     Private Function TryGenerateTest(ByVal lClassID As Long, ByVal lSubjectID As Long, ByVal saAssignments() As String) As Boolean
         bWorkCompleted = False
+        oPendingRequest = New Object
         Dim passes As Integer = 0
         Try
-            wsAcuity.generateClassRosterForAssignmentsAsync(lClassID, lSubjectID, saAssignments)
+            wsAcuity.generateClassRosterForAssignmentsAsync(lClassID, lSubjectID, saAssignments, oPendingRequest)
         Catch ex As Exception
             bWorkCompleted = True
             oCallbackTestSession = Nothing
@@ -901,6 +913,7 @@ Friend Class ucAcuityImport
 #Region "ws callbacks"
 
     Private Sub wsAcuity_generateClassRosterForAssignmentsCompleted(ByVal sender As Object, ByVal e As generateClassRosterForAssignmentsCompletedEventArgs) Handles wsAcuity.generateClassRosterForAssignmentsCompleted
+        If e.UserState IsNot oPendingRequest Then Exit Sub
         Try
             ' e.Result throws when the call failed or was cancelled. Catching that leaves Nothing,
             ' which TryGenerateTest reports as a transmission error.
@@ -914,6 +927,7 @@ Friend Class ucAcuityImport
     End Sub
 
     Private Sub wsAcuity_getAssessmentListCompleted(ByVal sender As Object, ByVal e As getAssessmentListCompletedEventArgs) Handles wsAcuity.getAssessmentListCompleted
+        If e.UserState IsNot oPendingRequest Then Exit Sub
         Try
             ' A failed or cancelled call leaves Nothing here, and TryFindAssessments then shows
             ' its no-data message.
@@ -925,6 +939,7 @@ Friend Class ucAcuityImport
     End Sub
 
     Private Sub wsAcuity_getAssignmentListCompleted(ByVal sender As Object, ByVal e As getAssignmentListCompletedEventArgs) Handles wsAcuity.getAssignmentListCompleted
+        If e.UserState IsNot oPendingRequest Then Exit Sub
         Try
             oCallbackContainer = e.Result
         Catch ex As Exception
@@ -934,6 +949,7 @@ Friend Class ucAcuityImport
     End Sub
 
     Private Sub wsAcuity_getClassListByUserAndSchoolCompleted(ByVal sender As Object, ByVal e As getClassListByUserAndSchoolCompletedEventArgs) Handles wsAcuity.getClassListByUserAndSchoolCompleted
+        If e.UserState IsNot oPendingRequest Then Exit Sub
         Try
             oCallbackContainer = e.Result
         Catch ex As Exception
@@ -943,6 +959,7 @@ Friend Class ucAcuityImport
     End Sub
 
     Private Sub wsAcuity_getDistrictListByUserCompleted(ByVal sender As Object, ByVal e As getDistrictListByUserCompletedEventArgs) Handles wsAcuity.getDistrictListByUserCompleted
+        If e.UserState IsNot oPendingRequest Then Exit Sub
         Try
             oCallbackContainer = e.Result
         Catch ex As Exception
@@ -952,6 +969,7 @@ Friend Class ucAcuityImport
     End Sub
 
     Private Sub wsAcuity_getSchoolListByUserAndDistrictCompleted(ByVal sender As Object, ByVal e As getSchoolListByUserAndDistrictCompletedEventArgs) Handles wsAcuity.getSchoolListByUserAndDistrictCompleted
+        If e.UserState IsNot oPendingRequest Then Exit Sub
         Try
             oCallbackContainer = e.Result
         Catch ex As Exception
@@ -961,6 +979,7 @@ Friend Class ucAcuityImport
     End Sub
 
     Private Sub wsAcuity_getSubjectsByUserAndClassCompleted(ByVal sender As Object, ByVal e As getSubjectsByUserAndClassCompletedEventArgs) Handles wsAcuity.getSubjectsByUserAndClassCompleted
+        If e.UserState IsNot oPendingRequest Then Exit Sub
         Try
             oCallbackContainer = e.Result
         Catch ex As Exception
