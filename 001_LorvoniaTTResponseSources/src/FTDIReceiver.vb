@@ -1377,7 +1377,7 @@ Done:
                 End If
                 ReDim oData(iLength + 16)
                 Status = ePacketStatus.InProgress
-            ElseIf MsgID = &H64DB OrElse MsgID = &HFFFF Then
+            ElseIf MsgID = 25755 OrElse MsgID = &HFFFF Then
                 If bChunk Is Nothing OrElse bChunk.Length < 4 Then
                     Status = ePacketStatus.Malformed
                     Return

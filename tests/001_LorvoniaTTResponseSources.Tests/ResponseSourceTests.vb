@@ -136,6 +136,34 @@ Public Class ResponseSourceTests
     End Sub
 
     <Fact>
+    Public Sub TestResponseSentInChunksByAnRFReceiverArrivesWhole()
+        Dim unit = FTDevice.Plug(New FTDevice("ResponseCard(R) RF Receiver", "FT2345", "RCV010"))
+        Dim got As NXTTestResponseEventArgs = Nothing
+        Dim arrived As New ManualResetEventSlim()
+        Dim handler As TTResponseSource.NewTestResponseEventHandler = Sub(e)
+                                                                         got = e
+                                                                         arrived.Set()
+                                                                     End Sub
+        AddHandler _rs.NewTestResponse, handler
+        Try
+            _fixture.Rescan()
+            _rs.StartPolling(McQuestion("Red", "Blue"))
+            ' Keypad 4D5E6F answers question 7 in chunks: the header (hex length 0003 and the question), the data, then the end (id 255, 255) with the checksum.
+            For Each chunk In {Bytes(0, 0, &H30, &H30, &H30, &H33, 7), Bytes(0, 1, 1, 2, 3), Bytes(255, 255, 0, 0, 0, 6)}
+                unit.Inject(Bytes(2, 130, chunk.Length + 10).Concat(Text.Encoding.ASCII.GetBytes("4D5E6F")).Concat(chunk).Concat({CByte(3)}).ToArray())
+            Next
+            Assert.True(arrived.Wait(5000))
+            Assert.Equal("4D5E6F", got.DeviceId)
+            Assert.Equal(7, got.Status)
+            Assert.Equal(Bytes(1, 2, 3), got.Data.Take(3).ToArray())
+        Finally
+            RemoveHandler _rs.NewTestResponse, handler
+            FTDevice.Unplug(unit)
+            _fixture.Rescan()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NumericFromZeroBulletsStartReceiversZeroBasedOnTheirKeys()
         Dim r = Plug("RCV004")
         _rs.InvalidResponseNotification = True
