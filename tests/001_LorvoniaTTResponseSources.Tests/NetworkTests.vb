@@ -149,29 +149,7 @@ Public Class NetworkTests
             pw.AcceptData = False
         End Try
     End Sub
-    <Fact>
-    Public Sub PresenterWareAcceptsTheChallengeOfANewDevice()
-        Dim pw = _rs.PresenterWare
-        pw.LocalPort = SourceFixture.FreePort()
-        pw.AcceptData = True
-        Try
-            Using client As New TcpClient()
-                Dim deadline = Date.Now.AddSeconds(5)
-                Do
-                    Try
-                        client.Connect(IPAddress.Loopback, pw.LocalPort)
-                    Catch ex As SocketException When Date.Now < deadline
-                        Thread.Sleep(50)
-                    End Try
-                Loop Until client.Connected
-                Assert.Contains("<challengeaccepted", Tell(client.GetStream(), "<challenge code=""4821"" />", "<challengeaccepted"))
-                Assert.Contains("<challengewaiting />", Tell(client.GetStream(), "<challengestatus />", "<challengewaiting />"))
-                Assert.Equal("4821", pw.AuthenticationCode)
-            End Using
-        Finally
-            pw.AcceptData = False
-        End Try
-    End Sub
+
     <Fact>
     Public Sub PresenterWareContinueBeforeTheChallengeIsMetDoesNotAuthenticate()
         Dim pw = _rs.PresenterWare
@@ -187,10 +165,11 @@ Public Class NetworkTests
                         Thread.Sleep(50)
                     End Try
                 Loop Until client.Connected
-                Tell(client.GetStream(), "<challenge code=""4821"" />", "<challengeaccepted")
+                Assert.Contains("<challengeaccepted", Tell(client.GetStream(), "<challenge code=""4821"" />", "<challengeaccepted"))
                 Tell(client.GetStream(), "<continue />", "<acknowledge />")
                 Assert.Contains("<challengewaiting />", Tell(client.GetStream(), "<challengestatus />", "<challengewaiting />", "<challengemet />"))
                 Assert.False(pw.oClient.Authenticated)
+                Assert.Equal("4821", pw.AuthenticationCode)
             End Using
         Finally
             pw.AcceptData = False
