@@ -1440,7 +1440,7 @@ Public Class TTChart
                     Dim dRatio1 As Double = (dElement1MaxValue / Me.m_oDivisor)
                     Dim dRatio2 As Double = (dElement2MaxValue / Me.m_oDivisor2)
 
-                    If dRatio1 > dRatio2 OrElse dElement2MaxValue = 0 Then
+                    If dRatio1 > dRatio2 Then
                         dRectWidth = dHeight / dElement1MaxValue
                         If dElement2MaxValue > 0 Then dElementAdjustedMaxValue = ((dHeight * (dRatio2 / dRatio1)) / dElement2MaxValue)
                     Else
