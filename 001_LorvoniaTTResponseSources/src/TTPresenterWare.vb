@@ -307,6 +307,9 @@ Public Class TTPresenterWare
             If tcpListener IsNot Nothing Then
                 tcpListener.Stop()
             End If
+            ' The old server thread writes bActive and the connection fields as it ends, so it must
+            ' be gone before the new one starts; it is joined once its listener no longer blocks it.
+            If ReaderThread IsNot Nothing Then ReaderThread.Join()
             If tmrProcessiPadData IsNot Nothing Then
                 tmrProcessiPadData.Stop()
                 tmrProcessiPadData.Dispose()
