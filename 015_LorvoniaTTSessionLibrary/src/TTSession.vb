@@ -3478,8 +3478,8 @@ Partial Public Class TTSession
     ''' </summary>
     Public Function AddVersion(versionID As String) As TTVersion
         Dim newVersion As TTVersion
-        If _versions.ContainsKey(versionID) Then
-            newVersion = _versions(versionID)
+        If _versions.ContainsKey(UCase(versionID)) Then
+            newVersion = _versions(UCase(versionID))
         Else
             _versions.Add(UCase(versionID), New TTVersion(Me))
             newVersion = Version(UCase(versionID))

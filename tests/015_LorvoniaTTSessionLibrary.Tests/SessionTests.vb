@@ -378,6 +378,14 @@ Public Class SessionTests
     End Sub
 
     <Fact>
+    Public Sub VersionCodeWithLettersIsFoundWhenAddedAgain()
+        Dim s As New TTSession(TTSessionType.QuestionList)
+        Dim va = s.AddVersion("a")
+        Assert.Same(va, s.AddVersion("a"))
+        Assert.Equal(1, s.VersionCount)
+    End Sub
+
+    <Fact>
     Public Sub VersionsAreAddedRenamedAndRemoved()
         Dim s As New TTSession(TTSessionType.QuestionList)
         Dim q1 = McQuestion(s, 1), q2 = McQuestion(s, 2)
