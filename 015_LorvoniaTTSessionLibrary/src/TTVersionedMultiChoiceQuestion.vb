@@ -124,8 +124,8 @@ Public Class TTVersionedMultiChoiceQuestion
 
     ''' <summary>
     ''' Matching questions are returned unmapped. Otherwise rows are reordered into this
-    ''' version's display order. Participants and Responders are both set to the version's
-    ''' participant count.
+    ''' version's display order. Participants is the version's participant count; Responders
+    ''' is the base result's count of those who answered.
     ''' </summary>
     Public Overrides Function GetResults(oList As ICollection(Of TTParticipant)) As TTResults
         If IsNothing(oList) Then
@@ -149,7 +149,7 @@ Public Class TTVersionedMultiChoiceQuestion
         Next
 
         oResults.Participants = Parent.ParticipantCount
-        oResults.Responders = Parent.ParticipantCount
+        oResults.Responders = oBaseResults.Responders
         oResults.Responses = oBaseResults.Responses
         oResults.Title = oBaseResults.Title
 

@@ -123,4 +123,22 @@ Public Class ScoringTests
         Assert.Equal("1", vq.ConvertResponseForVersion("4"))
     End Sub
 
+    <Fact>
+    Public Sub VersionedResultsCountOnlyTheParticipantsWhoAnswered()
+        Dim s As New TTSession(TTSessionType.DraleZa)
+        Dim q = DirectCast(s.AddQuestion(TTQuestionType.SingleResponse), MultiChoiceQuestion)
+        For i = 1 To 4
+            q.AddAnswer("A" & i, TTValueType.NoValue)
+        Next
+        Dim v = s.AddVersion("1")
+        Dim vq = DirectCast(v.AddQuestion(q), TTVersionedMultiChoiceQuestion)
+        For Each id In {"11", "22", "33"}
+            q.AddResponder(id).SetVersion(v)
+        Next
+        vq.AddResponse("11", "2", T0)
+        Dim r = vq.GetResults()
+        Assert.Equal(3, r.Participants)
+        Assert.Equal(1, r.Responders)
+    End Sub
+
 End Class
