@@ -264,7 +264,7 @@ Module TPSlides
                              MessageBoxDefaultButton.Button1,
                              Nothing)
 
-            ElseIf sizeValidationResult = TPHotSpotSlide.HotSpotValidationError.TooLarge Then
+            ElseIf sizeValidationResult = TPHotSpotSlide.HotSpotValidationError.Unknown Then
 
                 TPMessageBox(My.Resources.Localization.HotSpotImageFailure_Unknown,
                              My.Application.Info.ProductName,

@@ -48,6 +48,18 @@ Public Class InsertTests
         Assert.NotNull(fx.OnUI(Function() Common.GetGroupShape(hotspot, "TWHotSpotResultShape")))
     End Sub
 
+    <Fact>
+    Public Sub HotSpotSlide_AFileThatIsNoPictureIsRefusedWithAMessage()
+        Dim bad = Path.Combine(Path.GetTempPath(), "hotspot024.txt")
+        File.WriteAllText(bad, "no picture")
+        Dim before = fx.OnUI(Function() fx.App.ActivePresentation.Slides.Count)
+        Dim done = fx.BeginOnUI(Sub() TPSlides.InsertHotSpot(True, bad))
+        Assert.True(fx.WaitFor(Function() Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Modal)), "message shown")
+        fx.OnUI(Sub() Application.OpenForms.Cast(Of Form)().First(Function(f) f.Modal).Close())
+        Assert.True(done.AsyncWaitHandle.WaitOne(20000), "insert ended")
+        Assert.Equal(before, fx.OnUI(Function() fx.App.ActivePresentation.Slides.Count))
+    End Sub
+
     <Theory>
     <InlineData("Square", "TPCountdown")>
     <InlineData("Clock", "TPCountdown")>
