@@ -312,7 +312,10 @@ Public Class TTTPSettings
 
     Public Sub SaveTaskPaneSettings(oTaskPane As PPTAddinTaskPane, Optional SendingSettingsPanes As Boolean = False)
         Dim sOldSetting As String = _TaskPaneLocation.SaveSetting
-
+        _TaskPaneLocation._top = oTaskPane.Top
+        _TaskPaneLocation._left = oTaskPane.Left
+        _TaskPaneLocation._height = oTaskPane.Height
+        _TaskPaneLocation._width = oTaskPane.Width
         Dim sNewSetting As String = _TaskPaneLocation.SaveSetting
 
         ' Sends only when the location string differs or the caller forces a send through

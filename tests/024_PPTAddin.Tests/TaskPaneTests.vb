@@ -36,4 +36,16 @@ Public Class TaskPaneTests
         Click(fx, "Checkmark")
         Assert.Contains(ShapeNames(fx, s), Function(n) n.StartsWith("CAI"))
     End Sub
+    <Fact>
+    Public Sub SavingThePaneSettings_SendsThePanesNewSize()
+        NewPresentation(fx)
+        Click(fx, "MultipleChoice")
+        Click(fx, "TaskPane")
+        Dim pane = fx.OnUI(Function() Common.questionSettingsPane)
+        fx.OnUI(Sub() pane.Parent.Width += 20)
+        Dim before = fx.MessagesOf(ClientMessages.UIPosition).Count
+        fx.OnUI(Sub() ControlModule.g_oSettings.SaveTaskPaneSettings(pane))
+        Assert.True(fx.WaitFor(Function() fx.MessagesOf(ClientMessages.UIPosition).Count > before), "UIPosition sent")
+        Assert.EndsWith(fx.OnUI(Function() String.Join(";", pane.Top, pane.Left, pane.Height, pane.Width)), fx.MessagesOf(ClientMessages.UIPosition).Last().Value("TaskPaneLocation"))
+    End Sub
 End Class
