@@ -641,7 +641,7 @@ Public Class frmRankingWizard
                 CreateRankingChartSlide(oData)
             End If
         Catch ex As Exception
-            'errors
+            CYVIRO.TTMsgBox.ShowForm(My.Resources.Localization.UnknownError & vbCrLf & ex.Message, MsgBoxStyle.OkOnly, Text, Nothing, "OK")
         Finally
             ' Runs even after an exception, so the form is always re-enabled and the progress
             ' controls hidden. Slides created before a failure remain in the presentation.
