@@ -36,6 +36,7 @@ Public Class TaskPaneTests
         Click(fx, "Checkmark")
         Assert.Contains(ShapeNames(fx, s), Function(n) n.StartsWith("CAI"))
     End Sub
+
     <Fact>
     Public Sub SavingThePaneSettings_SendsThePanesNewSize()
         NewPresentation(fx)
