@@ -116,6 +116,8 @@ Public Class ToolsTests
                                                                   End Sub)
         Dim slides = fx.OnUI(Function() fx.App.ActivePresentation.Slides.Cast(Of PP.Slide)().Select(Function(x) TPSlides.LoadSlide(x, True)).ToList())
         Assert.Equal(2, slides.Where(Function(x) x IsNot Nothing AndAlso x.SlideType = ITPSlide.TPSlideType.RankingDataSlide).Count())
+        ' The default scale's labels reach the answers without their "N. " prefix.
+        Assert.Equal("Low Rank Item", DirectCast(DirectCast(slides.First(Function(x) x IsNot Nothing), TPPollingSlide).Question, MultiChoiceQuestion).Answers(0).Text)
         Dim chart = slides.Last()
         Assert.Equal(ITPSlide.TPSlideType.RankingChartSlide, chart.SlideType)
         ' The chart is filled and formatted beside the slide, then moved onto it.
