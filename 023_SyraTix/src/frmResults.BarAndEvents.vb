@@ -216,7 +216,7 @@ Partial Public Class frmResults
                 If Common.m_bRightToLeft Then
                     ' The width adds the horizontal depth offset so clicks on the slanted face
                     ' count as part of the bar.
-                    oBarTopRect = New Rectangle(pnlChart.Width - oOrigin.X, 0, CInt(dWidth + (oStart.X - (pnlChart.Width - oOrigin.X))), oOrigin.Y)
+                    oBarTopRect = New Rectangle(pnlChart.Width - oOrigin.X, 0, CInt(dWidth + (oStart.X - oOrigin.X)), oOrigin.Y)
                 Else
                     oBarTopRect = New Rectangle(oOrigin.X, 0, CInt(dWidth + (oStart.X - oOrigin.X)), oOrigin.Y)
                 End If
