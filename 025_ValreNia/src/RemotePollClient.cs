@@ -164,6 +164,7 @@ namespace ValreNia
         }
 
         internal event EventHandler<RPMessage> ReceivedMessage;
+        internal event EventHandler Disconnected;
 
         internal void SendMessage(RPMessage message)
         {
@@ -464,6 +465,10 @@ namespace ValreNia
                 System.Threading.Thread.Sleep(20);
             }
             status = RemotePollServer.RPClientStatus.DISCONNECTED;
+            if (Disconnected != null)
+            {
+                Disconnected(this, EventArgs.Empty);
+            }
         }
     }
 }

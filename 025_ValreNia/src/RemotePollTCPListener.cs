@@ -107,6 +107,7 @@ namespace ValreNia
                 try
                 {
                     RemotePollClient client = new RemotePollClient(listener.AcceptTcpClient());
+                    client.Disconnected += Client_Disconnected;
                     client.Start();
                 }
                 catch (Exception) { }

@@ -105,6 +105,34 @@ Public Class RemotePollTests
     End Sub
 
     <Fact>
+    Public Sub ClientThatClosesItsConnectionIsReportedAsDisconnected()
+        Dim probe As New TcpListener(IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
+        probe.Stop()
+
+        Dim gone As New ManualResetEventSlim()
+        Dim handler As EventHandler = Sub(sender, e) gone.Set()
+        AddHandler RemotePollTCPListener.ClientDisconnected, handler
+        RemotePollTCPListener.BindAddress = IPAddress.Loopback
+        RemotePollServer.StartServer(port)
+        Try
+            Using client As New TcpClient()
+                client.Connect(IPAddress.Loopback, port)
+                Dim stream = client.GetStream()
+                stream.ReadTimeout = 10000
+                Dim hello = Frame(5, 1, "{""messageType"":""CONNECTION_REQUEST"",""appName"":""Phone"",""appId"":""dev-2"",""description"":""test phone"",""commVersion"":1}")
+                stream.Write(hello, 0, hello.Length)
+                Assert.Equal("WAITING", ReadData(stream)("type").ToString())
+            End Using
+            Assert.True(gone.Wait(10000))
+        Finally
+            RemoveHandler RemotePollTCPListener.ClientDisconnected, handler
+            RemotePollServer.StopServer()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub FrameSplitAcrossReadsIsJoinedBeforeItIsRead()
         Dim first = Frame(0, 7, "{""type"":""WAITING""}")
         Dim second = Frame(0, 8, "{""type"":""REVIEW""}")
