@@ -153,7 +153,10 @@ namespace ValreNia
         internal void Start()
         {
             status = RemotePollServer.RPClientStatus.CONNECTING;
-            connectedClients.Add(this);
+            lock (activeClients)
+            {
+                connectedClients.Add(this);
+            }
             if (RemotePollServer.dispatcher != null)
             {
                 RemotePollServer.dispatcher.BeginInvoke(System.Windows.Threading.DispatcherPriority.Normal, new Action(() => { RemotePollServer.HandleClientsChanged(); }));
@@ -195,16 +198,19 @@ namespace ValreNia
                     catch (Exception) { }
                 }
 
-                if (activeClients.ContainsKey(id))
+                lock (activeClients)
                 {
-                    if (activeClients[id] == this)
+                    if (activeClients.ContainsKey(id))
                     {
-                        activeClients.Remove(id);
+                        if (activeClients[id] == this)
+                        {
+                            activeClients.Remove(id);
+                        }
                     }
-                }
-                if (connectedClients.Contains(this))
-                {
-                    connectedClients.Remove(this);
+                    if (connectedClients.Contains(this))
+                    {
+                        connectedClients.Remove(this);
+                    }
                 }
                 if (RemotePollServer.dispatcher != null)
                 {
@@ -361,21 +367,24 @@ namespace ValreNia
                         id = request.appId;
                         description = request.description;
                         status = RemotePollServer.RPClientStatus.CONNECTED;
-                        if (activeClients.ContainsKey(id))
+                        lock (activeClients)
                         {
-                            if (activeClients[id] != this)
+                            if (activeClients.ContainsKey(id))
                             {
-                                activeClients[id].Disconnect();
+                                if (activeClients[id] != this)
+                                {
+                                    activeClients[id].Disconnect();
+                                }
                             }
-                        }
-                        if (activeClients.ContainsKey(id))
-                        {
-                            activeClients.Remove(id);
-                        }
-                        activeClients.Add(id, this);
-                        if (connectedClients.Contains(this))
-                        {
-                            connectedClients.Remove(this);
+                            if (activeClients.ContainsKey(id))
+                            {
+                                activeClients.Remove(id);
+                            }
+                            activeClients.Add(id, this);
+                            if (connectedClients.Contains(this))
+                            {
+                                connectedClients.Remove(this);
+                            }
                         }
                         SendMessage(RemotePollServer.currentState);
                     }
