@@ -277,9 +277,9 @@ Public Module RegisterAddIn
                         ' as UTF-16. A value shorter than 12 bytes throws, and the catch below
                         ' then ends the whole scan.
                         Dim strData As String = System.Text.Encoding.Unicode.GetString(regData, 12, regData.Length - 12)
-                        ' EndsWith is case-sensitive here, so only names ending in the lower-case
-                        ' text followed by a terminating NUL character are removed.
-                        If strData.EndsWith("draleza" & ChrW(0)) Then
+                        ' The text is lower-cased first, so names ending in the friendly name in any
+                        ' case, followed by a terminating NUL character, are removed.
+                        If strData.ToLower().EndsWith("draleza" & ChrW(0)) Then
                             branchKey.DeleteValue(sValue)
                         End If
                     End If

@@ -39,4 +39,16 @@ Public Class RegistrarTests
         Assert.Null(LoadBehavior(RegistryHive.LocalMachine))
     End Sub
 
+    ''' <summary>The registry library's clean-up of Office's disabled-items list, called directly (no command runs it).</summary>
+    <Fact>
+    Public Sub ClearDisabledStateRemovesTheAddinsDisabledItemsEntry()
+        Const Items As String = "Software\Microsoft\Office\16.0\PowerPoint\Resiliency\DisabledItems"
+        Dim entry = New Byte(11) {}.Concat(Text.Encoding.Unicode.GetBytes("C:\DraleZa\DraleZaShim_x64.dll" & ChrW(0) & "DraleZa" & ChrW(0))).ToArray()
+        Registry.SetValue("HKEY_CURRENT_USER\" & Items, "1A2B3C", entry, RegistryValueKind.Binary)
+        VallaNor.RegisterAddIn.ClearDisabledState()
+        Using key = Registry.CurrentUser.OpenSubKey(Items)
+            Assert.Null(key.GetValue("1A2B3C"))
+        End Using
+    End Sub
+
 End Class
