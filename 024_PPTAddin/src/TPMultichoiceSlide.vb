@@ -634,7 +634,7 @@ Public Class TPMultichoiceSlide
                 Next i
             ElseIf oAnswerShape.TextFrame.TextRange.Paragraphs(-1, -1).Count < totalChoice Then
                 For i = 1 To totalChoice - oAnswerShape.TextFrame.TextRange.Paragraphs(-1, -1).Count
-                    If i = 1 Then
+                    If oAnswerShape.TextFrame.TextRange.Text = "" Then
                         oAnswerShape.TextFrame.TextRange.InsertAfter(My.Resources.Localization.EnterAnswerText)
                     Else
                         oAnswerShape.TextFrame.TextRange.InsertAfter(vbCrLf & My.Resources.Localization.EnterAnswerText)

@@ -60,6 +60,27 @@ Public Class InsertTests
         Assert.Equal(before, fx.OnUI(Function() fx.App.ActivePresentation.Slides.Count))
     End Sub
 
+    <Fact>
+    Public Sub PictureSlide_KeepsAnAnswerForEachPicture()
+        NewPresentation(fx)
+        Dim s = Click(fx, "MultipleChoice")
+        Dim png = Path.Combine(Path.GetTempPath(), "picture024.png")
+        Using b As New Drawing.Bitmap(60, 40)
+            b.Save(png, Drawing.Imaging.ImageFormat.Png)
+        End Using
+        fx.OnUI(Sub()
+                    s.Shapes("TPAnswers").TextFrame.TextRange.Text = "Red" & vbCr & "Blue"
+                    For Each x In {100, 300, 500}
+                        s.Shapes.AddPicture(png, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, x, 300)
+                    Next
+                End Sub)
+        Click(fx, "ConvertToPicture")
+        Dim tp = fx.OnUI(Function() CType(TPSlides.LoadSlide(s, True), TPPollingSlide))
+        fx.OnUI(Sub() tp.ForceUpdateQuestionObject())
+        Assert.Equal(3, fx.OnUI(Function() s.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs().Count))
+        Assert.Equal(3, CType(tp.Question, Lorvonia.TTSessionLibrary.MultiChoiceQuestion).AnswerCount)
+    End Sub
+
     <Theory>
     <InlineData("Square", "TPCountdown")>
     <InlineData("Clock", "TPCountdown")>
@@ -99,4 +120,5 @@ Public Class InsertTests
         ' A header row and one row per score the settings ask for (5).
         Assert.Equal(6, fx.OnUI(Function() s.Shapes("TPLeaderBoardTable").Table.Rows.Count))
     End Sub
+
 End Class
