@@ -43,7 +43,7 @@ Public Class TPNumericSlide
             nr.AcceptableValue = Val(slide.Tags.Item("Keywords"))
             nr.UseCorrectAnswerIndicator = True
         End If
-        nr.ScoringInfo.KeywordValueType = TTValueType.Correct
+        If slide.Tags.Item("Values") = "" Then nr.ScoringInfo.KeywordValueType = TTValueType.Correct
 
         If slide.Tags.Item("NRMinimum") <> "" Then
             If nr.NumericValueType = NumericResponseValueType.CorrectAndRange Then

@@ -1,4 +1,5 @@
 Imports PPTAddin
+Imports PP = Microsoft.Office.Interop.PowerPoint
 
 ''' <summary>The ribbon's insert menus: each kind of slide and each object placed on a polling slide.</summary>
 <Collection("addin")>
@@ -119,6 +120,32 @@ Public Class InsertTests
         Assert.Contains("TPLeaderBoardTitle", ShapeNames(fx, s))
         ' A header row and one row per score the settings ask for (5).
         Assert.Equal(6, fx.OnUI(Function() s.Shapes("TPLeaderBoardTable").Table.Rows.Count))
+    End Sub
+
+    ''' <summary>Slides of an older version's presentation, each with a question box and the given tags, converted as
+    ''' opening the presentation does.</summary>
+    Private Function Converted(ByVal ParamArray slideTags As String()()) As PP.Slide()
+        NewPresentation(fx)
+        Return fx.OnUI(Function()
+                           Dim pres = fx.App.ActivePresentation
+                           For Each tags In slideTags
+                               Dim sl = pres.Slides.Add(pres.Slides.Count + 1, CType(12, PP.PpSlideLayout))
+                               sl.Shapes.AddTextbox(Microsoft.Office.Core.MsoTextOrientation.msoTextOrientationHorizontal, 10, 10, 400, 50).Name = "TPQuestion"
+                               sl.Tags.Add("SlideGUID", Guid.NewGuid().ToString())
+                               For i = 0 To tags.Length - 2 Step 2
+                                   sl.Tags.Add(tags(i), tags(i + 1))
+                               Next
+                           Next
+                           TPSlides.ConvertLegacyPresentation(pres)
+                           Return pres.Slides.Cast(Of PP.Slide)().ToArray()
+                       End Function)
+    End Function
+
+    <Fact>
+    Public Sub OldNumericSlide_KeepsItsValueType()
+        Dim s = Converted({"SlideType", "F", "NumericResponse", "True", "Values", "Incorrect"})
+        Dim q = fx.OnUI(Function() CType(TPSlides.LoadSlide(s(0), True), TPPollingSlide).Question)
+        Assert.Equal(Lorvonia.TTSessionLibrary.TTValueType.Incorrect, q.ScoringInfo.KeywordValueType)
     End Sub
 
 End Class
