@@ -84,13 +84,13 @@ Public Class TPRankingDataSlide
         ' ONEPAIREDTEXT with TWOPAIREDTEXT.
         If oSlide.Tags("RANKITEMTEXT") <> "" Then
             Dim rankItem As Lorvonia.TTSessionLibrary.TTRankingItem
-            ' Items are keyed by text across all rank IDs and are added to rankData.Items only
-            ' when first created, so a repeated text adds no second item.
-            If TPRankingChartSlide.ConversionItems.ContainsKey(oSlide.Tags("RANKITEMTEXT")) Then
-                rankItem = TPRankingChartSlide.ConversionItems(oSlide.Tags("RANKITEMTEXT"))
+            ' Items are keyed by rank ID and text and are added to rankData.Items only when
+            ' first created, so a repeated text adds no second item to the same ranking.
+            If TPRankingChartSlide.ConversionItems.ContainsKey(rankID & "|" & oSlide.Tags("RANKITEMTEXT")) Then
+                rankItem = TPRankingChartSlide.ConversionItems(rankID & "|" & oSlide.Tags("RANKITEMTEXT"))
             Else
                 rankItem = New Lorvonia.TTSessionLibrary.TTRankingItem(oSlide.Tags("RANKITEMTEXT"))
-                TPRankingChartSlide.ConversionItems.Add(oSlide.Tags("RANKITEMTEXT"), rankItem)
+                TPRankingChartSlide.ConversionItems.Add(rankID & "|" & oSlide.Tags("RANKITEMTEXT"), rankItem)
                 rankData.Items.Add(rankItem)
             End If
             ' AXISLETTER is stored 1-based and passed 0-based, so a tag of "2" gives 1. A
@@ -98,19 +98,19 @@ Public Class TPRankingDataSlide
             rankQuestion = New Lorvonia.TTSessionLibrary.TTRankingQuestionInfo(PublicMethods.ShowGUID(MCQuestion.GUID), CInt(oSlide.Tags("AXISLETTER")) - 1, rankItem)
         Else
             Dim rankItem As Lorvonia.TTSessionLibrary.TTRankingItem
-            If TPRankingChartSlide.ConversionItems.ContainsKey(oSlide.Tags("ONEPAIREDTEXT")) Then
-                rankItem = TPRankingChartSlide.ConversionItems(oSlide.Tags("ONEPAIREDTEXT"))
+            If TPRankingChartSlide.ConversionItems.ContainsKey(rankID & "|" & oSlide.Tags("ONEPAIREDTEXT")) Then
+                rankItem = TPRankingChartSlide.ConversionItems(rankID & "|" & oSlide.Tags("ONEPAIREDTEXT"))
             Else
                 rankItem = New Lorvonia.TTSessionLibrary.TTRankingItem(oSlide.Tags("ONEPAIREDTEXT"))
-                TPRankingChartSlide.ConversionItems.Add(oSlide.Tags("ONEPAIREDTEXT"), rankItem)
+                TPRankingChartSlide.ConversionItems.Add(rankID & "|" & oSlide.Tags("ONEPAIREDTEXT"), rankItem)
                 rankData.Items.Add(rankItem)
             End If
             Dim rankItem2 As Lorvonia.TTSessionLibrary.TTRankingItem
-            If TPRankingChartSlide.ConversionItems.ContainsKey(oSlide.Tags("TWOPAIREDTEXT")) Then
-                rankItem2 = TPRankingChartSlide.ConversionItems(oSlide.Tags("TWOPAIREDTEXT"))
+            If TPRankingChartSlide.ConversionItems.ContainsKey(rankID & "|" & oSlide.Tags("TWOPAIREDTEXT")) Then
+                rankItem2 = TPRankingChartSlide.ConversionItems(rankID & "|" & oSlide.Tags("TWOPAIREDTEXT"))
             Else
                 rankItem2 = New Lorvonia.TTSessionLibrary.TTRankingItem(oSlide.Tags("TWOPAIREDTEXT"))
-                TPRankingChartSlide.ConversionItems.Add(oSlide.Tags("TWOPAIREDTEXT"), rankItem2)
+                TPRankingChartSlide.ConversionItems.Add(rankID & "|" & oSlide.Tags("TWOPAIREDTEXT"), rankItem2)
                 rankData.Items.Add(rankItem2)
             End If
             rankQuestion = New Lorvonia.TTSessionLibrary.TTRankingQuestionInfo(PublicMethods.ShowGUID(MCQuestion.GUID), CInt(oSlide.Tags("AXISLETTER")) - 1, rankItem, rankItem2)

@@ -148,4 +148,13 @@ Public Class InsertTests
         Assert.Equal(Lorvonia.TTSessionLibrary.TTValueType.Incorrect, q.ScoringInfo.KeywordValueType)
     End Sub
 
+    <Fact>
+    Public Sub OldRankingSlides_EachRankingHoldsTheItemsOfItsQuestions()
+        Dim a = Guid.NewGuid().ToString(), b = Guid.NewGuid().ToString()
+        Dim s = Converted({"SlideType", "Q", "RankID", a, "RANKITEMTEXT", "Apples", "AXISLETTER", "1"},
+                          {"SlideType", "Q", "RankID", b, "RANKITEMTEXT", "Apples", "AXISLETTER", "1"},
+                          {"SlideType", "R", "RankID", b, "XTITLE", "Taste", "BUBBLESIZEVISIBLE", "True", "BUBBLENAMEVISIBLE", "True"})
+        Dim data = (New Lorvonia.TTSessionLibrary.TTRankingData).LoadText(fx.OnUI(Function() s(2).Tags("RankingData")))
+        Assert.Equal({"Apples"}, data.Items.Select(Function(i) i.Name).ToArray())
+    End Sub
 End Class
