@@ -66,6 +66,7 @@ Public Class TPCountdownExternal
         Common.ReleaseCOMObjects(groupShape)
         Common.ReleaseCOMObjects(countdownShape)
         Common.ReleaseCOMObjects(countdownText)
+        _countdownText = Nothing
     End Sub
     Public Overrides Sub AddAnimation(ByRef slide As TPPollingSlide, ByRef countdownShape As PowerPoint.Shape, triggerWithPrevious As Boolean)
         slide.AddAppearAnimation(Me, countdownShape, True)
