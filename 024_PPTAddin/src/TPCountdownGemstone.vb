@@ -67,7 +67,7 @@ Public Class TPCountdownGemstone
         countdownTime.Left = Common.PPApp.ActivePresentation.PageSetup.SlideWidth - countdownTime.Width - 10
         countdownTime.LockAspectRatio = MsoTriState.msoTrue
         countdownTime.Visible = MsoTriState.msoTrue
-        ' The text box reference is kept for later countdown text updates.
+        ' The reference shows the default time; later updates find the box again in the group.
         _countdownText = countdownText
 
         FinishAddObject(slide, countdownTime)
@@ -76,6 +76,7 @@ Public Class TPCountdownGemstone
         ReleaseCOMObjects(countdownTime)
         ReleaseCOMObjects(countdownBackground)
         ReleaseCOMObjects(countdownText)
+        _countdownText = Nothing
 
     End Sub
 
