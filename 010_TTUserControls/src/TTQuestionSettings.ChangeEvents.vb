@@ -523,12 +523,12 @@ Partial Public Class TTQuestionSettings
                 ' If the selected item equals none of these three strings, responseGrid keeps the
                 ' enum's default value.
                 Select Case cboResponseGrid.SelectedItem
-                    Case "Table"
+                    Case My.Resources.Localization.ResponseGridTable
                         responseGrid = TTQuestion.TTResponseGrid.TABLE
-                    Case "Response"
+                    Case My.Resources.Localization.ResponseGridResponse
                         responseGrid = TTQuestion.TTResponseGrid.RESPONSE
 
-                    Case "Non-Response"
+                    Case My.Resources.Localization.ResponseGridNonResponse
                         responseGrid = TTQuestion.TTResponseGrid.NONRESPONSE
                 End Select
             Else
