@@ -150,9 +150,12 @@ namespace ValreNia
             while (!allCleared && (DateTime.Now - waitStart).TotalMilliseconds < timeout)
             {
                 allCleared = true;
-                foreach (RemotePollClient client in Clients)
+                lock (RemotePollClient.activeClients)
                 {
-                    allCleared = allCleared && client.receivedQueueClear;
+                    foreach (RemotePollClient client in Clients)
+                    {
+                        allCleared = allCleared && client.receivedQueueClear;
+                    }
                 }
                 System.Windows.Forms.Application.DoEvents();
             }
@@ -206,13 +209,16 @@ namespace ValreNia
 
         static void SendMessage(RPMessage message)
         {
-            foreach (RemotePollClient client in RemotePollClient.activeClients.Values)
+            lock (RemotePollClient.activeClients)
             {
-                if (message.type == "PRESENTATION_POLLING")
+                foreach (RemotePollClient client in RemotePollClient.activeClients.Values)
                 {
-                    client.receivedQueueClear = false;
+                    if (message.type == "PRESENTATION_POLLING")
+                    {
+                        client.receivedQueueClear = false;
+                    }
+                    client.SendMessage(message);
                 }
-                client.SendMessage(message);
             }
         }
 
