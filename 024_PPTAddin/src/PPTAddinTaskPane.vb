@@ -319,7 +319,7 @@ Public Class PPTAddinTaskPane
             g_oSettings.PollingOptionsExpanded = TtQuestionSettings.PollingOptionsExpanded
             ' Expansion state is persisted on every user change so it is restored by
             ' UpdateSettingsPane.
-            g_oSettings.SaveTaskPaneSettings(Me)
+            g_oSettings.SaveTaskPaneSettings(Me, True)
         End If
     End Sub
 

@@ -38,15 +38,19 @@ Public Class TaskPaneTests
     End Sub
 
     <Fact>
-    Public Sub SavingThePaneSettings_SendsThePanesNewSize()
+    Public Sub OpeningAndClosingASectionOfThePane_SendsItsStateAndThePanesPlace()
         NewPresentation(fx)
         Click(fx, "MultipleChoice")
         Click(fx, "TaskPane")
         Dim pane = fx.OnUI(Function() Common.questionSettingsPane)
-        fx.OnUI(Sub() pane.Parent.Width += 20)
-        Dim before = fx.MessagesOf(ClientMessages.UIPosition).Count
-        fx.OnUI(Sub() ControlModule.g_oSettings.SaveTaskPaneSettings(pane))
-        Assert.True(fx.WaitFor(Function() fx.MessagesOf(ClientMessages.UIPosition).Count > before), "UIPosition sent")
-        Assert.EndsWith(fx.OnUI(Function() String.Join(";", pane.Top, pane.Left, pane.Height, pane.Width)), fx.MessagesOf(ClientMessages.UIPosition).Last().Value("TaskPaneLocation"))
+        Dim qs As Object = fx.OnUI(Function() pane.GetType().GetProperty("TtQuestionSettings", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(pane))
+        For i = 1 To 2
+            Dim before = fx.MessagesOf(ClientMessages.UIPosition).Count
+            fx.OnUI(Sub() qs.ScoringOptionsExpanded = Not qs.ScoringOptionsExpanded)
+            Assert.True(fx.WaitFor(Function() fx.MessagesOf(ClientMessages.UIPosition).Count > before), "UIPosition sent")
+        Next
+        Dim sent = fx.MessagesOf(ClientMessages.UIPosition).Last()
+        Assert.Equal(CBool(fx.OnUI(Function() qs.ScoringOptionsExpanded)), CBool(sent.Value("ScoringOptionsExpanded")))
+        Assert.EndsWith(fx.OnUI(Function() String.Join(";", pane.Top, pane.Left, pane.Height, pane.Width)), sent.Value("TaskPaneLocation"))
     End Sub
 End Class
