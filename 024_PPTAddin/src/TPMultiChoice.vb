@@ -86,11 +86,12 @@ Public Class TPRankingDataSlide
             Dim rankItem As Lorvonia.TTSessionLibrary.TTRankingItem
             ' Items are keyed by rank ID and text and are added to rankData.Items only when
             ' first created, so a repeated text adds no second item to the same ranking.
-            If TPRankingChartSlide.ConversionItems.ContainsKey(rankID & "|" & oSlide.Tags("RANKITEMTEXT")) Then
-                rankItem = TPRankingChartSlide.ConversionItems(rankID & "|" & oSlide.Tags("RANKITEMTEXT"))
+            Dim itemKey As String = rankID & "|" & oSlide.Tags("RANKITEMTEXT")
+            If TPRankingChartSlide.ConversionItems.ContainsKey(itemKey) Then
+                rankItem = TPRankingChartSlide.ConversionItems(itemKey)
             Else
                 rankItem = New Lorvonia.TTSessionLibrary.TTRankingItem(oSlide.Tags("RANKITEMTEXT"))
-                TPRankingChartSlide.ConversionItems.Add(rankID & "|" & oSlide.Tags("RANKITEMTEXT"), rankItem)
+                TPRankingChartSlide.ConversionItems.Add(itemKey, rankItem)
                 rankData.Items.Add(rankItem)
             End If
             ' AXISLETTER is stored 1-based and passed 0-based, so a tag of "2" gives 1. A
@@ -98,19 +99,21 @@ Public Class TPRankingDataSlide
             rankQuestion = New Lorvonia.TTSessionLibrary.TTRankingQuestionInfo(PublicMethods.ShowGUID(MCQuestion.GUID), CInt(oSlide.Tags("AXISLETTER")) - 1, rankItem)
         Else
             Dim rankItem As Lorvonia.TTSessionLibrary.TTRankingItem
-            If TPRankingChartSlide.ConversionItems.ContainsKey(rankID & "|" & oSlide.Tags("ONEPAIREDTEXT")) Then
-                rankItem = TPRankingChartSlide.ConversionItems(rankID & "|" & oSlide.Tags("ONEPAIREDTEXT"))
+            Dim itemKey As String = rankID & "|" & oSlide.Tags("ONEPAIREDTEXT")
+            If TPRankingChartSlide.ConversionItems.ContainsKey(itemKey) Then
+                rankItem = TPRankingChartSlide.ConversionItems(itemKey)
             Else
                 rankItem = New Lorvonia.TTSessionLibrary.TTRankingItem(oSlide.Tags("ONEPAIREDTEXT"))
-                TPRankingChartSlide.ConversionItems.Add(rankID & "|" & oSlide.Tags("ONEPAIREDTEXT"), rankItem)
+                TPRankingChartSlide.ConversionItems.Add(itemKey, rankItem)
                 rankData.Items.Add(rankItem)
             End If
             Dim rankItem2 As Lorvonia.TTSessionLibrary.TTRankingItem
-            If TPRankingChartSlide.ConversionItems.ContainsKey(rankID & "|" & oSlide.Tags("TWOPAIREDTEXT")) Then
-                rankItem2 = TPRankingChartSlide.ConversionItems(rankID & "|" & oSlide.Tags("TWOPAIREDTEXT"))
+            Dim itemKey2 As String = rankID & "|" & oSlide.Tags("TWOPAIREDTEXT")
+            If TPRankingChartSlide.ConversionItems.ContainsKey(itemKey2) Then
+                rankItem2 = TPRankingChartSlide.ConversionItems(itemKey2)
             Else
                 rankItem2 = New Lorvonia.TTSessionLibrary.TTRankingItem(oSlide.Tags("TWOPAIREDTEXT"))
-                TPRankingChartSlide.ConversionItems.Add(rankID & "|" & oSlide.Tags("TWOPAIREDTEXT"), rankItem2)
+                TPRankingChartSlide.ConversionItems.Add(itemKey2, rankItem2)
                 rankData.Items.Add(rankItem2)
             End If
             rankQuestion = New Lorvonia.TTSessionLibrary.TTRankingQuestionInfo(PublicMethods.ShowGUID(MCQuestion.GUID), CInt(oSlide.Tags("AXISLETTER")) - 1, rankItem, rankItem2)
