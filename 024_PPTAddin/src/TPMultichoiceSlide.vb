@@ -161,13 +161,15 @@ Public Class TPMultichoiceSlide
 
         If slide.Tags("Zerobased") = "True" Then
             question.BulletStyle = TTBulletStyle.NUMERIC_ZERO
-            answerShape.Tags.Add("Zerobased", "True")
-            For paragraphsAddNumber = 1 To answerShape.TextFrame.TextRange.Paragraphs(-1, -1).Count
-                ' Character codes start at 48, the ASCII digit '0', so paragraph 1 shows "0",
-                ' paragraph 2 shows "1" and paragraph 10 shows "9". Only the first ten paragraphs
-                ' get digit characters.
-                answerShape.TextFrame.TextRange.Paragraphs(paragraphsAddNumber, -1).ParagraphFormat.Bullet.Character = 47 + paragraphsAddNumber
-            Next
+            If Not answerShape Is Nothing Then
+                answerShape.Tags.Add("Zerobased", "True")
+                For paragraphsAddNumber = 1 To answerShape.TextFrame.TextRange.Paragraphs(-1, -1).Count
+                    ' Character codes start at 48, the ASCII digit '0', so paragraph 1 shows "0",
+                    ' paragraph 2 shows "1" and paragraph 10 shows "9". Only the first ten paragraphs
+                    ' get digit characters.
+                    answerShape.TextFrame.TextRange.Paragraphs(paragraphsAddNumber, -1).ParagraphFormat.Bullet.Character = 47 + paragraphsAddNumber
+                Next
+            End If
         End If
 
         If slide.Tags("Anonymous") = "True" Then

@@ -149,6 +149,13 @@ Public Class InsertTests
     End Sub
 
     <Fact>
+    Public Sub OldZeroBasedSlideWithoutAnswerBox_IsConverted()
+        Dim s = Converted({"SlideType", "Q", "Zerobased", "True"})
+        Dim q = fx.OnUI(Function() CType(CType(TPSlides.LoadSlide(s(0), True), TPPollingSlide).Question, Lorvonia.TTSessionLibrary.MultiChoiceQuestion))
+        Assert.Equal(Lorvonia.TTSessionLibrary.TTBulletStyle.NUMERIC_ZERO, q.BulletStyle)
+    End Sub
+
+    <Fact>
     Public Sub OldRankingSlides_EachRankingHoldsTheItemsOfItsQuestions()
         Dim a = Guid.NewGuid().ToString(), b = Guid.NewGuid().ToString()
         Dim s = Converted({"SlideType", "Q", "RankID", a, "RANKITEMTEXT", "Apples", "AXISLETTER", "1"},
