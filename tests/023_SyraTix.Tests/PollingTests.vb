@@ -86,6 +86,18 @@ Public Class PollingTests
     End Sub
 
     <Fact>
+    Public Sub QuestionInfoResetWithAnEmptySessionKeepsTheCurrentQuestion()
+        Dim file = QuestionListFile("ResetEmpty", "Best colour?")
+        Dim seen As New List(Of String)
+        RunBar(file, Repository.Auto,
+            [Do](Sub()
+                     TTQuestionInfo.QuestionInfo.ResetQuestionInfo(New TTSession(TTSessionType.QuestionList))
+                     seen.Add(TTQuestionInfo.QuestionInfo.CurrentQuestion)
+                 End Sub))
+        Assert.Equal({"Best colour?"}, seen)
+    End Sub
+
+    <Fact>
     Public Sub CustomShortAnswerNumericAndEssayQuestionsTakeTheirResponses()
         Dim seen As New List(Of String)
         RunBar("", Repository.Auto,

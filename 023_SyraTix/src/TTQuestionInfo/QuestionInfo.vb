@@ -111,9 +111,8 @@ Public Module QuestionInfo
     End Sub
 
     Public Sub ResetQuestionInfo(questionList As TTSession)
-        ' Count reflects the list already held, not questionList. Nothing happens until a
-        ' non-empty list has been loaded.
-        If Not questionList Is Nothing AndAlso Count > 0 Then
+        ' An empty questionList leaves the question info as it is.
+        If Not questionList Is Nothing AndAlso questionList.QuestionCount > 0 Then
             m_Index = 0
             m_CurrentQuestion = questionList.Question(0).Text
             RefreshQuestions(questionList)
