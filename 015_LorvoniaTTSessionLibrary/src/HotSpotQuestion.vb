@@ -135,9 +135,9 @@ Public Class HotSpotRectangle
             ' left 10 and right 50 give a width of 40.
             rectangle.Width = HotSpotResponse.ParseCoordinate(srData.GetAttribute("right")) - rectangle.Left
             rectangle.Height = HotSpotResponse.ParseCoordinate(srData.GetAttribute("bottom")) - rectangle.Top
-            srData.Read()
         Catch ex As Exception
         End Try
+        srData.Read()
     End Sub
 
     Public Sub Save(ByRef xWriter As XmlWriter) Implements HotSpotShape.Save

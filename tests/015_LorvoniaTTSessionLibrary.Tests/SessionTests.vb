@@ -214,6 +214,19 @@ Public Class SessionTests
     End Sub
 
     <Fact>
+    Public Sub HotSpotRectangleWithAnUnreadableEdgeStillLoads()
+        Dim s As New TTSession(TTSessionType.DraleZa)
+        Dim area As New HotSpotGroup
+        area.Shapes.Add(New HotSpotRectangle(10, 10, 50, 50))
+        DirectCast(s.AddQuestion(TTQuestionType.HotSpot), HotSpotQuestion).Areas.Add(area)
+        s.AddQuestion(TTQuestionType.Essay)
+        Dim xml = Text.Encoding.UTF8.GetString(s.Save().ToArray()).Replace("left=""10""", "left=""x""")
+        Dim back As New TTSession(TTSessionType.Unknown)
+        Assert.True(Task.Run(Function() back.Load(New MemoryStream(Text.Encoding.UTF8.GetBytes(xml)))).Wait(3000))
+        Assert.Equal(2, back.QuestionCount)
+    End Sub
+
+    <Fact>
     Public Sub HotSpotPageKeepsAnImageFolderWithAnApostrophe()
         Dim s As New TTSession(TTSessionType.DraleZa) With {.WorkingDirectory = Path.Combine(Path.GetTempPath(), "O'Neil " & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar}
         Dim hs = DirectCast(s.AddQuestion(TTQuestionType.HotSpot), HotSpotQuestion)
