@@ -30,11 +30,12 @@ Public Class OriginalWager
         Dim iCount As Integer = 0
         Dim dPoints As Double = 0
 
-        ' The wager amount is computed once per device and cached, so rescoring reuses it even if
-        ' earlier scores have since changed.
+        ' The amount at stake is computed once per device and cached, so rescoring reuses it even
+        ' if earlier scores have since changed; its sign follows the response's state each time.
+        ' Files saved earlier hold the amount already signed.
         Dim sDeviceID As String = PublicMethods.LTrimZeros(oResponse.Responder.DeviceID)
         If _points.ContainsKey(sDeviceID) Then
-            dPoints = _points(sDeviceID)
+            dPoints = Math.Abs(_points(sDeviceID))
         Else
             If _wagers.ContainsKey(sDeviceID) Then
                 'Sum up all the points up to this question
@@ -49,23 +50,22 @@ Public Class OriginalWager
                     End If
                     oEarlierQuestion = _question.Parent.Question(iCount)
                 End While
-                ' Only a positive running total is at stake. Zero or negative totals, and states
-                ' other than correct or incorrect, give 0. With 40 earlier points and a wager of
-                ' 0.25, the result is +10 when correct and -10 when incorrect.
+                ' Only a positive running total is at stake. Zero or negative totals give 0. With
+                ' 40 earlier points and a wager of 0.25, 10 is at stake.
                 If dPoints > 0 Then
-                    If oResponse.State = TTValueType.Correct Then
-                        dPoints = dPoints * Me.Wager(oResponse.Responder.DeviceID)
-                    ElseIf oResponse.State = TTValueType.Incorrect Then
-                        dPoints = dPoints * Me.Wager(oResponse.Responder.DeviceID) * -1
-                    Else
-                        dPoints = 0
-                    End If
+                    dPoints = dPoints * Me.Wager(oResponse.Responder.DeviceID)
                 Else
                     dPoints = 0
                 End If
             End If
 
             _points.Add(sDeviceID, dPoints)
+        End If
+        ' The result is +10 when correct and -10 when incorrect; other states give 0.
+        If oResponse.State = TTValueType.Incorrect Then
+            dPoints = dPoints * -1
+        ElseIf oResponse.State <> TTValueType.Correct Then
+            dPoints = 0
         End If
 
         If _question.ScoringInfo.SpeedScoring Then
@@ -173,6 +173,8 @@ Public Class OriginalWager
         End Get
         Set(value As Double)
             sDeviceID = PublicMethods.LTrimZeros(sDeviceID)
+            ' A new wager drops the amount cached from the old one, so the next scoring uses it.
+            _points.Remove(sDeviceID)
             If Me._wagers.ContainsKey(sDeviceID) Then
                 Me._wagers(sDeviceID) = value
             Else

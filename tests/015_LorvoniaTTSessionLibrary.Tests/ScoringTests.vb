@@ -96,6 +96,28 @@ Public Class ScoringTests
     End Sub
 
     <Fact>
+    Public Sub WagerFollowsALateWagerAndACorrectedKey()
+        Dim s As New TTSession(TTSessionType.DraleZa)
+        Dim q1 = DirectCast(s.AddQuestion(TTQuestionType.SingleResponse), MultiChoiceQuestion)
+        Dim q2 = DirectCast(s.AddQuestion(TTQuestionType.SingleResponse), MultiChoiceQuestion)
+        For Each q In {q1, q2}
+            q.AddAnswer("Yes", TTValueType.Correct)
+            q.AddAnswer("No", TTValueType.Incorrect)
+        Next
+        Assert.Equal(100.0, Scored(q1, "1").Points)
+        Dim w As New OriginalWager(q2)
+        q2.SetWager(w)
+        Assert.Equal(0.0, Scored(q2, "2").Points)
+        w("77") = 0.25
+        q2.Score()
+        Assert.Equal(-25.0, q2.Responses("77").Points)
+        q2.Answers(0).ValueType = TTValueType.Incorrect
+        q2.Answers(1).ValueType = TTValueType.Correct
+        q2.Score()
+        Assert.Equal(125.0, q2.Responses("77").Points)
+    End Sub
+
+    <Fact>
     Public Sub ShortAnswerMatchesWholeKeywordIgnoringCase()
         Dim s As New TTSession(TTSessionType.DraleZa)
         Dim q = DirectCast(s.AddQuestion(TTQuestionType.ShortAnswer), ShortAnswerQuestion)
