@@ -4,7 +4,7 @@ Imports System.Xml
 Module XMLMethods
     ''' <summary>
     ''' Escaped separators stay literal in every culture. Month, day and hour are unpadded, and tt
-    ''' uses the current culture's AM/PM designator.
+    ''' is written with the invariant culture's AM/PM designator.
     ''' </summary>
     Private Const TT_DATE_FORMAT As String = "M\/d\/yyyy h\:mm\:ss tt"
 
@@ -150,7 +150,7 @@ Module XMLMethods
             Try
                 ' ReadXMLString has already moved past the element, so the catch skips no further
                 ' node.
-                Return Date.ParseExact(XMLUnEscape(ReadXMLString(srData)), TT_DATE_FORMAT, Nothing)
+                Return ReadXMLDate(XMLUnEscape(ReadXMLString(srData)))
             Catch ex As Exception
                 Return Now()
             End Try
@@ -228,14 +228,17 @@ Module XMLMethods
     ''' dates from parsing.
     ''' </summary>
     Public Function WriteXMLDate(ByVal oDate As Date) As String
-        Return oDate.ToString(TT_DATE_FORMAT)
+        Return oDate.ToString(TT_DATE_FORMAT, Globalization.CultureInfo.InvariantCulture)
     End Function
 
     ''' <summary>
     ''' Unlike the reader overload, this throws FormatException on text that does not match instead
-    ''' of returning Now.
+    ''' of returning Now. Text written with the current culture's AM/PM designator, as older files
+    ''' hold, is read too.
     ''' </summary>
     Public Function ReadXMLDate(ByVal sData As String) As Date
+        Dim oDate As Date
+        If Date.TryParseExact(sData, TT_DATE_FORMAT, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, oDate) Then Return oDate
         Return Date.ParseExact(sData, TT_DATE_FORMAT, Nothing)
     End Function
 End Module

@@ -117,6 +117,23 @@ Public Class SessionTests
     End Sub
 
     <Fact>
+    Public Sub MorningAndAfternoonTimesReloadWhereTheCultureHasNoAmPm()
+        Dim user = Threading.Thread.CurrentThread.CurrentCulture
+        Dim noAmPm = DirectCast(Globalization.CultureInfo.InvariantCulture.Clone(), Globalization.CultureInfo)
+        noAmPm.DateTimeFormat.AMDesignator = "" : noAmPm.DateTimeFormat.PMDesignator = ""
+        Threading.Thread.CurrentThread.CurrentCulture = noAmPm
+        Try
+            Dim s As New TTSession(TTSessionType.DraleZa)
+            For Each t In {T0, T0.AddHours(6)}
+                s.AddFeedback(New TTMessage(TTMessage.MessageType.INDIVIDUAL_TO_PRESENTER, "Too fast", "4D5E6F") With {.TimeStamp = t})
+            Next
+            Assert.Equal({T0, T0.AddHours(6)}, Reload(s).UserFeedBack.Select(Function(m) m.TimeStamp).ToArray())
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = user
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub QuestionListSavesAndLoads()
         Dim s As New TTSession(TTSessionType.QuestionList) With {.Description = "Unit 3"}
         Dim mc = McQuestion(s, 4)
