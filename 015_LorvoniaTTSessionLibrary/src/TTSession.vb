@@ -3491,11 +3491,11 @@ Partial Public Class TTSession
     End Function
 
     Public Function ReplaceVersion(oOldVersion As TTVersion, oNewVersion As TTVersion, sCode As String) As Boolean
-        If _versions.ContainsKey(sCode) Then
-            _versions.Remove(oNewVersion.Code)
+        If _versions.ContainsKey(UCase(sCode)) Then
+            _versions.Remove(UCase(oNewVersion.Code))
             _versionList.Remove(oNewVersion)
             oNewVersion.Code = sCode
-            _versions(sCode) = oNewVersion
+            _versions(UCase(sCode)) = oNewVersion
             ' oOldVersion must be in _versionList; otherwise IndexOf returns -1 and the
             ' assignment throws.
             _versionList(_versionList.IndexOf(oOldVersion)) = oNewVersion
@@ -3511,12 +3511,12 @@ Partial Public Class TTSession
     ''' changes; _versionList holds the same object.
     ''' </summary>
     Public Function RenameVersion(oVersion As TTVersion, sCode As String) As Boolean
-        If _versions.ContainsKey(oVersion.Code) AndAlso Not _versions.ContainsKey(sCode) Then
+        If _versions.ContainsKey(UCase(oVersion.Code)) AndAlso Not _versions.ContainsKey(UCase(sCode)) Then
             If oVersion.HasResponses Then
                 Return False
             Else
-                _versions.Remove(oVersion.Code)
-                _versions.Add(sCode, oVersion)
+                _versions.Remove(UCase(oVersion.Code))
+                _versions.Add(UCase(sCode), oVersion)
                 oVersion.Code = sCode
                 RaiseEvent VersionChanged(oVersion)
                 Return True
@@ -3531,11 +3531,11 @@ Partial Public Class TTSession
     ''' in no version are removed from the session.
     ''' </summary>
     Public Function RemoveVersion(oVersion As TTVersion, Optional bRemoveUniqueQuestions As Boolean = False) As Boolean
-        If _versions.ContainsKey(oVersion.Code) Then
+        If _versions.ContainsKey(UCase(oVersion.Code)) Then
             If oVersion.HasResponses Then
                 Return False
             Else
-                _versions.Remove(oVersion.Code)
+                _versions.Remove(UCase(oVersion.Code))
                 _versionList.Remove(oVersion)
                 Dim baseQuestion As TTQuestion
                 If bRemoveUniqueQuestions Then

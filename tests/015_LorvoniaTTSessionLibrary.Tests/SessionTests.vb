@@ -408,11 +408,14 @@ Public Class SessionTests
     End Sub
 
     <Fact>
-    Public Sub VersionCodeWithLettersIsFoundWhenAddedAgain()
+    Public Sub VersionCodeWithLettersIsFoundWhenAddedAgainRenamedAndRemoved()
         Dim s As New TTSession(TTSessionType.QuestionList)
         Dim va = s.AddVersion("a")
         Assert.Same(va, s.AddVersion("a"))
         Assert.Equal(1, s.VersionCount)
+        Assert.True(s.RenameVersion(va, "b"))
+        Assert.Same(va, s.Version("b"))
+        Assert.True(s.RemoveVersion(va))
     End Sub
 
     <Fact>
