@@ -1,4 +1,5 @@
 Imports com.belrabex.editor
+Imports com.belrabex.javaEditor
 
 ''' <summary>The formula editor's model, driven as its editor window drives it.</summary>
 Public Class EditorTests
@@ -24,6 +25,24 @@ Public Class EditorTests
         ' A one-element row with displaystyle becomes that element inside an mstyle, nothing more.
         Assert.Equal("<math><mstyle displaystyle=""false""><mi>x</mi></mstyle><mo>+</mo></math>",
                      editor.formulaToStandard("<math><mrow displaystyle=""false""><mi>x</mi></mrow><mo>+</mo></math>"))
+    End Sub
+
+    <Fact>
+    Public Sub RepaintingAnEmptyLargeOperatorDrawsItInTheSamePlace()
+        Dim editor As EditorModelInterface = EditorModel.getNewInstance()
+        editor.setDefaultStyles(editor.getDesiredDefaultStyles())
+        editor.setMathML("<math><mo largeop=""true""></mo></math>")
+        Dim image As New EditorImage()
+        image.create(1, 1)
+        editor.recalc(image.getGraphics())
+        ' A window repaints without a new layout while nothing changes; the empty box is drawn as a square.
+        Dim heights As New List(Of Integer)
+        For i As Integer = 1 To 2
+            image.create(editor.getFormulaWidth(), editor.getFormulaHeight())
+            editor.paint(image.getGraphics())
+            heights.Add(image.clipImage(0, 0, "false", &HFFFFFF).bi.Height)
+        Next
+        Assert.Equal(heights(0), heights(1))
     End Sub
 
 End Class

@@ -143,9 +143,8 @@ namespace com.belrabex.editor.formula.box
 				}else {
 					gc.drawText(0, text, lspace, 0, baseline);
 				}
-				
-				baseline = oldBaseline;
 			}
+			baseline = oldBaseline;
 		}
 		
 		public override void  onStyle() 
