@@ -248,6 +248,7 @@ Friend Class RWRequestObject
                         'Not an error.
                         message.Result = ResponseWareResult.CreateSuccess
                         _owner._waitingForQueueClear = False
+                        exception = Nothing
                         ' Result is now set, so the loop condition ends the loop.
                         Continue Do
                     End If

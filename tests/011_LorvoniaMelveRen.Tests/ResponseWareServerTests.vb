@@ -136,6 +136,11 @@ Public Class ResponseWareServerTests
         _server.EndPolling(False)
         Assert.True(WaitFor(Function() session.State = "REVIEW"))
         Assert.False(_standIn.Respond(session.Id, "D1", "A"))
+
+        ' Closing the closed poll again is answered POLLING_CLOSED, which is no failure: the session stays.
+        _server.EndPolling(False)
+        _server.StartPolling(question)
+        Assert.True(WaitFor(Function() session.State = "PRESENTATION_POLLING"))
     End Sub
 
     <Fact>
