@@ -730,7 +730,7 @@ Friend Class TTNumericBox
         End If
 
         If bValidateOnTextChange Then
-            ValidateValue()
+            ValidateValue(Focused)
         End If
         MyBase.OnTextChanged(e)
         bRaiseTextChangeAnyway = False
@@ -773,7 +773,7 @@ Friend Class TTNumericBox
         MyBase.OnGotFocus(e)
     End Sub
 
-    Protected Sub ValidateValue()
+    Protected Sub ValidateValue(Optional ByVal bAcceptTemporaryValues As Boolean = False)
         Try
             'Don't change if blank, empty or 0
             If Trim(Text) = "" Then Exit Sub
@@ -783,6 +783,9 @@ Friend Class TTNumericBox
                 Text = CStr(dMax)
                 SelectionStart = TextLength
             ElseIf Val(Text) < dMin Then
+                ' While the user types, a positive partial entry below a positive minimum is kept
+                ' (not as the last valid value), so that "1" can become "15" with Minimum 10.
+                If bAcceptTemporaryValues AndAlso dMin > 0 AndAlso Val(Text) > 0 Then Exit Sub
                 Text = CStr(dMin)
                 SelectionStart = TextLength
             End If
@@ -858,9 +861,10 @@ Friend Class TTNumericBox
                         If Val(sTest) > Maximum Then 'if value is enetered after maximum set max value
                             Text = CStr(Maximum)
                             Return True
-                        ElseIf Val(sTest) < Minimum Then
-                            ' Every partial entry is checked too. With Minimum 10, typing "5" as
-                            ' the first digit turns the text into "10".
+                        ElseIf Val(sTest) < Minimum AndAlso Not (Minimum > 0 AndAlso Val(sTest) > 0) Then
+                            ' A positive partial entry below a positive minimum is kept: with
+                            ' Minimum 10, "1" stays so that "15" can follow, and leaving the box
+                            ' clamps it.
                             Text = CStr(Minimum)
                             Return True
                         Else

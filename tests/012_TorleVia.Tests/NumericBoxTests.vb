@@ -14,7 +14,10 @@ Public Class NumericBoxTests
             OnLostFocus(EventArgs.Empty)
         End Sub
         Public Sub Press(key As Char)
-            OnKeyPress(New KeyPressEventArgs(key))
+            Dim e As New KeyPressEventArgs(key)
+            OnKeyPress(e)
+            ' As the text box itself does with a key left unhandled.
+            If Not e.Handled Then SelectedText = key
         End Sub
     End Class
 
@@ -42,5 +45,21 @@ Public Class NumericBoxTests
                                      End Function)
         Assert.Equal("-5", text)
         Assert.Equal(1, changes)
+    End Sub
+
+    <Fact>
+    Public Sub AValueAboveAPositiveMinimumCanBeTypedDigitByDigit()
+        Dim text As String = fx.OnUi(Function()
+                                         Using form As New Form()
+                                             Dim box As New Box With {.Minimum = 10, .Maximum = 99}
+                                             form.Controls.Add(box)
+                                             form.Show()
+                                             box.Focus()
+                                             box.Press("1"c)
+                                             box.Press("5"c)
+                                             Return box.Text
+                                         End Using
+                                     End Function)
+        Assert.Equal("15", text)
     End Sub
 End Class
