@@ -723,12 +723,11 @@ Public Class QuestionBlade
         For Index As Integer = 0 To correctAnswers.Length - 1
             Dim newAnswer As String = correctAnswers(Index)
 
-            ' With ABCBullets, entries are read as 1-based numbers, so a typed 0 stands for 10,
-            ' the tenth answer (index 9). With NumericBullets, entries are 0-based, so a typed 10
-            ' stands for 0, the first answer.
-            If (newAnswer = "0") And bulletStyle = TTBulletStyle.ALPHA_UPPER Then
+            ' With one-based numeric bullets, a typed 0 stands for 10, the tenth answer (index 9).
+            ' With zero-based numeric bullets, a typed 10 stands for 0, the first answer.
+            If (newAnswer = "0") And bulletStyle = TTBulletStyle.NUMERIC Then
                 newAnswer = "10"
-            ElseIf newAnswer = "10" And bulletStyle = TTBulletStyle.NUMERIC Then
+            ElseIf newAnswer = "10" And bulletStyle = TTBulletStyle.NUMERIC_ZERO Then
                 newAnswer = "0"
             End If
             Dim newAnswerIndex As Integer = GetAnswerIndex(newAnswer, bulletStyle)
@@ -751,9 +750,9 @@ Public Class QuestionBlade
         matchIndex = matchIndex.ToUpper
         Dim foundIndex As Integer = -1
         Select Case bulletStyle
-            Case TTBulletStyle.NUMERIC
+            Case TTBulletStyle.NUMERIC_ZERO
                 foundIndex = CInt(matchIndex)
-            Case TTBulletStyle.ALPHA_UPPER
+            Case TTBulletStyle.NUMERIC
                 foundIndex = CInt(matchIndex) - 1
             Case TTBulletStyle.ALPHA_LOWER, TTBulletStyle.ALPHA_UPPER
 

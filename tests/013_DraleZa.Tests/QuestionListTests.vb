@@ -294,6 +294,20 @@ Public Class QuestionListTests
         Assert.Equal({"cat", "dog"}, oQuestion.Keywords.ToArray())
     End Sub
 
+    ''' <summary>Types correct answers into a question's box and returns the bullets of the answers marked correct.</summary>
+    Private Shared Function TypeCorrectAnswers(ByVal style As TTBulletStyle, ByVal sTyped As String) As String()
+        Dim oQuestion As MultiChoiceQuestion = CType(New TTSession(TTSessionType.QuestionList).AddQuestion(TTQuestionType.SingleResponse), MultiChoiceQuestion)
+        While oQuestion.AnswerCount < 10 : oQuestion.AddAnswer("x") : End While
+        oQuestion.BulletStyle = style
+        Dim oBlade As New QuestionBlade(oQuestion) With {.CorrectText = sTyped}
+        Return Enumerable.Range(0, 10).Where(Function(i) oQuestion.Answers(i).IsCorrect).Select(Function(i) oQuestion.GetBullet(i)).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub Editor_CorrectAnswersTypedAsLetters_AreMarkedCorrect()
+        Assert.Equal({"B", "D"}, TypeCorrectAnswers(TTBulletStyle.ALPHA_UPPER, "B; D"))
+    End Sub
+
     <Fact>
     Public Sub Versions_RenameEditedThenCancelled_ListStaysUnchanged()
         Dim oList As TTSession = TwoQuestions()
