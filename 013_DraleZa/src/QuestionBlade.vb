@@ -568,10 +568,10 @@ Public Class QuestionBlade
             value = ""
         End If
         For A As Integer = 0 To value.Length - 1
-            If value.IndexOf(A) = "1" Then
+            If value(A) = "1" Then
                 If A < value.Length - 1 Then
                     'we don't want the extra zeros no matter what base the answers are listed with
-                    If value.IndexOf(A + 1) = "0" Then
+                    If value(A + 1) = "0" Then
                         Continue For
                     End If
                     correct &= value(A) & " "
@@ -674,10 +674,10 @@ Public Class QuestionBlade
             value = ""
         End If
         For A As Integer = 0 To value.Length - 1
-            If value.IndexOf(A) = "1" Then
+            If value(A) = "1" Then
                 If A < value.Length - 1 Then
                     'we don't want the extra zeros no matter what base the answers are listed with
-                    If value.IndexOf(A + 1) = "0" Then
+                    If value(A + 1) = "0" Then
                         Continue For
                     End If
                     correct &= value(A) & " "

@@ -309,6 +309,11 @@ Public Class QuestionListTests
     End Sub
 
     <Fact>
+    Public Sub Editor_TenthAnswerTypedAfterAnother_IsMarkedCorrect()
+        Assert.Equal({"2", "10"}, TypeCorrectAnswers(TTBulletStyle.NUMERIC, "2, 10"))
+    End Sub
+
+    <Fact>
     Public Sub Versions_RenameEditedThenCancelled_ListStaysUnchanged()
         Dim oList As TTSession = TwoQuestions()
         oList.AddVersion("1")
