@@ -214,9 +214,10 @@ Public Class TTImportTKZ
                         Next
 
                         ' Responders that deviceindexes did not give a version get the first
-                        ' version of the question behind their first response.
+                        ' version of the question behind their first response. One left with no
+                        ' response (a cleared key press) stays without a version.
                         For Each oResp As TTResponder In oSession.Responders
-                            If IsNothing(oResp.Version) Then oResp.SetVersion(oResp.ResponseByIndex(0).Question.VersionList(0))
+                            If IsNothing(oResp.Version) AndAlso oResp.ResponseCount > 0 Then oResp.SetVersion(oResp.ResponseByIndex(0).Question.VersionList(0))
                         Next
                 End Select
             Next

@@ -100,7 +100,7 @@ Public Class ImportTests
             "<participantlist plistversion='1'><headeritems><item type='field'>Last Name</item></headeritems>" &
             "<participants><participant id='7'><lastname>Kim</lastname></participant></participants></participantlist>" &
             "<answerkey description='Quiz 3' correctvalue='2' incorrectvalue='0'><versions><version code='A'><questions>" &
-            "<question type='Q' maxresponse='4'><answers><answer>C</answer></answers><responses><response id='7'>C</response></responses></question>" &
+            "<question type='Q' maxresponse='4'><answers><answer>C</answer></answers><responses><response id='7'>C</response><response id='8'>A</response><response id='8'></response></responses></question>" &
             "<question type='T'><answers><answer>F</answer></answers></question>" &
             "<question type='N'><answers><value>3</value><value>5</value></answers></question>" &
             "</questions></version></versions></answerkey>" &
@@ -127,6 +127,8 @@ Public Class ImportTests
         Assert.Equal("A", oResponder.Version.Code)
         Assert.Equal(12, oResponder.DeviceTestIndex)
         Assert.Equal(TTResponder.TTTestState.Finalized, oResponder.TestState)
+        ' Keypad 8 cleared its only response and has no device index: it loads without a version.
+        Assert.Null(oSession.Responder("8").Version)
     End Sub
 
     <Fact>
