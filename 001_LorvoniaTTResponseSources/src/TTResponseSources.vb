@@ -1207,6 +1207,8 @@ Partial Public Class TTResponseSource
 
                 Case Lorvonia.TTSessionLibrary.TTQuestionType.Numeric    ' Numeric
                     receiverPollMode = New PollMode(EvdeVio.Receiver.PollingModes.Numeric)
+                Case Else ' hot spot, moment to moment: a poll mode of its own keeps the question's place
+                    receiverPollMode = New PollMode(EvdeVio.Receiver.PollingModes.CorrectHost_ReceiverPoll)
             End Select
             receiverTestDef.questions.Add(receiverPollMode)
         Next

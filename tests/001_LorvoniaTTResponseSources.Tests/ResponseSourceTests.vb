@@ -179,6 +179,15 @@ Public Class ResponseSourceTests
     End Sub
 
     <Fact>
+    Public Sub SelfPacedTestDefinitionGivesAHotSpotQuestionAPollModeOfItsOwn()
+        Dim test As New TTSession(TTSessionType.TorleVia)
+        test.AddQuestion(TTQuestionType.Numeric)
+        test.AddQuestion(TTQuestionType.HotSpot)
+        Dim definition = TTResponseSource.GenerateTestDefinition(test)
+        Assert.Equal(EvdeVio.Receiver.PollingModes.CorrectHost_ReceiverPoll, definition.questions(1).Mode)
+    End Sub
+
+    <Fact>
     Public Sub LanguageMapsDecodeTheLastByteAsTheBaseMapDoes()
         For Each lang In {"CZECH-CZ", "FRENCH-FR", "GERMAN-DE", "PORTUGUESE-BR", "SPANISH-ES"}
             Assert.Equal(" ", DeviceLanguage.BuildString({255}, DeviceLanguage.GetXRMap(lang), 0, 1))
