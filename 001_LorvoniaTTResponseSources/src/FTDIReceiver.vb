@@ -913,6 +913,9 @@ Friend Class FTDIReceiver
                                         iMsgLen = 3
                                     Case CType(CharNAK, ReturnType)
                                         iMsgLen = 3
+                                    Case ReturnType.LegacyKeyData
+                                        ' No length byte: STX, "d", the six-character keypad ID, then the key.
+                                        iMsgLen = 9
                                     Case Else
                                         iMsgLen = bReadBuffer(iMessageStart + 2)
                                 End Select

@@ -164,6 +164,31 @@ Public Class ResponseSourceTests
     End Sub
 
     <Fact>
+    Public Sub LegacyKeyPressFromAnRFReceiverArrivesAndTheNextPacketToo()
+        Dim unit = FTDevice.Plug(New FTDevice("ResponseCard(R) RF Receiver", "FT3456", "RCV011"))
+        Dim got As New List(Of String)
+        Dim both As New CountdownEvent(2)
+        Dim handler As TTResponseSource.NewResponseEventHandler = Sub(ByRef source As String, ByRef deviceId As String, ByRef response As String)
+                                                                      got.Add(deviceId & "|" & response)
+                                                                      both.Signal()
+                                                                  End Sub
+        AddHandler _rs.NewResponse, handler
+        Try
+            _fixture.Rescan()
+            _rs.StartPolling(McQuestion("Red", "Blue"))
+            ' The older packet has no length byte: STX, "d", keypad ID, key, ETX.
+            unit.Inject(Bytes(2, AscW("d"c)).Concat(Text.Encoding.ASCII.GetBytes("4D5E6F2")).Concat({CByte(3)}).ToArray())
+            unit.PressKey("1A2B3C", "1"c)
+            Assert.True(both.Wait(5000))
+            Assert.Equal({"4D5E6F|2", "1A2B3C|1"}, got)
+        Finally
+            RemoveHandler _rs.NewResponse, handler
+            FTDevice.Unplug(unit)
+            _fixture.Rescan()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NumericFromZeroBulletsStartReceiversZeroBasedOnTheirKeys()
         Dim r = Plug("RCV004")
         _rs.InvalidResponseNotification = True
