@@ -87,6 +87,8 @@ Public Class TTPresenterWare
 
     Public oClient As Client
     Private m_oiPadData As New List(Of iPhoneData)
+    ' The start of a message whose end has not been read yet.
+    Private sPending As String = ""
     Private tcpListener As TcpListener
     Public tcpClient As TcpClient
     Public tcpNetworkStream As NetworkStream
@@ -377,6 +379,7 @@ Public Class TTPresenterWare
                 oClient.Authenticated = False
                 oClient.Protocol = tcpClient.Client.ProtocolType
                 oClient.Socket = tcpClient.Client.SocketType
+                sPending = ""
 
                 tmrConnectionTest = New System.Threading.Timer(ConnectionTestDelegate, Nothing, 5000, 5000)
                 If tmrConnectionTest IsNot Nothing Then
@@ -439,21 +442,33 @@ Public Class TTPresenterWare
         If (m_oiPadData IsNot Nothing) AndAlso (m_oiPadData.Count > 0) Then
             Do While m_oiPadData.Count > 0
                 SyncLock m_oiPadData
-                    sProcessedText = m_oiPadData.Item(0).Data
+                    sPending = (sPending & m_oiPadData.Item(0).Data).TrimStart()
                     m_oiPadData.RemoveAt(0)
                 End SyncLock
-                Try
-                    Returndoc = New XmlDocument
-                    Returndoc.LoadXml(sProcessedText)
-                Catch ex As Exception
-
-                    Returndoc = New XmlDocument
-                    Returndoc.LoadXml("<invalidrequest />")
-                End Try
-                node = Returndoc.DocumentElement
-                If node IsNot Nothing Then
-                    ExecuteFunctions(node)
-                End If
+                ' Messages come back to back, so a read can end inside one or hold several: each
+                ' is taken up to the first ">" at which it parses whole, and an unfinished one that
+                ' starts with a tag waits for the next read.
+                Dim iEnd As Integer = sPending.IndexOf(">"c)
+                Do While sPending <> "" AndAlso (iEnd >= 0 OrElse Not sPending.StartsWith("<"))
+                    sProcessedText = If(iEnd < 0, sPending, sPending.Substring(0, iEnd + 1))
+                    Try
+                        Returndoc = New XmlDocument
+                        Returndoc.LoadXml(sProcessedText)
+                    Catch ex As Exception
+                        If iEnd >= 0 Then
+                            iEnd = sPending.IndexOf(">"c, iEnd + 1)
+                            Continue Do
+                        End If
+                        Returndoc = New XmlDocument
+                        Returndoc.LoadXml("<invalidrequest />")
+                    End Try
+                    sPending = sPending.Substring(sProcessedText.Length).TrimStart()
+                    iEnd = sPending.IndexOf(">"c)
+                    node = Returndoc.DocumentElement
+                    If node IsNot Nothing Then
+                        ExecuteFunctions(node)
+                    End If
+                Loop
                 sProcessedText = ""
                 node = Nothing
                 Returndoc = Nothing

@@ -151,6 +151,36 @@ Public Class NetworkTests
     End Sub
 
     <Fact>
+    Public Sub PresenterWareCommandsSentTogetherOrSplitAcrossReadsAreEachRun()
+        Dim pw = _rs.PresenterWare
+        Dim moved As New CountdownEvent(2)
+        Dim handler As TTPresenterWare.MoveForwardEventHandler = Sub() moved.Signal()
+        AddHandler pw.MoveForward, handler
+        pw.LocalPort = SourceFixture.FreePort()
+        pw.AcceptData = True
+        Try
+            Using client As New TcpClient()
+                Dim deadline = Date.Now.AddSeconds(5)
+                Do
+                    Try
+                        client.Connect(IPAddress.Loopback, pw.LocalPort)
+                    Catch ex As SocketException When Date.Now < deadline
+                        Thread.Sleep(50)
+                    End Try
+                Loop Until client.Connected
+                For Each part In {"<moveforward /><movefor", "ward />"}
+                    client.GetStream().Write(Encoding.ASCII.GetBytes(part), 0, part.Length)
+                    Thread.Sleep(300)
+                Next
+                Assert.True(moved.Wait(5000))
+            End Using
+        Finally
+            RemoveHandler pw.MoveForward, handler
+            pw.AcceptData = False
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PresenterWareContinueBeforeTheChallengeIsMetDoesNotAuthenticate()
         Dim pw = _rs.PresenterWare
         pw.LocalPort = SourceFixture.FreePort()
