@@ -65,6 +65,20 @@ Public Class NetworkTests
         Return text
     End Function
 
+    ''' <summary>Connects to a listener on this machine, retrying for up to 5 s while it starts.</summary>
+    Private Shared Function ConnectTo(port As Integer) As TcpClient
+        Dim client As New TcpClient()
+        Dim deadline = Date.Now.AddSeconds(5)
+        Do
+            Try
+                client.Connect(IPAddress.Loopback, port)
+            Catch ex As SocketException When Date.Now < deadline
+                Thread.Sleep(50)
+            End Try
+        Loop Until client.Connected
+        Return client
+    End Function
+
     <Fact>
     Public Sub RemotePollClientGetsTheQuestionAndItsResponseArrivesFromRemotePoll()
         Dim got As New List(Of String)
@@ -106,15 +120,7 @@ Public Class NetworkTests
         pw.LocalPort = SourceFixture.FreePort()
         pw.AcceptData = True
         Try
-            Using client As New TcpClient()
-                Dim deadline = Date.Now.AddSeconds(5)
-                Do
-                    Try
-                        client.Connect(IPAddress.Loopback, pw.LocalPort)
-                    Catch ex As SocketException When Date.Now < deadline
-                        Thread.Sleep(50)
-                    End Try
-                Loop Until client.Connected
+            Using client = ConnectTo(pw.LocalPort)
                 Dim command = Encoding.ASCII.GetBytes("<moveforward />")
                 client.GetStream().Write(command, 0, command.Length)
                 Assert.True(moved.Wait(5000))
@@ -132,15 +138,7 @@ Public Class NetworkTests
         pw.LocalPort = SourceFixture.FreePort()
         pw.AcceptData = True
         Try
-            Using client As New TcpClient()
-                Dim deadline = Date.Now.AddSeconds(5)
-                Do
-                    Try
-                        client.Connect(IPAddress.Loopback, pw.LocalPort)
-                    Catch ex As SocketException When Date.Now < deadline
-                        Thread.Sleep(50)
-                    End Try
-                Loop Until client.Connected
+            Using client = ConnectTo(pw.LocalPort)
                 Dim command = Encoding.ASCII.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><moveforward />")
                 client.GetStream().Write(command, 0, command.Length)
                 Assert.True(moved.Wait(5000))
@@ -159,15 +157,7 @@ Public Class NetworkTests
         pw.LocalPort = SourceFixture.FreePort()
         pw.AcceptData = True
         Try
-            Using client As New TcpClient()
-                Dim deadline = Date.Now.AddSeconds(5)
-                Do
-                    Try
-                        client.Connect(IPAddress.Loopback, pw.LocalPort)
-                    Catch ex As SocketException When Date.Now < deadline
-                        Thread.Sleep(50)
-                    End Try
-                Loop Until client.Connected
+            Using client = ConnectTo(pw.LocalPort)
                 For Each part In {"<moveforward /><movefor", "ward />"}
                     client.GetStream().Write(Encoding.ASCII.GetBytes(part), 0, part.Length)
                     Thread.Sleep(300)
@@ -186,15 +176,7 @@ Public Class NetworkTests
         pw.LocalPort = SourceFixture.FreePort()
         pw.AcceptData = True
         Try
-            Using client As New TcpClient()
-                Dim deadline = Date.Now.AddSeconds(5)
-                Do
-                    Try
-                        client.Connect(IPAddress.Loopback, pw.LocalPort)
-                    Catch ex As SocketException When Date.Now < deadline
-                        Thread.Sleep(50)
-                    End Try
-                Loop Until client.Connected
+            Using client = ConnectTo(pw.LocalPort)
                 Assert.Contains("<challengeaccepted", Tell(client.GetStream(), "<challenge code=""4821"" />", "<challengeaccepted"))
                 Tell(client.GetStream(), "<continue />", "<acknowledge />")
                 Assert.Contains("<challengewaiting />", Tell(client.GetStream(), "<challengestatus />", "<challengewaiting />", "<challengemet />"))
