@@ -347,7 +347,7 @@ Public Class TPMultichoiceSlide
                 ValidatePictureShapes(oSlide, PPApp.ActiveWindow.Selection)
                 ' If fewer than two eligible shapes remain after filtering, the code falls back to
                 ' every eligible shape on the slide.
-                If PPApp.ActiveWindow.Selection.ShapeRange.Count < 2 Then
+                If PPApp.ActiveWindow.Selection.Type <> PpSelectionType.ppSelectionShapes OrElse PPApp.ActiveWindow.Selection.ShapeRange.Count < 2 Then
                     SelectPictureShapes(oSlide)
                 End If
             Else
@@ -364,7 +364,7 @@ Public Class TPMultichoiceSlide
             Dim arr As Shape
 
 
-            If PPApp.ActiveWindow.Selection.ShapeRange.Count > 0 Then
+            If PPApp.ActiveWindow.Selection.Type = PpSelectionType.ppSelectionShapes AndAlso PPApp.ActiveWindow.Selection.ShapeRange.Count > 0 Then
                 For Each shp In PPApp.ActiveWindow.Selection.ShapeRange
                     bulletNumber += 1
 

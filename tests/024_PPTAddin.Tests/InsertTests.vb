@@ -82,6 +82,19 @@ Public Class InsertTests
         Assert.Equal(3, CType(tp.Question, Lorvonia.TTSessionLibrary.MultiChoiceQuestion).AnswerCount)
     End Sub
 
+    <Fact>
+    Public Sub PictureSlide_WithNoPictureToNumberLeavesTheSlideAsItIs()
+        NewPresentation(fx)
+        Dim s = Click(fx, "MultipleChoice")
+        ' Nothing selected, then only the chart (which may not become a choice) selected.
+        fx.OnUI(Sub() fx.App.ActiveWindow.Selection.Unselect())
+        fx.OnUI(Sub() TPSlides.ConvertToPictureSlide())
+        fx.OnUI(Sub() s.Shapes.Range("TPChart").Select())
+        fx.OnUI(Sub() TPSlides.ConvertToPictureSlide())
+        Assert.Equal("", fx.OnUI(Function() s.Tags("IsPictureSlide")))
+        Assert.Equal(Microsoft.Office.Core.MsoTriState.msoTrue, fx.OnUI(Function() s.Shapes("TPAnswers").Visible))
+    End Sub
+
     <Theory>
     <InlineData("Square", "TPCountdown")>
     <InlineData("Clock", "TPCountdown")>
