@@ -251,8 +251,12 @@ Public Module SlideShotManager
         End If
         Dim result As Image = New Bitmap(area.Width, area.Height)
         Dim scaling As Single = Math.Min(Lorvonia.TTSessionLibrary.HotSpotQuestion.MAX_HOTSPOT_WIDTH / area.Width, Lorvonia.TTSessionLibrary.HotSpotQuestion.MAX_HOTSPOT_HEIGHT / area.Height)
-        Graphics.FromImage(result).CopyFromScreen(area.Left, area.Top, 0, 0, area.Size)
-        result = TurningControls.DrawingCommon.ScaleImage(result, New SizeF(scaling, scaling))
+        Using g As Graphics = Graphics.FromImage(result)
+            g.CopyFromScreen(area.Left, area.Top, 0, 0, area.Size)
+        End Using
+        Using fullSize As Image = result
+            result = TurningControls.DrawingCommon.ScaleImage(fullSize, New SizeF(scaling, scaling))
+        End Using
         Dim returnString As String
         ' return as encoded image string
         Using m As New IO.MemoryStream
@@ -267,6 +271,7 @@ Public Module SlideShotManager
 
             returnString = System.Convert.ToBase64String(m.GetBuffer)
         End Using
+        result.Dispose()
 
         Return returnString
     End Function
