@@ -334,6 +334,7 @@ Friend Class FTDIReceiver
                             Else
                                 _Channel = Chr(SetChannelCommand(3)) & Chr(SetChannelCommand(4)) & Chr(SetChannelCommand(5))
                             End If
+                            If Not _IsLegacy AndAlso _PollingOpen Then SetDataMode()
                         End If
                     End If
                 Catch

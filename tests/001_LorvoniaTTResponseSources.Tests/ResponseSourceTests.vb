@@ -189,6 +189,22 @@ Public Class ResponseSourceTests
     End Sub
 
     <Fact>
+    Public Sub ChannelSetDuringAPollPutsAnRFReceiverBackIntoDataMode()
+        Dim unit = FTDevice.Plug(New FTDevice("ResponseCard(R) RF Receiver", "FT4567", "RCV012"))
+        Try
+            _fixture.Rescan()
+            _rs.StartPolling(McQuestion("Red", "Blue"))
+            Assert.True(_rs.ChannelManager.RFReceivers.Single(Function(i) i.SerialNumber = "RCV012").SetChannel(45))
+            ' The channel is written in command mode; the last command puts the receiver back into data mode.
+            Assert.Equal(Bytes(2, AscW("p"c), AscW("c"c), AscW("1"c), 3), unit.Written.Last())
+            Assert.Equal(Bytes(2, AscW("c"c), AscW("0"c), AscW("0"c), AscW("4"c), AscW("5"c), 3), unit.Written(unit.Written.Count - 2))
+        Finally
+            FTDevice.Unplug(unit)
+            _fixture.Rescan()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NumericFromZeroBulletsStartReceiversZeroBasedOnTheirKeys()
         Dim r = Plug("RCV004")
         _rs.InvalidResponseNotification = True
