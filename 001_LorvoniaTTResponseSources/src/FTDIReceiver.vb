@@ -607,6 +607,8 @@ Friend Class FTDIReceiver
         _PollBuffer = ""
         If Not _IsLegacy Then
             StartReceiving(True)
+        Else
+            Write(RcvrCommandStartUserData)
         End If
 
         FTDIAccess.FT_Purge(_Handle, FTDIAccess.FT_PURGE_TX)

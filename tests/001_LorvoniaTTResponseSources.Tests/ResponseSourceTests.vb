@@ -205,6 +205,27 @@ Public Class ResponseSourceTests
     End Sub
 
     <Fact>
+    Public Sub OlderRFReceiverIsToldToSendUserData()
+        Dim unit = FTDevice.Plug(New FTDevice("ResponseCard(R) RF Receiver", "FT5678", "RCV013"))
+        Dim userDataOn = Bytes(2, AscW("e"c), AscW("1"c), 3)
+        ' An older receiver answers the version request only at 57600 baud.
+        Tasks.Task.Run(Sub()
+                           SpinWait.SpinUntil(Function() unit.BaudRate = 57600, 10000)
+                           unit.Reply(Bytes(2, AscW("v"c), AscW("0"c), 3), Text.Encoding.ASCII.GetBytes("v21"))
+                       End Sub)
+        Try
+            _fixture.Rescan()
+            ' After the scan the update thread puts the receivers back to listening for user data.
+            SpinWait.SpinUntil(Function() unit.Written.ToArray().Any(Function(w) w IsNot Nothing AndAlso w.SequenceEqual(userDataOn)), 5000)
+            Assert.Equal(57600, unit.BaudRate)
+            Assert.Contains(userDataOn, unit.Written.ToArray())
+        Finally
+            FTDevice.Unplug(unit)
+            _fixture.Rescan()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NumericFromZeroBulletsStartReceiversZeroBasedOnTheirKeys()
         Dim r = Plug("RCV004")
         _rs.InvalidResponseNotification = True
