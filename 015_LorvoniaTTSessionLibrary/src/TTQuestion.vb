@@ -1475,9 +1475,8 @@ Public MustInherit Class TTQuestion
         XMLMethods.SimpleNode(xWriter, "questiontext", XMLMethods.XMLEscape(_text))
         XMLMethods.ConditionalNode(xWriter, "questiontexthtml", XMLMethods.XMLEscape(_html))
         xWriter.WriteStartElement("rationale")
-        ' Both rationale elements carry _htmlRationale. On load, the text copy fills
-        ' HTMLRationale when rationalehtml is empty.
-        XMLMethods.SimpleNode(xWriter, "rationaletext", XMLMethods.XMLEscape(_htmlRationale))
+        ' On load, the text rationale fills HTMLRationale when rationalehtml is empty.
+        XMLMethods.SimpleNode(xWriter, "rationaletext", XMLMethods.XMLEscape(_textRationale))
         XMLMethods.ConditionalNode(xWriter, "rationalehtml", XMLMethods.XMLEscape(_htmlRationale))
         If _filesRationale.Count > 0 Then
             SaveFiles(xWriter, _filesRationale)

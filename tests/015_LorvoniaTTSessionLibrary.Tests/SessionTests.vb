@@ -138,6 +138,7 @@ Public Class SessionTests
         Dim s As New TTSession(TTSessionType.QuestionList) With {.Description = "Unit 3"}
         Dim mc = McQuestion(s, 4)
         mc.AllOrNothingScoring = True
+        mc.TextRationale = "Because" : mc.HTMLRationale = "<p>Because</p>"
         s.AddTag("chem")
         s.AddQuestion(TTQuestionType.Essay).Text = "Explain"
         Dim g = s.AddGroup()
@@ -164,6 +165,8 @@ Public Class SessionTests
         Assert.Equal("Pick", q.Text)
         Assert.Equal(mc.GUID, q.GUID)
         Assert.True(q.AllOrNothingScoring)
+        Assert.Equal("Because", q.TextRationale)
+        Assert.Equal("<p>Because</p>", q.HTMLRationale)
         Assert.Equal({"A1", "A2", "A3", "A4"}, q.Answers.Select(Function(a) a.Text).ToArray())
         Assert.True(q.Answers(2).IsCorrect)
         Assert.Equal(0, q.ResponseCount)
