@@ -1289,7 +1289,8 @@ Partial Public Class TTSession
 
     ''' <summary>
     ''' Resets questions, participant list, events and feedback, then skips forward to the
-    ''' questionlist element. Parsing errors surface as exceptions.
+    ''' questionlist element. Parsing errors, and a stream without that element, surface as
+    ''' exceptions.
     ''' </summary>
     Public Function LoadQuestionList(dataStream As Stream,
                                         Optional counts As QuestionTypeCounts = Nothing,
@@ -1305,13 +1306,16 @@ Partial Public Class TTSession
         TTParticipantEvents.Clear()
         TTSessionEvents.Clear()
         _userFeedBack.Clear()
-        While reader.Name <> "questionlist"
+        While reader.Name <> "questionlist" AndAlso reader.EOF = False
             If reader.NodeType = XmlNodeType.Element Then
                 reader.ReadOuterXml()
             Else
                 reader.Read()
             End If
         End While
+        If reader.EOF Then
+            Throw New Exception(My.Resources.Localization.XMLParsingError)
+        End If
 
         LoadQuestionList(reader, counts, allowAnonymousQuestions)
 

@@ -175,6 +175,10 @@ Public Class SessionTests
         Assert.Same(back.Group(0), q.Group)
         Assert.Equal("<p>Once</p>", back.FindNarrative(q.NarrativeGUID).html)
         Assert.False(back.IsDirty)
+        ' A session file holds no questionlist element at its top.
+        Dim noList = Task.Run(Sub() back.LoadQuestionList(New MemoryStream(Text.Encoding.UTF8.GetBytes("<session><name>x</name></session>"))))
+        Assert.True(Task.WhenAny(noList, Task.Delay(3000)).Result Is noList)
+        Assert.True(noList.IsFaulted)
     End Sub
 
     <Fact>
