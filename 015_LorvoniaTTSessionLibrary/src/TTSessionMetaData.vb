@@ -740,7 +740,7 @@ Public Class TTSessionMetaData
 #Region "Save"
 
   ''' <summary>
-  ''' Errors while writing are swallowed, so the stream may be partial or empty. It is returned
+  ''' Errors while writing reach the caller, so no partial stream is returned. It is returned
   ''' positioned at its end, so rewind it before reading.
   ''' </summary>
   Public Function Save() As MemoryStream
@@ -762,7 +762,7 @@ Public Class TTSessionMetaData
       xWriter.WriteEndDocument()
       xWriter.Flush()
     Catch
-      ' no error
+      Throw
     End Try
 
     Return ms

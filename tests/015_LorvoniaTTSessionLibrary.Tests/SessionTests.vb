@@ -396,6 +396,10 @@ Public Class SessionTests
         Assert.Equal(2, back.UpdateableScores)
         Assert.Equal({"week1"}, back.Tags.ToArray())
         Assert.False(back.IsDirty)
+        ' A source field whose name is no element name: the write fails, and says so.
+        meta.QuestionListSource("test id") = "7"
+        Assert.ThrowsAny(Of ArgumentException)(Function() meta.Save())
+        Lorvonia.TT.Utilities.PublicMethods.RestoreCultureInfo()
     End Sub
 
     <Fact>
