@@ -649,8 +649,11 @@ Public Class HotSpotQuestion
             If ar.ContainsPoint(hR.Point) Then
                 hR.State = ar.ValueType
                 hR.Group = ar
-                ' Save the points for faster display
-                If ar.ValueType = TTValueType.Correct Then
+                ' Save the points for faster display. A group's own value comes first, as in
+                ' MaxPoints.
+                If ar.Value.HasValue Then
+                    response._points = ar.Value.GetValueOrDefault
+                ElseIf ar.ValueType = TTValueType.Correct Then
                     response._points = ScoringInfo.Correct
                 ElseIf ar.ValueType = TTValueType.Incorrect Then
                     response._points = ScoringInfo.Incorrect

@@ -130,6 +130,20 @@ Public Class ScoringTests
     End Sub
 
     <Fact>
+    Public Sub HotSpotGroupWithItsOwnValueAwardsIt()
+        Dim s As New TTSession(TTSessionType.DraleZa)
+        Dim q = DirectCast(s.AddQuestion(TTQuestionType.HotSpot), HotSpotQuestion)
+        Dim area As New HotSpotGroup With {.Value = 40}
+        area.Shapes.Add(New HotSpotRectangle(10, 10, 50, 50))
+        q.Areas.Add(area)
+        q.StartTime = T0 : q.EndTime = T0.AddSeconds(20)
+        q.AddPointResponse("77", 20, 30, T0.AddSeconds(5))
+        q.Score()
+        Assert.Equal(40.0, q.MaxPoints)
+        Assert.Equal(40.0, q.Responses("77").Points)
+    End Sub
+
+    <Fact>
     Public Sub VersionedResponseScoresAgainstTheBaseAnswer()
         Dim s As New TTSession(TTSessionType.DraleZa)
         Dim q = DirectCast(s.AddQuestion(TTQuestionType.SingleResponse), MultiChoiceQuestion)
