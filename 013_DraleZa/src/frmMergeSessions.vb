@@ -144,6 +144,9 @@ Friend Class frmMergeSessions
         Else
             ParticipantQuestionMerge(mergeSessions)
         End If
+        ' The images were restored from the temp copy on save; a cancelled save copies them again
+        ' on the next merge.
+        TTDirectory.DeleteIfExists(_tempPath)
         
     End Sub
 
@@ -306,10 +309,6 @@ Friend Class frmMergeSessions
             Next
         Next
 
-        ' Source working directories are deleted only after every response has been read from
-        ' them.
-        CleanUp(mergeSessions)
-
         ' A course name and GUID shared by all sessions replace the default name. Otherwise the
         ' merged list keeps DefaultFileName and an empty GUID.
         If courseGuid <> Guid.Empty Then
@@ -349,6 +348,9 @@ Friend Class frmMergeSessions
             End If
             RestoreImages(newSession)
             Turning.Repository.Repository.SaveSessionFile(newSession, Nothing, dialog.FileName, False)
+            ' Source working directories are deleted only once the merged session is saved, so a
+            ' cancelled save can be merged again.
+            CleanUp(mergeSessions)
             If promptResult = frmMergePrompt.EMergePromptResult.MERGED Then
                 _generated = Turning.Repository.Repository.Merged.AddSession(newSession)
             ElseIf promptResult = frmMergePrompt.EMergePromptResult.COURSE Then
@@ -474,8 +476,6 @@ Friend Class frmMergeSessions
             qn.Score()
         Next
 
-        CleanUp(MergeSessionList)
-
         Dim dialog As SaveFileDialog = New SaveFileDialog
         dialog.InitialDirectory = Turning.Repository.Repository.SessionDirectory
         dialog.Filter = My.Resources.Localization.TPZXFilter
@@ -484,6 +484,7 @@ Friend Class frmMergeSessions
         If dialog.ShowDialog = Windows.Forms.DialogResult.OK Then
             RestoreImages(newSession)
             Turning.Repository.Repository.SaveSessionFile(newSession, Nothing, dialog.FileName, False)
+            CleanUp(MergeSessionList)
             Me._generated = Turning.Repository.Repository.Merged.AddSession(newSession)
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Hide()
@@ -647,8 +648,6 @@ Friend Class frmMergeSessions
             qn.Score()
         Next
 
-        CleanUp(mergeSessionList)
-
         Dim dialog As SaveFileDialog = New SaveFileDialog
         dialog.InitialDirectory = Turning.Repository.Repository.SessionDirectory
         dialog.Filter = My.Resources.Localization.TPZXFilter
@@ -670,6 +669,7 @@ Friend Class frmMergeSessions
             End If
             RestoreImages(newSession)
             Turning.Repository.Repository.SaveSessionFile(newSession, Nothing, dialog.FileName, False)
+            CleanUp(mergeSessionList)
             If promptResult = frmMergePrompt.EMergePromptResult.MERGED Then
                 _generated = Turning.Repository.Repository.Merged.AddSession(newSession)
             ElseIf promptResult = frmMergePrompt.EMergePromptResult.COURSE Then

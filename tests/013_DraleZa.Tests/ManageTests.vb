@@ -294,6 +294,43 @@ Public Class ManageTests
         Assert.False(oMerged.Session.Merged)
         Assert.Equal(2, oMerged.Session.QuestionCount)
     End Sub
+
+    <Fact>
+    Public Sub MergeSessions_SaveCancelledThenMergedAgain_KeepsTheImagesAndNoTempCopy()
+        Dim oSessions = {"Part A", "Part B"}.Select(Function(n) NewSession(n)).ToList()
+        oSessions(0).WorkingDirectory = Path.Combine(_dir, "work A") & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(Path.Combine(_dir, "work A", "images"))
+        File.WriteAllText(Path.Combine(_dir, "work A", "images", "pic.png"), "png")
+        Dim oInfos = oSessions.Select(Function(o) Repository.Auto.AddSession(o)).ToList()
+        Dim sFile As String = Path.Combine(_dir, "merged again.tpzx")
+        Dim sTempPaths As New List(Of String)
+        AnswerSaveAs(sFile)
+        Dim oSave As Action(Of Form) = _answers(GetType(CommonDialog).GetNestedType("DialogForm", Reflection.BindingFlags.NonPublic))
+        Dim nSaves As Integer = 0
+        _answers(GetType(CommonDialog).GetNestedType("DialogForm", Reflection.BindingFlags.NonPublic)) = Sub(f)
+                                                                                                              nSaves += 1
+                                                                                                              If nSaves = 1 Then f.Close() Else oSave(f)
+                                                                                                          End Sub
+        _answers(GetType(frmMergeSessions)) = Sub(f)
+                                                   For Each oItem As ListViewItem In DirectCast(f, frmMergeSessions).lstvSessions.Items
+                                                       oItem.Checked = oInfos.Contains(DirectCast(oItem.Tag, TTSessionInfo))
+                                                   Next
+                                                   DirectCast(f, frmMergeSessions).optQuestion.Checked = True
+                                                   For n As Integer = 1 To 2
+                                                       DirectCast(f, frmMergeSessions).btnMerge.PerformClick()
+                                                       sTempPaths.Add(CStr(GetType(frmMergeSessions).GetField("_tempPath", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                                                   Next
+                                                   If f.Visible Then f.Close()
+                                               End Sub
+        Using oPage As New frmCourseListView
+            oPage.Show()
+            oPage.Controls.OfType(Of FlowLayoutPanel).Single().Controls.Cast(Of Button).Single(Function(b) b.Text = "Merge sessions").PerformClick()
+        End Using
+        Assert.Equal(2, nSaves)
+        Dim oMerged As TTSessionInfo = Repository.Merged.Sessions.Single(Function(s) s.FilePath = sFile)
+        Assert.True(File.Exists(Path.Combine(oMerged.Session.WorkingDirectory, "images", "pic.png")))
+        Assert.All(sTempPaths, Sub(sTemp) Assert.False(Directory.Exists(sTemp)))
+    End Sub
     <Fact>
     Public Sub ResultsManager_ExportSessionByScheme_WritesTheSchemeFile()
         Dim oCourse As TTCourse = NewCourse("Ann")
