@@ -741,7 +741,7 @@ Public Class QuestionBlade
     ''' <summary>
     ''' Maps one typed bullet to a zero-based answer index, or to -1 when the bullet is empty or
     ''' unknown. Letters A to J map to 0 to 9 in either case because of ToUpper, and other letters
-    ''' give -1. For the numeric styles the entry must parse as an integer, or CInt throws.
+    ''' give -1. For the numeric styles an entry that is not a number, such as a letter, also gives -1.
     ''' </summary>
     Private Function GetAnswerIndex(ByVal matchIndex As String, ByVal bulletStyle As TTBulletStyle) As Integer
         If matchIndex = "" Then
@@ -751,9 +751,9 @@ Public Class QuestionBlade
         Dim foundIndex As Integer = -1
         Select Case bulletStyle
             Case TTBulletStyle.NUMERIC_ZERO
-                foundIndex = CInt(matchIndex)
+                If IsNumeric(matchIndex) Then foundIndex = CInt(matchIndex)
             Case TTBulletStyle.NUMERIC
-                foundIndex = CInt(matchIndex) - 1
+                If IsNumeric(matchIndex) Then foundIndex = CInt(matchIndex) - 1
             Case TTBulletStyle.ALPHA_LOWER, TTBulletStyle.ALPHA_UPPER
 
                 Select Case matchIndex

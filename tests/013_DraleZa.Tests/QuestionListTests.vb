@@ -314,6 +314,12 @@ Public Class QuestionListTests
     End Sub
 
     <Fact>
+    Public Sub Editor_LetterTypedWithNumericBullets_IsSkipped()
+        Assert.Equal({"2"}, TypeCorrectAnswers(TTBulletStyle.NUMERIC, "B, 2"))
+        Assert.Equal({"3"}, TypeCorrectAnswers(TTBulletStyle.NUMERIC_ZERO, "3 x"))
+    End Sub
+
+    <Fact>
     Public Sub Versions_RenameEditedThenCancelled_ListStaysUnchanged()
         Dim oList As TTSession = TwoQuestions()
         oList.AddVersion("1")
