@@ -469,6 +469,7 @@ namespace ValreNia
                 if (!client.Connected || (DateTime.Now - lastInput).TotalSeconds > RemotePollTCPListener.PING_TIMEOUT)
                 {
                     client.Close();
+                    InternalDisconnect(false);
                     status = RemotePollServer.RPClientStatus.LOST;
                 }
                 System.Threading.Thread.Sleep(20);

@@ -112,7 +112,16 @@ Public Class RemotePollTests
         probe.Stop()
 
         Dim gone As New ManualResetEventSlim()
-        Dim handler As EventHandler = Sub(sender, e) gone.Set()
+        Dim leaving = "dev-2"
+        Dim handler As EventHandler = Sub(sender, e)
+                                          If DirectCast(sender, RemotePollClient).Id = leaving Then gone.Set()
+                                      End Sub
+        Dim toldGone As New ManualResetEventSlim()
+        Dim changed As RemotePollServer.ClientsChangedDelegate = Sub()
+                                                                     If Not RemotePollServer.Clients.Any(Function(c) c.Id = leaving) Then toldGone.Set()
+                                                                 End Sub
+        Dim watcher As Dispatcher = Nothing
+        Dim watching As New DispatcherFrame()
         AddHandler RemotePollTCPListener.ClientDisconnected, handler
         RemotePollTCPListener.BindAddress = IPAddress.Loopback
         RemotePollServer.StartServer(port)
@@ -126,9 +135,47 @@ Public Class RemotePollTests
                 Assert.Equal("WAITING", ReadData(stream)("type").ToString())
             End Using
             Assert.True(gone.Wait(10000))
+            Assert.DoesNotContain(RemotePollServer.Clients, Function(c) c.Id = leaving)
+
+            ' A client that stays connected but sends nothing past the ping timeout is dropped from the list, and the list's watchers are told.
+            gone.Reset()
+            leaving = "dev-3"
+            RemotePollTCPListener.PING_TIMEOUT = 1
+            Dim ready As New ManualResetEventSlim()
+            Dim watcherThread As New Thread(Sub()
+                                                watcher = Dispatcher.CurrentDispatcher
+                                                ready.Set()
+                                                Dispatcher.PushFrame(watching)
+                                            End Sub)
+            watcherThread.IsBackground = True
+            watcherThread.Start()
+            Assert.True(ready.Wait(5000))
+            RemotePollServer.dispatcher = watcher
+            Using client As New TcpClient()
+                client.Connect(IPAddress.Loopback, port)
+                Dim stream = client.GetStream()
+                stream.ReadTimeout = 10000
+                Dim hello = Frame(5, 1, "{""messageType"":""CONNECTION_REQUEST"",""appName"":""Phone"",""appId"":""dev-3"",""description"":""test phone"",""commVersion"":1}")
+                stream.Write(hello, 0, hello.Length)
+                Assert.Equal("WAITING", ReadData(stream)("type").ToString())
+                Assert.Contains(RemotePollServer.Clients, Function(c) c.Id = leaving)
+                ' Attached on the watcher's thread, after the notices already queued there.
+                Dim attached As New ManualResetEventSlim()
+                watcher.BeginInvoke(DispatcherPriority.Normal, New Action(Sub()
+                                                                              AddHandler RemotePollServer.ClientsChanged, changed
+                                                                              attached.Set()
+                                                                          End Sub))
+                Assert.True(attached.Wait(5000))
+                Assert.True(gone.Wait(10000))
+                Assert.DoesNotContain(RemotePollServer.Clients, Function(c) c.Id = leaving)
+                Assert.True(toldGone.Wait(5000))
+            End Using
         Finally
+            RemotePollTCPListener.PING_TIMEOUT = 1500
+            RemoveHandler RemotePollServer.ClientsChanged, changed
             RemoveHandler RemotePollTCPListener.ClientDisconnected, handler
             RemotePollServer.StopServer()
+            watcher?.BeginInvoke(DispatcherPriority.Normal, New Action(Sub() watching.Continue = False))
         End Try
     End Sub
 
