@@ -41,6 +41,16 @@ Public Class RemotePollTests
         Loop
     End Function
 
+    ''' <summary>Connects client to the server on port and sends a phone's connection request as appId.</summary>
+    Private Shared Function SayHello(client As TcpClient, port As Integer, appId As String) As NetworkStream
+        client.Connect(IPAddress.Loopback, port)
+        Dim stream = client.GetStream()
+        stream.ReadTimeout = 10000
+        Dim hello = Frame(5, 1, "{""messageType"":""CONNECTION_REQUEST"",""appName"":""Phone"",""appId"":""" & appId & """,""description"":""test phone"",""commVersion"":1}")
+        stream.Write(hello, 0, hello.Length)
+        Return stream
+    End Function
+
     <Fact>
     Public Sub ClientOnLoopbackGetsTheQuestionAndItsResponseReachesTheServer()
         Dim s As New TTSession(TTSessionType.DraleZa)
@@ -76,11 +86,7 @@ Public Class RemotePollTests
         Try
             RemotePollServer.StartPolling(q)
             Using client As New TcpClient()
-                client.Connect(IPAddress.Loopback, port)
-                Dim stream = client.GetStream()
-                stream.ReadTimeout = 10000
-                Dim hello = Frame(5, 1, "{""messageType"":""CONNECTION_REQUEST"",""appName"":""Phone"",""appId"":""dev-1"",""description"":""test phone"",""commVersion"":1}")
-                stream.Write(hello, 0, hello.Length)
+                Dim stream = SayHello(client, port, "dev-1")
 
                 Dim poll = ReadData(stream)
                 Assert.Equal("PRESENTATION_POLLING", poll("type").ToString())
@@ -127,11 +133,7 @@ Public Class RemotePollTests
         RemotePollServer.StartServer(port)
         Try
             Using client As New TcpClient()
-                client.Connect(IPAddress.Loopback, port)
-                Dim stream = client.GetStream()
-                stream.ReadTimeout = 10000
-                Dim hello = Frame(5, 1, "{""messageType"":""CONNECTION_REQUEST"",""appName"":""Phone"",""appId"":""dev-2"",""description"":""test phone"",""commVersion"":1}")
-                stream.Write(hello, 0, hello.Length)
+                Dim stream = SayHello(client, port, "dev-2")
                 Assert.Equal("WAITING", ReadData(stream)("type").ToString())
             End Using
             Assert.True(gone.Wait(10000))
@@ -152,11 +154,7 @@ Public Class RemotePollTests
             Assert.True(ready.Wait(5000))
             RemotePollServer.dispatcher = watcher
             Using client As New TcpClient()
-                client.Connect(IPAddress.Loopback, port)
-                Dim stream = client.GetStream()
-                stream.ReadTimeout = 10000
-                Dim hello = Frame(5, 1, "{""messageType"":""CONNECTION_REQUEST"",""appName"":""Phone"",""appId"":""dev-3"",""description"":""test phone"",""commVersion"":1}")
-                stream.Write(hello, 0, hello.Length)
+                Dim stream = SayHello(client, port, "dev-3")
                 Assert.Equal("WAITING", ReadData(stream)("type").ToString())
                 Assert.Contains(RemotePollServer.Clients, Function(c) c.Id = leaving)
                 ' Attached on the watcher's thread, after the notices already queued there.
